@@ -1,0 +1,10 @@
+' ReSharper disable UseNameofExpression
+
+Public Class clsGlobal
+
+  ''' <summary>
+  ''' Shared and not ReadOnly, so one assignment changes it for every caller.
+  ''' </summary>
+  Public Shared Size16 As Size = New Size(16, 16)
+
+End Class

@@ -1,0 +1,17 @@
+Imports MelneNorResources
+Imports MelneNorSettings
+
+Public Class clsGlobal
+
+  Public Shared Size16 As New Size(16, 16)
+  ''' <summary>
+  ''' Set once in Main; Nothing until then, so nothing may read them earlier.
+  ''' </summary>
+  Public Shared Rm As MelneNorResourceManager
+  Public Shared StA As MelneNorSettings.MelneNorSettings
+  Public Shared StU As MelneNorSettings.MelneNorSettings
+  Public Shared StACam As MelneNorSettings.MelneNorSettings
+  Public Shared bolLayoutRemove As Boolean = False
+  Public Shared LayoutSave As Boolean = True
+
+End Class

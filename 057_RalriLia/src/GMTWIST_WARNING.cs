@@ -1,0 +1,20 @@
+namespace RalriLia
+{
+	/// <summary>
+	/// Same leading codes as GMBEND_WARNING but renumbered from 4, so the two enums cannot be cast
+	/// to each other.
+	/// </summary>
+	public enum GMTWIST_WARNING
+	{
+		GMTWIST_NEED_PROMOTE,
+		GMTWIST_NOT_MOVABLE = 1,
+		GMTWIST_IMPOSSIBLE_TO_DEFORM = 2,
+		GMTWIST_NO_INSERT_MODE = 3,
+		GMTWIST_APPROXSRF_PRECISION_G0 = 4,
+		GMTWIST_APPROXSRF_PRECISION_G1 = 5,
+		GMTWIST_APPROXSRF_PRECISION_G2 = 6,
+		GMTWIST_APPROXCV_PRECISION_G0 = 7,
+		GMTWIST_APPROXSRF_FAILED = 8,
+		GMTWIST_APPROXCV_FAILED = 9
+	}
+}

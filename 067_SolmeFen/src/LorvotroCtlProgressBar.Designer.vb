@@ -1,0 +1,3 @@
+Partial Class LorvotroCtlProgressBar : Inherits ProgressBar
+
+End Class
