@@ -75,7 +75,7 @@ Public Class SolmeFen
         End Try
     End Sub
 
-    Private ReadOnly Property SolmeFenIface_Cancel_Button As Button
+    Private ReadOnly Property SolmeFenIface_Cancel_Button As Button Implements SolmeFenIface.Cancel_Button
         Get
             Return Me.Cancel_Button
         End Get
@@ -395,7 +395,7 @@ Public Class SolmeFenStatusToolStrip
         Me.Control.AutoSize = False
         Me.Control.Dock = DockStyle.Fill
     End Sub
-    Public ReadOnly Property Cancel_Button As Button
+    Public ReadOnly Property Cancel_Button As Button Implements SolmeFenIface.Cancel_Button
         Get
             'Get Me.Control For Convert
             Return CType(Me.Control, SolmeFenStatus).Cancel_Button

@@ -143,7 +143,7 @@ Public Class SolmeFenStatus
         End If
         MyBase.Dispose(disposing)
     End Sub
-    Private ReadOnly Property Interface_Cancel_Button As Button
+    Private ReadOnly Property Interface_Cancel_Button As Button Implements SolmeFenIface.Cancel_Button
         Get
             Return Cancel_Button
         End Get
@@ -340,7 +340,7 @@ Public Class SolmeFenStatus
                     ' restarts the timer.
                     Exit Sub
                 End If
-                If kv.Value.ProgressState And LorvotroProgressState.Maximum Then
+                If kv.Value.ProgressState And LorvotroProgressChangedEventArgs.ProgressStateType.ProgressMax Then
                     If GcPb.Maximum <> ProgressMax Then
                         GcPb.Maximum = ProgressMax
                     End If
@@ -349,7 +349,7 @@ Public Class SolmeFenStatus
                         GcPb.Style = ProgressBarStyle.Marquee
                     End If
                 End If
-                If kv.Value.ProgressState And LorvotroProgressState.SetValue Then
+                If kv.Value.ProgressState And LorvotroProgressChangedEventArgs.ProgressStateType.ProgressValue Then
                     If GcPb.Value <> ProgressValue Then
                         ' ProgressBar.Value throws above Maximum, so a larger value is skipped
                         ' rather than clamped.
@@ -358,7 +358,7 @@ Public Class SolmeFenStatus
                         End If
                     End If
                 End If
-                If kv.Value.ProgressState And LorvotroProgressState.Increment Then
+                If kv.Value.ProgressState And LorvotroProgressChangedEventArgs.ProgressStateType.ProgressNext Then
                     ' Increment counts from the bar's own value, not the reported one. The bar
                     ' advances one step per tick for as long as the flag stays set.
                     ProgressValue = GcPb.Value
@@ -370,12 +370,12 @@ Public Class SolmeFenStatus
                     End If
                 End If
 
-                If kv.Value.ProgressState And LorvotroProgressState.SetText Then
+                If kv.Value.ProgressState And LorvotroProgressChangedEventArgs.ProgressStateType.ProgressText Then
 
-                    If kv.Value.ProgressState And LorvotroProgressState.Suffix Then
+                    If kv.Value.ProgressState And LorvotroProgressChangedEventArgs.ProgressStateType.ProgressFileCount Then
                         ' And binds tighter than OrElse, so this reads (state And SetValue) OrElse
                         ' (state And Increment).
-                        If kv.Value.ProgressState And LorvotroProgressState.SetValue OrElse kv.Value.ProgressState And LorvotroProgressState.Increment Then
+                        If kv.Value.ProgressState And LorvotroProgressChangedEventArgs.ProgressStateType.ProgressValue OrElse kv.Value.ProgressState And LorvotroProgressChangedEventArgs.ProgressStateType.ProgressNext Then
                             ' A zero maximum means no known total, so the "/ max" part is left
                             ' out.
                             If ProgressMax = 0 Then

@@ -1,6 +1,6 @@
 Imports System.Windows.Forms
 
-Public Class clsGlobal
+Friend Class clsGlobal
 
     ''' <summary>
     ''' Frame 1 is the caller, whose method name prefixes the message in DEBUG builds.
