@@ -122,7 +122,7 @@ Public Class EvteVikFile
                 Dim Cts As CancellationTokenSource = objMyTask.Cts
                 Dim Prog As IProgress(Of LorvotroProgressChangedEventArgs) = objMyTask.Prog
 
-                _FileSearch.ProgressChangedEventArgs = objMyTask.GetProgeressChangedEventArgs(intTaskId)
+                _FileSearch.ProgressChangedEventArgs = objMyTask(intTaskId)
                 ' The flags are OR'd in, so any other state bits set by the caller stay as they
                 ' were.
                 If (_FileSearch.ProgressChangedEventArgs.ProgressState And enumLorvotroProgressState.GetProgress) <> enumLorvotroProgressState.GetProgress _

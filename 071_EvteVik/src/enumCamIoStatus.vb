@@ -6,4 +6,10 @@ Public Enum enumCamIoStatus
     OperationCancelAll = -1
     OperationError = 0
     OperationSucceed = 1
+    ' The names the callers test for.
+    Cancel = OperationCancelAll
+    Successful = OperationSucceed
+    Done = OperationSucceed
+    Ready = OperationSucceed
+    processed = OperationSucceed
 End Enum

@@ -12,4 +12,22 @@ Public Enum enumFileSearchMode
     <Description("ApiParallel")> ApiParallel = 5
     <Description("EnumerateFilesNormalWithSearchPattern")> NormalwSp = 6
     <Description("EnumerateFilesParallelWithSearchPattern")> ParallelwSp = 7
+    ' Names the callers give for the plain search: the default setting and the file-only searches
+    ' of GetFileListSearchPatternLike.
+    Standard = Normal
+    [Default] = Normal
+    None = Normal
+    Simple = Normal
+    NoCheck = Normal
+    All = Normal
+    Files = Normal
+    fsmFilesOnly = Normal
+    equal = Normal
+    UseExtension = Normal
+    Patterns = Normal
+    Allways = Normal
+    ' Also passed as the depth: 0 searches the top folder only, -1 all folders below it.
+    TopDirectoryOnly = 0
+    AllDirectories = -1
+    Deep = -1
 End Enum
