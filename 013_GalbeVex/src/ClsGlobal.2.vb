@@ -68,7 +68,7 @@ Public Class LocalizedBoolYesNoConverter
 
       ' The key is passed as fallback text, and a Nothing result is also replaced by the key. A
       ' missing resource therefore shows the raw key instead of an empty cell.
-      Dim Meldungstext As String = MelneNorResources.LocalizedGlobal.RmE.GetString(valueText, valueText)
+      Dim Meldungstext As String = LocalizedGlobal.RmE.GetString(valueText, valueText)
 
       If Meldungstext Is Nothing Then
         Meldungstext = valueText
@@ -132,7 +132,7 @@ Public Class LocalizedEnumConverter
 
       Dim valueText As String = String.Format("{0}_{1}", valueType.Name, value.ToString)
 
-      Dim Meldungstext As String = MelneNorResources.LocalizedGlobal.RmE.GetString(valueText, valueText)
+      Dim Meldungstext As String = LocalizedGlobal.RmE.GetString(valueText, valueText)
 
       If Meldungstext Is Nothing Then
         Meldungstext = valueText

@@ -1,6 +1,6 @@
 ' ReSharper disable UseNameofExpression
 
-Public Class clsGlobal
+Friend Class clsGlobal
 
   ''' <summary>
   ''' Shared and not ReadOnly, so one assignment changes it for every caller.

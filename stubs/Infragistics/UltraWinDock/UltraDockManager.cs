@@ -1,0 +1,335 @@
+// Stand-in for Infragistics.Win.UltraWinDock.UltraDockManager (Infragistics, not served by any registry), written from the project's calls.
+// The manager keeps areas, groups and control panes as a model and shows the open ones on the host:
+// each area is a docked WindowDockingArea with a Splitter, groups are split with splitters or shown as
+// tabs, and each control pane sits in a DockableWindow under a caption bar with a close button.
+using System;
+using System.Collections.Generic;
+using System.ComponentModel;
+using System.Drawing;
+using System.IO;
+using System.Linq;
+using System.Windows.Forms;
+using System.Xml.Linq;
+
+namespace Infragistics.Win.UltraWinDock
+{
+    public class UltraDockManager : Component, ISupportInitialize
+    {
+        // Set by callers through reflection to silence the warning about non-STA threads.
+#pragma warning disable 0414
+        private bool STAThreadWarningSuspended;
+#pragma warning restore 0414
+
+        private readonly List<Control> shown = new List<Control>();
+        private Control host;
+        private bool initializing, dirty;
+        private int updateCount;
+
+        public UltraDockManager()
+        {
+            ControlPanes = new DockableControlPanesCollection(this);
+            DockAreas = new DockAreasCollection(this);
+            DefaultPaneSettings = new DockablePaneSettings();
+            DefaultGroupSettings = new DockableGroupSettings();
+            ShowCloseButton = true;
+        }
+
+        public UltraDockManager(IContainer container) : this()
+        {
+            if (container != null) container.Add(this);
+        }
+
+        public event InitializePaneEventHandler InitializePane;
+        public event PaneHiddenEventHandler PaneHidden;
+        public event PaneDisplayedEventHandler PaneDisplayed;
+        public event CancelablePaneButtonEventHandler BeforePaneButtonClick;
+
+        public DockableControlPanesCollection ControlPanes { get; private set; }
+        public DockAreasCollection DockAreas { get; private set; }
+        public DockablePaneSettings DefaultPaneSettings { get; private set; }
+        public DockableGroupSettings DefaultGroupSettings { get; private set; }
+        public DragWindowStyle DragWindowStyle { get; set; }
+        public bool CompressUnpinnedTabs { get; set; }
+        public bool ShowCloseButton { get; set; }
+        public bool ShowDisabledButtons { get; set; }
+        public bool ShowFloatingWindows { get; set; }
+        public bool ShowPinButton { get; set; }
+        public DockAreaLayoutStyle LayoutStyle { get; set; }
+        public Color ImageTransparentColor { get; set; }
+        public WindowStyle WindowStyle { get; set; }
+        public DockableControlPane ActivePane { get; internal set; }
+
+        public Control HostControl
+        {
+            get { return host; }
+            set { host = value; Changed(); }
+        }
+
+        public void BeginInit() { initializing = true; }
+
+        public void EndInit()
+        {
+            initializing = false;
+            foreach (var p in ControlPanes.list.ToArray()) OnInitializePane(p);
+            Changed();
+        }
+
+        public void BeginUpdate() { updateCount++; }
+
+        public void EndUpdate()
+        {
+            if (updateCount > 0) updateCount--;
+            if (updateCount == 0 && dirty) Changed();
+        }
+
+        public void SuspendLayout() { BeginUpdate(); }
+        public void ResumeLayout() { EndUpdate(); }
+        public void ResumeLayout(bool performLayout) { EndUpdate(); }
+
+        /// <summary>Takes a pane and its children into ControlPanes.</summary>
+        internal void Register(DockablePaneBase pane)
+        {
+            var leaves = pane.Leaves().ToList();
+            foreach (var leaf in leaves)
+            {
+                if (ControlPanes.list.Contains(leaf)) continue;
+                leaf.manager = this;
+                ControlPanes.list.Add(leaf);
+                if (!initializing) OnInitializePane(leaf);
+            }
+        }
+
+        public DockableControlPane PaneFromControl(Control control)
+        {
+            return ControlPanes.list.FirstOrDefault(p => p.Control == control);
+        }
+
+        public DockablePaneBase PaneFromKey(string key)
+        {
+            foreach (var a in DockAreas.list)
+            {
+                var p = a.Find(key);
+                if (p != null) return p;
+            }
+            return ControlPanes.list.FirstOrDefault(p => string.Equals(p.Key, key, StringComparison.OrdinalIgnoreCase));
+        }
+
+        #region Events
+
+        private void OnInitializePane(DockablePaneBase p)
+        {
+            if (InitializePane != null) InitializePane(this, new InitializePaneEventArgs(p, false));
+        }
+
+        internal void OnPaneHidden(DockableControlPane p)
+        {
+            if (ActivePane == p) ActivePane = null;
+            if (PaneHidden != null) PaneHidden(this, new PaneHiddenEventArgs(p));
+        }
+
+        internal void OnPaneDisplayed(DockableControlPane p)
+        {
+            if (PaneDisplayed != null) PaneDisplayed(this, new PaneDisplayedEventArgs(p));
+        }
+
+        private void CloseClicked(DockableControlPane p)
+        {
+            var e = new CancelablePaneButtonEventArgs(p, PaneButton.Close);
+            if (BeforePaneButtonClick != null) BeforePaneButtonClick(this, e);
+            if (!e.Cancel) p.Close();
+        }
+
+        #endregion
+
+        #region Showing the panes
+
+        internal void Changed()
+        {
+            dirty = true;
+            if (initializing || updateCount > 0 || host == null) return;
+            Relayout();
+        }
+
+        private static DockStyle DockOf(DockedLocation l)
+        {
+            switch (l)
+            {
+                case DockedLocation.DockedLeft: return DockStyle.Left;
+                case DockedLocation.DockedTop: return DockStyle.Top;
+                case DockedLocation.DockedBottom: return DockStyle.Bottom;
+                default: return DockStyle.Right;
+            }
+        }
+
+        private static bool HasOpenLeaf(DockablePaneBase p)
+        {
+            return !p.Closed && (p is DockableControlPane ? ((DockableControlPane)p).Control != null : ((DockableGroupPane)p).Panes.list.Any(HasOpenLeaf));
+        }
+
+        /// <summary>Replaces the shown areas by new ones made from the model.</summary>
+        private void Relayout()
+        {
+            dirty = false;
+            host.SuspendLayout();
+            try
+            {
+                foreach (var p in ControlPanes.list)
+                {
+                    var c = p.Control;
+                    if (c != null && c.Parent is DockableWindow) c.Parent.Controls.Remove(c);
+                    p.window = null;
+                }
+                foreach (var c in shown) { c.Parent = null; c.Dispose(); }
+                shown.Clear();
+                foreach (Control c in host.Controls)
+                    if (c is WindowDockingArea && ((WindowDockingArea)c).Owner == this) c.Visible = false;
+
+                var areas = DockAreas.list.ToList();
+                var unplaced = ControlPanes.list.Where(p => !p.IsPlaced && !p.Closed && p.Control != null).ToList();
+                foreach (var p in unplaced) if (p.Control.Parent == host) p.Control.Visible = false;
+                foreach (var area in areas)
+                {
+                    var open = area.Panes.list.Where(HasOpenLeaf).ToList();
+                    if (area.Closed || open.Count == 0) continue;
+                    var dock = DockOf(area.DockedLocation);
+                    var wda = new WindowDockingArea { Owner = this, Dock = dock };
+                    bool vertical = dock == DockStyle.Left || dock == DockStyle.Right;
+                    if (vertical) wda.Width = area.Size.Width > 0 ? area.Size.Width : 250;
+                    else wda.Height = area.Size.Height > 0 ? area.Size.Height : 200;
+                    Fill(wda, open, area.ChildPaneStyle);
+                    var splitter = new Splitter { Dock = dock };
+                    host.Controls.Add(wda);
+                    host.Controls.Add(splitter);
+                    shown.Add(wda);
+                    shown.Add(splitter);
+                    var fills = host.Controls.Cast<Control>().Where(c => c.Dock == DockStyle.Fill).ToList();
+                    host.Controls.SetChildIndex(wda, 0);
+                    host.Controls.SetChildIndex(splitter, 0);
+                    foreach (var f in fills) host.Controls.SetChildIndex(f, 0);
+                }
+            }
+            finally
+            {
+                host.ResumeLayout(true);
+            }
+        }
+
+        /// <summary>Shows the open panes in the parent: one fills it, a tab group makes tabs, else they are split.</summary>
+        private void Fill(Control parent, List<DockablePaneBase> panes, ChildPaneStyle style)
+        {
+            if (panes.Count == 1) { var c = PaneControl(panes[0]); c.Dock = DockStyle.Fill; parent.Controls.Add(c); return; }
+            if (style == ChildPaneStyle.TabGroup)
+            {
+                var tabs = new TabControl { Dock = DockStyle.Fill };
+                foreach (var p in panes)
+                {
+                    var page = new TabPage(string.IsNullOrEmpty(p.Text) ? p.Key : p.Text);
+                    var c = PaneControl(p);
+                    c.Dock = DockStyle.Fill;
+                    page.Controls.Add(c);
+                    tabs.TabPages.Add(page);
+                }
+                parent.Controls.Add(tabs);
+                return;
+            }
+            bool sideBySide = style != ChildPaneStyle.VerticalSplit;
+            var order = new List<Control>();
+            for (int i = 0; i < panes.Count; i++)
+            {
+                var c = PaneControl(panes[i]);
+                if (i == panes.Count - 1) { c.Dock = DockStyle.Fill; order.Add(c); break; }
+                c.Dock = sideBySide ? DockStyle.Left : DockStyle.Top;
+                var size = panes[i].Size;
+                if (sideBySide) c.Width = size.Width > 0 ? size.Width : Math.Max(50, parent.Width / panes.Count);
+                else c.Height = size.Height > 0 ? size.Height : Math.Max(50, parent.Height / panes.Count);
+                order.Add(c);
+                order.Add(new Splitter { Dock = c.Dock });
+            }
+            for (int i = order.Count - 1; i >= 0; i--) parent.Controls.Add(order[i]);
+        }
+
+        private Control PaneControl(DockablePaneBase pane)
+        {
+            var g = pane as DockableGroupPane;
+            if (g != null)
+            {
+                var panel = new Panel();
+                Fill(panel, g.Panes.list.Where(HasOpenLeaf).ToList(), g.ChildPaneStyle);
+                return panel;
+            }
+            var cp = (DockableControlPane)pane;
+            var w = new DockableWindow { Owner = this };
+            cp.window = w;
+            cp.Control.Dock = DockStyle.Fill;
+            cp.Control.Visible = true;
+            w.Controls.Add(cp.Control);
+            var caption = new Panel { Dock = DockStyle.Top, Height = 20, BackColor = SystemColors.ActiveCaption };
+            caption.Controls.Add(new Label { Text = cp.Text ?? cp.Key, Dock = DockStyle.Fill, ForeColor = SystemColors.ActiveCaptionText, TextAlign = ContentAlignment.MiddleLeft });
+            var allowClose = cp.Settings.AllowClose != DefaultableBoolean.Default ? cp.Settings.AllowClose : DefaultPaneSettings.AllowClose;
+            if (ShowCloseButton && allowClose != DefaultableBoolean.False)
+            {
+                var close = new Button { Text = "x", Dock = DockStyle.Right, Width = 20, FlatStyle = FlatStyle.Flat };
+                close.Click += (s, e) => CloseClicked(cp);
+                caption.Controls.Add(close);
+            }
+            w.Controls.Add(caption);
+            return w;
+        }
+
+        #endregion
+
+        #region Layout files
+
+        public void SaveAsXML(string fileName) { Layout().Save(fileName); }
+        public void SaveAsXML(Stream stream) { Layout().Save(stream); }
+
+        private XElement Layout()
+        {
+            return new XElement("DockLayout",
+                DockAreas.list.Select(a => new XElement("Area", new XAttribute("key", a.Key ?? ""), new XAttribute("closed", a.Closed),
+                    new XAttribute("width", a.Size.Width), new XAttribute("height", a.Size.Height))),
+                ControlPanes.list.Select(p => new XElement("Pane", new XAttribute("key", p.Key ?? ""), new XAttribute("closed", p.Closed))));
+        }
+
+        /// <summary>Restores open/closed states and area sizes saved by SaveAsXML; other files are ignored.</summary>
+        public void LoadFromXML(string fileName)
+        {
+            try
+            {
+                var root = XElement.Load(fileName);
+                if (root.Name != "DockLayout") return;
+                BeginUpdate();
+                try
+                {
+                    foreach (var e in root.Elements("Area"))
+                    {
+                        var a = DockAreas.list.FirstOrDefault(x => !string.IsNullOrEmpty(x.Key) && x.Key == (string)e.Attribute("key"));
+                        if (a == null) continue;
+                        a.Closed = (bool)e.Attribute("closed");
+                        a.Size = new Size((int)e.Attribute("width"), (int)e.Attribute("height"));
+                    }
+                    foreach (var e in root.Elements("Pane"))
+                    {
+                        var p = ControlPanes.list.FirstOrDefault(x => !string.IsNullOrEmpty(x.Key) && x.Key == (string)e.Attribute("key"));
+                        if (p != null) p.Closed = (bool)e.Attribute("closed");
+                    }
+                }
+                finally { EndUpdate(); }
+            }
+            catch (Exception) { }
+        }
+
+        public void LoadFromXML(Stream stream)
+        {
+            string tmp = Path.GetTempFileName();
+            try
+            {
+                using (var f = File.Create(tmp)) stream.CopyTo(f);
+                LoadFromXML(tmp);
+            }
+            finally { File.Delete(tmp); }
+        }
+
+        #endregion
+    }
+}

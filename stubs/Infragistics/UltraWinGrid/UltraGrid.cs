@@ -1,0 +1,1454 @@
+// Stand-in for Infragistics.Win.UltraWinGrid (not served by any registry), written from the project's calls:
+// UltraGrid and UltraDropDown. The grid wraps a DataGridView (not derived: the member names clash), binds the
+// data source through the form's BindingContext, shows band 0 and raises the grid's events at the matching moments.
+using System;
+using System.Collections;
+using System.Collections.Generic;
+using System.ComponentModel;
+using System.Data;
+using System.Drawing;
+using System.Globalization;
+using System.Windows.Forms;
+
+namespace Infragistics.Win.UltraWinGrid
+{
+    public abstract class UltraGridBase : Control, ISupportInitialize
+    {
+        internal readonly DataGridView Dgv;
+        private UltraGridLayout _layout;
+        private object _dataSource;
+        private string _dataMember = "";
+        private CurrencyManager _cm;
+        private IBindingList _boundList;
+        private readonly Dictionary<object, UltraGridRow> _rowCache = new Dictionary<object, UltraGridRow>();
+        private readonly HashSet<UltraGridRow> _dirtyRows = new HashSet<UltraGridRow>();
+        private readonly Dictionary<UltraGridRow, Dictionary<UltraGridColumn, object>> _originalValues = new Dictionary<UltraGridRow, Dictionary<UltraGridColumn, object>>();
+        private UltraGridRow _childActiveRow;
+        private UltraGridRow _lastActiveRow;
+        private UltraGridUIElement _uiElement;
+        private int _updateLevel;
+        private bool _initializing, _building;
+        internal bool SortSelectedRows;
+
+        protected UltraGridBase()
+        {
+            Dgv = new DataGridView
+            {
+                Dock = DockStyle.Fill,
+                AutoGenerateColumns = false,
+                AllowUserToAddRows = false,
+                AllowUserToDeleteRows = false,
+                BackgroundColor = SystemColors.Window,
+                SelectionMode = DataGridViewSelectionMode.RowHeaderSelect,
+            };
+            _layout = new UltraGridLayout(this);
+            EventManager = new GridEventManager();
+            Selected = new Selected(this);
+            ActiveRowScrollRegion = new RowScrollRegion(this);
+            ActiveColScrollRegion = new ColScrollRegion(this);
+            Layouts = new LayoutsCollection();
+            if (ShowsData) Controls.Add(Dgv);
+            Size = new Size(200, 150);
+        }
+
+        /// <summary>UltraGrid shows its rows; a drop-down only lends its list to cells.</summary>
+        internal virtual bool ShowsData { get { return true; } }
+
+        // ------------------------------------------------------------------ public surface
+        public UltraGridLayout DisplayLayout { get { return _layout; } }
+        public LayoutsCollection Layouts { get; }
+        public GridEventManager EventManager { get; }
+        public Selected Selected { get; }
+        public RowScrollRegion ActiveRowScrollRegion { get; }
+        public ColScrollRegion ActiveColScrollRegion { get; }
+        public UpdateMode UpdateMode { get; set; }
+        public RowUpdateCancelAction RowUpdateCancelAction { get; set; }
+        public IUIElementDrawFilter DrawFilter { get; set; }
+        public bool IsInEditMode { get { return Dgv.IsCurrentCellInEditMode; } }
+        internal Control EditingControl { get { return Dgv.EditingControl; } }
+
+        public object DataSource
+        {
+            get { return _dataSource; }
+            set { SetDataBinding(value, _dataMember); }
+        }
+        public string DataMember
+        {
+            get { return _dataMember; }
+            set { SetDataBinding(_dataSource, value); }
+        }
+
+        public void SetDataBinding(object dataSource, string dataMember) { SetDataBinding(dataSource, dataMember, false); }
+        public void SetDataBinding(object dataSource, string dataMember, bool hideNewColumns) { SetDataBinding(dataSource, dataMember, hideNewColumns, false); }
+        public void SetDataBinding(object dataSource, string dataMember, bool hideNewColumns, bool hideNewBands)
+        {
+            _dataSource = dataSource;
+            _dataMember = dataMember ?? "";
+            Bind();
+        }
+
+        public void ResetDisplayLayout() { _layout = new UltraGridLayout(this); Bind(); }
+        public void ResetLayouts() { Layouts.Clear(); }
+
+        public RowsCollection Rows { get { return new RowsCollection(this, Band0, TopRows); } }
+
+        public UltraGridRow ActiveRow
+        {
+            get
+            {
+                if (_childActiveRow != null) return _childActiveRow;
+                DataGridViewRow r = Dgv.CurrentRow;
+                return r != null && !r.IsNewRow ? Wrap(r) : null;
+            }
+            set { if (value == null) { _childActiveRow = null; Dgv.CurrentCell = null; } else ActivateRow(value); }
+        }
+
+        public UltraGridCell ActiveCell
+        {
+            get
+            {
+                DataGridViewCell c = Dgv.CurrentCell;
+                if (c == null || _childActiveRow != null) return null;
+                UltraGridRow row = ActiveRow;
+                UltraGridColumn col = ColumnOfDgvIndex(c.ColumnIndex);
+                return row != null && col != null ? row.Cells[col] : null;
+            }
+            set { if (value == null) Dgv.CurrentCell = null; else ActivateCell(value); }
+        }
+
+        public UltraGridState CurrentState
+        {
+            get
+            {
+                UltraGridState s = 0;
+                if (Dgv.CurrentRow != null) s |= UltraGridState.Row;
+                if (Dgv.CurrentCell != null) s |= UltraGridState.Cell;
+                if (Dgv.IsCurrentCellInEditMode) s |= UltraGridState.InEdit;
+                if (Dgv.IsCurrentCellDirty) s |= UltraGridState.CellDirty;
+                if (Dgv.IsCurrentRowDirty) s |= UltraGridState.RowDirty;
+                if (Dgv.CurrentRow != null && Dgv.CurrentRow.IsNewRow) s |= UltraGridState.AddRow;
+                if (Dgv.CurrentCell != null && LastVisibleDgvColumn() == Dgv.CurrentCell.ColumnIndex) s |= UltraGridState.EnteringLastColumn;
+                return s;
+            }
+        }
+
+        public override string Text { get { return base.Text; } set { base.Text = value; } }
+        public override Font Font { get { return base.Font; } set { base.Font = value; Dgv.Font = value; } }
+        public override Color BackColor { get { return base.BackColor; } set { base.BackColor = value; Dgv.BackgroundColor = value; } }
+        public override bool AllowDrop { get { return base.AllowDrop; } set { base.AllowDrop = value; Dgv.AllowDrop = value; } }
+
+        public void BeginUpdate() { if (_updateLevel++ == 0) SuspendLayout(); }
+        public void EndUpdate() { EndUpdate(true); }
+        public void EndUpdate(bool invalidate) { if (_updateLevel > 0 && --_updateLevel == 0) { ResumeLayout(); if (invalidate) Dgv.Invalidate(); } }
+        public void SuspendRowSynchronization() { }
+        public void ResumeRowSynchronization() { }
+
+        /// <summary>Commits the cell being edited and the row's pending changes to the data source.</summary>
+        public void UpdateData()
+        {
+            if (Dgv.IsCurrentCellInEditMode) Dgv.EndEdit();
+            try { _cm?.EndCurrentEdit(); } catch (Exception ex) { RaiseDataError(ex, ActiveRow, ActiveCell); }
+        }
+
+        public void Refresh(RefreshRow action) { RefreshRows(action); }
+        public override void Refresh() { base.Refresh(); Dgv.Refresh(); }
+
+        public bool PerformAction(UltraGridAction action) { return PerformAction(action, false, false); }
+        public bool PerformAction(UltraGridAction action, bool shift, bool control)
+        {
+            BeforeUltraGridPerformActionEventArgs be = new BeforeUltraGridPerformActionEventArgs(action);
+            Raise(BeforePerformAction, be, null);
+            if (be.Cancel) return false;
+            try
+            {
+                switch (action)
+                {
+                    case UltraGridAction.ExitEditMode:
+                        if (!Dgv.IsCurrentCellInEditMode) return true;
+                        return Dgv.EndEdit();
+                    case UltraGridAction.EnterEditMode:
+                        return Dgv.CurrentCell != null && Dgv.BeginEdit(true);
+                    case UltraGridAction.CommitRow:
+                        UpdateData();
+                        return true;
+                    case UltraGridAction.DeactivateCell:
+                        Dgv.EndEdit();
+                        return true;
+                    case UltraGridAction.ActivateCell:
+                        return Dgv.CurrentCell != null;
+                    case UltraGridAction.DeleteRows:
+                        return DeleteRows(SelectedRowsList().ToArray(), true);
+                    case UltraGridAction.FirstRowInBand:
+                    case UltraGridAction.FirstRowInGrid:
+                        return MoveTo(FirstVisibleDgvRow(), CurrentColumnOrFirst());
+                    case UltraGridAction.FirstCellInBand:
+                        return MoveTo(FirstVisibleDgvRow(), FirstVisibleDgvColumn());
+                    case UltraGridAction.LastCellInRow:
+                        return Dgv.CurrentRow != null && MoveTo(Dgv.CurrentRow.Index, LastVisibleDgvColumn());
+                    case UltraGridAction.NextRow:
+                    case UltraGridAction.NextRowByTab:
+                        return Dgv.CurrentRow != null && MoveTo(NextVisibleDgvRow(Dgv.CurrentRow.Index, 1), action == UltraGridAction.NextRowByTab ? FirstVisibleDgvColumn() : CurrentColumnOrFirst());
+                    case UltraGridAction.PrevRow:
+                        return Dgv.CurrentRow != null && MoveTo(NextVisibleDgvRow(Dgv.CurrentRow.Index, -1), CurrentColumnOrFirst());
+                    case UltraGridAction.PrevCell:
+                    case UltraGridAction.PrevCellByTab:
+                        return Dgv.CurrentCell != null && MoveTo(Dgv.CurrentCell.RowIndex, NextVisibleDgvColumn(Dgv.CurrentCell.ColumnIndex, -1));
+                    case UltraGridAction.NextCell:
+                    case UltraGridAction.NextCellByTab:
+                        return Dgv.CurrentCell != null && MoveTo(Dgv.CurrentCell.RowIndex, NextVisibleDgvColumn(Dgv.CurrentCell.ColumnIndex, 1));
+                    case UltraGridAction.UndoCell:
+                        Dgv.CancelEdit();
+                        return true;
+                    case UltraGridAction.UndoRow:
+                        Dgv.CancelEdit();
+                        _cm?.CancelCurrentEdit();
+                        return true;
+                    case UltraGridAction.Copy:
+                        if (Dgv.GetCellCount(DataGridViewElementStates.Selected) > 0) Clipboard.SetDataObject(Dgv.GetClipboardContent());
+                        return true;
+                    default:
+                        return false;
+                }
+            }
+            catch (Exception ex)
+            {
+                RaiseDataError(ex, ActiveRow, ActiveCell);
+                return false;
+            }
+        }
+
+        public void BeginInit() { _initializing = true; }
+        public void EndInit() { _initializing = false; ApplyLayout(); }
+
+        // ------------------------------------------------------------------ events
+        public event EventHandler<InitializeLayoutEventArgs> InitializeLayout;
+        public event EventHandler<InitializeRowEventArgs> InitializeRow;
+        public event EventHandler AfterRowActivate;
+        public event EventHandler<CancelEventArgs> BeforeRowDeactivate;
+        public event EventHandler<CancelableRowEventArgs> BeforeRowActivate;
+        public event EventHandler AfterCellActivate;
+        public event EventHandler<CancelableCellEventArgs> BeforeCellActivate;
+        public event EventHandler<CellEventArgs> AfterCellUpdate;
+        public event EventHandler<CancelableCellEventArgs> BeforeCellUpdate;
+        public event EventHandler<CellEventArgs> CellChange;
+        public event EventHandler<CellEventArgs> AfterCellCancelUpdate;
+        public event EventHandler<AfterSelectChangeEventArgs> AfterSelectChange;
+        public event EventHandler<BeforeRowsDeletedEventArgs> BeforeRowsDeleted;
+        public event EventHandler AfterRowsDeleted;
+        public event EventHandler<CancelableRowEventArgs> BeforeRowUpdate;
+        public event EventHandler<RowEventArgs> AfterRowUpdate;
+        public event EventHandler<RowEventArgs> AfterRowCancelUpdate;
+        public event EventHandler<RowEventArgs> AfterRowInsert;
+        public event EventHandler<RowEventArgs> AfterRowResize;
+        public event EventHandler<DoubleClickRowEventArgs> DoubleClickRow;
+        public event EventHandler<DoubleClickCellEventArgs> DoubleClickCell;
+        public event EventHandler<CellEventArgs> ClickCell;
+        public event EventHandler<CellEventArgs> ClickCellButton;
+        public event EventHandler<ErrorEventArgs> Error;
+        public event EventHandler<CellDataErrorEventArgs> CellDataError;
+        public event EventHandler<CancelEventArgs> BeforeEnterEditMode;
+        public event EventHandler AfterEnterEditMode;
+        public event EventHandler<BeforeExitEditModeEventArgs> BeforeExitEditMode;
+        public event EventHandler AfterExitEditMode;
+        public event EventHandler<CancelableCellEventArgs> BeforeCellListDropDown;
+        public event EventHandler<CellEventArgs> AfterCellListCloseUp;
+        public event EventHandler<BandEventArgs> BeforeSortChange;
+        public event EventHandler<BandEventArgs> AfterSortChange;
+        public event EventHandler<AfterColPosChangedEventArgs> AfterColPosChanged;
+        public event EventHandler<BeforeRowFilterChangedEventArgs> BeforeRowFilterChanged;
+        public event EventHandler<AfterRowFilterChangedEventArgs> AfterRowFilterChanged;
+        public event EventHandler<ClearAllFilterButtonClickedEventArgs> BeforeClearAllFilterButtonClicked;
+        public event EventHandler<ClearAllFilterButtonClickedEventArgs> AfterClearAllFilterButtonClicked;
+        public event EventHandler<BeforeRowFilterDropDownPopulateEventArgs> BeforeRowFilterDropDownPopulate;
+        public event EventHandler<BeforeUltraGridPerformActionEventArgs> BeforePerformAction;
+        public event EventHandler<BeforeDisplayDataErrorTooltipEventArgs> BeforeDisplayDataErrorTooltip;
+        public event EventHandler<InitializeGroupByRowEventArgs> InitializeGroupByRow;
+        public event EventHandler<CancelEventArgs> SelectionDrag;
+        public event EventHandler<UIElementEventArgs> MouseEnterElement;
+        public event EventHandler<UIElementEventArgs> MouseLeaveElement;
+        public event EventHandler<RowScrollRegionEventArgs> AfterRowRegionSize;
+        public event EventHandler<ColScrollRegionEventArgs> AfterColRegionSize;
+        public event EventHandler<AfterRowLayoutItemResizedEventArgs> AfterRowLayoutItemResized;
+
+        private void Raise<T>(EventHandler<T> handler, T e, GridEventIds? id) where T : EventArgs
+        {
+            if (handler != null && EventManager.CanFire(id)) handler(this, e);
+        }
+        private void Raise(EventHandler handler, GridEventIds? id)
+        {
+            if (handler != null && EventManager.CanFire(id)) handler(this, EventArgs.Empty);
+        }
+
+        // ------------------------------------------------------------------ binding and bands
+        internal UltraGridBand Band0 { get { return _layout.Bands.Count > 0 ? _layout.Bands[0] : null; } }
+
+        private void Bind()
+        {
+            _building = true;
+            try
+            {
+                UnhookList();
+                _rowCache.Clear(); _dirtyRows.Clear(); _originalValues.Clear();
+                _childActiveRow = null;
+                Dgv.DataSource = null;
+                Dgv.Columns.Clear();
+                BuildBands();
+                Raise(InitializeLayout, new InitializeLayoutEventArgs(_layout), GridEventIds.InitializeLayout);
+                if (ShowsData && _dataSource != null)
+                {
+                    if (BindingContext == null && Dgv.BindingContext == null) Dgv.BindingContext = new BindingContext();
+                    foreach (UltraGridColumn c in Band0.Columns) SyncColumn(c, true);
+                    Dgv.DataMember = _dataMember;
+                    Dgv.DataSource = _dataSource;
+                    HookList();
+                }
+            }
+            finally { _building = false; }
+            ApplyLayout();
+            AfterListReset();
+        }
+
+        private void BuildBands()
+        {
+            List<UltraGridBand> old = new List<UltraGridBand>(_layout.Bands.List);
+            _layout.Bands.List.Clear();
+            if (_dataSource == null) { _layout.Bands.List.AddRange(old.FindAll(b => !b.IsBound)); return; }
+            object list = ListBindingHelper.GetList(_dataSource, _dataMember);
+            string key = BandKeyOf(list);
+            AddBand(old, null, key, list as ITypedList, new PropertyDescriptor[0], list);
+        }
+
+        private static string BandKeyOf(object list)
+        {
+            if (list is DataView dv && dv.Table != null) return dv.Table.TableName;
+            if (list is DataTable dt) return dt.TableName;
+            if (list is BindingSource bs) return BandKeyOf(ListBindingHelper.GetList(bs.DataSource, bs.DataMember));
+            return list?.GetType().Name ?? "";
+        }
+
+        private void AddBand(List<UltraGridBand> old, UltraGridBand parent, string key, ITypedList typed, PropertyDescriptor[] accessors, object list)
+        {
+            UltraGridBand band = old.Find(b => string.Equals(b.Key, key, StringComparison.OrdinalIgnoreCase) && !_layout.Bands.List.Contains(b));
+            if (band == null) band = new UltraGridBand(_layout, key);
+            band.IsBound = true;
+            band.ParentBand = parent;
+            band.RelationDescriptor = accessors.Length > 0 ? accessors[accessors.Length - 1] : null;
+            _layout.Bands.List.Add(band);
+
+            PropertyDescriptorCollection props = typed != null ? typed.GetItemProperties(accessors.Length > 0 ? accessors : null)
+                                                              : ListBindingHelper.GetListItemProperties(list);
+            DataTable table = TableOf(list, accessors);
+            List<UltraGridColumn> oldCols = new List<UltraGridColumn>(band.Columns.List);
+            band.Columns.List.Clear();
+            List<PropertyDescriptor> relations = new List<PropertyDescriptor>();
+            foreach (PropertyDescriptor pd in props)
+            {
+                if (typeof(IList).IsAssignableFrom(pd.PropertyType) && !pd.PropertyType.IsArray) { relations.Add(pd); continue; }
+                UltraGridColumn c = oldCols.Find(x => string.Equals(x.Key, pd.Name, StringComparison.OrdinalIgnoreCase));
+                if (c == null) c = new UltraGridColumn(band, pd.Name, pd.PropertyType, true);
+                Type t = pd.PropertyType;
+                c.DataType = Nullable.GetUnderlyingType(t) ?? t;
+                c.IsBound = true;
+                c.Descriptor = pd;
+                DataColumn dc = table != null && table.Columns.Contains(pd.Name) ? table.Columns[pd.Name] : null;
+                c.DataCaption = dc != null ? dc.Caption : pd.DisplayName;
+                if (dc != null && dc.MaxLength > 0 && c.MaxLength == 0) c.MaxLength = dc.MaxLength;
+                band.Columns.List.Add(c);
+            }
+            foreach (UltraGridColumn c in oldCols) if (!c.IsBound && !band.Columns.List.Contains(c)) band.Columns.List.Add(c);
+            if (typed == null) return;
+            foreach (PropertyDescriptor rel in relations)
+            {
+                PropertyDescriptor[] acc = new PropertyDescriptor[accessors.Length + 1];
+                accessors.CopyTo(acc, 0);
+                acc[accessors.Length] = rel;
+                if (acc.Length > 8) continue;
+                AddBand(old, band, rel.Name, typed, acc, list);
+            }
+        }
+
+        private static DataTable TableOf(object list, PropertyDescriptor[] accessors)
+        {
+            DataTable t = list is DataView dv ? dv.Table : list as DataTable;
+            if (list is BindingSource bs) t = TableOf(ListBindingHelper.GetList(bs.DataSource, bs.DataMember), new PropertyDescriptor[0]);
+            foreach (PropertyDescriptor pd in accessors)
+            {
+                if (t == null) return null;
+                DataRelation r = t.ChildRelations.Contains(pd.Name) ? t.ChildRelations[pd.Name] : null;
+                t = r?.ChildTable;
+            }
+            return t;
+        }
+
+        private void HookList()
+        {
+            try { _cm = (Dgv.BindingContext ?? BindingContext)?[_dataSource, _dataMember] as CurrencyManager; } catch (Exception) { _cm = null; }
+            _boundList = _cm?.List as IBindingList;
+            if (_boundList != null) _boundList.ListChanged += OnListChanged;
+        }
+        private void UnhookList()
+        {
+            if (_boundList != null) _boundList.ListChanged -= OnListChanged;
+            _boundList = null; _cm = null;
+        }
+
+        private void OnListChanged(object sender, ListChangedEventArgs e)
+        {
+            if (_building) return;
+            switch (e.ListChangedType)
+            {
+                case ListChangedType.Reset:
+                case ListChangedType.ItemAdded:
+                case ListChangedType.ItemDeleted:
+                case ListChangedType.ItemMoved:
+                    if (IsHandleCreated && InvokeRequired == false) BeginInvoke((MethodInvoker)AfterListChange);
+                    else AfterListChange();
+                    break;
+            }
+        }
+
+        private void AfterListChange()
+        {
+            if (IsDisposed) return;
+            foreach (UltraGridRow r in TopRows()) if (!_initialized.Contains(r)) FireInitializeRow(r, false);
+            ApplyFilters();
+        }
+
+        private readonly HashSet<UltraGridRow> _initialized = new HashSet<UltraGridRow>();
+
+        private void AfterListReset()
+        {
+            _initialized.Clear();
+            foreach (UltraGridRow r in TopRows()) { FireInitializeRow(r, false); ApplyRowAppearance(r); }
+            ApplySort(Band0);
+            ApplyFilters();
+        }
+
+        private void FireInitializeRow(UltraGridRow row, bool reInit)
+        {
+            _initialized.Add(row);
+            Raise(InitializeRow, new InitializeRowEventArgs(row, reInit), GridEventIds.InitializeRow);
+        }
+
+        // ------------------------------------------------------------------ rows
+        private static object RowKey(object listObject) { return listObject is DataRowView v ? (object)v.Row : listObject; }
+
+        internal UltraGridRow Wrap(DataGridViewRow r)
+        {
+            object item = r.Index >= 0 ? r.DataBoundItem : null;
+            object key = item != null ? RowKey(item) : r;
+            UltraGridRow row;
+            if (!_rowCache.TryGetValue(key, out row)) { row = new UltraGridRow(this, Band0, item, null); _rowCache[key] = row; }
+            row.DgvRow = r;
+            row.ListObject = item;
+            return row;
+        }
+
+        internal List<UltraGridRow> TopRows()
+        {
+            List<UltraGridRow> rows = new List<UltraGridRow>();
+            if (Band0 == null) return rows;
+            if (ShowsData && Dgv.DataSource != null)
+            {
+                for (int i = 0; i < Dgv.Rows.Count; i++)
+                {
+                    DataGridViewRow r = Dgv.Rows[i];
+                    if (!r.IsNewRow) rows.Add(Wrap(r));
+                }
+                return rows;
+            }
+            IList list = _dataSource == null ? null : ListBindingHelper.GetList(_dataSource, _dataMember) as IList;
+            if (list == null) return rows;
+            foreach (object item in list) rows.Add(RowOfItem(Band0, item, null));
+            return rows;
+        }
+
+        private UltraGridRow RowOfItem(UltraGridBand band, object item, UltraGridRow parent)
+        {
+            object key = RowKey(item);
+            UltraGridRow row;
+            if (!_rowCache.TryGetValue(key, out row) || row.Band != band) { row = new UltraGridRow(this, band, item, parent); _rowCache[key] = row; }
+            row.ListObject = item;
+            return row;
+        }
+
+        internal List<UltraGridRow> ChildRowsOf(UltraGridRow parent, UltraGridBand band)
+        {
+            List<UltraGridRow> rows = new List<UltraGridRow>();
+            if (band.RelationDescriptor == null || parent.ListObject == null) return rows;
+            IList children = band.RelationDescriptor.GetValue(parent.ListObject) as IList;
+            if (children == null) return rows;
+            foreach (object item in children) rows.Add(RowOfItem(band, item, parent));
+            return rows;
+        }
+
+        internal UltraGridRow RowOfDgvIndex(int index)
+        {
+            if (index < 0 || index >= Dgv.Rows.Count) return null;
+            DataGridViewRow r = Dgv.Rows[index];
+            return r.IsNewRow ? null : Wrap(r);
+        }
+
+        internal UltraGridColumn ColumnOfDgvIndex(int index)
+        {
+            if (index < 0 || index >= Dgv.Columns.Count || Band0 == null) return null;
+            return Dgv.Columns[index].Tag as UltraGridColumn;
+        }
+
+        private DataGridViewColumn DgvColumnOf(UltraGridColumn column)
+        {
+            if (!ShowsData || column.Band != Band0) return null;
+            foreach (DataGridViewColumn c in Dgv.Columns) if (ReferenceEquals(c.Tag, column)) return c;
+            return null;
+        }
+
+        internal int ListIndexOf(UltraGridRow row)
+        {
+            if (row.ListObject == null) return -1;
+            if (row.ParentRow == null)
+            {
+                IList l = (IList)_cm?.List ?? ListBindingHelper.GetList(_dataSource, _dataMember) as IList;
+                if (l != null)
+                {
+                    if (row.DgvRow != null && row.DgvRow.Index >= 0 && row.DgvRow.Index < l.Count && ReferenceEquals(l[row.DgvRow.Index], row.ListObject)) return row.DgvRow.Index;
+                    for (int i = 0; i < l.Count; i++) if (Equals(RowKey(l[i]), RowKey(row.ListObject))) return i;
+                }
+                return -1;
+            }
+            return IndexOf(row);
+        }
+
+        internal int IndexOf(UltraGridRow row)
+        {
+            RowsCollection rows = row.ParentCollection;
+            return rows == null ? -1 : rows.IndexOf(row);
+        }
+
+        internal int VisibleIndexOf(UltraGridRow row)
+        {
+            RowsCollection rows = row.ParentCollection;
+            if (rows == null) return -1;
+            int i = 0;
+            foreach (UltraGridRow r in rows.List)
+            {
+                if (r.IsFilteredOut || r.Hidden) continue;
+                if (ReferenceEquals(r, row)) return i;
+                i++;
+            }
+            return -1;
+        }
+
+        internal bool IsRowDirty(UltraGridRow row)
+        {
+            if (_dirtyRows.Contains(row)) return true;
+            return row.ListObject is DataRowView v && (v.IsEdit || v.IsNew);
+        }
+
+        internal bool ActivateRow(UltraGridRow row)
+        {
+            if (row.DgvRow == null || row.Band != Band0)
+            {
+                UltraGridRow old = ActiveRow;
+                _childActiveRow = row;
+                if (!ReferenceEquals(old, row)) Raise(AfterRowActivate, GridEventIds.AfterRowActivate);
+                return true;
+            }
+            _childActiveRow = null;
+            int col = Dgv.CurrentCell != null ? Dgv.CurrentCell.ColumnIndex : FirstVisibleDgvColumn();
+            return MoveTo(row.DgvRow.Index, col);
+        }
+
+        internal bool ActivateCell(UltraGridCell cell)
+        {
+            if (cell.Row.DgvRow == null) { _childActiveRow = cell.Row; return true; }
+            DataGridViewColumn c = DgvColumnOf(cell.Column);
+            return c != null && MoveTo(cell.Row.DgvRow.Index, c.Index);
+        }
+
+        private bool MoveTo(int rowIndex, int colIndex)
+        {
+            if (rowIndex < 0 || rowIndex >= Dgv.Rows.Count || colIndex < 0 || colIndex >= Dgv.Columns.Count) return false;
+            if (!Dgv.Rows[rowIndex].Visible || !Dgv.Columns[colIndex].Visible) return false;
+            try { Dgv.CurrentCell = Dgv.Rows[rowIndex].Cells[colIndex]; }
+            catch (InvalidOperationException) { return false; }
+            return Dgv.CurrentCell != null && Dgv.CurrentCell.RowIndex == rowIndex;
+        }
+
+        private int FirstVisibleDgvRow() { return NextVisibleDgvRow(-1, 1); }
+        private int NextVisibleDgvRow(int from, int step)
+        {
+            for (int i = from + step; i >= 0 && i < Dgv.Rows.Count; i += step) if (Dgv.Rows[i].Visible && !Dgv.Rows[i].IsNewRow) return i;
+            return -1;
+        }
+        private int FirstVisibleDgvColumn() { DataGridViewColumn c = Dgv.Columns.GetFirstColumn(DataGridViewElementStates.Visible); return c?.Index ?? -1; }
+        private int LastVisibleDgvColumn() { DataGridViewColumn c = Dgv.Columns.GetLastColumn(DataGridViewElementStates.Visible, DataGridViewElementStates.None); return c?.Index ?? -1; }
+        private int CurrentColumnOrFirst() { return Dgv.CurrentCell != null ? Dgv.CurrentCell.ColumnIndex : FirstVisibleDgvColumn(); }
+        private int NextVisibleDgvColumn(int from, int step)
+        {
+            DataGridViewColumn c = step > 0 ? Dgv.Columns.GetNextColumn(Dgv.Columns[from], DataGridViewElementStates.Visible, DataGridViewElementStates.None)
+                                            : Dgv.Columns.GetPreviousColumn(Dgv.Columns[from], DataGridViewElementStates.Visible, DataGridViewElementStates.None);
+            return c?.Index ?? -1;
+        }
+
+        internal void SetRowHidden(UltraGridRow row, bool hidden)
+        {
+            if (row.DgvRow == null || row.DgvRow.Index < 0) return;
+            SetDgvRowVisible(row.DgvRow, !hidden);
+        }
+
+        private void SetDgvRowVisible(DataGridViewRow r, bool visible)
+        {
+            if (r.Visible == visible) return;
+            if (!visible && Dgv.CurrentRow != null && Dgv.CurrentRow.Index == r.Index)
+            {
+                try { Dgv.CurrentCell = null; } catch (InvalidOperationException) { }
+            }
+            bool suspended = false;
+            try
+            {
+                if (!visible && _cm != null && _cm.Position == r.Index) { _cm.SuspendBinding(); suspended = true; }
+                r.Visible = visible;
+            }
+            catch (InvalidOperationException) { }
+            finally { if (suspended) _cm.ResumeBinding(); }
+        }
+
+        internal bool IsRowSelected(UltraGridRow row) { return row.DgvRow != null && row.DgvRow.Index >= 0 && row.DgvRow.Selected; }
+        internal void SetRowSelected(UltraGridRow row, bool selected)
+        {
+            if (row.DgvRow != null && row.DgvRow.Index >= 0) row.DgvRow.Selected = selected;
+        }
+        internal void ClearSelectedRows() { foreach (DataGridViewRow r in Dgv.SelectedRows) r.Selected = false; }
+        internal List<UltraGridRow> SelectedRowsList()
+        {
+            List<UltraGridRow> rows = new List<UltraGridRow>();
+            foreach (DataGridViewRow r in Dgv.SelectedRows) if (!r.IsNewRow) rows.Add(Wrap(r));
+            rows.Sort((a, b) => a.DgvRow.Index.CompareTo(b.DgvRow.Index));
+            return rows;
+        }
+        internal bool IsCellSelected(UltraGridCell cell)
+        {
+            DataGridViewColumn c = DgvColumnOf(cell.Column);
+            return c != null && cell.Row.DgvRow != null && cell.Row.DgvRow.Index >= 0 && cell.Row.DgvRow.Cells[c.Index].Selected;
+        }
+        internal void SetCellSelected(UltraGridCell cell, bool selected)
+        {
+            DataGridViewColumn c = DgvColumnOf(cell.Column);
+            if (c != null && cell.Row.DgvRow != null && cell.Row.DgvRow.Index >= 0) cell.Row.DgvRow.Cells[c.Index].Selected = selected;
+        }
+        internal List<UltraGridCell> SelectedCellsList()
+        {
+            List<UltraGridCell> cells = new List<UltraGridCell>();
+            if (Dgv.SelectionMode == DataGridViewSelectionMode.FullRowSelect) return cells;
+            foreach (DataGridViewCell c in Dgv.SelectedCells)
+            {
+                UltraGridRow r = RowOfDgvIndex(c.RowIndex);
+                UltraGridColumn col = ColumnOfDgvIndex(c.ColumnIndex);
+                if (r != null && col != null) cells.Add(r.Cells[col]);
+            }
+            return cells;
+        }
+
+        /// <summary>Deletes rows after BeforeRowsDeleted (and the prompt, unless switched off) agrees.</summary>
+        internal bool DeleteRows(UltraGridRow[] rows, bool displayPrompt)
+        {
+            if (rows == null || rows.Length == 0) return false;
+            BeforeRowsDeletedEventArgs e = new BeforeRowsDeletedEventArgs(rows, displayPrompt);
+            Raise(BeforeRowsDeleted, e, GridEventIds.BeforeRowsDeleted);
+            if (e.Cancel) return false;
+            if (e.DisplayPromptMsg)
+            {
+                string msg = string.Format(CultureInfo.CurrentCulture, "You have selected {0} row(s) for deletion. Choose Yes to delete the row(s) or No to exit.", rows.Length);
+                if (MessageBox.Show(FindForm(), msg, "Delete Rows", MessageBoxButtons.YesNo, MessageBoxIcon.Question) != DialogResult.Yes) return false;
+            }
+            try
+            {
+                if (Dgv.IsCurrentCellInEditMode) Dgv.CancelEdit();
+                foreach (UltraGridRow r in rows)
+                {
+                    _dirtyRows.Remove(r);
+                    if (r.DgvRow != null && r.DgvRow.Index >= 0 && !r.DgvRow.IsNewRow) Dgv.Rows.Remove(r.DgvRow);
+                    else if (r.ListObject is DataRowView v) v.Delete();
+                    else if (r.ListObject is DataRow dr) dr.Delete();
+                }
+            }
+            catch (Exception ex) { RaiseDataError(ex, null, null); return false; }
+            Raise(AfterRowsDeleted, GridEventIds.AfterRowsDeleted);
+            return true;
+        }
+
+        internal bool CommitRow(UltraGridRow row)
+        {
+            try
+            {
+                if (ReferenceEquals(row, ActiveRow)) UpdateData();
+                else if (row.ListObject is IEditableObject eo) eo.EndEdit();
+                return true;
+            }
+            catch (Exception ex) { RaiseDataError(ex, row, null); return false; }
+        }
+
+        internal void CancelRowUpdate(UltraGridRow row)
+        {
+            if (ReferenceEquals(row, ActiveRow)) { Dgv.CancelEdit(); _cm?.CancelCurrentEdit(); }
+            else if (row.ListObject is IEditableObject eo) eo.CancelEdit();
+            _dirtyRows.Remove(row);
+            Raise(AfterRowCancelUpdate, new RowEventArgs(row), null);
+        }
+
+        internal void CancelCellUpdate(UltraGridCell cell)
+        {
+            if (cell.IsInEditMode) Dgv.CancelEdit();
+            Raise(AfterCellCancelUpdate, new CellEventArgs(cell), null);
+        }
+
+        internal void RefreshRowInternal(UltraGridRow row, RefreshRow action)
+        {
+            if (action == RefreshRow.FireInitializeRow || action == RefreshRow.ReloadData) FireInitializeRow(row, true);
+            ApplyRowAppearance(row);
+            if (row.DgvRow != null && row.DgvRow.Index >= 0) Dgv.InvalidateRow(row.DgvRow.Index);
+        }
+
+        internal void RefreshRows(RefreshRow action)
+        {
+            if (action == RefreshRow.ReloadData) { _cm?.Refresh(); }
+            if (action != RefreshRow.RefreshDisplay) foreach (UltraGridRow r in TopRows()) FireInitializeRow(r, true);
+            ApplyFilters();
+            Dgv.Invalidate();
+        }
+
+        internal UltraGridRow AddNewRow(UltraGridBand band)
+        {
+            if (band != Band0 || _cm == null) return null;
+            UpdateData();
+            _cm.AddNew();
+            int pos = _cm.Position;
+            if (pos < 0 || pos >= Dgv.Rows.Count) return null;
+            UltraGridRow row = Wrap(Dgv.Rows[pos]);
+            MoveTo(pos, FirstVisibleDgvColumn());
+            FireInitializeRow(row, false);
+            Raise(AfterRowInsert, new RowEventArgs(row), null);
+            return row;
+        }
+
+        // ------------------------------------------------------------------ cells
+        internal object GetCellValue(UltraGridRow row, UltraGridColumn column)
+        {
+            if (row is UltraGridFilterRow)
+            {
+                ColumnFilter f = column.Band.ColumnFilters[column];
+                return f.FilterConditions.Count > 0 ? f.FilterConditions[0].CompareValue : DBNull.Value;
+            }
+            DataGridViewColumn dc = row.DgvRow != null && row.DgvRow.Index >= 0 ? DgvColumnOf(column) : null;
+            if (dc != null)
+            {
+                object v = row.DgvRow.Cells[dc.Index].Value;
+                if (!column.IsBound) return v;
+                if (column.Editor != null && column.Editor.DataFilter != null) { }
+                if (v != null || row.ListObject == null) return v ?? DBNull.Value;
+            }
+            if (!column.IsBound) { object u; return row.UnboundValues.TryGetValue(column, out u) ? u : null; }
+            if (column.Descriptor == null || row.ListObject == null) return DBNull.Value;
+            try { return column.Descriptor.GetValue(row.ListObject) ?? DBNull.Value; } catch (Exception) { return DBNull.Value; }
+        }
+
+        internal void SetCellValue(UltraGridRow row, UltraGridColumn column, object value, bool fireEvents)
+        {
+            if (row is UltraGridFilterRow)
+            {
+                ColumnFilter f = column.Band.ColumnFilters[column];
+                f.FilterConditions.List.Clear();
+                if (value != null && value != DBNull.Value && Convert.ToString(value) != "")
+                    f.FilterConditions.Add(OperatorOf(column), value);
+                else ApplyFilters();
+                return;
+            }
+            RememberOriginal(row, column);
+            DataGridViewColumn dc = row.DgvRow != null && row.DgvRow.Index >= 0 ? DgvColumnOf(column) : null;
+            if (dc != null)
+            {
+                if (ReferenceEquals(Dgv.CurrentCell, row.DgvRow.Cells[dc.Index]) && Dgv.IsCurrentCellInEditMode) Dgv.CancelEdit();
+                row.DgvRow.Cells[dc.Index].Value = value ?? DBNull.Value;
+                return;
+            }
+            if (!column.IsBound) { row.UnboundValues[column] = value; }
+            else if (column.Descriptor != null && row.ListObject != null)
+            {
+                column.Descriptor.SetValue(row.ListObject, value ?? DBNull.Value);
+                if (row.ListObject is IEditableObject eo && !ReferenceEquals(row, ActiveRow)) eo.EndEdit();
+            }
+            _dirtyRows.Add(row);
+            if (fireEvents) Raise(AfterCellUpdate, new CellEventArgs(row.Cells[column]), GridEventIds.AfterCellUpdate);
+        }
+
+        private static FilterComparisionOperator OperatorOf(UltraGridColumn column)
+        {
+            FilterOperatorDefaultValue d = column.FilterOperatorDefaultValue != FilterOperatorDefaultValue.Default ? column.FilterOperatorDefaultValue
+                : column.Band.Resolve(o => o.FilterOperatorDefaultValue, FilterOperatorDefaultValue.StartsWith);
+            switch (d)
+            {
+                case FilterOperatorDefaultValue.Equals: return FilterComparisionOperator.Equals;
+                case FilterOperatorDefaultValue.NotEquals: return FilterComparisionOperator.NotEquals;
+                case FilterOperatorDefaultValue.LessThan: return FilterComparisionOperator.LessThan;
+                case FilterOperatorDefaultValue.LessThanOrEqualTo: return FilterComparisionOperator.LessThanOrEqualTo;
+                case FilterOperatorDefaultValue.GreaterThan: return FilterComparisionOperator.GreaterThan;
+                case FilterOperatorDefaultValue.GreaterThanOrEqualTo: return FilterComparisionOperator.GreaterThanOrEqualTo;
+                case FilterOperatorDefaultValue.Like: return FilterComparisionOperator.Like;
+                case FilterOperatorDefaultValue.EndsWith: return FilterComparisionOperator.EndsWith;
+                case FilterOperatorDefaultValue.Contains: return FilterComparisionOperator.Contains;
+                default: return FilterComparisionOperator.StartsWith;
+            }
+        }
+
+        private void RememberOriginal(UltraGridRow row, UltraGridColumn column)
+        {
+            Dictionary<UltraGridColumn, object> d;
+            if (!_originalValues.TryGetValue(row, out d)) _originalValues[row] = d = new Dictionary<UltraGridColumn, object>();
+            if (!d.ContainsKey(column)) d[column] = GetCellValue(row, column);
+        }
+
+        internal object GetOriginalValue(UltraGridRow row, UltraGridColumn column)
+        {
+            Dictionary<UltraGridColumn, object> d;
+            object v;
+            if (_originalValues.TryGetValue(row, out d) && d.TryGetValue(column, out v)) return v;
+            if (row.ListObject is DataRowView drv && column.IsBound && drv.Row.Table.Columns.Contains(column.Key) && drv.Row.HasVersion(DataRowVersion.Original))
+                return drv.Row[column.Key, DataRowVersion.Original];
+            return GetCellValue(row, column);
+        }
+
+        internal string GetCellText(UltraGridCell cell)
+        {
+            if (cell.IsInEditMode && EditingControl != null) return EditingControl.Text;
+            object v = cell.Value;
+            if (v == null || v == DBNull.Value) return "";
+            IValueList vl = cell.ValueListResolved;
+            if (vl != null) { int i = -1; string t = vl.GetText(v, ref i); if (t != null) return t; }
+            string fmt = cell.Column.Format;
+            if (!string.IsNullOrEmpty(fmt) && v is IFormattable f) return f.ToString(fmt, CultureInfo.CurrentCulture);
+            return Convert.ToString(v, CultureInfo.CurrentCulture);
+        }
+
+        // ------------------------------------------------------------------ filters and sorting
+        internal bool IsFilteredOut(UltraGridRow row)
+        {
+            if (!row.IsDataRow) return false;
+            foreach (ColumnFilter f in row.Band.ColumnFilters.Active) if (!f.Passes(row)) return true;
+            return false;
+        }
+
+        internal void ApplyFilters()
+        {
+            if (!ShowsData || Band0 == null || Dgv.DataSource == null) return;
+            bool hide = Band0.Resolve(o => o.RowFilterAction, RowFilterAction.HideFilteredOutRows) != RowFilterAction.AppearancesOnly;
+            foreach (UltraGridRow r in TopRows())
+                if (r.DgvRow != null && r.DgvRow.Index >= 0) SetDgvRowVisible(r.DgvRow, !(hide && IsFilteredOut(r)));
+        }
+
+        internal void ApplySort(UltraGridBand band)
+        {
+            if (band == null || band != Band0 || !ShowsData || Dgv.DataSource == null || _building) return;
+            List<string> parts = new List<string>();
+            foreach (UltraGridColumn c in band.SortedColumns.List)
+                if (c.IsBound && c.SortIndicator != SortIndicator.None) parts.Add("[" + c.Key + "]" + (c.SortIndicator == SortIndicator.Descending ? " DESC" : " ASC"));
+            Raise(BeforeSortChange, new BandEventArgs(band), null);
+            if (_cm?.List is DataView dv) { string s = string.Join(", ", parts); if (dv.Sort != s && (parts.Count > 0 || dv.Sort != "")) dv.Sort = s; }
+            else if (_cm?.List is BindingSource bs && bs.SupportsSorting) bs.Sort = string.Join(", ", parts);
+            foreach (DataGridViewColumn dc in Dgv.Columns)
+            {
+                UltraGridColumn c = dc.Tag as UltraGridColumn;
+                if (c == null || dc.SortMode == DataGridViewColumnSortMode.NotSortable) continue;
+                dc.HeaderCell.SortGlyphDirection = c.SortIndicator == SortIndicator.Ascending ? SortOrder.Ascending : c.SortIndicator == SortIndicator.Descending ? SortOrder.Descending : SortOrder.None;
+            }
+            Raise(AfterSortChange, new BandEventArgs(band), null);
+        }
+
+        // ------------------------------------------------------------------ layout → DataGridView
+        internal void ApplyLayout()
+        {
+            if (_initializing || !ShowsData) return;
+            UltraGridOverride o = _layout.Override;
+            UltraGridBand b0 = Band0;
+            Func<Func<UltraGridOverride, DefaultableBoolean>, bool, bool> flag = (get, def) =>
+            {
+                DefaultableBoolean v = b0 != null ? b0.Resolve(get, DefaultableBoolean.Default) : get(o);
+                return v == DefaultableBoolean.Default ? def : v == DefaultableBoolean.True;
+            };
+            Dgv.RowHeadersVisible = flag(x => x.RowSelectors, true);
+            bool allowAdd = b0 != null ? b0.AllowAddNewResolved : o.AllowAddNew != AllowAddNew.No && o.AllowAddNew != AllowAddNew.Default;
+            Dgv.AllowUserToAddRows = allowAdd && _cm != null && _cm.List is IBindingList bl && bl.AllowNew;
+            Dgv.ReadOnly = false;
+            Dgv.ColumnHeadersVisible = b0 == null || b0.ColHeadersVisible;
+            SelectType st = b0 != null ? b0.Resolve(x => x.SelectTypeRow, SelectType.Extended) : SelectType.Extended;
+            Dgv.MultiSelect = st == SelectType.Extended || st == SelectType.ExtendedAutoDrag || st == SelectType.Default;
+            CellClickAction cca = b0 != null ? b0.Resolve(x => x.CellClickAction, CellClickAction.Edit) : CellClickAction.Edit;
+            Dgv.SelectionMode = cca == CellClickAction.RowSelect ? DataGridViewSelectionMode.FullRowSelect : DataGridViewSelectionMode.RowHeaderSelect;
+            Dgv.EditMode = cca == CellClickAction.RowSelect || cca == CellClickAction.CellSelect ? DataGridViewEditMode.EditOnKeystrokeOrF2 : DataGridViewEditMode.EditOnEnter;
+            if (o.DefaultRowHeight > 0) Dgv.RowTemplate.Height = o.DefaultRowHeight;
+            ApplyStyle(Dgv.RowsDefaultCellStyle, o.RowAppearanceIfSet, o.CellAppearanceIfSet);
+            ApplyStyle(Dgv.AlternatingRowsDefaultCellStyle, o.RowAlternateAppearanceIfSet, null);
+            if (o.HeaderAppearanceIfSet != null && !o.HeaderAppearanceIfSet.IsEmpty)
+            {
+                Dgv.EnableHeadersVisualStyles = false;
+                ApplyStyle(Dgv.ColumnHeadersDefaultCellStyle, o.HeaderAppearanceIfSet, null);
+            }
+            if (o.ActiveRowAppearanceIfSet != null && !o.ActiveRowAppearanceIfSet.BackColor.IsEmpty)
+                Dgv.DefaultCellStyle.SelectionBackColor = o.ActiveRowAppearanceIfSet.BackColor;
+            if (o.ActiveRowAppearanceIfSet != null && !o.ActiveRowAppearanceIfSet.ForeColor.IsEmpty)
+                Dgv.DefaultCellStyle.SelectionForeColor = o.ActiveRowAppearanceIfSet.ForeColor;
+            switch (_layout.AutoFitStyle)
+            {
+                case AutoFitStyle.ResizeAllColumns: Dgv.AutoSizeColumnsMode = DataGridViewAutoSizeColumnsMode.Fill; break;
+                default: Dgv.AutoSizeColumnsMode = DataGridViewAutoSizeColumnsMode.None; break;
+            }
+            if (b0 != null) foreach (UltraGridColumn c in b0.Columns) SyncColumn(c, false);
+            if (_layout.AutoFitStyle == AutoFitStyle.ExtendLastColumn)
+            {
+                int last = LastVisibleDgvColumn();
+                if (last >= 0) Dgv.Columns[last].AutoSizeMode = DataGridViewAutoSizeColumnMode.Fill;
+            }
+        }
+
+        private static void ApplyStyle(DataGridViewCellStyle style, Appearance a, Appearance fallback)
+        {
+            AppearanceData d = new AppearanceData();
+            a?.MergeInto(d);
+            fallback?.MergeInto(d);
+            if (!d.BackColor.IsEmpty) style.BackColor = d.BackColor;
+            if (!d.ForeColor.IsEmpty) style.ForeColor = d.ForeColor;
+            if (d.TextHAlign != HAlign.Default || d.TextVAlign != VAlign.Default) style.Alignment = AlignmentOf(d.TextHAlign, d.TextVAlign);
+            Font f = d.FontData.CreateFont(style.Font);
+            if (f != null) style.Font = f;
+        }
+
+        private static DataGridViewContentAlignment AlignmentOf(HAlign h, VAlign v)
+        {
+            int col = h == HAlign.Center ? 1 : h == HAlign.Right ? 2 : 0;
+            int row = v == VAlign.Top ? 0 : v == VAlign.Bottom ? 2 : 1;
+            DataGridViewContentAlignment[,] map =
+            {
+                { DataGridViewContentAlignment.TopLeft, DataGridViewContentAlignment.TopCenter, DataGridViewContentAlignment.TopRight },
+                { DataGridViewContentAlignment.MiddleLeft, DataGridViewContentAlignment.MiddleCenter, DataGridViewContentAlignment.MiddleRight },
+                { DataGridViewContentAlignment.BottomLeft, DataGridViewContentAlignment.BottomCenter, DataGridViewContentAlignment.BottomRight },
+            };
+            return map[row, col];
+        }
+
+        /// <summary>Creates or updates the DataGridView column of a band-0 column.</summary>
+        internal void SyncColumn(UltraGridColumn column, bool rebuild)
+        {
+            if (!ShowsData || column.Band != Band0 || _initializing) return;
+            if (_building && !rebuild) return;
+            DataGridViewColumn dc = DgvColumnOf(column);
+            Type want = DgvColumnTypeOf(column);
+            if (dc == null || dc.GetType() != want || (rebuild && dc is DataGridViewComboBoxColumn))
+            {
+                DataGridViewColumn n = (DataGridViewColumn)Activator.CreateInstance(want);
+                n.Name = column.Key;
+                n.Tag = column;
+                if (column.IsBound) n.DataPropertyName = column.Key;
+                if (n is DataGridViewComboBoxColumn combo) FillCombo(combo, column);
+                if (n is DataGridViewButtonColumn btn) btn.UseColumnTextForButtonValue = false;
+                if (n is DataGridViewImageColumn img) img.ImageLayout = DataGridViewImageCellLayout.Zoom;
+                if (n is DataGridViewTextBoxColumn tb && column.MaxLength > 0) tb.MaxInputLength = column.MaxLength;
+                if (column.WidthIfSet > 0) n.Width = column.WidthIfSet;
+                int index = dc != null ? dc.Index : Math.Min(column.Index, Dgv.Columns.Count);
+                if (dc != null) Dgv.Columns.Remove(dc);
+                if (index < 0 || index > Dgv.Columns.Count) index = Dgv.Columns.Count;
+                Dgv.Columns.Insert(index, n);
+                dc = n;
+            }
+            dc.HeaderText = column.Header.Caption;
+            dc.Visible = !column.Hidden && !column.Band.Hidden;
+            if (column.WidthIfSet > 0 && dc.Width != column.WidthIfSet && dc.AutoSizeMode != DataGridViewAutoSizeColumnMode.Fill) dc.Width = column.WidthIfSet;
+            if (column.Header.VisiblePosition != column.Index && column.Header.VisiblePosition >= 0 && column.Header.VisiblePosition < Dgv.Columns.Count)
+                dc.DisplayIndex = column.Header.VisiblePosition;
+            dc.DefaultCellStyle.Format = column.Format ?? "";
+            bool editable = column.CellActivation == Activation.AllowEdit && column.Band.AllowUpdateResolved;
+            dc.ReadOnly = !editable;
+            if (column.CellActivation == Activation.Disabled) dc.DefaultCellStyle.ForeColor = SystemColors.GrayText;
+            ApplyStyle(dc.DefaultCellStyle, column.CellAppearanceIfSet, null);
+            if (column.Header.AppearanceIfSet != null && !column.Header.AppearanceIfSet.IsEmpty) { Dgv.EnableHeadersVisualStyles = false; ApplyStyle(dc.HeaderCell.Style, column.Header.AppearanceIfSet, null); }
+            DefaultableBoolean multi = column.CellMultiLine != DefaultableBoolean.Default ? column.CellMultiLine : column.Band.Resolve(o => o.CellMultiLine, DefaultableBoolean.False);
+            dc.DefaultCellStyle.WrapMode = multi == DefaultableBoolean.True ? DataGridViewTriState.True : DataGridViewTriState.NotSet;
+            HeaderClickAction hca = column.Band.Resolve(o => o.HeaderClickAction, HeaderClickAction.SortSingle);
+            dc.SortMode = hca == HeaderClickAction.Select ? DataGridViewColumnSortMode.NotSortable : DataGridViewColumnSortMode.Automatic;
+        }
+
+        internal void RemoveDgvColumn(UltraGridColumn column) { DataGridViewColumn dc = DgvColumnOf(column); if (dc != null) Dgv.Columns.Remove(dc); }
+
+        private static Type DgvColumnTypeOf(UltraGridColumn column)
+        {
+            switch (column.StyleResolved)
+            {
+                case ColumnStyle.CheckBox:
+                case ColumnStyle.TriStateCheckBox:
+                    return column.DataType == typeof(bool) || column.DataType == typeof(object) ? typeof(DataGridViewCheckBoxColumn) : typeof(DataGridViewTextBoxColumn);
+                case ColumnStyle.DropDown:
+                case ColumnStyle.DropDownList:
+                case ColumnStyle.DropDownValidate:
+                    return column.ValueList is IValueList ? typeof(DataGridViewComboBoxColumn) : typeof(DataGridViewTextBoxColumn);
+                case ColumnStyle.EditButton:
+                case ColumnStyle.Button:
+                    return typeof(DataGridViewButtonColumn);
+                case ColumnStyle.Image:
+                    return typeof(DataGridViewImageColumn);
+                default:
+                    return typeof(DataGridViewTextBoxColumn);
+            }
+        }
+
+        private sealed class ComboItem
+        {
+            public object DataValue { get; set; }
+            public string DisplayText { get; set; }
+        }
+
+        private static void FillCombo(DataGridViewComboBoxColumn combo, UltraGridColumn column)
+        {
+            IValueList vl = column.ValueList as IValueList;
+            List<ComboItem> items = new List<ComboItem>();
+            if (vl != null)
+            {
+                for (int i = 0; i < vl.ItemCount; i++)
+                {
+                    object v = vl.GetValue(i);
+                    try { if (v != null && v != DBNull.Value && column.DataType != typeof(object) && v.GetType() != column.DataType) v = Convert.ChangeType(v, column.DataType, CultureInfo.CurrentCulture); } catch (Exception) { }
+                    items.Add(new ComboItem { DataValue = v, DisplayText = vl.GetText(i) });
+                }
+            }
+            combo.DataSource = items;
+            combo.ValueMember = "DataValue";
+            combo.DisplayMember = "DisplayText";
+            combo.DisplayStyle = DataGridViewComboBoxDisplayStyle.DropDownButton;
+            combo.FlatStyle = FlatStyle.Flat;
+        }
+
+        internal void ApplyRowAppearance(UltraGridRow row)
+        {
+            if (row.DgvRow == null || row.DgvRow.Index < 0) return;
+            Appearance a = row.AppearanceIfSet;
+            if (a != null) ApplyStyle(row.DgvRow.DefaultCellStyle, a, null);
+            Appearance rs = row.RowSelectorAppearanceIfSet;
+            if (rs != null) ApplyStyle(row.DgvRow.HeaderCell.Style, rs, null);
+        }
+
+        internal void ApplyCellAppearance(UltraGridCell cell)
+        {
+            DataGridViewColumn dc = cell.Row.DgvRow != null && cell.Row.DgvRow.Index >= 0 ? DgvColumnOf(cell.Column) : null;
+            if (dc == null) return;
+            DataGridViewCell c = cell.Row.DgvRow.Cells[dc.Index];
+            if (cell.AppearanceIfSet != null) ApplyStyle(c.Style, cell.AppearanceIfSet, null);
+            c.ReadOnly = cell.ActivationResolved != Activation.AllowEdit || dc.ReadOnly;
+        }
+
+        internal int DgvColumnWidth(UltraGridColumn column) { DataGridViewColumn dc = DgvColumnOf(column); return dc != null ? dc.Width : 100; }
+        internal int RowSelectorWidth { get { return Dgv.RowHeadersVisible ? Dgv.RowHeadersWidth : 0; } }
+        internal int ColumnHeaderHeight { get { return Dgv.ColumnHeadersHeight; } }
+        internal int RowHeight { get { return Dgv.RowTemplate.Height; } }
+        internal int BandExtent(BandOrigin origin)
+        {
+            int w = 0;
+            foreach (DataGridViewColumn c in Dgv.Columns) if (c.Visible) w += c.Width;
+            return origin == BandOrigin.RowCellArea ? w : w + RowSelectorWidth;
+        }
+        internal void AutoResizeColumns() { if (ShowsData) Dgv.AutoResizeColumns(DataGridViewAutoSizeColumnsMode.AllCells); }
+        internal int HorizontalScrollRange { get { return Math.Max(0, BandExtent(BandOrigin.VisibleRegion) - Dgv.ClientSize.Width); } }
+        internal int HorizontalScrollPosition { get { return Dgv.HorizontalScrollingOffset; } set { Dgv.HorizontalScrollingOffset = value; } }
+        internal void ScrollRows(RowScrollAction action)
+        {
+            int first = Dgv.FirstDisplayedScrollingRowIndex;
+            if (first < 0) return;
+            int next = action == RowScrollAction.LineDown ? NextVisibleDgvRow(first, 1) : action == RowScrollAction.LineUp ? NextVisibleDgvRow(first, -1) : first;
+            if (next >= 0) Dgv.FirstDisplayedScrollingRowIndex = next;
+        }
+        internal void ScrollRowIntoView(UltraGridRow row)
+        {
+            if (row.DgvRow == null || row.DgvRow.Index < 0 || !row.DgvRow.Visible) return;
+            int shown = Dgv.DisplayedRowCount(false);
+            int first = Dgv.FirstDisplayedScrollingRowIndex;
+            if (row.DgvRow.Index < first || row.DgvRow.Index >= first + shown) Dgv.FirstDisplayedScrollingRowIndex = row.DgvRow.Index;
+        }
+        internal IEnumerable<UltraGridRow> VisibleRowsOnScreen()
+        {
+            List<UltraGridRow> rows = new List<UltraGridRow>();
+            int first = Dgv.FirstDisplayedScrollingRowIndex;
+            if (first < 0) return rows;
+            int n = Dgv.DisplayedRowCount(true);
+            for (int i = first; i < Dgv.Rows.Count && rows.Count < n; i++)
+                if (Dgv.Rows[i].Visible && !Dgv.Rows[i].IsNewRow) rows.Add(Wrap(Dgv.Rows[i]));
+            return rows;
+        }
+
+        internal ControlUIElementBase MainUIElement { get { return _uiElement ?? (_uiElement = new GridUIElement(this)); } }
+
+        private sealed class GridUIElement : UltraGridUIElement
+        {
+            private readonly UltraGridBase _grid;
+            internal GridUIElement(UltraGridBase grid) { _grid = grid; Rect = new Rectangle(Point.Empty, grid.ClientSize); }
+            public override UIElement ElementFromPoint(Point point) { return GridElements.Build(_grid, this, point); }
+        }
+
+        private void RaiseDataError(Exception ex, UltraGridRow row, UltraGridCell cell)
+        {
+            DataErrorInfo info = new DataErrorInfo(ex, null, row, cell, ex.Message);
+            if (row != null) row.LastError = info;
+            ErrorEventArgs e = new ErrorEventArgs(info, ex.Message);
+            Raise(Error, e, null);
+            if (!e.Cancel) MessageBox.Show(FindForm(), info.ErrorText, "Data Error", MessageBoxButtons.OK, MessageBoxIcon.Error);
+        }
+    }
+
+    /// <summary>The grid control.</summary>
+    public class UltraGrid : UltraGridBase
+    {
+        private UltraGridRow _activeRowSeen;
+        private UIElement _lastEntered;
+
+        public UltraGrid()
+        {
+            Dgv.CurrentCellChanged += Dgv_CurrentCellChanged;
+            Dgv.CellValueChanged += Dgv_CellValueChanged;
+            Dgv.CurrentCellDirtyStateChanged += Dgv_CurrentCellDirtyStateChanged;
+            Dgv.SelectionChanged += (s, e) => RaiseEvent(nameof(AfterSelectChange), new AfterSelectChangeEventArgs(typeof(UltraGridRow)));
+            Dgv.CellBeginEdit += Dgv_CellBeginEdit;
+            Dgv.EditingControlShowing += Dgv_EditingControlShowing;
+            Dgv.CellValidating += Dgv_CellValidating;
+            Dgv.CellEndEdit += (s, e) => RaiseEvent(nameof(AfterExitEditMode), EventArgs.Empty);
+            Dgv.RowValidating += Dgv_RowValidating;
+            Dgv.RowValidated += Dgv_RowValidated;
+            Dgv.CellDoubleClick += Dgv_CellDoubleClick;
+            Dgv.RowHeaderMouseDoubleClick += (s, e) => { UltraGridRow r = RowOfDgvIndex(e.RowIndex); if (r != null) RaiseEvent(nameof(DoubleClickRow), new DoubleClickRowEventArgs(r, RowArea.RowSelectorArea)); };
+            Dgv.CellClick += Dgv_CellClick;
+            Dgv.CellContentClick += Dgv_CellContentClick;
+            Dgv.DataError += Dgv_DataError;
+            Dgv.UserAddedRow += (s, e) => { UltraGridRow r = ActiveRow; if (r != null) RaiseEvent(nameof(AfterRowInsert), new RowEventArgs(r)); };
+            Dgv.ColumnDisplayIndexChanged += Dgv_ColumnDisplayIndexChanged;
+            Dgv.ColumnWidthChanged += Dgv_ColumnWidthChanged;
+            Dgv.RowHeightChanged += (s, e) => { UltraGridRow r = RowOfDgvIndex(e.Row.Index); if (r != null) RaiseEvent(nameof(AfterRowResize), new RowEventArgs(r)); };
+            Dgv.ColumnHeaderMouseClick += Dgv_ColumnHeaderMouseClick;
+            Dgv.CellMouseEnter += Dgv_CellMouseEnter;
+            Dgv.CellMouseLeave += Dgv_CellMouseLeave;
+            Dgv.CellPainting += Dgv_CellPainting;
+            Dgv.KeyDown += Dgv_KeyDown;
+            Dgv.KeyUp += (s, e) => OnKeyUp(e);
+            Dgv.KeyPress += (s, e) => OnKeyPress(e);
+            Dgv.MouseDown += (s, e) => OnMouseDown(e);
+            Dgv.MouseUp += (s, e) => OnMouseUp(e);
+            Dgv.MouseMove += (s, e) => OnMouseMove(e);
+            Dgv.MouseClick += (s, e) => OnMouseClick(e);
+            Dgv.MouseDoubleClick += (s, e) => OnMouseDoubleClick(e);
+            Dgv.Click += (s, e) => OnClick(e);
+            Dgv.DoubleClick += (s, e) => OnDoubleClick(e);
+            Dgv.MouseEnter += (s, e) => OnMouseEnter(e);
+            Dgv.MouseLeave += (s, e) => OnMouseLeave(e);
+            Dgv.MouseHover += (s, e) => OnMouseHover(e);
+            Dgv.MouseWheel += (s, e) => OnMouseWheel(e);
+            Dgv.DragEnter += (s, e) => OnDragEnter(e);
+            Dgv.DragOver += (s, e) => OnDragOver(e);
+            Dgv.DragDrop += (s, e) => OnDragDrop(e);
+            Dgv.DragLeave += (s, e) => OnDragLeave(e);
+            Dgv.Enter += (s, e) => OnEnter(e);
+            Dgv.Leave += Dgv_Leave;
+            Dgv.GotFocus += (s, e) => OnGotFocus(e);
+            Dgv.LostFocus += (s, e) => OnLostFocus(e);
+            Dgv.PreviewKeyDown += (s, e) => OnPreviewKeyDown(e);
+        }
+
+        // events are raised through one helper so that the event manager can switch them off
+        private void RaiseEvent(string name, EventArgs e)
+        {
+            Delegate d = EventFields(name);
+            if (d == null) return;
+            GridEventIds id;
+            if (!EventManager.CanFire(Enum.TryParse(name, out id) ? id : (GridEventIds?)null)) return;
+            d.DynamicInvoke(this, e);
+        }
+
+        private Delegate EventFields(string name)
+        {
+            System.Reflection.FieldInfo f = typeof(UltraGridBase).GetField(name, System.Reflection.BindingFlags.Instance | System.Reflection.BindingFlags.NonPublic);
+            return f?.GetValue(this) as Delegate;
+        }
+
+        private void Dgv_CurrentCellChanged(object sender, EventArgs e)
+        {
+            UltraGridRow row = ActiveRow;
+            if (!ReferenceEquals(row, _activeRowSeen))
+            {
+                _activeRowSeen = row;
+                if (row != null) RaiseEvent(nameof(AfterRowActivate), EventArgs.Empty);
+            }
+            UltraGridCell cell = ActiveCell;
+            if (cell != null)
+            {
+                RaiseEvent(nameof(BeforeCellActivate), new CancelableCellEventArgs(cell));
+                RaiseEvent(nameof(AfterCellActivate), EventArgs.Empty);
+            }
+        }
+
+        private void Dgv_CellValueChanged(object sender, DataGridViewCellEventArgs e)
+        {
+            UltraGridRow row = RowOfDgvIndex(e.RowIndex);
+            UltraGridColumn col = ColumnOfDgvIndex(e.ColumnIndex);
+            if (row == null || col == null) return;
+            MarkDirty(row);
+            RaiseEvent(nameof(AfterCellUpdate), new CellEventArgs(row.Cells[col]));
+            if (UpdateMode == UpdateMode.OnCellChange || UpdateMode == UpdateMode.OnCellChangeOrLostFocus)
+                BeginInvokeSafe(() => { if (!Dgv.IsCurrentCellInEditMode) UpdateData(); });
+        }
+
+        private void BeginInvokeSafe(Action a) { if (IsHandleCreated) BeginInvoke(a); else a(); }
+
+        private readonly HashSet<UltraGridRow> _dirty = new HashSet<UltraGridRow>();
+        private void MarkDirty(UltraGridRow row) { _dirty.Add(row); }
+
+        private void Dgv_CurrentCellDirtyStateChanged(object sender, EventArgs e)
+        {
+            UltraGridCell cell = ActiveCell;
+            if (cell == null || !Dgv.IsCurrentCellDirty) return;
+            RaiseEvent(nameof(CellChange), new CellEventArgs(cell));
+            if (Dgv.CurrentCell is DataGridViewCheckBoxCell || Dgv.CurrentCell is DataGridViewComboBoxCell)
+                Dgv.CommitEdit(DataGridViewDataErrorContexts.Commit);
+        }
+
+        private void Dgv_CellBeginEdit(object sender, DataGridViewCellCancelEventArgs e)
+        {
+            UltraGridCell cell = ActiveCell;
+            if (cell != null && cell.ActivationResolved != Activation.AllowEdit) { e.Cancel = true; return; }
+            CancelEventArgs ce = new CancelEventArgs();
+            RaiseEvent(nameof(BeforeEnterEditMode), ce);
+            if (ce.Cancel) { e.Cancel = true; return; }
+            if (Dgv.CurrentCell is DataGridViewComboBoxCell && cell != null) RaiseEvent(nameof(BeforeCellListDropDown), new CancelableCellEventArgs(cell));
+        }
+
+        private void Dgv_EditingControlShowing(object sender, DataGridViewEditingControlShowingEventArgs e)
+        {
+            if (e.Control is TextBox tb)
+            {
+                tb.TextChanged -= EditingText_Changed;
+                tb.TextChanged += EditingText_Changed;
+                UltraGridCell cell = ActiveCell;
+                if (cell != null) tb.Multiline = cell.Column.CellMultiLine == DefaultableBoolean.True;
+            }
+            RaiseEvent(nameof(AfterEnterEditMode), EventArgs.Empty);
+        }
+
+        private void EditingText_Changed(object sender, EventArgs e)
+        {
+            UltraGridCell cell = ActiveCell;
+            if (cell != null && Dgv.IsCurrentCellInEditMode) RaiseEvent(nameof(CellChange), new CellEventArgs(cell));
+        }
+
+        private void Dgv_CellValidating(object sender, DataGridViewCellValidatingEventArgs e)
+        {
+            if (!Dgv.IsCurrentCellInEditMode) return;
+            BeforeExitEditModeEventArgs be = new BeforeExitEditModeEventArgs(false, false);
+            RaiseEvent(nameof(BeforeExitEditMode), be);
+            if (be.Cancel) { e.Cancel = true; return; }
+            if (Dgv.IsCurrentCellDirty)
+            {
+                UltraGridCell cell = ActiveCell;
+                if (cell != null)
+                {
+                    CancelableCellEventArgs ce = new CancelableCellEventArgs(cell);
+                    RaiseEvent(nameof(BeforeCellUpdate), ce);
+                    if (ce.Cancel) { Dgv.CancelEdit(); RaiseEvent(nameof(AfterCellCancelUpdate), new CellEventArgs(cell)); }
+                }
+            }
+        }
+
+        private void Dgv_RowValidating(object sender, DataGridViewCellCancelEventArgs e)
+        {
+            UltraGridRow row = RowOfDgvIndex(e.RowIndex);
+            if (row == null || !_dirty.Contains(row)) return;
+            CancelableRowEventArgs re = new CancelableRowEventArgs(row);
+            RaiseEvent(nameof(BeforeRowUpdate), re);
+            if (re.Cancel)
+            {
+                if (RowUpdateCancelAction == RowUpdateCancelAction.RetainDataAndActivation) e.Cancel = true;
+                else { Dgv.CancelEdit(); _dirty.Remove(row); RaiseEvent(nameof(AfterRowCancelUpdate), new RowEventArgs(row)); }
+            }
+        }
+
+        private void Dgv_RowValidated(object sender, DataGridViewCellEventArgs e)
+        {
+            UltraGridRow row = RowOfDgvIndex(e.RowIndex);
+            if (row == null || !_dirty.Remove(row)) return;
+            BeginInvokeSafe(() => RaiseEvent(nameof(AfterRowUpdate), new RowEventArgs(row)));
+        }
+
+        private void Dgv_CellDoubleClick(object sender, DataGridViewCellEventArgs e)
+        {
+            UltraGridRow row = RowOfDgvIndex(e.RowIndex);
+            if (row == null) return;
+            UltraGridColumn col = ColumnOfDgvIndex(e.ColumnIndex);
+            if (col != null) RaiseEvent(nameof(DoubleClickCell), new DoubleClickCellEventArgs(row.Cells[col]));
+            RaiseEvent(nameof(DoubleClickRow), new DoubleClickRowEventArgs(row, e.ColumnIndex >= 0 ? RowArea.Cell : RowArea.RowSelectorArea));
+        }
+
+        private void Dgv_CellClick(object sender, DataGridViewCellEventArgs e)
+        {
+            UltraGridRow row = RowOfDgvIndex(e.RowIndex);
+            UltraGridColumn col = ColumnOfDgvIndex(e.ColumnIndex);
+            if (row != null && col != null) RaiseEvent(nameof(ClickCell), new CellEventArgs(row.Cells[col]));
+        }
+
+        private void Dgv_CellContentClick(object sender, DataGridViewCellEventArgs e)
+        {
+            if (e.ColumnIndex < 0 || !(Dgv.Columns[e.ColumnIndex] is DataGridViewButtonColumn)) return;
+            UltraGridRow row = RowOfDgvIndex(e.RowIndex);
+            UltraGridColumn col = ColumnOfDgvIndex(e.ColumnIndex);
+            if (row != null && col != null) RaiseEvent(nameof(ClickCellButton), new CellEventArgs(row.Cells[col]));
+        }
+
+        private void Dgv_DataError(object sender, DataGridViewDataErrorEventArgs e)
+        {
+            e.ThrowException = false;
+            if ((e.Context & (DataGridViewDataErrorContexts.Formatting | DataGridViewDataErrorContexts.Display | DataGridViewDataErrorContexts.PreferredSize)) != 0
+                && (e.Context & (DataGridViewDataErrorContexts.Commit | DataGridViewDataErrorContexts.Parsing)) == 0) return;
+            UltraGridRow row = RowOfDgvIndex(e.RowIndex);
+            UltraGridColumn col = ColumnOfDgvIndex(e.ColumnIndex);
+            UltraGridCell cell = row != null && col != null ? row.Cells[col] : null;
+            CellDataErrorEventArgs cde = new CellDataErrorEventArgs(false);
+            RaiseEvent(nameof(CellDataError), cde);
+            if (cde.RestoreOriginalValue && Dgv.IsCurrentCellInEditMode) Dgv.CancelEdit();
+            if (!cde.RaiseErrorEvent) { e.Cancel = cde.StayInEditMode; return; }
+            string text = e.Exception != null ? e.Exception.Message : "Invalid value";
+            DataErrorInfo info = new DataErrorInfo(e.Exception, Dgv.EditingControl?.Text, row, cell, text);
+            if (row != null) row.LastError = info;
+            ErrorEventArgs ee = new ErrorEventArgs(info, text);
+            RaiseEvent(nameof(Error), ee);
+            if (!ee.Cancel) MessageBox.Show(FindForm(), info.ErrorText, "Data Error", MessageBoxButtons.OK, MessageBoxIcon.Error);
+            e.Cancel = cde.StayInEditMode;
+        }
+
+        private void Dgv_ColumnDisplayIndexChanged(object sender, DataGridViewColumnEventArgs e)
+        {
+            UltraGridColumn col = e.Column.Tag as UltraGridColumn;
+            if (col == null || !Dgv.Focused) return;
+            RaiseEvent(nameof(AfterColPosChanged), new AfterColPosChangedEventArgs(PosChanged.Moved, new[] { col.Header }));
+        }
+
+        private void Dgv_ColumnWidthChanged(object sender, DataGridViewColumnEventArgs e)
+        {
+            UltraGridColumn col = e.Column.Tag as UltraGridColumn;
+            if (col == null || !Dgv.Focused) return;
+            RaiseEvent(nameof(AfterColPosChanged), new AfterColPosChangedEventArgs(PosChanged.Sized, new[] { col.Header }));
+        }
+
+        private void Dgv_ColumnHeaderMouseClick(object sender, DataGridViewCellMouseEventArgs e)
+        {
+            // the DataGridView sorted the list itself: keep the columns' sort indicators in step
+            UltraGridColumn col = ColumnOfDgvIndex(e.ColumnIndex);
+            if (col == null || Dgv.SortedColumn == null) return;
+            foreach (UltraGridColumn c in col.Band.SortedColumns.List) c.SetSortIndicatorQuiet(SortIndicator.None);
+            col.Band.SortedColumns.List.Clear();
+            col.Band.SortedColumns.List.Add(col);
+            col.SetSortIndicatorQuiet(Dgv.SortOrder == SortOrder.Descending ? SortIndicator.Descending : SortIndicator.Ascending);
+            RaiseEvent(nameof(AfterSortChange), new BandEventArgs(col.Band));
+            ApplyFilters();
+        }
+
+        private void Dgv_CellMouseEnter(object sender, DataGridViewCellEventArgs e)
+        {
+            Rectangle r = e.RowIndex >= -1 && e.ColumnIndex >= -1 ? Dgv.GetCellDisplayRectangle(e.ColumnIndex, e.RowIndex, false) : Rectangle.Empty;
+            UIElement el = MainUIElement.ElementFromPoint(new Point(r.X + r.Width / 2, r.Y + r.Height / 2));
+            if (el == null) return;
+            ((ControlUIElementBase)MainUIElement).LastElementEntered = el;
+            _lastEntered = el;
+            RaiseEvent(nameof(MouseEnterElement), new UIElementEventArgs(el));
+        }
+
+        private void Dgv_CellMouseLeave(object sender, DataGridViewCellEventArgs e)
+        {
+            if (_lastEntered == null) return;
+            UIElement el = _lastEntered;
+            _lastEntered = null;
+            ((ControlUIElementBase)MainUIElement).LastElementEntered = null;
+            RaiseEvent(nameof(MouseLeaveElement), new UIElementEventArgs(el));
+        }
+
+        /// <summary>Lets the draw filter paint cells in the phases it asks for.</summary>
+        private void Dgv_CellPainting(object sender, DataGridViewCellPaintingEventArgs e)
+        {
+            IUIElementDrawFilter filter = DrawFilter;
+            if (filter == null || e.RowIndex < 0 || e.ColumnIndex < 0) return;
+            UltraGridRow row = RowOfDgvIndex(e.RowIndex);
+            UltraGridColumn col = ColumnOfDgvIndex(e.ColumnIndex);
+            if (row == null || col == null) return;
+            CellUIElement el = GridElements.ForCell(row.Cells[col], e.CellBounds);
+            UIElementDrawParams probe = new UIElementDrawParams(el, e.Graphics, DrawPhase.None);
+            DrawPhase phases = filter.GetPhasesToFilter(ref probe);
+            if (phases == DrawPhase.None) return;
+            e.Paint(e.ClipBounds, DataGridViewPaintParts.Background | DataGridViewPaintParts.Border | DataGridViewPaintParts.SelectionBackground);
+            if ((phases & DrawPhase.AfterDrawImageBackground) != 0)
+            {
+                UIElementDrawParams p = new UIElementDrawParams(el, e.Graphics, DrawPhase.AfterDrawImageBackground);
+                filter.DrawElement(DrawPhase.AfterDrawImageBackground, ref p);
+            }
+            bool skipContent = false;
+            if ((phases & DrawPhase.BeforeDrawChildElements) != 0)
+            {
+                UIElementDrawParams p = new UIElementDrawParams(el, e.Graphics, DrawPhase.BeforeDrawChildElements);
+                skipContent = filter.DrawElement(DrawPhase.BeforeDrawChildElements, ref p);
+            }
+            if (!skipContent) e.Paint(e.ClipBounds, DataGridViewPaintParts.ContentForeground | DataGridViewPaintParts.ContentBackground | DataGridViewPaintParts.ErrorIcon);
+            e.Handled = true;
+        }
+
+        private void Dgv_KeyDown(object sender, KeyEventArgs e)
+        {
+            OnKeyDown(e);
+            if (e.Handled) return;
+            if (e.KeyCode == Keys.Delete && !Dgv.IsCurrentCellInEditMode && Dgv.SelectedRows.Count > 0 && Band0 != null && Band0.AllowDeleteResolved)
+            {
+                e.Handled = true;
+                DeleteRows(SelectedRowsList().ToArray(), true);
+            }
+        }
+
+        private void Dgv_Leave(object sender, EventArgs e)
+        {
+            OnLeave(e);
+            if (UpdateMode == UpdateMode.OnRowChangeOrLostFocus || UpdateMode == UpdateMode.OnCellChangeOrLostFocus) UpdateData();
+        }
+
+        public void DisplayLayoutChanged() { ApplyLayout(); }
+    }
+
+    /// <summary>A list for drop-down cells: its band-0 rows give the values (ValueMember) and texts (DisplayMember).</summary>
+    public class UltraDropDown : UltraGridBase, IValueList
+    {
+        internal override bool ShowsData { get { return false; } }
+        public string DisplayMember { get; set; }
+        public string ValueMember { get; set; }
+        public int DropDownWidth { get; set; }
+        public int MaxDropDownItems { get; set; } = 8;
+
+        private IList Items { get { return DataSource == null ? null : ListBindingHelper.GetList(DataSource, DataMember) as IList; } }
+        private object Field(object item, string member)
+        {
+            if (item == null) return null;
+            if (string.IsNullOrEmpty(member)) return item;
+            PropertyDescriptor pd = TypeDescriptor.GetProperties(item).Find(member, true);
+            return pd != null ? pd.GetValue(item) : null;
+        }
+
+        public int ItemCount { get { return Items?.Count ?? 0; } }
+        public object GetValue(int index) { return Field(Items[index], ValueMember ?? DisplayMember); }
+        public string GetText(int index) { return Convert.ToString(Field(Items[index], DisplayMember ?? ValueMember), CultureInfo.CurrentCulture); }
+        public string GetText(object dataValue, ref int index)
+        {
+            IList items = Items;
+            if (items != null)
+                for (int i = 0; i < items.Count; i++)
+                {
+                    object v = Field(items[i], ValueMember ?? DisplayMember);
+                    if (Equals(v, dataValue) || (v != null && dataValue != null && Convert.ToString(v) == Convert.ToString(dataValue))) { index = i; return GetText(i); }
+                }
+            index = -1;
+            return null;
+        }
+    }
+}
