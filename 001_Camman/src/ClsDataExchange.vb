@@ -639,7 +639,7 @@ Public Class ClsDataExchange
     ''' not return early here: it sets bolErr, the extension check can still log its own message,
     ''' and the directory check and the copy are then skipped.
     ''' </summary>
-    Public Function ExportFilesToDir(strFilename As String, objMyTask As MyTask, pce As GicProgressChangedEventArgs) As Boolean Implements IClsDataExchange.ExportFilesToDir
+    Public Function ExportFilesToDir(strFilename As String, objMyTask As MyTask, pce As LorvotroProgressChangedEventArgs) As Boolean Implements IClsDataExchange.ExportFilesToDir
         Try
             ' Check if Filelock Process Src 
             _bolDrSrcUpd = False
@@ -714,7 +714,7 @@ Public Class ClsDataExchange
     ''' on the DataArchive and DataReleased settings. After a clean copy the source row gets DNCDATE
     ''' set to now.
     ''' </summary>
-    Public Function ExportFilesToDirNc(strFilename As String, objMyTask As MyTask, pce As GicProgressChangedEventArgs) As Boolean Implements IClsDataExchange.ExportFilesToDirNc
+    Public Function ExportFilesToDirNc(strFilename As String, objMyTask As MyTask, pce As LorvotroProgressChangedEventArgs) As Boolean Implements IClsDataExchange.ExportFilesToDirNc
         Try
             ' Check if Filelock Process Src 
             _bolDrSrcUpd = False
@@ -908,7 +908,7 @@ Public Class ClsDataExchange
     ''' commenting or deleting the source. It is not part of IClsDataExchange; ExportToDb does the
     ''' same with column and machine mapping.
     ''' </summary>
-    Public Function ExportToDbOrginal(strFilename As String, objMyTask As MyTask, pce As GicProgressChangedEventArgs) As Boolean
+    Public Function ExportToDbOrginal(strFilename As String, objMyTask As MyTask, pce As LorvotroProgressChangedEventArgs) As Boolean
         Try
             ' Check if Filelock Process Src 
             _bolDrSrcUpd = False
@@ -1286,7 +1286,7 @@ Public Class ClsDataExchange
     ''' strDstDir\&lt;filename&gt;_&lt;suffix&gt;.zip. For example, "P100" with suffix "A" gives
     ''' P100_A.zip; the name uses the recased filename.
     ''' </summary>
-    Public Function ExportToZip(strFilename As String, strZipSuffix As String, objMyTask As MyTask, pce As GicProgressChangedEventArgs) As Boolean Implements IClsDataExchange.ExportToZip
+    Public Function ExportToZip(strFilename As String, strZipSuffix As String, objMyTask As MyTask, pce As LorvotroProgressChangedEventArgs) As Boolean Implements IClsDataExchange.ExportToZip
         Try
             ' Check if Filelock Process Src 
             _bolDrSrcUpd = False
@@ -1994,7 +1994,7 @@ Public Class ClsDataExchange
     ''' and is given intDirType and the passed directories; a Nothing or empty directory is stored
     ''' as DBNull.
     ''' </summary>
-    Public Function ImportFiles(strFilename As String, dtSrcD As DataTable, strDirJob As String, strDirNc As String, strDirOpt As String, intDirType As EnumCamDirType, objMyTask As MyTask, pce As GicProgressChangedEventArgs) As Boolean Implements IClsDataExchange.ImportFiles
+    Public Function ImportFiles(strFilename As String, dtSrcD As DataTable, strDirJob As String, strDirNc As String, strDirOpt As String, intDirType As EnumCamDirType, objMyTask As MyTask, pce As LorvotroProgressChangedEventArgs) As Boolean Implements IClsDataExchange.ImportFiles
         Try
             ' Check if Filelock Process Src 
             _bolDrSrcUpd = False
@@ -2246,7 +2246,7 @@ Public Class ClsDataExchange
     ''' rename columns and machines for the destination. Source-side writes (archive flag, comment,
     ''' delete) always use strFilenameSrc, and destination writes use strFilenameDst.
     ''' </summary>
-    Public Function ExportToDb(strFilenameSrc As String, objMyTask As MyTask, pce As GicProgressChangedEventArgs) As Boolean Implements IClsDataExchange.ExportToDb
+    Public Function ExportToDb(strFilenameSrc As String, objMyTask As MyTask, pce As LorvotroProgressChangedEventArgs) As Boolean Implements IClsDataExchange.ExportToDb
         Try
             ' Check if Filelock Process Src 
             _bolDrSrcUpd = False

@@ -44,7 +44,7 @@ Partial Public Class dlgDataExchangeImpDs
             ' Task.CurrentId has a value only inside a running task, so this method must run on
             ' one. The id selects this task's progress entry in objMyTask.
             Dim intProgressNo As Integer = Task.CurrentId.Value
-            Dim objProgressChangedEventArgs As GicProgressChangedEventArgs = Nothing
+            Dim objProgressChangedEventArgs As LorvotroProgressChangedEventArgs = Nothing
             If objMyTask IsNot Nothing Then objProgressChangedEventArgs = objMyTask.Item(intProgressNo)
             Dim arrImpTable() As String = [Enum].GetNames(GetType(JalleLia.IClsDataExchange.enumTable))
 

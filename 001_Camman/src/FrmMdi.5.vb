@@ -104,7 +104,7 @@ Partial Public Class frmMdi
         Try
             ' Only valid inside a Task; outside one Task.CurrentId is Nothing and .Value throws.
             Dim intProgressId As Int32 = Task.CurrentId.Value
-            Dim objProgress As GicProgressChangedEventArgs = Nothing
+            Dim objProgress As LorvotroProgressChangedEventArgs = Nothing
             If objMyTask IsNot Nothing Then objProgress = objMyTask(intProgressId)
 
             Dim dsNcData0 As DsNcData = GetDsFromDb(objMyTask)
@@ -112,7 +112,7 @@ Partial Public Class frmMdi
             Dim dsNcData As New DsNcData
             If objProgress IsNot Nothing Then
                 With objProgress
-                    .ProgressState = enumToolStripProgressBarState.Marquee
+                    .ProgressState = LorvotroProgressChangedEventArgs.ProgressStateType.ProgressText
                     .ProgressText = "DataSet Merge"
                     .ProgressValue = 0
                 End With
@@ -142,7 +142,7 @@ Partial Public Class frmMdi
             lstlstFiles.Add(New List(Of String)({Nothing, "NcData.xml", dsNcData.GetXml()}))
             If objProgress IsNot Nothing Then
                 With objProgress
-                    .ProgressState = enumToolStripProgressBarState.Value
+                    .ProgressState = LorvotroProgressChangedEventArgs.ProgressStateType.ProgressText Or LorvotroProgressChangedEventArgs.ProgressStateType.ProgressValue Or LorvotroProgressChangedEventArgs.ProgressStateType.ProgressMax
                     .ProgressValue = 0
                     ' Counts every NcData row, including reference-electrode rows skipped below,
                     ' so the bar may stop short of its maximum.
@@ -180,7 +180,7 @@ Partial Public Class frmMdi
             Next
             If objProgress IsNot Nothing Then
                 With objProgress
-                    .ProgressState = enumToolStripProgressBarState.Marquee Or enumToolStripProgressBarState.Text
+                    .ProgressState = LorvotroProgressChangedEventArgs.ProgressStateType.ProgressText
                     .ProgressText = "ZIP erstellen"
                     .ProgressMax = lstlstFiles.Count
                 End With
@@ -249,11 +249,11 @@ Partial Public Class frmMdi
             If dsNcData Is Nothing Then Return False
 
             Dim intProgressId As Int32 = Task.CurrentId.Value
-            Dim objProgress As GicProgressChangedEventArgs = Nothing
+            Dim objProgress As LorvotroProgressChangedEventArgs = Nothing
             If objMyTask IsNot Nothing Then
                 objProgress = objMyTask(intProgressId)
                 With objProgress
-                    .ProgressState = enumToolStripProgressBarState.Marquee
+                    .ProgressState = LorvotroProgressChangedEventArgs.ProgressStateType.ProgressText
                     .ProgressText = "ZipRead"
                     .ProgressValue = 0
                 End With
@@ -269,7 +269,7 @@ Partial Public Class frmMdi
             If strXml IsNot Nothing AndAlso Not MyTask.DataSetStringReader(objMyTask, strXml, dsNcData0) Then Return False
             If objProgress IsNot Nothing Then
                 With objProgress
-                    .ProgressState = enumToolStripProgressBarState.Marquee
+                    .ProgressState = LorvotroProgressChangedEventArgs.ProgressStateType.ProgressText
                     .ProgressText = "DataSet Merge"
                     .ProgressValue = 0
                 End With
@@ -300,7 +300,7 @@ Partial Public Class frmMdi
                     strDirOrg(1) = CStr(NZ(dRow("NcDirectory"), ""))
                     strDirOrg(2) = CStr(NZ(dRow("OptNcDirectory"), ""))
                     ' Maschine ist Job = Nc/Opt gleich Job?
-                    If DirTypeOrg = enumDirectoryType.All Or (DirTypeOrg And enumDirectoryType.Nc) = enumDirectoryType.Nc Then
+                    If DirTypeOrg = EnumCamDirType.dirAll Or (DirTypeOrg And EnumCamDirType.dirNc) = EnumCamDirType.dirNc Then
                         ' Nc counts as Job when it contains the Job path or is empty while Job is
                         ' set. An empty Job path matches any Nc, since IndexOf("") returns 0.
                         If strDirOrg(1).IndexOf(strDirOrg(0), StringComparison.CurrentCultureIgnoreCase) > -1 Or
@@ -310,7 +310,7 @@ Partial Public Class frmMdi
                         End If
                     End If
                     ' Maschine ist Nc = Opt gleich Nc?
-                    If DirTypeOrg = enumDirectoryType.All Or (DirTypeOrg And enumDirectoryType.Opt) = enumDirectoryType.Opt Then
+                    If DirTypeOrg = EnumCamDirType.dirAll Or (DirTypeOrg And EnumCamDirType.dirOpt) = EnumCamDirType.dirOpt Then
                         ' And binds tighter than Or: Opt inside Nc, or Opt empty with Nc set, or
                         ' Opt named "opt".
                         If strDirOrg(2).IndexOf(strDirOrg(1), StringComparison.CurrentCultureIgnoreCase) > -1 Or
@@ -326,12 +326,12 @@ Partial Public Class frmMdi
                 ' Import directories are rebuilt under $(Temp), with Nc sharing Job only when the
                 ' original machine did.
                 strDir(0) = EvteVik.EvteVik.PathCombine(DirJob, "Job")
-                If (DirType = enumDirectoryType.All Or (DirType And enumDirectoryType.Nc) = enumDirectoryType.Nc) And MachineDirNcEqualJob Then
+                If (DirType = EnumCamDirType.dirAll Or (DirType And EnumCamDirType.dirNc) = EnumCamDirType.dirNc) And MachineDirNcEqualJob Then
                     strDir(1) = EvteVik.EvteVik.PathCombine(DirJob, "Job")
                 Else
                     strDir(1) = EvteVik.EvteVik.PathCombine(DirJob, "Nc")
                 End If
-                If (DirType = enumDirectoryType.All Or (DirType And enumDirectoryType.Opt) = enumDirectoryType.Opt) And MachineDirOptEqualNc > 0 Then
+                If (DirType = EnumCamDirType.dirAll Or (DirType And EnumCamDirType.dirOpt) = EnumCamDirType.dirOpt) And MachineDirOptEqualNc > 0 Then
                     ' 1 keeps the relative name "Opt", 2 leaves Opt empty.
                     If MachineDirOptEqualNc = 1 Then strDir(2) = "Opt" Else strDir(2) = ""
                 Else

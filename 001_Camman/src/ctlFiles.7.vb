@@ -456,7 +456,7 @@ Partial Public Class ctlFiles
 
 #Region "FileSystemWatcher Job"
 
-  Private WithEvents DsCtlFileDirWithPlaceholder As JalleLia.DsCtlFileDir
+  Private WithEvents _dsCtlFileDirWithPlaceholder As JalleLia.DsCtlFileDir
 
   Private Sub _fwJob_Created(sender As Object, e As System.IO.FileSystemEventArgs) Handles _fwJob.Created
     ' Each handler logs the event, updates the tree for its file type and then notifies listeners,

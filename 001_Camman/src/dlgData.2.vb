@@ -290,7 +290,7 @@ Partial Public Class dlgData
         ' Progress arguments are looked up per running task by its id, so this must run inside the
         ' task created in GetCamFiles.
         Dim intTaskId As Integer = Task.CurrentId
-        Dim args As SolmeFen.GicProgressChangedEventArgs = Nothing
+        Dim args As SolmeFen.LorvotroProgressChangedEventArgs = Nothing
         If objTask IsNot Nothing Then
             args = objTask(intTaskId)
             args.ProgressState = enumProgressState.CamFiles

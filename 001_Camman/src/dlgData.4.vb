@@ -33,10 +33,10 @@ Partial Public Class dlgData
       Dim intThreadId As Integer = Task.CurrentId
       Dim result As Boolean = False
 
-      Dim objProgressArg As GicProgressChangedEventArgs = Nothing
+      Dim objProgressArg As LorvotroProgressChangedEventArgs = Nothing
       If objMyTask IsNot Nothing Then
         objProgressArg = objMyTask.item(intThreadId)
-        objProgressArg.ProgressState = GicProgressChangedEventArgs.EnumProgressState.Create
+        objProgressArg.ProgressState = LorvotroProgressChangedEventArgs.EnumProgressState.Create
         objProgressArg.ProgressText = "DataLoadDropDown: " & ugCol.Header.Caption
         objProgressArg.ProgressValue = 0
         objProgressArg.ProgressMax = 100

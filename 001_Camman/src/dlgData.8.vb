@@ -207,7 +207,7 @@ Partial Public Class dlgData
             ' .Value then throws. DataLoadUgFilterComboValueList always starts it through New
             ' Task.
             Dim myTaskId As Integer = Task.CurrentId.Value
-            Dim p As MyProgress = Nothing
+            Dim p As LorvotroProgressChangedEventArgs = Nothing
             If objMyTask IsNot Nothing Then
                 p = objMyTask(myTaskId)
                 p.ProgressState = 3

@@ -11,7 +11,6 @@ Partial Public Class dlgData
     Inherits System.Windows.Forms.Form
     Implements PluginIface.IFrmData
 
-    Private Property _pluginCtlServices As PluginCtlServices
 
     ''' <summary>
     ''' Every tool key used by the menus, the toolbar and the ribbon groups must be a key in

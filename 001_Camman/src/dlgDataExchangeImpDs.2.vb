@@ -18,7 +18,7 @@ Partial Public Class dlgDataExchangeImpDs
   ''' </summary>
   Private Function DataLoadDsDstDt(objMyTask As SolmeFen.MyTask, ByRef objPf As DbProviderFactory, ByRef objCnn As DbConnection, ByRef objDt As DataTable, strSqlCount As String, strSql As String) As Boolean
     Dim iId As Integer = Task.CurrentId
-    Dim objPrgArg As SolmeFen.GicProgressChangedEventArgs = Nothing
+    Dim objPrgArg As SolmeFen.LorvotroProgressChangedEventArgs = Nothing
     If objMyTask IsNot Nothing Then
       objPrgArg = objMyTask(iId)
     End If

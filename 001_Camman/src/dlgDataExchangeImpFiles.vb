@@ -490,7 +490,7 @@ Public Class dlgDataExchangeImpFiles
   Private Sub DataLoadFilesAction(ByVal objMyTask As MyTask)
     Try
       Dim intTaskId As Integer = Task.CurrentId
-      Dim objMyTaskProgress As GicProgressChangedEventArgs = Nothing
+      Dim objMyTaskProgress As LorvotroProgressChangedEventArgs = Nothing
       If objMyTask Is Nothing = False Then
         objMyTaskProgress = objMyTask.Item(intTaskId)
         objMyTaskProgress.ProgressState = 27
@@ -904,7 +904,7 @@ Public Class dlgDataExchangeImpFiles
   Private Sub ImportFilesAction(ByVal objMyTask As MyTask, ByVal objDataExchange As ClsDataExchange)
     Try
       Dim intTaskId As Integer = Task.CurrentId
-      Dim objMyTaskProgress As GicProgressChangedEventArgs = Nothing
+      Dim objMyTaskProgress As LorvotroProgressChangedEventArgs = Nothing
       If objMyTask Is Nothing = False Then
         objMyTaskProgress = objMyTask.Item(intTaskId)
         objMyTaskProgress.ProgressState = 27

@@ -364,10 +364,10 @@ Public Class dlgNstAsmSel
         intTaskId = Threading.Tasks.Task.CurrentId
 
         ' Initialisierung
-        Dim objTaskValue As SolmeFen.GicProgressChangedEventArgs = Nothing
+        Dim objTaskValue As SolmeFen.LorvotroProgressChangedEventArgs = Nothing
         If (Not objMyTask Is Nothing) Then
             objTaskValue = objMyTask(intTaskId)
-            objTaskValue.ProgressState = SolmeFen.GicProgressChangedEventArgs.enumProgressState.Start
+            objTaskValue.ProgressState = SolmeFen.LorvotroProgressChangedEventArgs.enumProgressState.Start
             objTaskValue.ProgressText = "DataLoadAction_" & Me.Name
             objTaskValue.ProgressValue = 0
         End If

@@ -529,7 +529,7 @@ Public Class dlgNstCfgOrdSel
 
         'ProgressBar
         Dim intTaskId As Integer = Task.CurrentId
-        Dim objPci As SolmeFen.GicProgressChangedEventArgs = Nothing
+        Dim objPci As SolmeFen.LorvotroProgressChangedEventArgs = Nothing
         If objMyTask IsNot Nothing Then
             ' The progress entry is looked up by the current task id. Without a MyTask, no
             ' progress is reported.

@@ -391,7 +391,7 @@ Public Class dlgNstCfgOrdSelNew
         If objMyTask IsNot Nothing Then
             'Set Values
             With objMyTask(id)
-                .ProgressState = SolmeFen.GicProgressChangedEventArgs.enumGicProgressState.Percentage
+                .ProgressState = SolmeFen.LorvotroProgressChangedEventArgs.enumGicProgressState.Percentage
                 .ProgressText = "DataLoadAction_" & Me.Name
                 .ProgressValue = 0
             End With

@@ -371,7 +371,7 @@ Public Class dlgNstCfgShtSel
     ''' reported. Returns the result of the adapter fill.
     ''' </summary>
     Public Function DataLoadAction(objMyTask As SolmeFen.MyTask) As Boolean
-        Dim objProgress As SolmeFen.GicProgressChangedEventArgs = Nothing
+        Dim objProgress As SolmeFen.LorvotroProgressChangedEventArgs = Nothing
         Dim intTaskId = Threading.Tasks.Task.CurrentId
         If objMyTask IsNot Nothing Then
             objProgress = objMyTask.Item(intTaskId)

@@ -395,7 +395,7 @@ Public Class dlgNstCut
         Dim tid As Integer = Task.CurrentId.Value
         If objMyTask Is Nothing = False Then
             With objMyTask.Item(tid)
-                .ProgressState = GicProgressChangedEventArgs.enumState.MarqueeProgressBar
+                .ProgressState = LorvotroProgressChangedEventArgs.enumState.MarqueeProgressBar
                 .ProgressText = "DataLoadAction_" & Me.Name
                 .ProgressValue = 0
             End With

@@ -568,7 +568,7 @@ Public Class dlgReport
     ''' </summary>
     Private Sub DataLoadAction(ByVal objMyTask As SolmeFen.MyTask, ByRef dt As DataTable)
         Dim nId As Integer = Task.CurrentId.Value
-        Dim objGicProgressChangedEventArgs As SolmeFen.GicProgressChangedEventArgs = Nothing
+        Dim objGicProgressChangedEventArgs As SolmeFen.LorvotroProgressChangedEventArgs = Nothing
         If objMyTask IsNot Nothing Then
             objGicProgressChangedEventArgs = objMyTask.Item(nId)
 

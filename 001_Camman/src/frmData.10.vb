@@ -24,7 +24,7 @@ Partial Public Class frmData
             ' is expected to run inside one of its tasks.
             Dim intTaskID As Integer = System.Threading.Tasks.Task.CurrentId
             Dim f As Boolean = False
-            Dim pro As SolmeFen.GicProgressChangedEventArgs = Nothing
+            Dim pro As SolmeFen.LorvotroProgressChangedEventArgs = Nothing
 
             If objMyTask IsNot Nothing Then
                 pro = objMyTask.Item(intTaskID)

@@ -10,7 +10,6 @@ Partial Public Class frmData
 
     Implements PluginIface.IFrmData
 
-    Private Property _bm As System.Windows.Forms.BindingManagerBase
 
 
     'PGAllUsersSettings.iniからの設定値を保持

@@ -502,11 +502,11 @@ Partial Public Class frmData
         ' Task.CurrentId has a value only inside a running Task, so this method must be called as
         ' a task body.
         Dim intTaskId As Integer = Task.CurrentId.Value
-        Dim objParent As GicProgressChangedEventArgs = Nothing
+        Dim objParent As LorvotroProgressChangedEventArgs = Nothing
 
         If objMyTask IsNot Nothing Then
             objParent = objMyTask.Item(intTaskId)
-            objParent.ProgressState = GicProgressChangedEventArgs.enumProgressState.TaskTxt
+            objParent.ProgressState = LorvotroProgressChangedEventArgs.enumProgressState.TaskTxt
             objParent.ProgressText = "ExportFilesToDir"
             objParent.ProgressValue = 0
             objParent.ProgressMax = UltraGrid1.Selected.Rows.Count

@@ -18,7 +18,7 @@ Partial Public Class frmData
     Private Sub DeleteFromDbAction(objMyTask As SolmeFen.MyTask,
                                    objDataExchange As ClsDataExchange)
         Dim i_IntId As Integer = Task.CurrentId
-        Dim e As GicProgressChangedEventArgs = Nothing
+        Dim e As LorvotroProgressChangedEventArgs = Nothing
 
         If Not objMyTask Is Nothing Then
             e = objMyTask.Item(i_IntId)

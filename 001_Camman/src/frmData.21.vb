@@ -714,15 +714,15 @@ Partial Public Class frmData
                 ' The start type is read from MachineExtra02 and defaults to 1 when missing.
                 intStartTyp = objCamData.GetVal("MachineExtra02", CInt(1))
 
-                If intStartTyp = clsPro.StartType.NetShell Then
+                If intStartTyp = clsProcess.StartType.NetShell Then
 
                     intProId = Pro.ShellNew(dicPrgCall("filename"), dicPrgCall("args"), ProcessWindowStyle.Normal)
 
-                ElseIf intStartTyp = clsPro.StartType.Open Then
+                ElseIf intStartTyp = clsProcess.StartType.Open Then
 
                     intProId = Pro.ShellOpen(dicPrgCall("filename"), dicPrgCall("args"), ProcessWindowStyle.Normal)
 
-                ElseIf intStartTyp = clsPro.StartType.ShellWait Then
+                ElseIf intStartTyp = clsProcess.StartType.ShellWait Then
 
                     ' ShellWait returns only after the program exits. The parent window is
                     ' re-enabled only when its handle was passed via $(hwnd). The cached machine

@@ -19,7 +19,6 @@ Partial Public Class frmData
     Inherits Form
     Implements IFrmData
 
-    Private Property _pluginCtlServices As PluginCtlServices
 
 #Region "ImportFileDirValuesFieldUpdate"
     ''' <summary>
@@ -354,10 +353,10 @@ Partial Public Class frmData
         Dim pti As Integer = Task.CurrentId.Value
         Try
             Dim gridRows As Object() = UltraGrid1.ActiveRowScrollRegion.VisibleRows.All
-            Dim objTask As MyTaskItem = Nothing
+            Dim objTask As LorvotroProgressChangedEventArgs = Nothing
             If objMyTask IsNot Nothing Then
                 objTask = objMyTask(pti)
-                objTask.ProgressState = CType(StringTableMain.TO86_VisibleRowsRefreshTimer_DoWork, Global.SolmeFen.enuProgressState)
+                objTask.ProgressState = LorvotroProgressChangedEventArgs.ProgressStateType.ProgressText Or LorvotroProgressChangedEventArgs.ProgressStateType.ProgressValue Or LorvotroProgressChangedEventArgs.ProgressStateType.ProgressMax
                 objTask.ProgressText = "DataVisibleRowsRefresh"
                 objTask.ProgressMax = gridRows.Count
             End If

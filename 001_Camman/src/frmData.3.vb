@@ -35,7 +35,6 @@ Partial Public Class frmData
   'Daten
 
 
-  Private Const _DemoCount As Int32 = 100
 
 
   'Aktueller Filter der Toolbar Zeile

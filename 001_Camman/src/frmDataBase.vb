@@ -26,7 +26,7 @@ Partial Public Class frmData
                                                    ByVal ugCol As Infragistics.Win.UltraWinGrid.UltraGridColumn,
                                                    ByRef ugValueList As Infragistics.Win.ValueList) As Boolean
     Dim ii As Integer
-    Dim prgInfo As cPrgInfo
+    Dim prgInfo As LorvotroProgressChangedEventArgs
     Dim cnn As Common.DbConnection
     Dim strSql As String = ""
     Dim cmd As Common.DbCommand = Nothing
@@ -47,7 +47,7 @@ Partial Public Class frmData
       If objMyTask IsNot Nothing Then
         prgInfo = objMyTask(ii)
         ' The number of rows is unknown before loading, so progress starts indeterminate.
-        prgInfo.ProgressState = ProgressBarState.Indeterminate
+        prgInfo.ProgressState = LorvotroProgressChangedEventArgs.ProgressStateType.ProgressText
         prgInfo.ProgressText = "Filter: " & ugCol.Key
         prgInfo.ProgressValue = 0
       End If

@@ -38,7 +38,7 @@ Partial Public Class frmData
 	''' <remarks></remarks>
 	Private Sub ExportFilesToDirNcAction(objMyTask As MyTask, objDataExchange As ClsDataExchange)
 		Dim id As Integer
-		Dim gceArg As GicProgressChangedEventArgs = Nothing
+		Dim gceArg As LorvotroProgressChangedEventArgs = Nothing
 		Dim strMm As String
 
 		' The progress arguments are looked up by the running task's id, so this method must run
@@ -342,7 +342,7 @@ Partial Public Class frmData
 
 	Private Sub ExportToDbAction(objMyTask As MyTask, objDataExchange As ClsDataExchange)
 		Dim id As Integer
-		Dim gceArg As GicProgressChangedEventArgs = Nothing
+		Dim gceArg As LorvotroProgressChangedEventArgs = Nothing
 		Dim strMm As String
 
 		id = System.Threading.Tasks.Task.CurrentId
@@ -518,7 +518,7 @@ Partial Public Class frmData
 
 	Private Sub ExportToZipAction(objMyTask As MyTask, objDataExchange As ClsDataExchange)
 		Dim id As Integer
-		Dim gceArg As GicProgressChangedEventArgs = Nothing
+		Dim gceArg As LorvotroProgressChangedEventArgs = Nothing
 		Dim strMm As String
 
 		id = System.Threading.Tasks.Task.CurrentId

@@ -355,7 +355,7 @@ Partial Public Class frmData
     ' This runs as the body of the queued task, where CurrentId has a value. Outside a task it is
     ' Nothing, and .Value throws.
     Dim intTaskId As Integer = System.Threading.Tasks.Task.CurrentId.Value
-    Dim objArgs As SolmeFen.GicProgressChangedEventArgs = Nothing
+    Dim objArgs As SolmeFen.LorvotroProgressChangedEventArgs = Nothing
     If objTask IsNot Nothing Then
       ' The progress arguments are looked up by the id of the running task.
       objArgs = objTask(intTaskId)

@@ -251,7 +251,7 @@ Partial Public Class frmMdi
         ' The id of the running task selects this task's progress entry, so progress is only
         ' reported when called from inside a MyTask task.
         Dim intTaskID As Integer = CInt(Task.CurrentId)
-        Dim e As GicProgressChangedEventArgs = Nothing
+        Dim e As LorvotroProgressChangedEventArgs = Nothing
         If Not objMyTask Is Nothing Then
             e = objMyTask(intTaskID)
         End If
@@ -341,7 +341,7 @@ Partial Public Class frmMdi
     Private Sub DsToXml(ByVal objMyTask As MyTask, ByVal xmlFile As String, ByVal bolMsg As Boolean)
         Try
             Dim intTaskID As Integer = CInt(Task.CurrentId)
-            Dim e As GicProgressChangedEventArgs = Nothing
+            Dim e As LorvotroProgressChangedEventArgs = Nothing
             If Not objMyTask Is Nothing Then
                 e = objMyTask(intTaskID)
             End If
@@ -416,7 +416,7 @@ Partial Public Class frmMdi
             End If
 
             Dim intTaskID As Integer = CInt(Task.CurrentId)
-            Dim e As GicProgressChangedEventArgs = Nothing
+            Dim e As LorvotroProgressChangedEventArgs = Nothing
             If Not objMyTask Is Nothing Then
                 e = objMyTask(intTaskID)
                 e.ProgressState = MyTask.enumMyTaskState.Read

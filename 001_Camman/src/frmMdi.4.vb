@@ -26,7 +26,7 @@ Partial Public Class frmMdi
             ' CurrentId is Nothing outside a running task, so .Value throws. This method must run
             ' inside a Task, whose id selects its progress arguments.
             Dim intTaskID As Integer = Task.CurrentId.Value
-            Dim evArg As GicProgressChangedEventArgs = Nothing
+            Dim evArg As LorvotroProgressChangedEventArgs = Nothing
             If Not (objMyTask Is Nothing) Then
                 evArg = objMyTask(intTaskID)
                 evArg.ProgressState = 19
@@ -444,7 +444,7 @@ Partial Public Class frmMdi
         Try
             Dim intTaskID As Integer = Task.CurrentId.Value
             If Not (objMyTask Is Nothing) Then
-                Dim evArg As GicProgressChangedEventArgs = objMyTask(intTaskID)
+                Dim evArg As LorvotroProgressChangedEventArgs = objMyTask(intTaskID)
                 evArg.ProgressState = 19
                 evArg.ProgressText = "DsSave"
                 evArg.ProgressValue = 0

@@ -230,7 +230,7 @@ Partial Public Class frmNstCfg
     ' Task.CurrentId has a value only while running inside a Task, so this must run as task work;
     ' called directly, .Value throws.
     Dim intID As Integer = Task.CurrentId.Value
-    Dim e As GicProgressChangedEventArgs = Nothing
+    Dim e As LorvotroProgressChangedEventArgs = Nothing
 
     If Not objTask Is Nothing Then
       ' Progress arguments are kept per task id, so this task updates only its own progress entry.

@@ -271,7 +271,7 @@ Imports SolmeFen.MyTask
             ' Stored per form and control name; 0 when nothing is stored.
             Me.NodeExpandMode = CType(CInt(clsGlobal.StU(String.Format("{0}_{1}_NodeExpandMode", _frmName, Me.Name), 0)), PluginIface.EnumNodeExpandMode)
             ' This runs after SettingUpdate, so the panel always starts read-only, even when
-            ' DataEditMode is DataEdit_ReadWrite.
+            ' DataEditMode is FreeEdit.
             Me.DataReadOnly = True
         Catch ex As Exception
             MsgBox(ex.ToString, MsgBoxStyle.Critical)
@@ -648,14 +648,14 @@ Imports SolmeFen.MyTask
 #End Region
 
     ''' <summary>
-    ''' Any DataEditMode other than DataEdit_ReadWrite makes the panel read-only.
+    ''' Any DataEditMode other than FreeEdit makes the panel read-only.
     ''' DataLeftMouseClickEdit is used by Button1.
     ''' </summary>
     Public Sub SettingUpdate()
         Try
             _dataEditMode = CType(clsGlobal.StACam("DataEditMode", Nothing), PluginIface.enumDataEditMode)
             _dataLeftMouseClickEdit = CBool(clsGlobal.StACam("DataLeftMouseClickEdit", False))
-            If _dataEditMode = PluginIface.enumDataEditMode.DataEdit_ReadWrite Then
+            If _dataEditMode = PluginIface.enumDataEditMode.FreeEdit Then
                 Me.DataReadOnly = False
             Else
                 Me.DataReadOnly = True
@@ -733,7 +733,7 @@ Imports SolmeFen.MyTask
     End Sub
 
     ''' <summary>
-    ''' Left click in DataEdit_ReadWrite mode saves the list and asks the parent to save its record.
+    ''' Left click in FreeEdit mode saves the list and asks the parent to save its record.
     ''' In other modes it toggles the parent's read-only state, but only when DataLeftMouseClickEdit
     ''' is set. Right click is ignored.
     ''' </summary>
@@ -742,7 +742,7 @@ Imports SolmeFen.MyTask
             If e.Button = Windows.Forms.MouseButtons.Right Then
             Else
                 If e.Button = Windows.Forms.MouseButtons.Left Then
-                    If _dataEditMode = PluginIface.enumDataEditMode.DataEdit_ReadWrite Then
+                    If _dataEditMode = PluginIface.enumDataEditMode.FreeEdit Then
                         DataUpdate(False)
                         _pluginParent.DataUpdate()
                     Else

@@ -14,3 +14,9 @@ Public Enum enumDataEditMode
     <Description("MultiEdit"), XmlEnum("4")> MultiEdit = 4
 
 End Enum
+
+'Tree nodes of a plugin pane: stored as the number, 0 = Collapsed
+Public Enum EnumNodeExpandMode
+    Collapsed = 0
+    Expanded = 1
+End Enum

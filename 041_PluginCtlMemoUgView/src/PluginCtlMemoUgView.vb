@@ -634,11 +634,11 @@ Imports System.Reflection
     Private _dataLeftMouseClickEdit As Boolean = False
     Public Sub SettingUpdate()
         Try
-            ' Only ModeRowEdit makes the grid editable; every other mode value makes it read-only.
+            ' Only FreeEdit makes the grid editable; every other mode value makes it read-only.
             _dataEditMode = clsGlobal.StACam("DataEditMode", Nothing)
             _dataLeftMouseClickEdit = clsGlobal.StACam("DataLeftMouseClickEdit", False)
 
-            If _dataEditMode = PluginIface.enumDataEditMode.ModeRowEdit Then
+            If _dataEditMode = PluginIface.enumDataEditMode.FreeEdit Then
                 DataReadOnly = False
             Else
                 DataReadOnly = True
@@ -768,10 +768,10 @@ Imports System.Reflection
                 ' "MenuPopupRows1".
                 GetUtmFromParentForm.ShowPopup("MenuPopupRows")
             ElseIf e.Button = System.Windows.Forms.MouseButtons.Left Then
-                ' In row-edit mode a left click writes the XML back and asks the parent to save.
+                ' In FreeEdit mode a left click writes the XML back and asks the parent to save.
                 ' Otherwise, if left-click editing is on, it toggles the parent's read-only state,
                 ' writing back first when leaving read-only.
-                If _dataEditMode = PluginIface.enumDataEditMode.ModeRowEdit Then
+                If _dataEditMode = PluginIface.enumDataEditMode.FreeEdit Then
                     DataUpdate()
                     _pluginParent.DataUpdate()
                 Else

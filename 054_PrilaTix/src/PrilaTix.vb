@@ -37,6 +37,7 @@ Public Class PrilaTix
 	Private _ComDocsAppDir As String = ""
 	Private _ComDocsAppUserDir As String = ""
 	Private _UgAppearancFontDataSizeInPoints As Integer
+	Private LayoutSave As Boolean
 
 	Private Sub ResourceManagerInit()
 		Try
@@ -467,7 +468,7 @@ Public Class PrilaTix
 		End Try
 	End Sub
 
-	Private Sub UltraGrid1_BeforeCellListDropDown(ByVal sender As Object, ByVal e As UltraWinGrid.CancelableCellEventArgs)
+	Private Sub UltraGrid1_BeforeCellListDropDown(ByVal sender As Object, ByVal e As UltraWinGrid.CancelableCellEventArgs) Handles UltraGrid1.BeforeCellListDropDown
 		Try
 			If Not e.Cell.Row.IsDataRow Then Exit Sub
 			If Not e.Cell.Row.IsDataRow Then Exit Sub
@@ -507,7 +508,7 @@ Public Class PrilaTix
 		FilterApplyToGrid()
 	End Sub
 
-	Private Sub UltraGrid1_InitializeRow(ByVal sender As Object, ByVal e As UltraWinGrid.InitializeRowEventArgs)
+	Private Sub UltraGrid1_InitializeRow(ByVal sender As Object, ByVal e As UltraWinGrid.InitializeRowEventArgs) Handles UltraGrid1.InitializeRow
 		Try
 			If e.Row.Band.Index = 0 Then Exit Sub
 			If IsDBNull(e.Row.Cells("Field").Value) Then Exit Sub

@@ -2,8 +2,8 @@ Imports MelneNorPInvoke.User32
 
 #Region "CLASS MyMsgBox"
 Public Class MyMsgBox
-  Public Shared Function Show(Prompt, Optional Buttons As MsgBoxStyle = MsgBoxStyle.OkOnly, _
-                              Optional Title = Nothing) As MsgBoxResult
+  Public Shared Function Show(Prompt As Object, Optional Buttons As MsgBoxStyle = MsgBoxStyle.OkOnly, _
+                              Optional Title As Object = Nothing) As MsgBoxResult
     ' Must run before MsgBox, which blocks until closed; the worker looks for the dialog while it
     ' opens.
     SetMsgBoxPosToCursor()

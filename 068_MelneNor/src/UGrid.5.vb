@@ -190,8 +190,8 @@ Partial Public Class UGrid
           ug.DisplayLayout.Override.RowAppearance.FontData.SizeInPoints = CSng(row_Grid.Item("RowAppearance_DataFont_SizeInPoints"))
           ug.DisplayLayout.Override.RowAppearance.FontData.Strikeout = CInt(row_Grid.Item("RowAppearance_DataFont_Strikeout"))
           ug.DisplayLayout.Override.RowAppearance.FontData.Underline = CInt(row_Grid.Item("RowAppearance_DataFont_Underline"))
-          If Not IsDBNull(row_Grid.Item("Appearance_ForeColor")) Then
-            If ug.DisplayLayout.Override.RowAppearance.ForeColor.ToArgb <> row_Grid.Item("Appearance_ForeColor") Then ug.DisplayLayout.Override.RowAppearance.ForeColor = Color.FromArgb(CInt(row_Grid.Item("Appearance_ForeColor")))
+          If Not IsDBNull(row_Grid.Item("RowAppearance_ForeColor")) Then
+            If ug.DisplayLayout.Override.RowAppearance.ForeColor.ToArgb <> row_Grid.Item("RowAppearance_ForeColor") Then ug.DisplayLayout.Override.RowAppearance.ForeColor = Color.FromArgb(CInt(row_Grid.Item("RowAppearance_ForeColor")))
           End If
           ug.DisplayLayout.Override.RowAppearance.TextHAlign = CInt(row_Grid.Item("RowAppearance_TextHAlign"))
           ug.DisplayLayout.Override.RowAppearance.TextVAlign = CInt(row_Grid.Item("RowAppearance_TextVAlign"))

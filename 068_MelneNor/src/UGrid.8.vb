@@ -299,7 +299,7 @@ Partial Public Class UGrid
             Else
                 ' Only CR+LF pairs become one space; a lone CR or LF stays. For example, " a\r\nb
                 ' " becomes "a b".
-                result = Text.RegularExpressions.Regex.Replace(orgValue.ToString, "\r\n", " ").ToString.Trim
+                result = System.Text.RegularExpressions.Regex.Replace(orgValue.ToString, "\r\n", " ").ToString.Trim
             End If
             ' A value that is blank after trimming is stored as DBNull rather than an empty
             ' string.

@@ -61,35 +61,35 @@ Public Class NcDataPk
             ' The SQL dialect is chosen from the provider's command type name.
             Dim typ As EnumPfType = clsDbPf.GetPfType(cmd.GetType.ToString)
 
-            If objNcDataPk.PrimaryKeyMode = INcDataPk.enumPrimaryKeyMode.Free Then
+            If objNcDataPk.PrimaryKeyMode = INcDataPk.enumPrimaryKeyMode.Standard Then
                 ' With synchron set, Filename and ProgramNumber are searched together, so the new
                 ' key is free in both columns.
                 If objNcDataPk.PrimaryKeySynchron Then
                     If value.Trim.Length = 0 Then
-                        If typ = EnumPfType.SQLite Then
+                        If typ = EnumPfType.pf_SqlClient Then
                             cmd.CommandText = "SELECT DISTINCT T.V FROM (SELECT Filename as V FROM " & strTable & " UNION SELECT ProgramNumber as V FROM " & strTable & ") T"
-                        ElseIf typ = EnumPfType.Postgres Or typ = EnumPfType.Oracle Then
+                        ElseIf typ = EnumPfType.pf_OracleClient Or typ = EnumPfType.pf_OracleManagedDataAccessClient Then
                             cmd.CommandText = "SELECT DISTINCT T.V FROM (SELECT Filename as V FROM " & strTable & " UNION SELECT ProgramNumber as V FROM " & strTable & ") T"
                         Else
                             cmd.CommandText = "SELECT DISTINCT T.V FROM (SELECT Filename as V FROM " & strTable & " UNION SELECT ProgramNumber as V FROM " & strTable & ") T"
                         End If
                     Else
                         If isNumeric Then
-                            If typ = EnumPfType.SQLite Then
+                            If typ = EnumPfType.pf_SqlClient Then
                                 ' Only digit-only values are loaded, because a numeric input only
                                 ' increments to digit-only values.
                                 cmd.CommandText = "SELECT DISTINCT T.V FROM (SELECT Filename as V FROM " & strTable & " UNION SELECT ProgramNumber as V FROM " & strTable & ") T WHERE PATINDEX('%[^0-9]%', T.V) = 0"
-                            ElseIf typ = EnumPfType.Postgres Or typ = EnumPfType.Oracle Then
+                            ElseIf typ = EnumPfType.pf_OracleClient Or typ = EnumPfType.pf_OracleManagedDataAccessClient Then
                                 cmd.CommandText = "SELECT DISTINCT T.V FROM (SELECT Filename as V FROM " & strTable & " UNION SELECT ProgramNumber as V FROM " & strTable & ") T WHERE LENGTH(TRIM(TRANSLATE(T.V, ' 0123456789', ' '))) Is Null"
                             Else
                                 cmd.CommandText = "SELECT DISTINCT T.V FROM (SELECT Filename as V FROM " & strTable & " Where (IsNumeric(Filename) AND NOT(Filename like '%[de.,]%')) union SELECT ProgramNumber as V FROM " & strTable & " Where (IsNumeric(ProgramNumber) AND NOT(ProgramNumber like '%[de.,]%'))) T"
                             End If
                         Else
-                            If typ = EnumPfType.SQLite Then
+                            If typ = EnumPfType.pf_SqlClient Then
                                 ' Only values containing non-digits are loaded. They must also
                                 ' sort after the text part and start with the LIKE prefix.
                                 cmd.CommandText = "SELECT DISTINCT T.V FROM (SELECT Filename as V FROM " & strTable & " UNION SELECT ProgramNumber as V FROM " & strTable & ") T WHERE PATINDEX('%[^0-9]%', T.V) > 0 AND T.V > @paraStr AND T.V LIKE @paraLike"
-                            ElseIf typ = EnumPfType.Postgres Or typ = EnumPfType.Oracle Then
+                            ElseIf typ = EnumPfType.pf_OracleClient Or typ = EnumPfType.pf_OracleManagedDataAccessClient Then
                                 cmd.CommandText = "SELECT DISTINCT T.V FROM (SELECT Filename as V FROM " & strTable & " UNION SELECT ProgramNumber as V FROM " & strTable & ") T WHERE LENGTH(TRIM(TRANSLATE( T.V, ' 0123456789', ' '))) Is NOT Null AND T.V > @paraStr AND T.V LIKE @paraLike"
                             Else
                                 cmd.CommandText = "SELECT DISTINCT T.V FROM (SELECT Filename as V FROM " & strTable & " Where NOT (IsNumeric(Filename) AND NOT(Filename like '%[de.,]%')) union SELECT ProgramNumber as V FROM " & strTable & " Where NOT (IsNumeric(ProgramNumber) AND NOT(ProgramNumber like '%[de.,]%'))) T WHERE T.V > @paraStr AND T.V LIKE @paraLike"
@@ -106,26 +106,26 @@ Public Class NcDataPk
                     ' ProgramNumber.
                     If isPrimaryKey Then
                         If value.Trim.Length = 0 Then
-                            If typ = EnumPfType.SQLite Then
+                            If typ = EnumPfType.pf_SqlClient Then
                                 cmd.CommandText = "SELECT DISTINCT Filename as V FROM " & strTable & " "
-                            ElseIf typ = EnumPfType.Postgres Or typ = EnumPfType.Oracle Then
+                            ElseIf typ = EnumPfType.pf_OracleClient Or typ = EnumPfType.pf_OracleManagedDataAccessClient Then
                                 cmd.CommandText = "SELECT DISTINCT Filename as V FROM " & strTable & " "
                             Else
                                 cmd.CommandText = "SELECT DISTINCT Filename as V FROM " & strTable & " "
                             End If
                         Else
                             If isNumeric Then
-                                If typ = EnumPfType.SQLite Then
+                                If typ = EnumPfType.pf_SqlClient Then
                                     cmd.CommandText = "SELECT DISTINCT Filename as V FROM " & strTable & " WHERE PATINDEX('%[^0-9]%', Filename) = 0"
-                                ElseIf typ = EnumPfType.Postgres Or typ = EnumPfType.Oracle Then
+                                ElseIf typ = EnumPfType.pf_OracleClient Or typ = EnumPfType.pf_OracleManagedDataAccessClient Then
                                     cmd.CommandText = "SELECT DISTINCT Filename as V FROM " & strTable & " WHERE LENGTH(TRIM(TRANSLATE(Filename, ' 0123456789', ' '))) Is Null"
                                 Else
                                     cmd.CommandText = "SELECT DISTINCT Filename as V FROM " & strTable & " Where (IsNumeric(Filename) AND NOT(Filename like '%[de.,]%'))"
                                 End If
                             Else
-                                If typ = EnumPfType.SQLite Then
+                                If typ = EnumPfType.pf_SqlClient Then
                                     cmd.CommandText = "SELECT DISTINCT Filename as V FROM " & strTable & " WHERE PATINDEX('%[^0-9]%', Filename) > 0 AND Filename > @paraStr AND Filename LIKE @paraLike"
-                                ElseIf typ = EnumPfType.Postgres Or typ = EnumPfType.Oracle Then
+                                ElseIf typ = EnumPfType.pf_OracleClient Or typ = EnumPfType.pf_OracleManagedDataAccessClient Then
                                     cmd.CommandText = "SELECT DISTINCT Filename as V FROM " & strTable & " WHERE LENGTH(TRIM(TRANSLATE(Filename, ' 0123456789', ' '))) Is NOT Null AND Filename > @paraStr AND Filename LIKE @paraLike"
                                 Else
                                     cmd.CommandText = "SELECT DISTINCT Filename as V FROM " & strTable & " Where NOT (IsNumeric(Filename) AND NOT(Filename like '%[de.,]%')) AND Filename > @paraStr AND Filename LIKE @paraLike"
@@ -136,26 +136,26 @@ Public Class NcDataPk
                         End If
                     Else
                         If value.Trim.Length = 0 Then
-                            If typ = EnumPfType.SQLite Then
+                            If typ = EnumPfType.pf_SqlClient Then
                                 cmd.CommandText = "SELECT DISTINCT ProgramNumber as V FROM " & strTable & " "
-                            ElseIf typ = EnumPfType.Postgres Or typ = EnumPfType.Oracle Then
+                            ElseIf typ = EnumPfType.pf_OracleClient Or typ = EnumPfType.pf_OracleManagedDataAccessClient Then
                                 cmd.CommandText = "SELECT DISTINCT ProgramNumber as V FROM " & strTable & " "
                             Else
                                 cmd.CommandText = "SELECT DISTINCT ProgramNumber as V FROM " & strTable & " "
                             End If
                         Else
                             If isNumeric Then
-                                If typ = EnumPfType.SQLite Then
+                                If typ = EnumPfType.pf_SqlClient Then
                                     cmd.CommandText = "SELECT DISTINCT ProgramNumber as V FROM " & strTable & " WHERE PATINDEX('%[^0-9]%', ProgramNumber) = 0"
-                                ElseIf typ = EnumPfType.Postgres Or typ = EnumPfType.Oracle Then
+                                ElseIf typ = EnumPfType.pf_OracleClient Or typ = EnumPfType.pf_OracleManagedDataAccessClient Then
                                     cmd.CommandText = "SELECT DISTINCT ProgramNumber as V FROM " & strTable & " WHERE LENGTH(TRIM(TRANSLATE(ProgramNumber, ' 0123456789', ' '))) Is Null"
                                 Else
                                     cmd.CommandText = "SELECT DISTINCT ProgramNumber as V FROM " & strTable & " Where (IsNumeric(ProgramNumber) AND NOT(ProgramNumber like '%[de.,]%'))"
                                 End If
                             Else
-                                If typ = EnumPfType.SQLite Then
+                                If typ = EnumPfType.pf_SqlClient Then
                                     cmd.CommandText = "SELECT DISTINCT ProgramNumber as V FROM " & strTable & " WHERE PATINDEX('%[^0-9]%', ProgramNumber) > 0 AND ProgramNumber > @paraStr AND ProgramNumber LIKE @paraLike"
-                                ElseIf typ = EnumPfType.Postgres Or typ = EnumPfType.Oracle Then
+                                ElseIf typ = EnumPfType.pf_OracleClient Or typ = EnumPfType.pf_OracleManagedDataAccessClient Then
                                     cmd.CommandText = "SELECT DISTINCT ProgramNumber as V FROM " & strTable & " WHERE LENGTH(TRIM(TRANSLATE(ProgramNumber, ' 0123456789', ' '))) Is NOT Null AND ProgramNumber > @paraStr AND ProgramNumber LIKE @paraLike"
                                 Else
                                     cmd.CommandText = "SELECT DISTINCT ProgramNumber as V FROM " & strTable & " Where NOT (IsNumeric(ProgramNumber) AND NOT(ProgramNumber like '%[de.,]%')) AND ProgramNumber > @paraStr AND ProgramNumber LIKE @paraLike"
@@ -188,26 +188,26 @@ Public Class NcDataPk
                 ' MaxStr uses the greatest value that contains a non-digit, by the database's
                 ' string order.
                 If objNcDataPk.PrimaryKeySynchron Then
-                    If typ = EnumPfType.SQLite Then
+                    If typ = EnumPfType.pf_SqlClient Then
                         cmd.CommandText = "SELECT DISTINCT MAX(T.V) FROM (SELECT Filename as V FROM " & strTable & " UNION SELECT ProgramNumber as V FROM " & strTable & ") T WHERE PATINDEX('%[^0-9]%', T.V) > 0"
-                    ElseIf typ = EnumPfType.Postgres Or typ = EnumPfType.Oracle Then
+                    ElseIf typ = EnumPfType.pf_OracleClient Or typ = EnumPfType.pf_OracleManagedDataAccessClient Then
                         cmd.CommandText = "SELECT DISTINCT MAX(T.V) FROM (SELECT Filename as V FROM " & strTable & " UNION SELECT ProgramNumber as V FROM " & strTable & ") T WHERE LENGTH(TRIM(TRANSLATE( T.V, ' 0123456789', ' '))) Is NOT Null"
                     Else
                         cmd.CommandText = "SELECT DISTINCT MAX(T.V) FROM (SELECT Filename as V FROM " & strTable & " UNION SELECT ProgramNumber as V FROM " & strTable & ") T WHERE NOT (IsNumeric(T.V) AND NOT(T.V like '%[de.,]%'))"
                     End If
                 Else
                     If isPrimaryKey Then
-                        If typ = EnumPfType.SQLite Then
+                        If typ = EnumPfType.pf_SqlClient Then
                             cmd.CommandText = "SELECT DISTINCT MAX(Filename) as V FROM " & strTable & " WHERE PATINDEX('%[^0-9]%', Filename) > 0"
-                        ElseIf typ = EnumPfType.Postgres Or typ = EnumPfType.Oracle Then
+                        ElseIf typ = EnumPfType.pf_OracleClient Or typ = EnumPfType.pf_OracleManagedDataAccessClient Then
                             cmd.CommandText = "SELECT DISTINCT MAX(Filename) as V FROM " & strTable & " WHERE LENGTH(TRIM(TRANSLATE(Filename, ' 0123456789', ' '))) Is NOT Null"
                         Else
                             cmd.CommandText = "SELECT DISTINCT MAX(Filename) as V FROM " & strTable & " WHERE NOT (IsNumeric(Filename) AND NOT(Filename like '%[de.,]%'))"
                         End If
                     Else
-                        If typ = EnumPfType.SQLite Then
+                        If typ = EnumPfType.pf_SqlClient Then
                             cmd.CommandText = "SELECT DISTINCT MAX(ProgramNumber) as V FROM " & strTable & " WHERE PATINDEX('%[^0-9]%', ProgramNumber) > 0"
-                        ElseIf typ = EnumPfType.Postgres Or typ = EnumPfType.Oracle Then
+                        ElseIf typ = EnumPfType.pf_OracleClient Or typ = EnumPfType.pf_OracleManagedDataAccessClient Then
                             cmd.CommandText = "SELECT DISTINCT MAX(ProgramNumber) as V FROM " & strTable & " WHERE LENGTH(TRIM(TRANSLATE(ProgramNumber, ' 0123456789', ' '))) Is NOT Null"
                         Else
                             cmd.CommandText = "SELECT DISTINCT MAX(ProgramNumber) as V FROM " & strTable & " WHERE NOT (IsNumeric(ProgramNumber) AND NOT(ProgramNumber like '%[de.,]%'))"
@@ -234,9 +234,9 @@ Public Class NcDataPk
                 ' MaxNum uses the greatest digit-only value compared as a number, so 10 ranks
                 ' above 9 even though "9" sorts after "10" as text.
                 If objNcDataPk.PrimaryKeySynchron Then
-                    If typ = EnumPfType.SQLite Then
+                    If typ = EnumPfType.pf_SqlClient Then
                         cmd.CommandText = "SELECT DISTINCT T.V FROM (SELECT Filename as V FROM " & strTable & " UNION SELECT ProgramNumber as V FROM " & strTable & ") T WHERE PATINDEX('%[^0-9]%', T.V) = 0"
-                    ElseIf typ = EnumPfType.Postgres Or typ = EnumPfType.Oracle Then
+                    ElseIf typ = EnumPfType.pf_OracleClient Or typ = EnumPfType.pf_OracleManagedDataAccessClient Then
                         cmd.CommandText = "SELECT DISTINCT T.V FROM (SELECT Filename as V FROM " & strTable & " UNION SELECT ProgramNumber as V FROM " & strTable & ") T WHERE LENGTH(TRIM(TRANSLATE(T.V, ' 0123456789', ' '))) Is Null"
                     Else
                         ' This dialect computes the maximum in SQL and returns one row. The other
@@ -245,17 +245,17 @@ Public Class NcDataPk
                     End If
                 Else
                     If isPrimaryKey Then
-                        If typ = EnumPfType.SQLite Then
+                        If typ = EnumPfType.pf_SqlClient Then
                             cmd.CommandText = "SELECT DISTINCT Filename as V FROM " & strTable & " WHERE PATINDEX('%[^0-9]%', Filename) = 0"
-                        ElseIf typ = EnumPfType.Postgres Or typ = EnumPfType.Oracle Then
+                        ElseIf typ = EnumPfType.pf_OracleClient Or typ = EnumPfType.pf_OracleManagedDataAccessClient Then
                             cmd.CommandText = "SELECT DISTINCT Filename as V FROM " & strTable & " WHERE LENGTH(TRIM(TRANSLATE(Filename, ' 0123456789', ' '))) Is Null"
                         Else
                             cmd.CommandText = "SELECT DISTINCT Max(CDbl(Filename)) as V FROM " & strTable & " WHERE (IsNumeric(Filename) AND NOT(Filename like '%[de.,]%'))"
                         End If
                     Else
-                        If typ = EnumPfType.SQLite Then
+                        If typ = EnumPfType.pf_SqlClient Then
                             cmd.CommandText = "SELECT DISTINCT ProgramNumber as V FROM " & strTable & " WHERE PATINDEX('%[^0-9]%', ProgramNumber) = 0"
-                        ElseIf typ = EnumPfType.Postgres Or typ = EnumPfType.Oracle Then
+                        ElseIf typ = EnumPfType.pf_OracleClient Or typ = EnumPfType.pf_OracleManagedDataAccessClient Then
                             cmd.CommandText = "SELECT DISTINCT ProgramNumber as V FROM " & strTable & " WHERE LENGTH(TRIM(TRANSLATE(ProgramNumber, ' 0123456789', ' '))) Is Null"
                         Else
                             cmd.CommandText = "SELECT DISTINCT Max(CDbl(ProgramNumber)) as V FROM " & strTable & " WHERE (IsNumeric(ProgramNumber) AND NOT(ProgramNumber like '%[de.,]%'))"

@@ -271,6 +271,13 @@ Public Class BrariTroCls
             Return _InitialCatalog
         End Get
     End Property
+    <Browsable(False)>
+    Public ReadOnly Property DataCnnSetting() As System.Configuration.ConnectionStringSettings
+        Get
+            ' Name, connection string (with the plain password) and provider, as clsDbPf.Connection_Open takes them.
+            Return New System.Configuration.ConnectionStringSettings(_DataCnnKey, _CnnStr, _DataProvider)
+        End Get
+    End Property
 #End Region 'Property
 
 
@@ -748,7 +755,7 @@ Public Class BrariTroCls
             param.Value = Guid.NewGuid.ToString
             cmd.Parameters.Add(param)
             ' Called before the transaction is attached, after the parameter has been added.
-            MelneNor.clsDbPf.CommandFix(cmd)
+            clsDbPf.CommandFix(cmd)
             cmd.Transaction = cnn.BeginTransaction
             Try
                 Dim i As Integer = cmd.ExecuteNonQuery

@@ -156,7 +156,7 @@ Public Class LocalizedListBoxDc
         Try
             ' The dialog edits a copy. On OK the same collection is cleared and refilled
             ' rather than replaced.
-            Dim dlg As dlgStrArrayDc = New dlgStrArrayDc(_DisplayName, _lstValues.ToArray)
+            Dim dlg As GalbeVex.dlgStrArray = New GalbeVex.dlgStrArray(_DisplayName, _lstValues.ToArray, GalbeVex.EnumDlgStrArray.Str)
             With dlg
                 If .ShowDialog = DialogResult.OK Then
                     _lstValues.Clear()

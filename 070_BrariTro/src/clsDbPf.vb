@@ -17,6 +17,12 @@ Public Class clsDbPf
             Return EnumPfType.pf_OracleManagedDataAccessClient
         ElseIf strType.StartsWith("System.Data.SqlClient.", StringComparison.CurrentCultureIgnoreCase) = True Then
             Return EnumPfType.pf_SqlClient
+        ElseIf strType.StartsWith("System.Data.Odbc.", StringComparison.CurrentCultureIgnoreCase) = True Then
+            Return EnumPfType.Odbc
+        ElseIf strType.StartsWith("Mono.Data.Sqlite.", StringComparison.CurrentCultureIgnoreCase) = True OrElse strType.StartsWith("System.Data.SQLite.", StringComparison.CurrentCultureIgnoreCase) = True Then
+            Return EnumPfType.Sqlite
+        ElseIf strType.StartsWith("Npgsql.", StringComparison.CurrentCultureIgnoreCase) = True Then
+            Return EnumPfType.Postgres
         Else
             Return EnumPfType.pf_Unknown
         End If
@@ -124,6 +130,24 @@ Public Class clsDbPf
             ' Rethrow keeps the original stack trace; nothing is assigned after a failure.
             Throw
         End Try
+    End Sub
+
+    ''' <summary>
+    ''' Creates the connection of the setting (provider and connection string) and opens it when bolOpen is True.
+    ''' </summary>
+    Public Shared Sub Connection_Open(ByRef dbCnn As DbConnection, ByVal cnnSetting As System.Configuration.ConnectionStringSettings, ByVal bolOpen As Boolean)
+        dbCnn = DbProviderFactories.GetFactory(cnnSetting.ProviderName).CreateConnection()
+        dbCnn.ConnectionString = cnnSetting.ConnectionString
+        If bolOpen Then dbCnn.Open()
+    End Sub
+
+    ''' <summary>
+    ''' Closes and releases the connection; Nothing is allowed.
+    ''' </summary>
+    Public Shared Sub Connection_Close(ByRef dbCnn As DbConnection)
+        If dbCnn Is Nothing Then Return
+        If dbCnn.State <> ConnectionState.Closed Then dbCnn.Close()
+        dbCnn.Dispose()
     End Sub
 
     Public Shared Function CreateParameter(ByRef dbPf As DbProviderFactory, ByVal strParameterName As String, ByVal dbType As DbType, ByVal intSize As Integer, ByVal objValue As Object) As DbParameter

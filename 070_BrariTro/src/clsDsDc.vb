@@ -136,7 +136,7 @@ Public Class clsDsDc
                 If ds.tables("Item").Columns.Contains("ConnectionString") Then
                     For Each oRow As DataRow In ds.Tables("Item").Rows
                         If Not IsDBNull(oRow("DataProvider")) And Not IsDBNull(oRow("DataSource")) And Not IsDBNull(oRow("ConnectionString")) Then
-                            Dim Dc As New BrariTroCls(oRow("DataProvider"), oRow("DataSource"), oRow("ConnectionString"))
+                            Dim Dc As New BrariTroCls(oRow("DataSource"), oRow("DataProvider"), oRow("ConnectionString"))
                             If Dc.IsInit Then
                                 oRow("ConnectionString") = Dc.CnnStrEncrypt
                             End If
