@@ -170,7 +170,7 @@ Public Class ClsDataExchange
     ''' schemas loaded here. The connection is opened before any schema is read because
     ''' GetDataTableSchema executes a reader on it.
     ''' </summary>
-    Public Sub DbDcSrcInit()
+    Public Sub DbDcSrcInit() Implements IClsDataExchange.DbDcSrcInit
         Try
             _DbDcSrc.Init()
             _bolIsTableSrc = _DbDcSrc.NcDataIsTable
@@ -254,7 +254,7 @@ Public Class ClsDataExchange
     ''' columns that also appear in _DtSrcMShm and _DtSrcDShm, and those are Nothing until
     ''' DbDcSrcInit fills them.
     ''' </summary>
-    Public Sub DbDcDstInit()
+    Public Sub DbDcDstInit() Implements IClsDataExchange.DbDcDstInit
         Try
             _DbDcDst.Init()
             _bolIsTableDst = _DbDcDst.NcDataIsTable
@@ -284,7 +284,7 @@ Public Class ClsDataExchange
     ''' connection exists. The destination schema stands in for both sides, so every destination
     ''' column is included.
     ''' </summary>
-    Public Sub DbDcDstInitWithoutSrc()
+    Public Sub DbDcDstInitWithoutSrc() Implements IClsDataExchange.DbDcDstInitWithoutSrc
         Try
             _DbDcDst.Init()
             _bolIsTableDst = _DbDcDst.NcDataIsTable

@@ -5,13 +5,6 @@ Imports System.Xml.Serialization
 '----------------------------------------------------------------------------------------------------
 ' ENUM
 '----------------------------------------------------------------------------------------------------
-Public Enum EnumPfType
-    pf_Unknown
-    pf_OleDb
-    pf_OracleClient
-    pf_OracleManagedDataAccessClient
-    pf_SqlClient
-End Enum
 '----------------------------------------------------------------------------------------------------
 Public Enum MeasureDirection
     Horizontal
@@ -76,13 +69,6 @@ Public Enum enumImpModeFiles
     <XmlEnum("1"), Description("DirNc")> DirNc
 End Enum
 
-Public Enum enumInputBoxType
-    typeText
-    typeNatural
-    typeInt16
-    typeInt32
-    typeDouble
-End Enum
 
 
 Public Enum enumTable
@@ -106,14 +92,6 @@ End Enum
 #Region " Enumerazioni Interne "
 
 
-Public Enum enumToolType
-    ToolBase
-    ButtonTool
-    StateButtonTool
-    PopupMenuTool
-    MdiWindowListTool
-    TextBoxTool
-End Enum
 
 
 #End Region

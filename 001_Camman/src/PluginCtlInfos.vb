@@ -14,7 +14,7 @@ Public Class PluginCtlInfos
         MyBase.New(info, context)
     End Sub
     <System.Security.Permissions.SecurityPermission(System.Security.Permissions.SecurityAction.Demand, SerializationFormatter:=True)> _
-    Public Overrides Sub GetObjectData(ByVal info As System.Runtime.Serialization.SerializationInfo, ByVal context As System.Runtime.Serialization.StreamingContext)
+    Public Overrides Sub GetObjectData(ByVal info As System.Runtime.Serialization.SerializationInfo, ByVal context As System.Runtime.Serialization.StreamingContext) Implements IPluginCtlInfos.GetObjectData
         MyBase.GetObjectData(info, context)
     End Sub
 

@@ -26,7 +26,7 @@ Public Class PluginDllServices
     ''' A row is kept only if its Path starts with "PluginDll", its Show is above zero, and Show
     ''' matches lstShow. Errors go to a message box and leave the rows added so far.
     ''' </summary>
-    Public Sub FillPluginDllInfos(lstShow As List(Of Integer))
+    Public Sub FillPluginDllInfos(lstShow As List(Of Integer)) Implements IPluginDllServices.FillPluginDllInfos
         Try
             _PluginDllInfos.Clear()
 
@@ -75,7 +75,7 @@ Public Class PluginDllServices
     ''' Changing Instance does not alter the dictionary being looped over. Clear runs after all
     ''' instances are disposed.
     ''' </summary>
-    Public Sub PluginDllsClose()
+    Public Sub PluginDllsClose() Implements IPluginDllServices.PluginDllsClose
         For Each kvp As KeyValuePair(Of String, PluginDll) In _PluginDlls
             kvp.Value.Instance.IDispose()
             kvp.Value.Instance = Nothing

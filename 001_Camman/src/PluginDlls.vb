@@ -17,7 +17,7 @@ Public Class PluginDlls
         MyBase.New(info, context)
     End Sub
     <System.Security.Permissions.SecurityPermission(System.Security.Permissions.SecurityAction.Demand, SerializationFormatter:=True)>
-    Public Overrides Sub GetObjectData(ByVal info As System.Runtime.Serialization.SerializationInfo, ByVal context As System.Runtime.Serialization.StreamingContext)
+    Public Overrides Sub GetObjectData(ByVal info As System.Runtime.Serialization.SerializationInfo, ByVal context As System.Runtime.Serialization.StreamingContext) Implements PluginIface.IPluginDlls.GetObjectData
         MyBase.GetObjectData(info, context)
     End Sub
 
@@ -31,7 +31,7 @@ Public Class PluginDlls
     ''' <summary>
     ''' A duplicate key is ignored without error, so the first entry added under that key stays.
     ''' </summary>
-    Public Overloads Sub Add(ByVal pluginDll As PluginIface.IPluginDll)
+    Public Overloads Sub Add(ByVal pluginDll As PluginIface.IPluginDll) Implements PluginIface.IPluginDlls.Add
         If Not Me.ContainsKey(pluginDll.Key) Then
             MyBase.Add(pluginDll.Key, pluginDll)
         End If
@@ -40,7 +40,7 @@ Public Class PluginDlls
     ''' <summary>
     ''' Returns the same value as the base Count property.
     ''' </summary>
-    Public Overloads Function Count() As Integer
+    Public Overloads Function Count() As Integer Implements PluginIface.IPluginDlls.Count
         Dim I As Integer
 
         I = MyBase.Count

@@ -13,7 +13,7 @@ Public Class PluginExeServices
     ''' Clears the list and reloads it. Errors are shown in a message box rather than thrown, so a
     ''' failure mid-loop leaves the list partly filled.
     ''' </summary>
-    Public Sub FillPluginExeInfos(ByVal lstShow As List(Of Integer))
+    Public Sub FillPluginExeInfos(ByVal lstShow As List(Of Integer)) Implements PluginIface.IPluginExeServices.FillPluginExeInfos
         Try
             _PluginExeInfos.Clear()
             Dim dsAddins As New clsDsAddins

@@ -104,7 +104,7 @@ Imports MelneNorSettings
     <[ReadOnly](False)>
     <Browsable(True)>
     <Editor(GetType(LocalizedListBox), GetType(System.Drawing.Design.UITypeEditor))>
-    <LocalizedListBoxEditor("lstFilterValues", EnumDlgStrArray.LocStrArray)>
+    <LocalizedListBoxEditor("lstFilterValues", EnumDlgStrArray.Str)>
     Public Property ImpFilter As String
         Get
             Return _ImpFilter
@@ -146,7 +146,7 @@ Imports MelneNorSettings
     <[ReadOnly](False)>
     <Browsable(True)>
     <Editor(GetType(LocalizedListBox), GetType(System.Drawing.Design.UITypeEditor))>
-    <LocalizedListBoxEditor("lstDirValues", EnumDlgStrArray.LocStrArray2)>
+    <LocalizedListBoxEditor("lstDirValues", EnumDlgStrArray.Dir)>
     Public Property ImpDirJob As String
         Get
             Return _ImpDirJob
@@ -166,7 +166,7 @@ Imports MelneNorSettings
     <[ReadOnly](False)>
     <Browsable(True)>
     <Editor(GetType(LocalizedListBox), GetType(System.Drawing.Design.UITypeEditor))>
-    <LocalizedListBoxEditor("lstDirValues", EnumDlgStrArray.LocStrArray2)>
+    <LocalizedListBoxEditor("lstDirValues", EnumDlgStrArray.Dir)>
     Public Property ImpDirNc As String
         Get
             Return _ImpDirNc
@@ -186,7 +186,7 @@ Imports MelneNorSettings
     <[ReadOnly](False)>
     <Browsable(True)>
     <Editor(GetType(LocalizedListBox), GetType(System.Drawing.Design.UITypeEditor))>
-    <LocalizedListBoxEditor("lstDirValues", EnumDlgStrArray.LocStrArray2)>
+    <LocalizedListBoxEditor("lstDirValues", EnumDlgStrArray.Dir)>
     Public Property ImpDirOpt As String
         Get
             Return _ImpDirOpt

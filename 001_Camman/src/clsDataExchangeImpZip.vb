@@ -84,7 +84,7 @@ Imports System.Drawing.Design
     <DisplayName("ImpDir")> _
     <LocalizedDisplayMode("402")> _
     <Editor(GetType(LocalizedListBox), GetType(UITypeEditor))> _
-    <LocalizedListBoxEditorAttribute("lstDirValues", EnumDlgStrArray.lstDirValues)> _
+    <LocalizedListBoxEditorAttribute("lstDirValues", EnumDlgStrArray.Dir)> _
     Public Property ImpDir() As String
         Get
             Return _ImpDir

@@ -484,7 +484,7 @@ DefaultProperty("MySetting")> Public Class clsDataExchangeExpZip
 System.ComponentModel.[ReadOnly](False),
 System.ComponentModel.Browsable(True),
 System.ComponentModel.Editor(GetType(LocalizedListBox), GetType(System.Drawing.Design.UITypeEditor)),
-LocalizedListBoxEditorAttribute("lstDirValues", EnumDlgStrArray.DirConf)>
+LocalizedListBoxEditorAttribute("lstDirValues", EnumDlgStrArray.Dir)>
    Public Property ExpDir As String
       Get
          Return Me._ExpDir

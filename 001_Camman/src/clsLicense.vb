@@ -92,7 +92,7 @@ Public Class clsLicense
           ' is passed that firm code.
           Dim lngErrorCm As clsCodeMeter.cmAccessResultType = clsCodeMeter.AccessCmStick2(clsGlobal.LicenseFirmCodeType, clsCodeMeter.cmProductCodeType.cmPCCam, strMessageCm, objL.LstAddId.Item(0), firmCodeCam)
           clsGlobal.LicenseFirmCodeType = firmCodeCam
-          If lngErrorCm = clsCodeMeter.cmAccessResultType.cmArSuccess Then
+          If lngErrorCm = clsCodeMeter.cmAccessResultType.cmARLicensed Then
             clsGlobal.LicenseCam = True
           Else
             If strMessageCm.Length > 0 Then
@@ -108,7 +108,7 @@ Public Class clsLicense
           Dim strMessageCm As String = Nothing
           Dim firmCodeNst As clsCodeMeter.cmFirmCodeType = clsCodeMeter.cmFirmCodeType.cmFCNo
           Dim lngErrorCm As clsCodeMeter.cmAccessResultType = clsCodeMeter.AccessCmStick2(clsGlobal.LicenseFirmCodeType, clsCodeMeter.cmProductCodeType.cmPCNst, strMessageCm, objL.LstAddId.Item(1), firmCodeNst)
-          If lngErrorCm = clsCodeMeter.cmAccessResultType.cmArSuccess Then
+          If lngErrorCm = clsCodeMeter.cmAccessResultType.cmARLicensed Then
             clsGlobal.LicenseNst = True
           Else
             If strMessageCm.Length > 0 Then

@@ -29,7 +29,7 @@ Public Class PluginCtlServices
     ''' "PluginCtl" (ignoring case), its Show is above zero, and Show matches lstShow. An exception
     ''' goes to a message box and leaves any rows added before it.
     ''' </summary>
-    Public Sub FillPluginCtlInfos(lstShow As List(Of Integer))
+    Public Sub FillPluginCtlInfos(lstShow As List(Of Integer)) Implements IPluginCtlServices.FillPluginCtlInfos
         Try
             _PluginCtlInfos.Clear()
 
@@ -81,7 +81,7 @@ Public Class PluginCtlServices
     ''' Setting Instance to Nothing changes the value object, not the dictionary, so the loop stays
     ''' valid. Clear runs only after every instance is disposed.
     ''' </summary>
-    Public Sub PluginCtlsClose()
+    Public Sub PluginCtlsClose() Implements IPluginCtlServices.PluginCtlsClose
         For Each kvp As KeyValuePair(Of String, PluginCtl) In _PluginCtls
             kvp.Value.Instance.IDispose()
             kvp.Value.Instance = Nothing
@@ -294,7 +294,7 @@ Public Class PluginCtls
     End Sub
 
     <System.Security.Permissions.SecurityPermission(System.Security.Permissions.SecurityAction.Demand, SerializationFormatter:=True)>
-    Public Overrides Sub GetObjectData(info As System.Runtime.Serialization.SerializationInfo, context As System.Runtime.Serialization.StreamingContext)
+    Public Overrides Sub GetObjectData(info As System.Runtime.Serialization.SerializationInfo, context As System.Runtime.Serialization.StreamingContext) Implements IPluginCtls.GetObjectData
         MyBase.GetObjectData(info, context)
     End Sub
 
@@ -305,13 +305,13 @@ Public Class PluginCtls
     ''' <summary>
     ''' A duplicate key is ignored, and the first entry stays.
     ''' </summary>
-    Public Overloads Sub Add(pluginCtl As IPluginCtl)
+    Public Overloads Sub Add(pluginCtl As IPluginCtl) Implements IPluginCtls.Add
         If Not ContainsKey(pluginCtl.Key) Then
             MyBase.Add(pluginCtl.Key, pluginCtl)
         End If
     End Sub
 
-    Public Function Count() As Integer
+    Public Function Count() As Integer Implements IPluginCtls.Count
         Return MyBase.Count
     End Function
 

@@ -456,7 +456,7 @@ Partial Public Class dlgData
 		End Try
 	End Sub
 
-	Public Sub CtrlCaption(ByVal ctrlName As String, ByVal value As String)
+	Public Sub CtrlCaption(ByVal ctrlName As String, ByVal value As String) Implements PluginIface.IFrmData.CtrlCaption
 		Try
 			' A trailing " - []" is removed, so "Files - []" becomes "Files". Replace drops every
 			' occurrence, not only the last one.

@@ -550,7 +550,7 @@ Partial Public Class dlgData
     End Sub
     '_______________________________________________________________________________________
     '
-    Public Sub DataRowsRefresh()
+    Public Sub DataRowsRefresh() Implements IFrmData.DataRowsRefresh
         Try
             Me.UseWaitCursor = True
             DataLoad()
@@ -562,7 +562,7 @@ Partial Public Class dlgData
     End Sub
 
     '_______________________________________________________________________________________
-    Public Function FilenameGet() As String
+    Public Function FilenameGet() As String Implements IFrmData.FilenameGet
         Dim strFilename As String
 
         Dim r As Infragistics.Win.UltraWinGrid.UltraGridRow = UltraGrid1.ActiveRow
@@ -597,7 +597,7 @@ Partial Public Class dlgData
     End Function
 
     '_______________________________________________________________________________________
-    Public Function FilenameSet(ByVal strFilename As String) As Boolean
+    Public Function FilenameSet(ByVal strFilename As String) As Boolean Implements IFrmData.FilenameSet
         UltraGrid1.Refresh()
 
         If strFilename.Length = 0 Then

@@ -320,7 +320,7 @@ Partial Public Class dlgData
         strSql = strSql.Replace("*", strCols)
 
         'Prefilter
-        If _PreFilterMode <> clsPGAllUsersSettings.enumPreFilter.AllData AndAlso Not _bolFilterOnR Then
+        If _PreFilterMode <> clsPGAllUsersSettings.enumPreFilter.Off AndAlso Not _bolFilterOnR Then
             ' AND RowFilter !!! 20220208 sonst werden beim Converter zu viele Files eingetragen
             If _PreFilterMode = clsPGAllUsersSettings.enumPreFilter.XDaysAgo Then
                 Dim dtmCutOff As Date = DateTime.Now.Date.AddDays(-_PreFilterXDaysAgo)

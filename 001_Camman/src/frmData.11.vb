@@ -195,7 +195,7 @@ Partial Public Class frmData
                 ' row in the table.
                 DataUpdateCheck()
 
-                If _dataSaveMode = clsPGAllUsersSettings.enumDataSaveMode.Auto Then
+                If _dataSaveMode = clsPGAllUsersSettings.enumDataSaveMode.NoQuestion Then
                     'auto
                     If Not dtau.HasErrors Then
                         'valid Data - alles speichern
@@ -295,7 +295,7 @@ Partial Public Class frmData
         End Try
     End Function
 
-    Public Function DataUpdateToDb() As Integer
+    Public Function DataUpdateToDb() As Integer Implements PluginIface.IFrmData.DataUpdateToDb
         Try
             Dim Connection As System.Data.Common.DbConnection
 
@@ -408,7 +408,7 @@ Partial Public Class frmData
         End Try
     End Sub
 
-    Public Sub DataReadOnlyOff()
+    Public Sub DataReadOnlyOff() Implements PluginIface.IFrmData.DataReadOnlyOff
         'Edit Data
         Try
             Dim strColFile As String
@@ -507,7 +507,7 @@ Partial Public Class frmData
         End Try
     End Sub
 
-    Public Sub DataReadOnlyOn()                   'Datenänderungen speichern
+    Public Sub DataReadOnlyOn() Implements PluginIface.IFrmData.DataReadOnlyOn                   'Datenänderungen speichern
         Try
             'Datensatz speichern und FilesUnlock alle
             If DataUpdate() <> 0 Then

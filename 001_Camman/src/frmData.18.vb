@@ -79,7 +79,7 @@ Partial Public Class frmData
 
 #End Region ' EventHandler UltraDockManager1
 
-    Public Sub DataRefresh()
+    Public Sub DataRefresh() Implements IFrmData.DataRefresh
         Try
             StatusStripText()
             DataLoadDetail()

@@ -229,7 +229,7 @@ Partial Public Class frmData
         Else
             ' Pre-filters apply only when the E, F and R filters are all off. The D and C filters
             ' do not block them.
-            If _PreFilterMode <> clsPGAllUsersSettings.enumPreFilter.None AndAlso
+            If _PreFilterMode <> clsPGAllUsersSettings.enumPreFilter.Off AndAlso
            _bolFilterOnE = False AndAlso _bolFilterOnF = False AndAlso
                _bolFilterOnR = False Then
                 If _PreFilterMode = clsPGAllUsersSettings.enumPreFilter.XDaysAgo Then

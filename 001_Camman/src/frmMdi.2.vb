@@ -284,6 +284,280 @@ Partial Public Class frmMdi
 
   End Sub
 
+  ''' <summary>
+  ''' The ribbon tabs hold the tools of the menu popups.
+  ''' </summary>
+  Private Function UltraTbsMngInitRibbon() As Dictionary(Of String, cURT)
+    Dim dicURT As New Dictionary(Of String, cURT)()
+    For Each kvp As KeyValuePair(Of String, String()) In New Dictionary(Of String, String()) From {
+        {"File", {"ToolDbOpen", "ToolClose"}},
+        {"Config", {"ToolSettings", "ToolAddins", "ToolPlugins", "ToolMachine", "ToolLayCols", "ToolCtlFileDir", "ToolCtlFilesLayout"}},
+        {"View", {"ToolfrmDataAll", "ToolfrmDataElc", "ToolfrmDataPrt", "ToolfrmDataAsm", "ToolfrmDataOrd", "ToolfrmDataSht", "ToolfrmDataPrg", "ToolfrmNstCfg", "ToolWindows"}},
+        {"Extras", {"ToolDsToXml", "ToolDsFromXml", "ToolDsToZip", "ToolDsFromZip", "ToolDsFromZipDemo", "ToolImportFromDs", "ToolDbCompact", "ToolLockClearAll", "ToolFileSearchCheck", "ToolRestoreSettingsAndLayout", "ToolSaveSettingsAndLayout", "ToolLayoutRemove"}},
+        {"Help", {"ToolInfo", "ToolHelp2", "ToolHelp", "ToolLicense", "ToolCodeMeter"}}}
+      Dim dicURTG As New Dictionary(Of String, cURTG)()
+      dicURTG.Add("RibbonTab" & kvp.Key & "_Common", New cURTG(False, kvp.Value.Select(Function(k) New cUTP(k, Infragistics.Win.DefaultableBoolean.False)).ToList()))
+      dicURT.Add("RibbonTab" & kvp.Key, New cURT(False, dicURTG))
+    Next
+    Return dicURT
+  End Function
+
+  ''' <summary>
+  ''' Each tool of the menus reaches its method; the data windows open as MDI children.
+  ''' </summary>
+  Private Sub UltraToolbarsManager1_ToolClick(sender As Object, e As Infragistics.Win.UltraWinToolbars.ToolClickEventArgs) Handles UltraToolbarsManager1.ToolClick
+    Try
+      If e.Tool.Key = "ToolDbOpen" Then
+        DbOpen()
+      ElseIf e.Tool.Key = "ToolClose" Then
+        Close()
+      ElseIf e.Tool.Key = "ToolSettings" Then
+        Dim dlg As New dlgSettings
+        If dlg.ShowDialog(Me) = DialogResult.OK Then
+          Init()
+          UltraTbsMngToolsVisible()
+        End If
+        dlg.Dispose()
+      ElseIf e.Tool.Key = "ToolPlugins" Then
+        PluginsShow()
+      ElseIf e.Tool.Key = "ToolAddins" Then
+        MdiChildShow("frmAddins")
+      ElseIf e.Tool.Key = "ToolMachine" Then
+        MdiChildShow("frmMachine")
+      ElseIf e.Tool.Key = "ToolLayCols" Then
+        MdiChildShow("frmLayCols")
+      ElseIf e.Tool.Key = "ToolCtlFileDir" Then
+        MdiChildShow("frmCtlFileDirSettings")
+      ElseIf e.Tool.Key = "ToolCtlFilesLayout" Then
+        MdiChildShow("frmCtlFilesLayout")
+      ElseIf e.Tool.Key.StartsWith("ToolfrmData") Then
+        ' "ToolfrmDataPrt" opens "frmData_Prt": frmData takes its data type from the name.
+        MdiChildShow("frmData_" & e.Tool.Key.Substring("ToolfrmData".Length))
+      ElseIf e.Tool.Key = "ToolfrmNstCfg" Then
+        MdiChildShow("frmNstCfg")
+      ElseIf e.Tool.Key = "ToolDsToXml" Then
+        DsToXmlWithDlg()
+      ElseIf e.Tool.Key = "ToolDsFromXml" Then
+        DsFromXmlWithDlg()
+      ElseIf e.Tool.Key = "ToolDsToZip" Then
+        DsToZipWithDlg()
+      ElseIf e.Tool.Key = "ToolDsFromZip" Then
+        DsFromZipWithDlg()
+      ElseIf e.Tool.Key = "ToolDsFromZipDemo" Then
+        DsFromZipDemo(False)
+      ElseIf e.Tool.Key = "ToolImportFromDs" Then
+        ImportFromDs()
+      ElseIf e.Tool.Key = "ToolDbCompact" Then
+        DbCompactWithDlg()
+      ElseIf e.Tool.Key = "ToolLockClearAll" Then
+        LockClearAll()
+      ElseIf e.Tool.Key = "ToolFileSearchCheck" Then
+        ToolFileSearchCheck()
+      ElseIf e.Tool.Key = "ToolRestoreSettingsAndLayout" OrElse e.Tool.Key = "ToolSaveSettingsAndLayout" Then
+        ' frmMdi_Disposed starts CammanMaintenance for these keys.
+        _ToolKey = e.Tool.Key
+        Close()
+      ElseIf e.Tool.Key = "ToolLayoutRemove" Then
+        _ToolKey = e.Tool.Key
+        clsGlobal.bolLayoutRemove = True
+        Close()
+      ElseIf e.Tool.Key = "ToolInfo" Then
+        InfoShow()
+      ElseIf e.Tool.Key = "ToolHelp" Then
+        HelpShow()
+      ElseIf e.Tool.Key = "ToolHelp2" Then
+        Help2Show()
+      ElseIf e.Tool.Key = "ToolLicense" Then
+        LicenseShow()
+      ElseIf e.Tool.Key = "ToolCodeMeter" Then
+        CodeMeterShow()
+      End If
+    Catch ex As Exception
+      MsgBox(ex.ToString, MsgBoxStyle.Critical)
+    End Try
+  End Sub
+
+  ''' <summary>
+  ''' Activates the MDI child of this name, or opens it.
+  ''' </summary>
+  Private Sub MdiChildShow(ByVal strKeyfrm As String)
+    For Each frmOpen As Form In MdiChildren
+      If frmOpen.Name = strKeyfrm Then
+        frmOpen.Activate()
+        Return
+      End If
+    Next
+    Dim frm As Form
+    If strKeyfrm.StartsWith("frmData_") Then
+      frm = New frmData
+    ElseIf strKeyfrm = "frmNstCfg" Then
+      frm = New frmNstCfg
+    ElseIf strKeyfrm = "frmMachine" Then
+      frm = New frmMachine
+    ElseIf strKeyfrm = "frmAddins" Then
+      frm = New frmAddins
+    ElseIf strKeyfrm = "frmLayCols" Then
+      frm = New frmLayCols
+    ElseIf strKeyfrm = "frmCtlFileDirSettings" Then
+      frm = New frmCtlFileDirSettings
+    Else
+      frm = New frmCtlFilesLayout
+    End If
+    frm.Name = strKeyfrm
+    frm.MdiParent = Me
+    frm.Show()
+    UltraTabbedMdiMngTabStyle()
+  End Sub
+
+  ''' <summary>
+  ''' Reopens the data and nesting windows that were open when CAMMAN closed last.
+  ''' </summary>
+  Private Sub MdiChildShows()
+    Try
+      UltraTabbedMdiMngInit()
+      For Each strKeyfrm As String In _lstKeyfrm
+        If CBool(clsGlobal.StU(Name & "." & strKeyfrm, False)) Then MdiChildShow(strKeyfrm)
+      Next
+      _bolMdiChildShow = True
+    Catch ex As Exception
+      MsgBox(ex.ToString, MsgBoxStyle.Critical)
+    End Try
+  End Sub
+
+  ''' <summary>
+  ''' Notes which of the windows of _lstKeyfrm are open, for MdiChildShows.
+  ''' </summary>
+  Private Sub MdiChildShowsSave()
+    For Each strKeyfrm As String In _lstKeyfrm
+      clsGlobal.StU(Name & "." & strKeyfrm) = MdiChildren.Any(Function(frm) frm.Name = strKeyfrm)
+    Next
+  End Sub
+
+  Private Function IsAFrmDataOpen() As Boolean
+    Return MdiChildren.Any(Function(frm) TypeOf frm Is frmData)
+  End Function
+
+  ''' <summary>
+  ''' Nesting follows the licence and NstMode, the electrode window the ElcMode (or the demo database).
+  ''' </summary>
+  Private Sub UltraTbsMngToolsVisible()
+    Try
+      With UltraToolbarsManager1
+        If .Tools.Exists("ToolfrmNstCfg") Then .Tools("ToolfrmNstCfg").SharedProps.Visible = clsNst.GetNstMode
+        If .Tools.Exists("ToolfrmDataElc") Then .Tools("ToolfrmDataElc").SharedProps.Visible = GetElcMode()
+      End With
+    Catch ex As Exception
+      MsgBox(ex.ToString, MsgBoxStyle.Critical)
+    End Try
+  End Sub
+
+  ''' <summary>
+  ''' Title: CAMMAN, the demo mode without a licence, and the database.
+  ''' </summary>
+  Private Sub FormText()
+    Try
+      Dim strText As String = clsGlobal.Rm.GetString("frmMdi_Text", "CAMMAN")
+      If Not clsGlobal.LicenseCam Then strText &= " - " & clsGlobal.Rm.GetString("frmMdi_TextDemo", "DEMOVERSION")
+      If _dbDc IsNot Nothing Then strText &= " - [" & _dbDc.CnnStrBrowsable & "]"
+      Text = strText
+    Catch ex As Exception
+      MsgBox(ex.ToString, MsgBoxStyle.Critical)
+    End Try
+  End Sub
+
+  Private Sub StatusStripInit()
+    Try
+      Dim StatusItem As New ToolStripStatusLabel()
+      StatusItem.Name = "Status"
+      StatusItem.Spring = True
+      StatusItem.TextAlign = ContentAlignment.MiddleLeft
+      StatusItem.Text = ""
+      StatusStrip1.Items.Add(StatusItem)
+    Catch ex As Exception
+      MsgBox(ex.ToString, MsgBoxStyle.Critical)
+    End Try
+  End Sub
+
+  ''' <summary>
+  ''' Texts of the Infragistics controls from the file resources of the language, then the title.
+  ''' </summary>
+  Private Sub FormLocalize()
+    Try
+      Dim ci As Globalization.CultureInfo = Globalization.CultureInfo.CurrentUICulture
+      clsGlobal.WinLocalize(ci, ResDir)
+      clsGlobal.WinDockManagerLocalize(ci, ResDir)
+      clsGlobal.WinGridLocalize(ci, ResDir)
+      clsGlobal.WinTabbedMdiLocalize(ci, ResDir)
+      clsGlobal.WinToolbarsManagerLocalize(ci, ResDir)
+      FormText()
+      UltraTbsMngToolsVisible()
+    Catch ex As Exception
+      MsgBox(ex.ToString, MsgBoxStyle.Critical)
+    End Try
+  End Sub
+
+  ''' <summary>
+  ''' Chooses the connection (BrariTro.dlgDc), stores it as DcCnn and reloads the windows.
+  ''' </summary>
+  Private Sub DbOpen()
+    Try
+      Dim strDcKey As String = ""
+      Dim dlg As New BrariTro.dlgDc
+      With dlg
+        .DcKeyDefault = _DcKey
+        .DcXml = EvteVik.EvteVik.DcXml
+        .DbDemo = EvteVik.EvteVik.DbDemo
+        .DbStd = EvteVik.EvteVik.DbStd
+        If .ShowDialog(Me) = DialogResult.OK Then strDcKey = .DcKey
+        .Dispose()
+      End With
+      If strDcKey.Length = 0 Then Return
+      Dim dc As BrariTro.BrariTroCls = BrariTro.BrariTroGlobal.GetDc(EvteVik.EvteVik.DcXml, strDcKey)
+      If dc.IsInit AndAlso dc.CheckCnnTables(True) Then
+        clsGlobal.StA("DcCnn") = dc.DataCnn
+        clsGlobal.DsNcDataMachine = Nothing
+        GetDbDc()
+        ToolDbDataLoad()
+      End If
+    Catch ex As Exception
+      MsgBox(ex.ToString, MsgBoxStyle.Critical)
+    End Try
+  End Sub
+
+  ''' <summary>
+  ''' Plugins.xml in a grid: Show (1 data windows, 2 preview, 4 nesting) and Caption are saved on OK.
+  ''' </summary>
+  Private Sub PluginsShow()
+    Try
+      Dim ds As New clsDsPlugins
+      ds.DataLoad()
+      ds.Localize()
+      Dim dlg As New dlgInfo
+      dlg.Name = "dlgPlugins"
+      dlg.Text = clsGlobal.Rm.GetString("ToolPlugins", "Plugins")
+      dlg.Icon = clsGlobal.Rm.GetIcon("ToolPlugins")
+      Dim ug As New Infragistics.Win.UltraWinGrid.UltraGrid
+      dlg.Panel1.Controls.Add(ug)
+      ug.Dock = DockStyle.Fill
+      ug.DataSource = ds.Tables("Plugin").DefaultView
+      ug.DisplayLayout.Override.AllowAddNew = Infragistics.Win.UltraWinGrid.AllowAddNew.No
+      ug.DisplayLayout.Override.AllowDelete = DefaultableBoolean.False
+      If dlg.ShowDialog(Me) = DialogResult.OK Then
+        ug.UpdateData()
+        ds.WriteXml(clsGlobal.GetFilePlugins)
+      End If
+      dlg.Dispose()
+    Catch ex As Exception
+      MsgBox(ex.ToString, MsgBoxStyle.Critical)
+    End Try
+  End Sub
+
+  ''' <summary>
+  ''' Imports one demo zip into the database dbDc (_dbDc, which DsFromZip writes to); runs in _objTask.
+  ''' </summary>
+  Private Function ImportDsZip(ByVal strZipFile As String, ByVal dbDc As BrariTro.BrariTroCls) As Boolean
+    Return DsFromZip(_objTask, strZipFile, True)
+  End Function
 
 #End Region
 

@@ -47,7 +47,7 @@ Partial Public Class frmMdi
                         Or Col1.Style = Infragistics.Win.UltraWinGrid.ColumnStyle.DropDownValidate Then
                             ' Each dropdown column gets its own task, which is bound to the column
                             ' of its own iteration.
-                            objTask.TaskAdd(New Task(Sub() frmData.UltraGrid1FirstPacketColumnLoad(Col1)))
+                            objTask.TaskAdd(New Task(Sub() frmData.DataLoadActionUgDropDownCell(objTask, Col1)))
                         End If
                     Next Col1
 

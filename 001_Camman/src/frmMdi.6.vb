@@ -751,5 +751,82 @@ Partial Public Class frmMdi
     PlugInsDefaultSP()
   End Sub
 
+  ''' <summary>
+  ''' intMode 0: the standard database, 2: the demo database; a missing file is made from
+  ''' AppDir\Template. An empty DcCnn points at the standard database.
+  ''' </summary>
+  Private Sub IniDefaults(ByVal intMode As Integer)
+    Try
+      Dim dc As BrariTro.BrariTroCls = clsGlobal.GetDcDefault(False, intMode = 2)
+      If intMode = 0 AndAlso dc IsNot Nothing AndAlso CStr(clsGlobal.StA("DcCnn", "")).Length = 0 Then
+        clsGlobal.StA("DcCnn") = dc.DataCnn
+      End If
+    Catch ex As Exception
+      MsgBox(ex.ToString, MsgBoxStyle.Critical)
+    End Try
+  End Sub
+
+  ''' <summary>
+  ''' The import folder of the demo data: DsFromZipDemo offers the *_Demo10.zip files in it.
+  ''' </summary>
+  Private Sub SettingsDefaultDemo()
+    Directory.CreateDirectory(EvteVik.EvteVik.PathCombine(EvteVik.EvteVik.ComDocsAppDir, "DEMO"))
+  End Sub
+
+  ''' <summary>
+  ''' Adds the PluginExe programs of the program folder that Addins.xml does not list yet.
+  ''' </summary>
+  Private Sub AddInsDefault()
+    Try
+      Dim ds As New clsDsAddins
+      ds.DataLoad()
+      For Each strFile As String In Directory.GetFiles(EvteVik.EvteVik.AppDir, "PluginExe*.exe")
+        Dim strKey As String = Path.GetFileNameWithoutExtension(strFile)
+        If ds.Tables("AddIn").Rows.Find(strKey) Is Nothing Then
+          ds.Tables("AddIn").Rows.Add(strKey, strFile, strKey, 1, DBNull.Value, DBNull.Value, DBNull.Value, DBNull.Value, DBNull.Value, 0, 0)
+        End If
+      Next
+      If ds.HasChanges Then ds.WriteXml(clsGlobal.GetFileAddins)
+    Catch ex As Exception
+      MsgBox(ex.ToString, MsgBoxStyle.Critical)
+    End Try
+  End Sub
+
+  ''' <summary>
+  ''' The folder of the add-ins' own files.
+  ''' </summary>
+  Private Sub AddInsDefaultSP()
+    Directory.CreateDirectory(clsGlobal.GetDirAddins)
+  End Sub
+
+  ''' <summary>
+  ''' Writes Plugins.xml with a row for each plug-in of the program folder. A plug-in it did not list
+  ''' yet is shown in the data windows (Show = PluginType.NcData); saved rows keep their values.
+  ''' </summary>
+  Private Sub PluginsDefault()
+    Try
+      Dim dsSaved As New clsDsPlugins
+      If File.Exists(clsGlobal.GetFilePlugins) Then dsSaved.ReadXml(clsGlobal.GetFilePlugins)
+      Dim ds As New clsDsPlugins
+      ds.DataLoad()
+      Dim bolChanged As Boolean = ds.Tables("Plugin").Rows.Count <> dsSaved.Tables("Plugin").Rows.Count
+      For Each dr As DataRow In ds.Tables("Plugin").Rows
+        If dsSaved.Tables("Plugin").Rows.Find(dr("Key")) Is Nothing Then
+          dr("Show") = PluginType.NcData
+          bolChanged = True
+        End If
+      Next
+      If bolChanged Then ds.WriteXml(clsGlobal.GetFilePlugins)
+    Catch ex As Exception
+      MsgBox(ex.ToString, MsgBoxStyle.Critical)
+    End Try
+  End Sub
+
+  ''' <summary>
+  ''' The folder of the plug-ins' own files.
+  ''' </summary>
+  Private Sub PlugInsDefaultSP()
+    Directory.CreateDirectory(clsGlobal.GetDirPlugins)
+  End Sub
 
 End Class

@@ -243,6 +243,7 @@ Partial Public Class frmMdi
             ' When the layout is being removed, nothing per-user is written here. The Disposed
             ' handler then deletes the xml and dat files in the user directory.
             If Not clsGlobal.bolLayoutRemove Then
+                MdiChildShowsSave()
                 clsGlobal.StU.Save()
                 UltraTabbedMdiMngSave()
                 If clsGlobal.LayoutSave Then

@@ -250,7 +250,7 @@ Partial Public Class frmNstCfg
   ''' <summary>
   ''' Returns an empty string or list instead of Nothing when no file control exists.
   ''' </summary>
-  Public Function ctlFilesActiveFile() As String
+  Public Function ctlFilesActiveFile() As String Implements PluginIface.IFrmData.ctlFilesActiveFile
     If _CtlFiles Is Nothing Then
       Return ""
     Else
@@ -258,7 +258,7 @@ Partial Public Class frmNstCfg
     End If
   End Function
 
-  Public Function ctlFilesActiveItem() As String
+  Public Function ctlFilesActiveItem() As String Implements PluginIface.IFrmData.ctlFilesActiveItem
     If _CtlFiles Is Nothing Then
       Return ""
     Else
@@ -266,7 +266,7 @@ Partial Public Class frmNstCfg
     End If
   End Function
 
-  Public Function ctlFilesSelFiles() As List(Of String)
+  Public Function ctlFilesSelFiles() As List(Of String) Implements PluginIface.IFrmData.ctlFilesSelFiles
     If _CtlFiles Is Nothing Then
       Return New List(Of String)
     Else
@@ -274,7 +274,7 @@ Partial Public Class frmNstCfg
     End If
   End Function
 
-  Public Function ctlFilesSelFilesWithZip() As List(Of String)
+  Public Function ctlFilesSelFilesWithZip() As List(Of String) Implements PluginIface.IFrmData.ctlFilesSelFilesWithZip
     If _CtlFiles Is Nothing Then
       Return New List(Of String)
     Else
@@ -294,7 +294,7 @@ Partial Public Class frmNstCfg
                         ByVal intShow As Integer, _
                         ByVal lstCtl As List(Of String), _
                         ByVal lstDll As List(Of String), _
-                        ByVal lstExe As List(Of String))
+                        ByVal lstExe As List(Of String)) Implements PluginIface.IFrmData.PluginInit
 
     clsUTbsMng.PluginInit(dUT, dUB, dURT, _
                           objPluginCtlServices, objPluginDllServices, objPluginExeServices, _
@@ -305,7 +305,7 @@ Partial Public Class frmNstCfg
   Public Sub PluginLocalize(ByRef objTbsMng As UltraToolbarsManager, _
                             ByRef objPluginCtlServices As IPluginCtlServices, _
                             ByRef objPluginDllServices As IPluginDllServices, _
-                            ByRef objPluginExeServices As IPluginExeServices)
+                            ByRef objPluginExeServices As IPluginExeServices) Implements PluginIface.IFrmData.PluginLocalize
 
     clsUTbsMng.PluginLocalize(objTbsMng, objPluginCtlServices, objPluginDllServices, objPluginExeServices)
 

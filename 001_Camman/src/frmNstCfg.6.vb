@@ -497,7 +497,7 @@ Partial Public Class frmNstCfg
       End If
     End Try
   End Sub
-  Public Sub DataRowsRefresh()
+  Public Sub DataRowsRefresh() Implements PluginIface.IFrmData.DataRowsRefresh
     Try
       UseWaitCursor = True
 
@@ -511,7 +511,7 @@ Partial Public Class frmNstCfg
     End Try
   End Sub
 
-  Public Function FilenameGet() As String
+  Public Function FilenameGet() As String Implements PluginIface.IFrmData.FilenameGet
     Dim objRow As UltraGridRow = Me.UltraGrid1.ActiveRow
     If IsNothing(objRow) = True Then Return ""
     If objRow.IsDataRow = False Then Return ""
@@ -530,7 +530,7 @@ Partial Public Class frmNstCfg
     Return objRow.ListIndex
   End Function
 
-  Public Function FilenameSet(ByVal strFilename As String) As Boolean
+  Public Function FilenameSet(ByVal strFilename As String) As Boolean Implements PluginIface.IFrmData.FilenameSet
     ' Always returns False.
     Return False
   End Function

@@ -81,7 +81,7 @@ Public Class NcDataFilter
             dbCnn.Open()
         End If
         Dim fillColDataTable As DataTable
-        Dim mdbcmd = CType(dbcmd, Common.DbCommand)
+        Dim mdbcmd = CType(dbcmd, System.Data.Common.DbCommand)
         clsDbPf.CommandFix(mdbcmd)
         dbcmd = mdbcmd
 
@@ -192,7 +192,7 @@ Public Class NcDataFilter
         dbcmdColname.CommandText = String.Format("SELECT DISTINCT {0} FROM NCDATA WHERE {0} like @{0}", Key)
         dbcmdColname.Parameters.Add(ParaColname)
         Dim fillColDataTable As DataTable
-        Dim mdbcmd = CType(dbcmdColname, Common.DbCommand)
+        Dim mdbcmd = CType(dbcmdColname, System.Data.Common.DbCommand)
         clsDbPf.CommandFix(mdbcmd)
         dbcmdColname = mdbcmd
 
@@ -254,7 +254,7 @@ Public Class NcDataFilter
             dbcmdColname.CommandText = String.Format("SELECT DISTINCT {0} FROM NCDATA WHERE {0} like @{0}", Key)
             dbcmdColname.Parameters.Add(ParaColname)
             Dim fillColDataTable As DataTable
-            Dim mdbcmd = CType(dbcmdColname, Common.DbCommand)
+            Dim mdbcmd = CType(dbcmdColname, System.Data.Common.DbCommand)
             clsDbPf.CommandFix(mdbcmd)
             dbcmdColname = mdbcmd
 

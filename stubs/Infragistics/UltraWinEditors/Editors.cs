@@ -7,7 +7,7 @@ using System.Windows.Forms;
 namespace Infragistics.Win.UltraWinEditors
 {
     /// <summary>A cell editor that edits with a control of the caller's.</summary>
-    public class UltraControlContainerEditor : Infragistics.Win.EmbeddableEditorBase
+    public class UltraControlContainerEditor : Component
     {
         public Control EditingControl { get; set; }
         public Control RenderingControl { get; set; }

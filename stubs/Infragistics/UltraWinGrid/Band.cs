@@ -11,10 +11,10 @@ using Infragistics.Shared;
 
 namespace Infragistics.Win.UltraWinGrid
 {
-    public class BandHeader : SubObjectBase
+    public class BandHeader : HeaderBase
     {
-        public string Caption { get; set; }
-        public Appearance Appearance { get; set; } = new Appearance();
+        public override string Caption { get; set; }
+        public override Appearance Appearance { get; set; } = new Appearance();
     }
 
     public class UltraGridBand : SubObjectBase
@@ -63,6 +63,15 @@ namespace Infragistics.Win.UltraWinGrid
 
         /// <summary>Adds a new row to this band's list and makes it the active row.</summary>
         public UltraGridRow AddNew() { return Layout.Grid?.AddNewRow(this); }
+
+        /// <summary>The first column shown (by visible position).</summary>
+        public UltraGridColumn GetFirstVisibleCol(ColScrollRegion colScrollRegion, bool includeHiddenInGroupBy, bool includeHiddenColumns)
+        {
+            UltraGridColumn first = null;
+            foreach (UltraGridColumn c in Columns)
+                if (!c.Hidden && (first == null || c.Header.VisiblePosition < first.Header.VisiblePosition)) first = c;
+            return first;
+        }
 
         internal void ResetColumnSettings() { foreach (UltraGridColumn c in Columns) c.ResetSettings(); }
 
@@ -114,7 +123,7 @@ namespace Infragistics.Win.UltraWinGrid
         internal ColumnHeader(UltraGridColumn column) { Column = column; }
         public UltraGridColumn Column { get; }
         public UltraGridBand Band { get { return Column.Band; } }
-        public string Caption
+        public override string Caption
         {
             get { return _caption ?? Column.DefaultCaption; }
             set { _caption = value; Column.Sync(); }
@@ -126,7 +135,7 @@ namespace Infragistics.Win.UltraWinGrid
             set { _visiblePosition = value; Column.Sync(); }
         }
         public void SetVisiblePosition(int position, bool preventMovingOnDisplay) { VisiblePosition = position; }
-        public Appearance Appearance
+        public override Appearance Appearance
         {
             get { if (_appearance == null) { _appearance = new Appearance(); _appearance.SubObjectChanged += (s, e) => Column.Sync(); } return _appearance; }
             set { _appearance = value; Column.Sync(); }
@@ -229,7 +238,7 @@ namespace Infragistics.Win.UltraWinGrid
         internal Appearance CellAppearanceIfSet { get { return _cellAppearance; } }
         public DefaultableBoolean CellMultiLine { get { return _cellMultiLine; } set { _cellMultiLine = value; Sync(); } }
         public EmbeddableEditorBase Editor { get { return _editor; } set { _editor = value; Sync(true); } }
-        public Control EditorComponent { get; set; }
+        public Component EditorComponent { get; set; }
         public IComparer SortComparer { get; set; }
         public SortIndicator SortIndicator
         {

@@ -163,6 +163,7 @@ namespace Infragistics.Win.UltraWinGrid
         internal VisibleRowsCollection(IEnumerable<UltraGridRow> rows) { foreach (UltraGridRow r in rows) _rows.Add(new VisibleRow(r)); }
         public int Count { get { return _rows.Count; } }
         public VisibleRow this[int index] { get { return _rows[index]; } }
+        public object[] All { get { return _rows.ToArray(); } }
         public IEnumerator GetEnumerator() { return _rows.GetEnumerator(); }
     }
 
@@ -218,8 +219,7 @@ namespace Infragistics.Win.UltraWinGrid
         public ViewStyle ViewStyle { get { return _viewStyle; } set { _viewStyle = value; } }
         public int MaxColScrollRegions { get; set; }
         public int MaxRowScrollRegions { get; set; }
-        public DefaultableBoolean UseFixedHeaders { get; set; }
-        public bool UseFixedHeadersBool { get { return UseFixedHeaders == DefaultableBoolean.True; } }
+        public bool UseFixedHeaders { get; set; }
         public LoadStyle LoadStyle { get; set; }
         public UseScrollWindow UseScrollWindow { get; set; }
         public AutoFitStyle AutoFitStyle { get { return _autoFitStyle; } set { _autoFitStyle = value; OnChanged(); } }
@@ -276,6 +276,8 @@ namespace Infragistics.Win.UltraWinGrid
         }
         public void LoadFromXml(string fileName, PropertyCategories categories) { LoadFromXml(fileName); }
         public void LoadFromXml(Stream stream, PropertyCategories categories) { LoadFromXml(stream); }
+        public void Load(UltraGridLayout layout) { CopyFrom(layout); }
+        public void Load(UltraGridLayout layout, PropertyCategories categories) { CopyFrom(layout, categories); }
         public void Load(string fileName) { LoadFromXml(fileName); }
         public void Load(Stream stream) { LoadFromXml(stream); }
         public void Load(string fileName, PropertyCategories categories) { LoadFromXml(fileName); }

@@ -115,6 +115,23 @@ namespace Infragistics.Win.UltraWinGrid
         }
         public UltraGridRow GetSibling(SiblingRow sibling) { return GetSibling(sibling, false); }
         public UltraGridRow GetSibling(SiblingRow sibling, bool spanBands) { return GetSibling(sibling, spanBands, false); }
+        public UltraGridRow GetSibling(SiblingRow sibling, bool spanBands, bool excludeHidden, bool excludeFilteredOut)
+        {
+            UltraGridRow r = GetSibling(sibling, spanBands, excludeHidden);
+            if (!excludeFilteredOut) return r;
+            RowsCollection rows = ParentCollection;
+            if (rows == null) return r;
+            List<UltraGridRow> kept = rows.List.FindAll(x => !x.IsFilteredOut && (!excludeHidden || !x.Hidden));
+            if (kept.Count == 0) return null;
+            int i = kept.IndexOf(this);
+            switch (sibling)
+            {
+                case SiblingRow.First: return kept[0];
+                case SiblingRow.Last: return kept[kept.Count - 1];
+                case SiblingRow.Next: return i >= 0 ? (i + 1 < kept.Count ? kept[i + 1] : null) : kept.Find(x => x.Index > Index);
+                default: return i > 0 ? kept[i - 1] : (i < 0 ? kept.FindLast(x => x.Index < Index) : null);
+            }
+        }
         public UltraGridRow GetSibling(SiblingRow sibling, bool spanBands, bool excludeHidden)
         {
             RowsCollection rows = ParentCollection;
@@ -228,8 +245,8 @@ namespace Infragistics.Win.UltraWinGrid
         public IValueList ValueListResolved { get { return ValueList as IValueList; } }
         public ColumnStyle Style { get { return _style; } set { _style = value; } }
         public ColumnStyle StyleResolved { get { return _style != ColumnStyle.Default ? _style : Column.StyleResolved; } }
-        public System.Windows.Forms.Control EditorComponent { get; set; }
-        public System.Windows.Forms.Control EditorComponentResolved { get { return EditorComponent ?? Column.EditorComponent; } }
+        public Component EditorComponent { get; set; }
+        public Component EditorComponentResolved { get { return EditorComponent ?? Column.EditorComponent; } }
 
         /// <summary>The editor: the grid's editing text box while this cell is edited.</summary>
         public EmbeddableEditorBase EditorResolved

@@ -15,12 +15,16 @@ namespace Infragistics.Win.UltraWinGrid
     public class RowCellAreaUIElement : UIElement { }
     public class CellUIElement : UIElement { public UltraGridCell Cell { get { return (UltraGridCell)GetContext(typeof(UltraGridCell)); } } }
     public class HeaderUIElement : UIElement { public HeaderBase Header { get { return (HeaderBase)GetContext(typeof(HeaderBase)); } } }
-    public class ExpansionIndicatorUIElement : UIElement { }
+    public class ExpansionIndicatorUIElement : UIElement { public UltraGridRow Row { get { return (UltraGridRow)GetContext(typeof(UltraGridRow)); } } }
     public class FilterClearButtonUIElement : UIElement { }
     public class DataErrorIconUIElement : UIElement { }
 
     /// <summary>The header of a column (the stand-in's ColumnHeader derives from nothing else).</summary>
-    public abstract class HeaderBase : Infragistics.Shared.SubObjectBase { }
+    public abstract class HeaderBase : Infragistics.Shared.SubObjectBase
+    {
+        public abstract string Caption { get; set; }
+        public abstract Appearance Appearance { get; set; }
+    }
 
     /// <summary>Builds the element chain under a point of the grid.</summary>
     internal static class GridElements

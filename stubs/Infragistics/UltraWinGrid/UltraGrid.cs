@@ -298,8 +298,8 @@ namespace Infragistics.Win.UltraWinGrid
                 {
                     if (BindingContext == null && Dgv.BindingContext == null) Dgv.BindingContext = new BindingContext();
                     foreach (UltraGridColumn c in Band0.Columns) SyncColumn(c, true);
-                    Dgv.DataMember = _dataMember;
                     Dgv.DataSource = _dataSource;
+                    Dgv.DataMember = _dataMember;
                     HookList();
                 }
             }
@@ -347,7 +347,7 @@ namespace Infragistics.Win.UltraWinGrid
                 UltraGridColumn c = oldCols.Find(x => string.Equals(x.Key, pd.Name, StringComparison.OrdinalIgnoreCase));
                 if (c == null) c = new UltraGridColumn(band, pd.Name, pd.PropertyType, true);
                 Type t = pd.PropertyType;
-                c.DataType = Nullable.GetUnderlyingType(t) ?? t;
+                c.DataType = System.Nullable.GetUnderlyingType(t) ?? t;
                 c.IsBound = true;
                 c.Descriptor = pd;
                 DataColumn dc = table != null && table.Columns.Contains(pd.Name) ? table.Columns[pd.Name] : null;
@@ -739,13 +739,10 @@ namespace Infragistics.Win.UltraWinGrid
                 ColumnFilter f = column.Band.ColumnFilters[column];
                 return f.FilterConditions.Count > 0 ? f.FilterConditions[0].CompareValue : DBNull.Value;
             }
-            DataGridViewColumn dc = row.DgvRow != null && row.DgvRow.Index >= 0 ? DgvColumnOf(column) : null;
-            if (dc != null)
+            if (!column.IsBound)
             {
-                object v = row.DgvRow.Cells[dc.Index].Value;
-                if (!column.IsBound) return v;
-                if (column.Editor != null && column.Editor.DataFilter != null) { }
-                if (v != null || row.ListObject == null) return v ?? DBNull.Value;
+                DataGridViewColumn dc = row.DgvRow != null && row.DgvRow.Index >= 0 ? DgvColumnOf(column) : null;
+                if (dc != null) return row.DgvRow.Cells[dc.Index].Value;
             }
             if (!column.IsBound) { object u; return row.UnboundValues.TryGetValue(column, out u) ? u : null; }
             if (column.Descriptor == null || row.ListObject == null) return DBNull.Value;
@@ -765,17 +762,14 @@ namespace Infragistics.Win.UltraWinGrid
             }
             RememberOriginal(row, column);
             DataGridViewColumn dc = row.DgvRow != null && row.DgvRow.Index >= 0 ? DgvColumnOf(column) : null;
-            if (dc != null)
-            {
-                if (ReferenceEquals(Dgv.CurrentCell, row.DgvRow.Cells[dc.Index]) && Dgv.IsCurrentCellInEditMode) Dgv.CancelEdit();
-                row.DgvRow.Cells[dc.Index].Value = value ?? DBNull.Value;
-                return;
-            }
+            if (dc != null && ReferenceEquals(Dgv.CurrentCell, row.DgvRow.Cells[dc.Index]) && Dgv.IsCurrentCellInEditMode) Dgv.CancelEdit();
+            if (!column.IsBound && dc != null) { row.DgvRow.Cells[dc.Index].Value = value; return; }
             if (!column.IsBound) { row.UnboundValues[column] = value; }
             else if (column.Descriptor != null && row.ListObject != null)
             {
                 column.Descriptor.SetValue(row.ListObject, value ?? DBNull.Value);
                 if (row.ListObject is IEditableObject eo && !ReferenceEquals(row, ActiveRow)) eo.EndEdit();
+                if (dc != null) Dgv.InvalidateCell(dc.Index, row.DgvRow.Index);
             }
             _dirtyRows.Add(row);
             if (fireEvents) Raise(AfterCellUpdate, new CellEventArgs(row.Cells[column]), GridEventIds.AfterCellUpdate);

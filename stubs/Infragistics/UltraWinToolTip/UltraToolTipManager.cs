@@ -22,7 +22,7 @@ namespace Infragistics.Win.UltraWinToolTip
 
     public class UltraToolTipManager : Component
     {
-        private readonly ToolTip tip = new ToolTip();
+        private readonly System.Windows.Forms.ToolTip tip = new System.Windows.Forms.ToolTip();
         private readonly Dictionary<Control, UltraToolTipInfo> infos = new Dictionary<Control, UltraToolTipInfo>();
         private Control shownOn;
 
