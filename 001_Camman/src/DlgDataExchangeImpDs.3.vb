@@ -15,10 +15,10 @@ Partial Public Class dlgDataExchangeImpDs
     Inherits System.Windows.Forms.Form
 
     ''' <summary>
-    ''' In this method _objDs supplies the rows written to the database, while _objDsSrc is only
+    ''' In this method _objDsDst supplies the rows written to the database, while _objDsSrc is only
     ''' saved to XML.
     ''' </summary>
-    Private _objDs As DsNcData
+    Private _objDsDst As DsNcData
     Private _objDsSrc As DsNcData
     ''' <summary>
     ''' Row counts keyed by table name, one dictionary for added rows and one for modified rows.
@@ -34,7 +34,7 @@ Partial Public Class dlgDataExchangeImpDs
 
 #Region "Public Function"
     ''' <summary>
-    ''' Writes the changes of _objDs to the database in this order: optional XML backup, optional
+    ''' Writes the changes of _objDsDst to the database in this order: optional XML backup, optional
     ''' clearing, then added rows and then modified rows, table by table. Each table write runs in
     ''' its own transaction. Cancellation is checked only when objMyTask is given. On an exception
     ''' the current table's transaction is rolled back and the exception is rethrown to the caller.
@@ -156,11 +156,11 @@ Partial Public Class dlgDataExchangeImpDs
                     If i = 0 Then
                         ' GetChanges returns a copy holding only the rows in the given state, or
                         ' Nothing when there are none. Writing the copy leaves the row states in
-                        ' _objDs unchanged, so the data set still shows these rows as added or
+                        ' _objDsDst unchanged, so the data set still shows these rows as added or
                         ' modified after the import.
-                        dt = _objDs.Tables(strTable).GetChanges(DataRowState.Added)
+                        dt = _objDsDst.Tables(strTable).GetChanges(DataRowState.Added)
                     Else
-                        dt = _objDs.Tables(strTable).GetChanges(DataRowState.Modified)
+                        dt = _objDsDst.Tables(strTable).GetChanges(DataRowState.Modified)
                     End If
 
                     ' Tables with no rows in the state of this pass are skipped, including their

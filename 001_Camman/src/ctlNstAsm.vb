@@ -671,7 +671,7 @@ Public Class ctlNstAsm
             If CharacterCasingCount = 0 Then Exit Sub
 
             Dim strColName As String = clsNst.GetLayColName(e.Cell.Column.Key)
-            Dim drLayCol As DataRow = DsLayCols.Tables("LayCol").Rows.Find(strColName)
+            Dim drLayCol As DataRow = clsGlobal.DsLayCols.Tables("LayCol").Rows.Find(strColName)
             If IsNothing(drLayCol) Then Exit Sub
 
             Dim csCasing As CharacterCasing = CInt(drLayCol("CharacterCasing"))

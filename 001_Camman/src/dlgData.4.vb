@@ -43,7 +43,7 @@ Partial Public Class dlgData
       End If
 
 
-      If DsLayCols.Tables("LayCol").Rows.Contains(ugCol.Key) AndAlso
+      If clsGlobal.DsLayCols.Tables("LayCol").Rows.Contains(ugCol.Key) AndAlso
               (ugCol.Style = ColumnStyle.DropDown Or ugCol.Style = ColumnStyle.DropDownList Or ugCol.Style = ColumnStyle.DropDownValidate) Then
 
         ' -1 means no data type. Only the five keys below read it from the active row, so the
@@ -166,8 +166,8 @@ Partial Public Class dlgData
           dbCmd.CommandText = strSqlSelect
           dbCmd.Connection = dbCnn
 
-        ElseIf DsLayCols.Tables("LayCol").Rows.Contains(ugCol.Key) Then
-          Dim drCol As DataRow = DsLayCols.Tables("LayCol").Rows.Find(ugCol.Key)
+        ElseIf clsGlobal.DsLayCols.Tables("LayCol").Rows.Contains(ugCol.Key) Then
+          Dim drCol As DataRow = clsGlobal.DsLayCols.Tables("LayCol").Rows.Find(ugCol.Key)
           ' strDisplayMember takes the ValueMember field; this is the column tested for null
           ' further down.
           Dim intStyleEdit As Integer = drCol("StyleEdit")
@@ -405,7 +405,7 @@ Partial Public Class dlgData
   Private Function ColsIsRequired(ByVal strColumnName As String, ByVal intDataType As enumCamDataType) As Boolean
     ' Each type reads a LayCol column named Required plus the enum name, e.g. RequiredSheetMetal;
     ' -1 ORs all six. A column missing from LayCol is never required.
-    Dim drCol As DataRow = DsLayCols.Tables("LayCol").Rows.Find(strColumnName)
+    Dim drCol As DataRow = clsGlobal.DsLayCols.Tables("LayCol").Rows.Find(strColumnName)
     If drCol IsNot Nothing Then
       If intDataType = -1 Then
         Return drCol("Required" & enumCamDataType.Wire.ToString) Or
@@ -426,7 +426,7 @@ Partial Public Class dlgData
   ''' A column missing from LayCol is not sorted alphanumerically.
   ''' </summary>
   Private Function ColsIsSortAlphaNumeric(ByVal strColumnName As String) As Boolean
-    Dim drCol As DataRow = DsLayCols.Tables("LayCol").Rows.Find(strColumnName)
+    Dim drCol As DataRow = clsGlobal.DsLayCols.Tables("LayCol").Rows.Find(strColumnName)
     If drCol IsNot Nothing Then
       Return drCol("SortAlphaNumeric")
     Else

@@ -136,7 +136,7 @@ Partial Public Class dlgDataExchangeImpDs
           .Dock = DockStyle.Fill
           .Text = ""
           'Columns
-          .DataSource = _objDs.Tables(enumTable.Customer.ToString)
+          .DataSource = _objDsDst.Tables(enumTable.Customer.ToString)
 
           .DisplayLayout.LoadFromXml(strXmlFn)
           ' A stored height of 0 or less keeps the height from the layout file.
@@ -189,7 +189,7 @@ Partial Public Class dlgDataExchangeImpDs
         .DisplayLayout.MaxColScrollRegions = 1
         .DisplayLayout.MaxRowScrollRegions = 1
         'Columns
-        .DataSource = _objDs.Tables(enumTable.Customer.ToString)
+        .DataSource = _objDsDst.Tables(enumTable.Customer.ToString)
         MelneNor.UGrid.UseFixedHeaders(UltraGrid1)
       End With
     Catch ex As Exception
@@ -198,7 +198,7 @@ Partial Public Class dlgDataExchangeImpDs
   End Sub
 
   ''' <summary>
-  ''' Only columns that exist in band 0 are adjusted. Captions go to the first table of _objDs, and
+  ''' Only columns that exist in band 0 are adjusted. Captions go to the first table of _objDsDst, and
   ''' the stored numeric codes are cast directly to the grid enums.
   ''' </summary>
   Private Sub UltraGridColInit(ByRef ugGrid As Infragistics.Win.UltraWinGrid.UltraGrid)
@@ -207,7 +207,7 @@ Partial Public Class dlgDataExchangeImpDs
         If (ugGrid.DisplayLayout.Bands(0).Columns.Exists(CStr(datar("Key")))) Then
           Dim ugCol As Infragistics.Win.UltraWinGrid.UltraGridColumn
           ugCol = ugGrid.DisplayLayout.Bands(0).Columns(datar("Key"))
-          _objDs.Tables(0).Columns(ugCol.Key).Caption = CStr(datar("Caption"))
+          _objDsDst.Tables(0).Columns(ugCol.Key).Caption = CStr(datar("Caption"))
           ugCol.CellActivation = CType(CShort(datar("ActivationEdit")), Infragistics.Win.UltraWinGrid.Activation)
           ugCol.Style = CType(CShort(datar("StyleEdit")), Infragistics.Win.UltraWinGrid.ColumnStyle)
           If ugCol.DataType Is GetType(System.String) Then
@@ -299,7 +299,7 @@ Partial Public Class dlgDataExchangeImpDs
                                         ' failed write stops the import before anything is
                                         ' changed.
                                         If (bImpDbSaveToXml) Then
-                                          _objDs.WriteXml(strSavePath)
+                                          _objDsDst.WriteXml(strSavePath)
                                         End If
 
                                         Dim dbCnnDst As DbConnection = Nothing

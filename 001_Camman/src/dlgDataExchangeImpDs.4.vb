@@ -207,7 +207,7 @@ Partial Public Class dlgDataExchangeImpDs
 
         Dim alTablename As New List(Of String)
         ' The stored layout is keyed to the NcData table name.
-        alTablename.Add(_objDs.Tables("NcData").TableName)
+        alTablename.Add(_objDsDst.Tables("NcData").TableName)
         Return MelneNor.UGrid.DefaultLayoutLoad(_UgFilenameT, clsGlobal.StU, clsGlobal.LayoutSave, clsGlobal.StL, UltraGrid1, _UgKeyT, alTablename, showDlg)
     End Function
 
@@ -217,7 +217,7 @@ Partial Public Class dlgDataExchangeImpDs
         Try
 
             alTablename = New List(Of String)
-            alTablename.Add(_objDs.Tables("NcData").TableName)
+            alTablename.Add(_objDsDst.Tables("NcData").TableName)
             MelneNor.UGrid.DefaultLayoutSave(_UgFilenameT, clsGlobal.StU, clsGlobal.LayoutSave, clsGlobal.StL, UltraGrid1, _UgKeyT, alTablename)
 
         Catch ex As Exception

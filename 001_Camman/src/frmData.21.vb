@@ -499,7 +499,7 @@ Partial Public Class frmData
                 ' This covers a reused process and the case where PepsMacroSheetOpenKbf is off.
                 If objCamData.NcDataType = enumCamDataType.gs4 And Not bolPepsMacroKbf And strPepsMacro.Length > 0 Then
 
-                    WinApi.PostMessage(hwndProcess, strPepsMacro, WinApiPostMessageSleep, WinApiPostMessageDoEvents)
+                    WinApi.PostMessage(hwndProcess, strPepsMacro, clsGlobal.WinApiPostMessageSleep, clsGlobal.WinApiPostMessageDoEvents)
 
                 End If
 
@@ -512,7 +512,7 @@ Partial Public Class frmData
                         For Each strCadFiles As String In lstCadFiles
                             WinApi.PostMessage(hwndProcess,
                                                String.Format(strPepsMacroImport, strCadFiles),
-                                               WinApiPostMessageSleep, WinApiPostMessageDoEvents)
+                                               clsGlobal.WinApiPostMessageSleep, clsGlobal.WinApiPostMessageDoEvents)
 
                         Next
 
@@ -522,7 +522,7 @@ Partial Public Class frmData
                             pepsCamCadMode <> enumPepsCamCadMode.CamCadLog AndAlso
                             strFilenameCadImported.Length > 0 Then
 
-                            WinApi.PostMessage(hwndProcess, strPepsMacroImport, WinApiPostMessageSleep, WinApiPostMessageDoEvents)
+                            WinApi.PostMessage(hwndProcess, strPepsMacroImport, clsGlobal.WinApiPostMessageSleep, clsGlobal.WinApiPostMessageDoEvents)
 
                         End If
 
@@ -670,7 +670,7 @@ Partial Public Class frmData
                         For Each strCadFiles As String In lstCadFiles
                             WinApi.PostMessage(hwndProcess,
                                                String.Format(strPepsMacroImport, strCadFiles),
-                                               WinApiPostMessageSleep, WinApiPostMessageDoEvents)
+                                               clsGlobal.WinApiPostMessageSleep, clsGlobal.WinApiPostMessageDoEvents)
                         Next
 
                     End If

@@ -200,7 +200,7 @@ Partial Public Class frmData
           ' An empty target file gives an empty directory, and then no folder is created.
           If strFullFile3.Length > 0 Then
             EvteVik.EvteVik.FileDirectoryCreate(strFullFile3)
-            strDir = Path.GetDirectoryName(strFullFile3)
+            strDir = IO.Path.GetDirectoryName(strFullFile3)
           End If
           strArguments = Replace(strArguments, "$(FullFileDir)", strDir, , , CompareMethod.Text)
         End If

@@ -1,9 +1,11 @@
 Imports System.Text.RegularExpressions
 
 ''' <summary>
-''' Small helpers shared by the programs and plug-ins.
+''' Small helpers shared by the programs and plug-ins. A namespace, so that under Imports MelneNor
+''' and Imports System.Data a file's Common.DbConnection still finds System.Data.Common.
 ''' </summary>
-Public Module Common
+Namespace Common
+Public Module CommonModule
 
     ''' <summary>
     ''' Both Nothing and DBNull give the default.
@@ -54,3 +56,4 @@ Public Module Common
     End Function
 
 End Module
+End Namespace

@@ -70,7 +70,12 @@ namespace Infragistics.Win.UltraWinGrid
     }
     public class AfterRowFilterChangedEventArgs : EventArgs
     {
-        public AfterRowFilterChangedEventArgs(RowsCollection rows, ColumnFilter newColumnFilter) { Rows = rows; NewColumnFilter = newColumnFilter; }
+        public AfterRowFilterChangedEventArgs(UltraGridColumn column, ColumnFilter newColumnFilter)
+        {
+            Column = column; NewColumnFilter = newColumnFilter;
+            Rows = column?.Band.Layout.Grid?.Rows;
+        }
+        public UltraGridColumn Column { get; }
         public RowsCollection Rows { get; }
         public ColumnFilter NewColumnFilter { get; }
     }

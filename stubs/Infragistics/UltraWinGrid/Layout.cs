@@ -214,6 +214,8 @@ namespace Infragistics.Win.UltraWinGrid
         public ScrollBarLook ScrollBarLook { get; } = new ScrollBarLook();
         public RowsCollection Rows { get { return Grid != null ? Grid.Rows : new RowsCollection(null, null, () => new List<UltraGridRow>()); } }
         public ControlUIElementBase UIElement { get { return Grid?.MainUIElement; } }
+        public UltraGridRow ActiveRow { get { return Grid?.ActiveRow; } set { if (Grid != null) Grid.ActiveRow = value; } }
+        public UltraGridCell ActiveCell { get { return Grid?.ActiveCell; } set { if (Grid != null) Grid.ActiveCell = value; } }
 
         public ViewStyleBand ViewStyleBand { get; set; }
         public ViewStyle ViewStyle { get { return _viewStyle; } set { _viewStyle = value; } }

@@ -270,6 +270,9 @@ namespace Infragistics.Win.UltraWinGrid
         public int SelLength { get { return EditorResolved.SelectionLength; } set { EditorResolved.SelectionLength = value; } }
         public void SelectAll() { EditorResolved.EditingTextBox?.SelectAll(); }
         public void CancelUpdate() { Row.Grid?.CancelCellUpdate(this); }
+        /// <summary>The cell's element when it is on screen, else Nothing.</summary>
+        public UIElement GetUIElement(RowScrollRegion rowScrollRegion, ColScrollRegion colScrollRegion) { return Row.Grid?.CellElementOnScreen(this); }
+        public UIElement GetUIElement() { return Row.Grid?.CellElementOnScreen(this); }
 
         public Appearance Appearance
         {

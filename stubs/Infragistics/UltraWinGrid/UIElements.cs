@@ -16,7 +16,7 @@ namespace Infragistics.Win.UltraWinGrid
     public class CellUIElement : UIElement { public UltraGridCell Cell { get { return (UltraGridCell)GetContext(typeof(UltraGridCell)); } } }
     public class HeaderUIElement : UIElement { public HeaderBase Header { get { return (HeaderBase)GetContext(typeof(HeaderBase)); } } }
     public class ExpansionIndicatorUIElement : UIElement { public UltraGridRow Row { get { return (UltraGridRow)GetContext(typeof(UltraGridRow)); } } }
-    public class FilterClearButtonUIElement : UIElement { }
+    public class FilterClearButtonUIElement : UIElement { public UltraGridColumn Column { get { return (UltraGridColumn)GetContext(typeof(UltraGridColumn)); } } }
     public class DataErrorIconUIElement : UIElement { }
 
     /// <summary>The header of a column (the stand-in's ColumnHeader derives from nothing else).</summary>

@@ -49,6 +49,10 @@ namespace Infragistics.Win.UltraWinGrid
             Layouts = new LayoutsCollection();
             if (ShowsData) Controls.Add(Dgv);
             Size = new Size(200, 150);
+            Dgv.RowsAdded += (s, e) => InvalidateRows();
+            Dgv.RowsRemoved += (s, e) => InvalidateRows();
+            Dgv.Sorted += (s, e) => InvalidateRows();
+            Dgv.DataBindingComplete += (s, e) => InvalidateRows();
         }
 
         /// <summary>UltraGrid shows its rows; a drop-down only lends its list to cells.</summary>
@@ -288,6 +292,7 @@ namespace Infragistics.Win.UltraWinGrid
             try
             {
                 UnhookList();
+                InvalidateRows();
                 _rowCache.Clear(); _dirtyRows.Clear(); _originalValues.Clear();
                 _childActiveRow = null;
                 Dgv.DataSource = null;
@@ -394,6 +399,7 @@ namespace Infragistics.Win.UltraWinGrid
 
         private void OnListChanged(object sender, ListChangedEventArgs e)
         {
+            InvalidateRows();
             if (_building) return;
             switch (e.ListChangedType)
             {
@@ -444,17 +450,22 @@ namespace Infragistics.Win.UltraWinGrid
             return row;
         }
 
+        private List<UltraGridRow> _topRows;
+        private void InvalidateRows() { _topRows = null; }
+
         internal List<UltraGridRow> TopRows()
         {
             List<UltraGridRow> rows = new List<UltraGridRow>();
             if (Band0 == null) return rows;
             if (ShowsData && Dgv.DataSource != null)
             {
+                if (_topRows != null && _topRows.Count == Dgv.Rows.Count - (Dgv.AllowUserToAddRows ? 1 : 0)) return _topRows;
                 for (int i = 0; i < Dgv.Rows.Count; i++)
                 {
                     DataGridViewRow r = Dgv.Rows[i];
                     if (!r.IsNewRow) rows.Add(Wrap(r));
                 }
+                _topRows = rows;
                 return rows;
             }
             IList list = _dataSource == null ? null : ListBindingHelper.GetList(_dataSource, _dataMember) as IList;
@@ -1072,6 +1083,14 @@ namespace Infragistics.Win.UltraWinGrid
             for (int i = first; i < Dgv.Rows.Count && rows.Count < n; i++)
                 if (Dgv.Rows[i].Visible && !Dgv.Rows[i].IsNewRow) rows.Add(Wrap(Dgv.Rows[i]));
             return rows;
+        }
+
+        internal UIElement CellElementOnScreen(UltraGridCell cell)
+        {
+            DataGridViewColumn dc = cell.Row.DgvRow != null && cell.Row.DgvRow.Index >= 0 ? DgvColumnOf(cell.Column) : null;
+            if (dc == null) return null;
+            Rectangle r = Dgv.GetCellDisplayRectangle(dc.Index, cell.Row.DgvRow.Index, false);
+            return r.Width > 0 && r.Height > 0 ? GridElements.ForCell(cell, r) : null;
         }
 
         internal ControlUIElementBase MainUIElement { get { return _uiElement ?? (_uiElement = new GridUIElement(this)); } }

@@ -52,6 +52,7 @@ namespace Infragistics.Win
         }
         public bool ExitEditMode(bool forceExit, bool applyChanges) { return ExitEditModeAction == null || ExitEditModeAction(); }
         public bool ExitEditMode() { return ExitEditMode(false, true); }
+        public bool ExitEditMode(bool forceExit) { return ExitEditMode(forceExit, true); }
         public void GetEditStatus(ref EmbeddableUIElementBase element, ref bool editable)
         {
             editable = IsInEditMode && !(EditingTextBox?.ReadOnly ?? false);

@@ -101,7 +101,7 @@ Public Class MelneNorTests
     ''' Closes the layout name dialog of DefaultLayoutSave with OK, keeping the proposed name.
     ''' </summary>
     Private Shared Sub AcceptDlgUg(sender As Object, e As EventArgs)
-        For Each frm As Form In Application.OpenForms
+        For Each frm As Form In Application.OpenForms.Cast(Of Form)().ToList()
             If TypeOf frm Is dlgUg Then frm.DialogResult = DialogResult.OK
         Next
     End Sub
@@ -124,12 +124,11 @@ Public Class MelneNorTests
             band.Columns("C").Header.VisiblePosition = 0
             ug.DisplayLayout.Override.RowAppearance.ForeColor = Color.Red
 
-            AddHandler Application.Idle, AddressOf AcceptDlgUg
-            Try
+            Using tmr As New Timer With {.Interval = 100}
+                AddHandler tmr.Tick, AddressOf AcceptDlgUg
+                tmr.Start()
                 UGrid.DefaultLayoutSave(fileName, st, True, st, ug, "Std", bands)
-            Finally
-                RemoveHandler Application.Idle, AddressOf AcceptDlgUg
-            End Try
+            End Using
 
             band.Columns("A").Width = 40
             band.Columns("A").Header.VisiblePosition = 0
@@ -140,6 +139,7 @@ Public Class MelneNorTests
             Assert.Equal(0, band.Columns("C").Header.VisiblePosition)
             Assert.Equal(Color.Red.ToArgb, ug.DisplayLayout.Override.RowAppearance.ForeColor.ToArgb)
         End Using
+        IO.File.Delete(EvteVik.EvteVik.GetFileUg(fileName))
     End Sub
 
 End Class
