@@ -127,14 +127,14 @@ Public Class ClsDataExchange
         End Set
     End Property
 
-    Public Property intExpMode As IClsDataExchange.enumExpMode = IClsDataExchange.enumExpMode.CopyOnly Implements IClsDataExchange.intExpMode
-    Public Property intExpDirMode As IClsDataExchange.enumExpDirMode = IClsDataExchange.enumExpDirMode.Define Implements IClsDataExchange.intExpDirMode
-    Public Property intExpRowModeD As IClsDataExchange.enumExpRowModeD = IClsDataExchange.enumExpRowModeD.InsertOrUpdate Implements IClsDataExchange.intExpRowModeD
+    Public Property intExpMode As IClsDataExchange.enumExpMode = IClsDataExchange.enumExpMode.DataCopyFilesCopy Implements IClsDataExchange.intExpMode
+    Public Property intExpDirMode As IClsDataExchange.enumExpDirMode = IClsDataExchange.enumExpDirMode.SelDir Implements IClsDataExchange.intExpDirMode
+    Public Property intExpRowModeD As IClsDataExchange.enumExpRowModeD = IClsDataExchange.enumExpRowModeD.AddUpdate Implements IClsDataExchange.intExpRowModeD
     ''' <summary>
     ''' Defaults to Ignore, so destination machines are created only when the caller sets a mode
     ''' with the Insert bit. Records for unknown machines are otherwise skipped with a log entry.
     ''' </summary>
-    Public Property intExpRowModeM As IClsDataExchange.enumExpRowModeD = IClsDataExchange.enumExpRowModeD.Ignore Implements IClsDataExchange.intExpRowModeM
+    Public Property intExpRowModeM As IClsDataExchange.enumExpRowModeD = IClsDataExchange.enumExpRowModeM.Ignore Implements IClsDataExchange.intExpRowModeM
     ''' <summary>
     ''' Every record method resets bolDrSrcUpd; the methods that can delete also reset the other
     ''' two. Together they report what the last call did at the source: row updated, row deleted or
@@ -150,15 +150,15 @@ Public Class ClsDataExchange
     ''' date stamps in ExportFilesToDirNc and ExportSelFilesToDirNc check this flag.
     ''' </summary>
     Private _bolIsDbReadOnlySrc As Boolean = True
-    Public Property intFileRenameMode As JalleLia.enumCamFileRenameMode = JalleLia.enumCamFileRenameMode.Standard Implements IClsDataExchange.intFileRenameMode
-    Public Property intFileRenameModeDat As JalleLia.enumCamFileRenameMode = JalleLia.enumCamFileRenameMode.Standard Implements IClsDataExchange.intFileRenameModeDat
+    Public Property intFileRenameMode As JalleLia.enumCamFileRenameMode = JalleLia.enumCamFileRenameMode.RenameIgnore Implements IClsDataExchange.intFileRenameMode
+    Public Property intFileRenameModeDat As JalleLia.enumCamFileRenameMode = JalleLia.enumCamFileRenameMode.RenameIgnore Implements IClsDataExchange.intFileRenameModeDat
     Private _bolFileCopyJob As Boolean = True
     Private _bolFileCopyNc As Boolean = True
-    Public Property intDatStructurMode As JalleLia.enumCamDatStructurMode = JalleLia.enumCamDatStructurMode.SubDirectory Implements IClsDataExchange.intDatStructurMode
+    Public Property intDatStructurMode As JalleLia.enumCamDatStructurMode = JalleLia.enumCamDatStructurMode.DatNc Implements IClsDataExchange.intDatStructurMode
     Public Property strSrcDataComment As String Implements IClsDataExchange.strSrcDataComment
     Public Property strExpDsNcDataSchema As String Implements IClsDataExchange.strExpDsNcDataSchema
     Public Property intPrimaryKeyMode As Integer Implements IClsDataExchange.intPrimaryKeyMode
-    Public Property intDirDefaultMode As IClsDataExchange.enumExpDirDefaultMode = IClsDataExchange.enumExpDirDefaultMode.Standard Implements IClsDataExchange.intDirDefaultMode
+    Public Property intDirDefaultMode As IClsDataExchange.enumExpDirDefaultMode = IClsDataExchange.enumExpDirDefaultMode.DirDefT Implements IClsDataExchange.intDirDefaultMode
     ''' <summary>
     ''' Used only for its column lists, so every SELECT and schema probe reads the columns the typed
     ''' dataset defines.
@@ -208,7 +208,7 @@ Public Class ClsDataExchange
             _dbCmdSrcL2Sel = CreateCmd(_DbDcSrc, _DbCnnSrc, _DtSrcL2Shm, "SELECT WSID, USERID, DATEID FROM FILELOCKTASKID WHERE PATH=@PATH AND Not(WSID=@WSID AND USERID=@USERID)", "PATH", "WSID", "USERID")
 
             ' The nesting commands exist only when bolNstRelDel is True at the time of this call.
-            ' The export methods run them whenever the mode is not CopyOnly and the
+            ' The export methods run them whenever the mode is not DataCopyFilesCopy and the
             ' NstRecordDeleteMode setting is NstOn, so both settings must agree before this is
             ' called.
             If _bolNstRelDel Then
@@ -876,7 +876,7 @@ Public Class ClsDataExchange
                 ' The DNC date is stamped only if at least one selected file has an NC export
                 ' extension. Copying only other files leaves DNCDATE untouched.
                 bolExit = (CamFiles.GetdicFileLikeFromDic(dicFiles, strExportFileExts).Count <> 0)
-                Dim lst As List(Of List(Of String)) = objCamFiles.GetCamFilesCopyToDir(dicFiles, objCamData.DirNcExport, JalleLia.enumCamDatStructurMode.Directory)
+                Dim lst As List(Of List(Of String)) = objCamFiles.GetCamFilesCopyToDir(dicFiles, objCamData.DirNcExport, JalleLia.enumCamDatStructurMode.DirDatNc)
                 Dim lstFilesOverWrite As New List(Of String)
                 Dim status As enumCamIoStatus = EvteVik.EvteVik.FilesCopy(lst, _overWriteIterate, _overWrite, _errIterate, _errIgnore, lstFilesOverWrite, Nothing)
                 bolErr = lstFilesOverWrite.Count <> 0
@@ -953,15 +953,15 @@ Public Class ClsDataExchange
             objCamData = Nothing
 
             ' A part, order or program that nesting records still reference is listed in the log,
-            ' one tab-indented referencing name per row. A reference stops only ExpOnly and
-            ' ExpDel; other modes that are not CopyOnly only log it. CopyOnly skips the whole
+            ' one tab-indented referencing name per row. A reference stops only DataCopyFilesMove and
+            ' DataMoveFilesMove; other modes that are not DataCopyFilesCopy only log it. DataCopyFilesCopy skips the whole
             ' check.
-            If _intExpMode <> IClsDataExchange.enumExpMode.CopyOnly And _intNstRecordDeleteMode = clsPGAllUsersSettings.enumNstMode.NstOn Then
+            If _intExpMode <> IClsDataExchange.enumExpMode.DataCopyFilesCopy And _intNstRecordDeleteMode = clsPGAllUsersSettings.enumNstMode.NstOn Then
                 ' An assembly (ZusammenBau) is searched for in NESTASM, NESTORD and NESTPRGPRT by
                 ' the part-file columns. Auftrag checks NESTORD.ORDASMFILENAME and
                 ' NESTPRGPRT.PRGASMFILENAME. Programm checks NESTPRGPRT.PRGORDFILENAME. Other
                 ' types are not checked.
-                If CamDataType = enumCamDataType.ZusammenBau Then
+                If CamDataType = enumCamDataType.Asm Then
                     SetCmdParaValue(_dbCmdSrcNstPrtAsmCnt, "ASMPRTFILENAME", strFilename)
                     Dim intTmpCount As Integer = CInt(_dbCmdSrcNstPrtAsmCnt.ExecuteScalar)
                     ' The count runs first so no reader is opened when nothing refers to the
@@ -972,7 +972,7 @@ Public Class ClsDataExchange
                         SetCmdParaValue(_dbCmdSrcNstPrtAsmSel, "ASMPRTFILENAME", strFilename)
                         Dim dbDr As DbDataReader = _dbCmdSrcNstPrtAsmSel.ExecuteReader
                         While dbDr.Read
-                            If _intExpMode = IClsDataExchange.enumExpMode.ExpOnly Or _intExpMode = IClsDataExchange.enumExpMode.ExpDel Then bolErr = True
+                            If _intExpMode = IClsDataExchange.enumExpMode.DataCopyFilesMove Or _intExpMode = IClsDataExchange.enumExpMode.DataMoveFilesMove Then bolErr = True
                             _dtLog.Add(strFilename, vbTab & dbDr.GetString(0))
                         End While
                         dbDr.Close()
@@ -985,7 +985,7 @@ Public Class ClsDataExchange
                         SetCmdParaValue(_dbCmdSrcNstPrtOrdSel, "ORDPRTFILENAME", strFilename)
                         Dim dbDr As DbDataReader = _dbCmdSrcNstPrtOrdSel.ExecuteReader
                         While dbDr.Read
-                            If _intExpMode = IClsDataExchange.enumExpMode.ExpOnly Or _intExpMode = IClsDataExchange.enumExpMode.ExpDel Then bolErr = True
+                            If _intExpMode = IClsDataExchange.enumExpMode.DataCopyFilesMove Or _intExpMode = IClsDataExchange.enumExpMode.DataMoveFilesMove Then bolErr = True
                             _dtLog.Add(strFilename, vbTab & dbDr.GetString(0))
                         End While
                         dbDr.Close()
@@ -998,13 +998,13 @@ Public Class ClsDataExchange
                         SetCmdParaValue(_dbCmdSrcNstPrtPrgSel, "PRGPRTFILENAME", strFilename)
                         Dim dbDr As DbDataReader = _dbCmdSrcNstPrtPrgSel.ExecuteReader
                         While dbDr.Read
-                            If _intExpMode = IClsDataExchange.enumExpMode.ExpOnly Or _intExpMode = IClsDataExchange.enumExpMode.ExpDel Then bolErr = True
+                            If _intExpMode = IClsDataExchange.enumExpMode.DataCopyFilesMove Or _intExpMode = IClsDataExchange.enumExpMode.DataMoveFilesMove Then bolErr = True
                             _dtLog.Add(strFilename, vbTab & dbDr.GetString(0))
                         End While
                         dbDr.Close()
                     End If
 
-                ElseIf CamDataType = enumCamDataType.Auftrag Then
+                ElseIf CamDataType = enumCamDataType.Ord Then
                     SetCmdParaValue(_dbCmdSrcNstAsmOrdCnt, "ORDASMFILENAME", strFilename)
                     Dim intTmpCount As Integer = CInt(_dbCmdSrcNstAsmOrdCnt.ExecuteScalar)
                     If intTmpCount > 0 Then
@@ -1013,7 +1013,7 @@ Public Class ClsDataExchange
                         SetCmdParaValue(_dbCmdSrcNstAsmOrdSel, "ORDASMFILENAME", strFilename)
                         Dim dbDr As DbDataReader = _dbCmdSrcNstAsmOrdSel.ExecuteReader
                         While dbDr.Read
-                            If _intExpMode = IClsDataExchange.enumExpMode.ExpOnly Or _intExpMode = IClsDataExchange.enumExpMode.ExpDel Then bolErr = True
+                            If _intExpMode = IClsDataExchange.enumExpMode.DataCopyFilesMove Or _intExpMode = IClsDataExchange.enumExpMode.DataMoveFilesMove Then bolErr = True
                             _dtLog.Add(strFilename, vbTab & dbDr.GetString(0))
                         End While
                         dbDr.Close()
@@ -1026,12 +1026,12 @@ Public Class ClsDataExchange
                         SetCmdParaValue(_dbCmdSrcNstAsmPrgSel, "PRGASMFILENAME", strFilename)
                         Dim dbDr As DbDataReader = _dbCmdSrcNstAsmPrgSel.ExecuteReader
                         While dbDr.Read
-                            If _intExpMode = IClsDataExchange.enumExpMode.ExpOnly Or _intExpMode = IClsDataExchange.enumExpMode.ExpDel Then bolErr = True
+                            If _intExpMode = IClsDataExchange.enumExpMode.DataCopyFilesMove Or _intExpMode = IClsDataExchange.enumExpMode.DataMoveFilesMove Then bolErr = True
                             _dtLog.Add(strFilename, vbTab & dbDr.GetString(0))
                         End While
                         dbDr.Close()
                     End If
-                ElseIf CamDataType = enumCamDataType.Programm Then
+                ElseIf CamDataType = enumCamDataType.Prg Then
                     SetCmdParaValue(_dbCmdSrcNstOrdPrgCnt, "PRGORDFILENAME", strFilename)
                     Dim intTmpCount As Integer = CInt(_dbCmdSrcNstOrdPrgCnt.ExecuteScalar)
                     If intTmpCount > 0 Then
@@ -1040,7 +1040,7 @@ Public Class ClsDataExchange
                         SetCmdParaValue(_dbCmdSrcNstOrdPrgSel, "PRGORDFILENAME", strFilename)
                         Dim dbDr As DbDataReader = _dbCmdSrcNstOrdPrgSel.ExecuteReader
                         While dbDr.Read
-                            If _intExpMode = IClsDataExchange.enumExpMode.ExpOnly Or _intExpMode = IClsDataExchange.enumExpMode.ExpDel Then bolErr = True
+                            If _intExpMode = IClsDataExchange.enumExpMode.DataCopyFilesMove Or _intExpMode = IClsDataExchange.enumExpMode.DataMoveFilesMove Then bolErr = True
                             _dtLog.Add(strFilename, vbTab & dbDr.GetString(0))
                         End While
                         dbDr.Close()
@@ -1069,7 +1069,7 @@ Public Class ClsDataExchange
             ' Check if D was already INSERTED sometime in this Method before - just return true 
             SetCmdParaValue(_dbCmdDstDCnt, "Filename", strFilename)
             Dim intCountD As Integer = CInt(_dbCmdDstDCnt.ExecuteScalar)
-            If intCountD = 1 And _intExpRowModeD = IClsDataExchange.enumExpRowModeD.Insert Then
+            If intCountD = 1 And _intExpRowModeD = IClsDataExchange.enumExpRowModeD.Add Then
                 _dtLog.Add(strFilename, clsGlobal.Rm.GetString("Msg_ExportToDbFilenameIsIgnore", "Dateiname: '{0}' wird ignoriert!", New Object() {strFilename}))
                 Return True
             End If
@@ -1082,7 +1082,7 @@ Public Class ClsDataExchange
             ' $(Filename) placeholder text as written. They reach the destination only when the
             ' machine row is inserted here.
             Dim aryDir(2) As String
-            If _intDirDefaultMode = IClsDataExchange.enumExpDirDefaultMode.MachineFirst Then
+            If _intDirDefaultMode = IClsDataExchange.enumExpDirDefaultMode.DirDefM Then
                 aryDir(0) = EvteVik.EvteVik.PathCombine(_strDstDir, "$(Machine)\Job")
                 aryDir(1) = EvteVik.EvteVik.PathCombine(_strDstDir, "$(Machine)\Nc")
                 aryDir(2) = EvteVik.EvteVik.PathCombine(_strDstDir, "$(Machine)\Opt")
@@ -1097,7 +1097,7 @@ Public Class ClsDataExchange
             ' The machine is inserted only if it is missing and intExpRowModeM carries the Insert
             ' bit. A name already in _lstDstM, compared without case, is not inserted again by
             ' this instance.
-            If intCountM = 0 And (_intExpRowModeM And IClsDataExchange.enumExpRowModeD.Insert) = IClsDataExchange.enumExpRowModeD.Insert Then
+            If intCountM = 0 And (_intExpRowModeM And IClsDataExchange.enumExpRowModeD.Add) = IClsDataExchange.enumExpRowModeD.Add Then
                 If _lstDstM.Contains(strSrcM, StringComparer.CurrentCultureIgnoreCase) = False Then
                     ' Every column is filled from the source row first, then the three directory
                     ' columns are overridden. Each write below commits in its own transaction, so
@@ -1125,7 +1125,7 @@ Public Class ClsDataExchange
             End If
             ' A mode carrying both the Insert and Update bits inserts a missing row and updates an
             ' existing one. The rows-affected result replaces intCountD.
-            If intCountD = 0 And (_intExpRowModeD And IClsDataExchange.enumExpRowModeD.Insert) = IClsDataExchange.enumExpRowModeD.Insert Then
+            If intCountD = 0 And (_intExpRowModeD And IClsDataExchange.enumExpRowModeD.Add) = IClsDataExchange.enumExpRowModeD.Add Then
                 SetCmdParaValues(_dbCmdDstDIns, dtSrcD.Rows(0))
                 _dbCmdDstDIns.Transaction = _DbCnnDst.BeginTransaction
                 Try
@@ -1177,11 +1177,11 @@ Public Class ClsDataExchange
                     bolErr = lstFilesOverWrite.Count <> 0
                     If bolErr Then _dtLog.Add(camDataSrc.Filename, String.Join(vbCrLf, lstFilesOverWrite.ToArray))
                     ' Source files are deleted only after a fully successful copy, and only in
-                    ' ExpOnly or ExpDel. Zip entries are left out of the delete list. The folders
+                    ' DataCopyFilesMove or DataMoveFilesMove. Zip entries are left out of the delete list. The folders
                     ' in lstDirDel are removed only when every file delete succeeded.
                     If status = enumCamIoStatus.Cancel Then
                         _cancelAll = True
-                    ElseIf status = enumCamIoStatus.Successful AndAlso (_intExpMode = IClsDataExchange.enumExpMode.ExpOnly Or _intExpMode = IClsDataExchange.enumExpMode.ExpDel) Then
+                    ElseIf status = enumCamIoStatus.Successful AndAlso (_intExpMode = IClsDataExchange.enumExpMode.DataCopyFilesMove Or _intExpMode = IClsDataExchange.enumExpMode.DataMoveFilesMove) Then
                         ' Delete files
                         Dim lstFiles As List(Of String) = camFilesSrc.GetLstFileWithoutZipEntries()
                         Dim lstFilesError As New List(Of String)
@@ -1205,8 +1205,8 @@ Public Class ClsDataExchange
                 End If
             End If
             If Not bolErr Then
-                ' ExpOnly keeps the source row but marks it as archived.
-                If _intExpMode = IClsDataExchange.enumExpMode.ExpOnly Then
+                ' DataCopyFilesMove keeps the source row but marks it as archived.
+                If _intExpMode = IClsDataExchange.enumExpMode.DataCopyFilesMove Then
                     If Not bolErr Then
                         SetCmdParaValue(_dbCmdSrcDUpdDataArchive, "DATAARCHIVE", True)
                         SetCmdParaValue(_dbCmdSrcDUpdDataArchive, "FILENAME", strFilename)
@@ -1224,7 +1224,7 @@ Public Class ClsDataExchange
                 ' The comment is appended on a new line: an existing "A" plus strSrcDataComment
                 ' "B" gives "A", CRLF, "B". An empty existing comment is simply replaced.
                 ' strSrcDataComment must not be Nothing, because its Length is read here.
-                If (_intExpMode = IClsDataExchange.enumExpMode.CopyOnly Or _intExpMode = IClsDataExchange.enumExpMode.ExpOnly) And (_strSrcDataComment.Length > 0) Then
+                If (_intExpMode = IClsDataExchange.enumExpMode.DataCopyFilesCopy Or _intExpMode = IClsDataExchange.enumExpMode.DataCopyFilesMove) And (_strSrcDataComment.Length > 0) Then
                     ' Update DataComment
                     If Not bolErr Then
                         If strDataComment.Length = 0 Then
@@ -1245,9 +1245,9 @@ Public Class ClsDataExchange
                         End Try
                     End If
                 End If
-                If (_intExpMode = IClsDataExchange.enumExpMode.ExpDel) Then
+                If (_intExpMode = IClsDataExchange.enumExpMode.DataMoveFilesMove) Then
                     If Not bolErr Then
-                        ' ExpDel removes the source record through clsNst, using the provider
+                        ' DataMoveFilesMove removes the source record through clsNst, using the provider
                         ' factory and connection string rather than the command prepared on
                         ' _DbCnnSrc.
                         clsNst.NstPrgDelete(_DbDcSrc.Pf, _DbDcSrc.CnnStr, strFilename, CamDataType)
@@ -1337,8 +1337,8 @@ Public Class ClsDataExchange
 
             objCamData = Nothing
 
-            If _intExpMode <> IClsDataExchange.enumExpMode.CopyOnly And _intNstRecordDeleteMode = clsPGAllUsersSettings.enumNstMode.NstOn Then
-                If CamDataType = enumCamDataType.ZusammenBau Then
+            If _intExpMode <> IClsDataExchange.enumExpMode.DataCopyFilesCopy And _intNstRecordDeleteMode = clsPGAllUsersSettings.enumNstMode.NstOn Then
+                If CamDataType = enumCamDataType.Asm Then
                     SetCmdParaValue(_dbCmdSrcNstPrtAsmCnt, "ASMPRTFILENAME", strFilename)
                     Dim intTmpCount As Integer = CInt(_dbCmdSrcNstPrtAsmCnt.ExecuteScalar)
                     If intTmpCount > 0 Then
@@ -1347,7 +1347,7 @@ Public Class ClsDataExchange
                         SetCmdParaValue(_dbCmdSrcNstPrtAsmSel, "ASMPRTFILENAME", strFilename)
                         Dim dbDr As DbDataReader = _dbCmdSrcNstPrtAsmSel.ExecuteReader
                         While dbDr.Read
-                            If _intExpMode = IClsDataExchange.enumExpMode.ExpOnly Or _intExpMode = IClsDataExchange.enumExpMode.ExpDel Then bolErr = True
+                            If _intExpMode = IClsDataExchange.enumExpMode.DataCopyFilesMove Or _intExpMode = IClsDataExchange.enumExpMode.DataMoveFilesMove Then bolErr = True
                             _dtLog.Add(strFilename, vbTab & dbDr.GetString(0))
                         End While
                         dbDr.Close()
@@ -1360,7 +1360,7 @@ Public Class ClsDataExchange
                         SetCmdParaValue(_dbCmdSrcNstPrtOrdSel, "ORDPRTFILENAME", strFilename)
                         Dim dbDr As DbDataReader = _dbCmdSrcNstPrtOrdSel.ExecuteReader
                         While dbDr.Read
-                            If _intExpMode = IClsDataExchange.enumExpMode.ExpOnly Or _intExpMode = IClsDataExchange.enumExpMode.ExpDel Then bolErr = True
+                            If _intExpMode = IClsDataExchange.enumExpMode.DataCopyFilesMove Or _intExpMode = IClsDataExchange.enumExpMode.DataMoveFilesMove Then bolErr = True
                             _dtLog.Add(strFilename, vbTab & dbDr.GetString(0))
                         End While
                         dbDr.Close()
@@ -1373,13 +1373,13 @@ Public Class ClsDataExchange
                         SetCmdParaValue(_dbCmdSrcNstPrtPrgSel, "PRGPRTFILENAME", strFilename)
                         Dim dbDr As DbDataReader = _dbCmdSrcNstPrtPrgSel.ExecuteReader
                         While dbDr.Read
-                            If _intExpMode = IClsDataExchange.enumExpMode.ExpOnly Or _intExpMode = IClsDataExchange.enumExpMode.ExpDel Then bolErr = True
+                            If _intExpMode = IClsDataExchange.enumExpMode.DataCopyFilesMove Or _intExpMode = IClsDataExchange.enumExpMode.DataMoveFilesMove Then bolErr = True
                             _dtLog.Add(strFilename, vbTab & dbDr.GetString(0))
                         End While
                         dbDr.Close()
                     End If
 
-                ElseIf CamDataType = enumCamDataType.Auftrag Then
+                ElseIf CamDataType = enumCamDataType.Ord Then
                     SetCmdParaValue(_dbCmdSrcNstAsmOrdCnt, "ORDASMFILENAME", strFilename)
                     Dim intTmpCount As Integer = CInt(_dbCmdSrcNstAsmOrdCnt.ExecuteScalar)
                     If intTmpCount > 0 Then
@@ -1388,7 +1388,7 @@ Public Class ClsDataExchange
                         SetCmdParaValue(_dbCmdSrcNstAsmOrdSel, "ORDASMFILENAME", strFilename)
                         Dim dbDr As DbDataReader = _dbCmdSrcNstAsmOrdSel.ExecuteReader
                         While dbDr.Read
-                            If _intExpMode = IClsDataExchange.enumExpMode.ExpOnly Or _intExpMode = IClsDataExchange.enumExpMode.ExpDel Then bolErr = True
+                            If _intExpMode = IClsDataExchange.enumExpMode.DataCopyFilesMove Or _intExpMode = IClsDataExchange.enumExpMode.DataMoveFilesMove Then bolErr = True
                             _dtLog.Add(strFilename, vbTab & dbDr.GetString(0))
                         End While
                         dbDr.Close()
@@ -1401,12 +1401,12 @@ Public Class ClsDataExchange
                         SetCmdParaValue(_dbCmdSrcNstAsmPrgSel, "PRGASMFILENAME", strFilename)
                         Dim dbDr As DbDataReader = _dbCmdSrcNstAsmPrgSel.ExecuteReader
                         While dbDr.Read
-                            If _intExpMode = IClsDataExchange.enumExpMode.ExpOnly Or _intExpMode = IClsDataExchange.enumExpMode.ExpDel Then bolErr = True
+                            If _intExpMode = IClsDataExchange.enumExpMode.DataCopyFilesMove Or _intExpMode = IClsDataExchange.enumExpMode.DataMoveFilesMove Then bolErr = True
                             _dtLog.Add(strFilename, vbTab & dbDr.GetString(0))
                         End While
                         dbDr.Close()
                     End If
-                ElseIf CamDataType = enumCamDataType.Programm Then
+                ElseIf CamDataType = enumCamDataType.Prg Then
                     SetCmdParaValue(_dbCmdSrcNstOrdPrgCnt, "PRGORDFILENAME", strFilename)
                     Dim intTmpCount As Integer = CInt(_dbCmdSrcNstOrdPrgCnt.ExecuteScalar)
                     If intTmpCount > 0 Then
@@ -1415,7 +1415,7 @@ Public Class ClsDataExchange
                         SetCmdParaValue(_dbCmdSrcNstOrdPrgSel, "PRGORDFILENAME", strFilename)
                         Dim dbDr As DbDataReader = _dbCmdSrcNstOrdPrgSel.ExecuteReader
                         While dbDr.Read
-                            If _intExpMode = IClsDataExchange.enumExpMode.ExpOnly Or _intExpMode = IClsDataExchange.enumExpMode.ExpDel Then bolErr = True
+                            If _intExpMode = IClsDataExchange.enumExpMode.DataCopyFilesMove Or _intExpMode = IClsDataExchange.enumExpMode.DataMoveFilesMove Then bolErr = True
                             _dtLog.Add(strFilename, vbTab & dbDr.GetString(0))
                         End While
                         dbDr.Close()
@@ -1486,7 +1486,7 @@ Public Class ClsDataExchange
                     If bolErr Then _dtLog.Add(camDataSrc.Filename, String.Join(vbCrLf, lstFilesError.ToArray))
                     If Status = enumCamIoStatus.Cancel Then
                         _cancelAll = True
-                    ElseIf Status = enumCamIoStatus.Successful AndAlso (_intExpMode = IClsDataExchange.enumExpMode.ExpOnly Or _intExpMode = IClsDataExchange.enumExpMode.ExpDel) Then
+                    ElseIf Status = enumCamIoStatus.Successful AndAlso (_intExpMode = IClsDataExchange.enumExpMode.DataCopyFilesMove Or _intExpMode = IClsDataExchange.enumExpMode.DataMoveFilesMove) Then
                         ' Delete files
                         Dim lstFiles As List(Of String) = camFilesSrc.GetLstFileWithoutZipEntries()
                         Dim lstFilesError2 As New List(Of String)
@@ -1507,10 +1507,10 @@ Public Class ClsDataExchange
                     lst = Nothing
                 End If
             End If
-            ' ExpOnly does not set DATAARCHIVE in this method. Only the comment and the ExpDel
+            ' DataCopyFilesMove does not set DATAARCHIVE in this method. Only the comment and the DataMoveFilesMove
             ' delete follow the zip.
             If Not bolErr Then
-                If (_intExpMode = IClsDataExchange.enumExpMode.CopyOnly Or _intExpMode = IClsDataExchange.enumExpMode.ExpOnly) And (_strSrcDataComment.Length > 0) Then
+                If (_intExpMode = IClsDataExchange.enumExpMode.DataCopyFilesCopy Or _intExpMode = IClsDataExchange.enumExpMode.DataCopyFilesMove) And (_strSrcDataComment.Length > 0) Then
                     ' Update DataComment
                     If Not bolErr Then
                         If strDataComment.Length = 0 Then
@@ -1531,7 +1531,7 @@ Public Class ClsDataExchange
                         End Try
                     End If
                 End If
-                If (_intExpMode = IClsDataExchange.enumExpMode.ExpDel) Then
+                If (_intExpMode = IClsDataExchange.enumExpMode.DataMoveFilesMove) Then
                     If Not bolErr Then
                         clsNst.NstPrgDelete(_DbDcSrc.Pf, _DbDcSrc.CnnStr, strFilename, CamDataType)
                         _bolDrSrcDel = True
@@ -1545,8 +1545,16 @@ Public Class ClsDataExchange
         End Try
     End Function
     ''' <summary>
+    ''' Runs ExportToRecycleBin for every row selected in ug (the delete tool of frmData).
+    ''' </summary>
+    Public Sub DeleteFromDb(ByVal ug As Infragistics.Win.UltraWinGrid.UltraGrid)
+        For Each ugRow As Infragistics.Win.UltraWinGrid.UltraGridRow In ug.Selected.Rows
+            ExportToRecycleBin(CStr(ugRow.Cells("Filename").Value))
+        Next
+    End Sub
+    ''' <summary>
     ''' Deletes the record's files (not zip entries) in every mode, without copying them first. Only
-    ''' ExpDel also removes the record. Nesting references stop ExpOnly and ExpDel as in the other
+    ''' DataMoveFilesMove also removes the record. Nesting references stop DataCopyFilesMove and DataMoveFilesMove as in the other
     ''' exports.
     ''' </summary>
     Public Function ExportToRecycleBin(strFilename As String) As Boolean Implements IClsDataExchange.ExportToRecycleBin
@@ -1590,8 +1598,8 @@ Public Class ClsDataExchange
 
             objCamData = Nothing
 
-            If _intExpMode <> IClsDataExchange.enumExpMode.CopyOnly And _intNstRecordDeleteMode = clsPGAllUsersSettings.enumNstMode.NstOn Then
-                If CamDataType = enumCamDataType.ZusammenBau Then
+            If _intExpMode <> IClsDataExchange.enumExpMode.DataCopyFilesCopy And _intNstRecordDeleteMode = clsPGAllUsersSettings.enumNstMode.NstOn Then
+                If CamDataType = enumCamDataType.Asm Then
                     SetCmdParaValue(_dbCmdSrcNstPrtAsmCnt, "ASMPRTFILENAME", strFilename)
                     Dim intTmpCount As Integer = CInt(_dbCmdSrcNstPrtAsmCnt.ExecuteScalar)
                     If intTmpCount > 0 Then
@@ -1600,7 +1608,7 @@ Public Class ClsDataExchange
                         SetCmdParaValue(_dbCmdSrcNstPrtAsmSel, "ASMPRTFILENAME", strFilename)
                         Dim dbDr As DbDataReader = _dbCmdSrcNstPrtAsmSel.ExecuteReader
                         While dbDr.Read
-                            If _intExpMode = IClsDataExchange.enumExpMode.ExpOnly Or _intExpMode = IClsDataExchange.enumExpMode.ExpDel Then bolErr = True
+                            If _intExpMode = IClsDataExchange.enumExpMode.DataCopyFilesMove Or _intExpMode = IClsDataExchange.enumExpMode.DataMoveFilesMove Then bolErr = True
                             _dtLog.Add(strFilename, vbTab & dbDr.GetString(0))
                         End While
                         dbDr.Close()
@@ -1613,7 +1621,7 @@ Public Class ClsDataExchange
                         SetCmdParaValue(_dbCmdSrcNstPrtOrdSel, "ORDPRTFILENAME", strFilename)
                         Dim dbDr As DbDataReader = _dbCmdSrcNstPrtOrdSel.ExecuteReader
                         While dbDr.Read
-                            If _intExpMode = IClsDataExchange.enumExpMode.ExpOnly Or _intExpMode = IClsDataExchange.enumExpMode.ExpDel Then bolErr = True
+                            If _intExpMode = IClsDataExchange.enumExpMode.DataCopyFilesMove Or _intExpMode = IClsDataExchange.enumExpMode.DataMoveFilesMove Then bolErr = True
                             _dtLog.Add(strFilename, vbTab & dbDr.GetString(0))
                         End While
                         dbDr.Close()
@@ -1626,13 +1634,13 @@ Public Class ClsDataExchange
                         SetCmdParaValue(_dbCmdSrcNstPrtPrgSel, "PRGPRTFILENAME", strFilename)
                         Dim dbDr As DbDataReader = _dbCmdSrcNstPrtPrgSel.ExecuteReader
                         While dbDr.Read
-                            If _intExpMode = IClsDataExchange.enumExpMode.ExpOnly Or _intExpMode = IClsDataExchange.enumExpMode.ExpDel Then bolErr = True
+                            If _intExpMode = IClsDataExchange.enumExpMode.DataCopyFilesMove Or _intExpMode = IClsDataExchange.enumExpMode.DataMoveFilesMove Then bolErr = True
                             _dtLog.Add(strFilename, vbTab & dbDr.GetString(0))
                         End While
                         dbDr.Close()
                     End If
 
-                ElseIf CamDataType = enumCamDataType.Auftrag Then
+                ElseIf CamDataType = enumCamDataType.Ord Then
                     SetCmdParaValue(_dbCmdSrcNstAsmOrdCnt, "ORDASMFILENAME", strFilename)
                     Dim intTmpCount As Integer = CInt(_dbCmdSrcNstAsmOrdCnt.ExecuteScalar)
                     If intTmpCount > 0 Then
@@ -1641,7 +1649,7 @@ Public Class ClsDataExchange
                         SetCmdParaValue(_dbCmdSrcNstAsmOrdSel, "ORDASMFILENAME", strFilename)
                         Dim dbDr As DbDataReader = _dbCmdSrcNstAsmOrdSel.ExecuteReader
                         While dbDr.Read
-                            If _intExpMode = IClsDataExchange.enumExpMode.ExpOnly Or _intExpMode = IClsDataExchange.enumExpMode.ExpDel Then bolErr = True
+                            If _intExpMode = IClsDataExchange.enumExpMode.DataCopyFilesMove Or _intExpMode = IClsDataExchange.enumExpMode.DataMoveFilesMove Then bolErr = True
                             _dtLog.Add(strFilename, vbTab & dbDr.GetString(0))
                         End While
                         dbDr.Close()
@@ -1654,12 +1662,12 @@ Public Class ClsDataExchange
                         SetCmdParaValue(_dbCmdSrcNstAsmPrgSel, "PRGASMFILENAME", strFilename)
                         Dim dbDr As DbDataReader = _dbCmdSrcNstAsmPrgSel.ExecuteReader
                         While dbDr.Read
-                            If _intExpMode = IClsDataExchange.enumExpMode.ExpOnly Or _intExpMode = IClsDataExchange.enumExpMode.ExpDel Then bolErr = True
+                            If _intExpMode = IClsDataExchange.enumExpMode.DataCopyFilesMove Or _intExpMode = IClsDataExchange.enumExpMode.DataMoveFilesMove Then bolErr = True
                             _dtLog.Add(strFilename, vbTab & dbDr.GetString(0))
                         End While
                         dbDr.Close()
                     End If
-                ElseIf CamDataType = enumCamDataType.Programm Then
+                ElseIf CamDataType = enumCamDataType.Prg Then
                     SetCmdParaValue(_dbCmdSrcNstOrdPrgCnt, "PRGORDFILENAME", strFilename)
                     Dim intTmpCount As Integer = CInt(_dbCmdSrcNstOrdPrgCnt.ExecuteScalar)
                     If intTmpCount > 0 Then
@@ -1668,7 +1676,7 @@ Public Class ClsDataExchange
                         SetCmdParaValue(_dbCmdSrcNstOrdPrgSel, "PRGORDFILENAME", strFilename)
                         Dim dbDr As DbDataReader = _dbCmdSrcNstOrdPrgSel.ExecuteReader
                         While dbDr.Read
-                            If _intExpMode = IClsDataExchange.enumExpMode.ExpOnly Or _intExpMode = IClsDataExchange.enumExpMode.ExpDel Then bolErr = True
+                            If _intExpMode = IClsDataExchange.enumExpMode.DataCopyFilesMove Or _intExpMode = IClsDataExchange.enumExpMode.DataMoveFilesMove Then bolErr = True
                             _dtLog.Add(strFilename, vbTab & dbDr.GetString(0))
                         End While
                         dbDr.Close()
@@ -1696,7 +1704,7 @@ Public Class ClsDataExchange
                 camFilesSrc = Nothing
                 camDataSrc = Nothing
             End If
-            If Not bolErr AndAlso _intExpMode = IClsDataExchange.enumExpMode.ExpDel Then
+            If Not bolErr AndAlso _intExpMode = IClsDataExchange.enumExpMode.DataMoveFilesMove Then
                 clsNst.NstPrgDelete(_DbDcSrc.Pf, _DbDcSrc.CnnStr, strFilename, CamDataType)
                 _bolDrSrcDel = True
             End If
@@ -1857,7 +1865,7 @@ Public Class ClsDataExchange
             ' Check if D was already INSERTED sometime in this Method before - just return true 
             SetCmdParaValue(_dbCmdDstDCnt, "Filename", strFilename)
             Dim intCountD As Integer = CInt(_dbCmdDstDCnt.ExecuteScalar)
-            If intCountD = 1 And _intExpRowModeD = IClsDataExchange.enumExpRowModeD.Insert Then
+            If intCountD = 1 And _intExpRowModeD = IClsDataExchange.enumExpRowModeD.Add Then
                 _dtLog.Add(strFilename, clsGlobal.Rm.GetString("Msg_ExportToDbFilenameIsIgnore", "Filename:{0} is ignored!", New Object() {strFilename}))
                 Return True
             End If
@@ -1867,7 +1875,7 @@ Public Class ClsDataExchange
             End If
 
             Dim aryDir(2) As String
-            If _intDirDefaultMode = IClsDataExchange.enumExpDirDefaultMode.MachineFirst Then
+            If _intDirDefaultMode = IClsDataExchange.enumExpDirDefaultMode.DirDefM Then
                 aryDir(0) = EvteVik.EvteVik.PathCombine(_strDstDir, "$(Machine)\Job")
                 aryDir(1) = EvteVik.EvteVik.PathCombine(_strDstDir, "$(Machine)\Nc")
                 aryDir(2) = EvteVik.EvteVik.PathCombine(_strDstDir, "$(Machine)\Opt")
@@ -1879,7 +1887,7 @@ Public Class ClsDataExchange
 
             SetCmdParaValue(_dbCmdDstMCnt, "Machine", strSrcM)
             Dim intCountM As Integer = CInt(_dbCmdDstMCnt.ExecuteScalar)
-            If intCountM = 0 And (_intExpRowModeM And IClsDataExchange.enumExpRowModeD.Insert) = IClsDataExchange.enumExpRowModeD.Insert Then
+            If intCountM = 0 And (_intExpRowModeM And IClsDataExchange.enumExpRowModeD.Add) = IClsDataExchange.enumExpRowModeD.Add Then
                 If _lstDstM.Contains(strSrcM, StringComparer.CurrentCultureIgnoreCase) = False Then
                     SetCmdParaValues(_dbCmdDstMIns, dtMachineImp.Rows(0))
                     SetCmdParaValue(_dbCmdDstMIns, "PepsDirectory", aryDir(0))
@@ -1900,7 +1908,7 @@ Public Class ClsDataExchange
                 _dtLog.Add(strFilename, clsGlobal.Rm.GetString("Msg_ExportToDbMachineIsMissing", "Machine:{0} is missing in Destination!", New Object() {strSrcM}))
                 Return True
             End If
-            If intCountD = 0 And (_intExpRowModeD And IClsDataExchange.enumExpRowModeD.Insert) = IClsDataExchange.enumExpRowModeD.Insert Then
+            If intCountD = 0 And (_intExpRowModeD And IClsDataExchange.enumExpRowModeD.Add) = IClsDataExchange.enumExpRowModeD.Add Then
                 SetCmdParaValues(_dbCmdDstDIns, dtNcDataImp.Rows(0))
                 _dbCmdDstDIns.Transaction = _DbCnnDst.BeginTransaction
                 Try
@@ -1949,7 +1957,7 @@ Public Class ClsDataExchange
                 If bolErr Then _dtLog.Add(camDataSrc.Filename, String.Join(vbCrLf, lstFilesError.ToArray))
                 If status = enumCamIoStatus.Cancel Then
                     _cancelAll = True
-                ElseIf status = enumCamIoStatus.Successful AndAlso (_intExpMode = IClsDataExchange.enumExpMode.ExpOnly Or _intExpMode = IClsDataExchange.enumExpMode.ExpDel) Then
+                ElseIf status = enumCamIoStatus.Successful AndAlso (_intExpMode = IClsDataExchange.enumExpMode.DataCopyFilesMove Or _intExpMode = IClsDataExchange.enumExpMode.DataMoveFilesMove) Then
                     ' Delete files
                     Dim lstFiles As New List(Of String)
                     lstFiles.Add(zipFile)
@@ -1971,7 +1979,7 @@ Public Class ClsDataExchange
 
             ' No row is deleted here. _bolDrSrcDel only tells the caller that the record may now
             ' be removed.
-            If Not bolErr AndAlso (_intExpMode = IClsDataExchange.enumExpMode.ExpDel) Then
+            If Not bolErr AndAlso (_intExpMode = IClsDataExchange.enumExpMode.DataMoveFilesMove) Then
                 If Not bolErr Then
                     _bolDrSrcDel = True
                 End If
@@ -2054,7 +2062,7 @@ Public Class ClsDataExchange
             ' Check if D was already INSERTED sometime in this Method before - just return true 
             SetCmdParaValue(_dbCmdDstDCnt, "Filename", strFilename)
             Dim intCountD As Integer = CInt(_dbCmdDstDCnt.ExecuteScalar)
-            If intCountD = 1 And _intExpRowModeD = IClsDataExchange.enumExpRowModeD.Insert Then
+            If intCountD = 1 And _intExpRowModeD = IClsDataExchange.enumExpRowModeD.Add Then
                 _dtLog.Add(strFilename, clsGlobal.Rm.GetString("Msg_ExportToDbFilenameIsIgnore", "Filename:{0} is ignored!", New Object() {strFilename}))
                 Return True
             End If
@@ -2070,7 +2078,7 @@ Public Class ClsDataExchange
             aryDir(2) = EvteVik.EvteVik.PathCombine(_strDstDir, "$(Filename)\Opt")
             SetCmdParaValue(_dbCmdDstMCnt, "Machine", strSrcM)
             Dim intCountM As Integer = CInt(_dbCmdDstMCnt.ExecuteScalar)
-            If intCountM = 0 And (_intExpRowModeM And IClsDataExchange.enumExpRowModeD.Insert) = IClsDataExchange.enumExpRowModeD.Insert Then
+            If intCountM = 0 And (_intExpRowModeM And IClsDataExchange.enumExpRowModeD.Add) = IClsDataExchange.enumExpRowModeD.Add Then
                 If _lstDstM.Contains(strSrcM, StringComparer.CurrentCultureIgnoreCase) = False Then
                     SetCmdParaValues(_dbCmdDstMIns, dtSrcM.Rows(0))
                     SetCmdParaValue(_dbCmdDstMIns, "PepsDirectory", aryDir(0))
@@ -2091,7 +2099,7 @@ Public Class ClsDataExchange
                 _dtLog.Add(strFilename, clsGlobal.Rm.GetString("Msg_ExportToDbMachineIsMissing", "Machine:{0} is missing in Destination!", New Object() {strSrcM}))
                 Return True
             End If
-            If intCountD = 0 And (_intExpRowModeD And IClsDataExchange.enumExpRowModeD.Insert) = IClsDataExchange.enumExpRowModeD.Insert Then
+            If intCountD = 0 And (_intExpRowModeD And IClsDataExchange.enumExpRowModeD.Add) = IClsDataExchange.enumExpRowModeD.Add Then
                 SetCmdParaValues(_dbCmdDstDIns, dtSrcD.Rows(0))
                 _dbCmdDstDIns.Transaction = _DbCnnDst.BeginTransaction
                 Try
@@ -2138,7 +2146,7 @@ Public Class ClsDataExchange
                 If bolErr Then _dtLog.Add(camDataSrc.Filename, String.Join(vbCrLf, lstFilesError.ToArray))
                 If status = enumCamIoStatus.Cancel Then
                     _cancelAll = True
-                ElseIf status = enumCamIoStatus.Successful AndAlso (_intExpMode = IClsDataExchange.enumExpMode.ExpOnly Or _intExpMode = IClsDataExchange.enumExpMode.ExpDel) Then
+                ElseIf status = enumCamIoStatus.Successful AndAlso (_intExpMode = IClsDataExchange.enumExpMode.DataCopyFilesMove Or _intExpMode = IClsDataExchange.enumExpMode.DataMoveFilesMove) Then
                     ' Delete files
                     Dim lstFiles As List(Of String) = camFilesSrc.GetLstFileWithoutZipEntries()
                     Dim lstFilesError2 As New List(Of String)
@@ -2159,7 +2167,7 @@ Public Class ClsDataExchange
                 lst = Nothing
             End If
 
-            If Not bolErr AndAlso _intExpMode = IClsDataExchange.enumExpMode.ExpDel Then
+            If Not bolErr AndAlso _intExpMode = IClsDataExchange.enumExpMode.DataMoveFilesMove Then
                 _bolDrSrcDel = True
             End If
             Return Not bolErr
@@ -2286,8 +2294,8 @@ Public Class ClsDataExchange
             Dim strDataComment As String = CStr(objCamData.GetVal("DataComment", ""))
 
             objCamData = Nothing
-            If _intExpMode <> IClsDataExchange.enumExpMode.CopyOnly And _intNstRecordDeleteMode = clsPGAllUsersSettings.enumNstMode.NstOn Then
-                If CamDataType = enumCamDataType.ZusammenBau Then
+            If _intExpMode <> IClsDataExchange.enumExpMode.DataCopyFilesCopy And _intNstRecordDeleteMode = clsPGAllUsersSettings.enumNstMode.NstOn Then
+                If CamDataType = enumCamDataType.Asm Then
                     SetCmdParaValue(_dbCmdSrcNstPrtAsmCnt, "ASMPRTFILENAME", strFilenameSrc)
                     Dim intTmpCount As Integer = CInt(_dbCmdSrcNstPrtAsmCnt.ExecuteScalar)
                     If intTmpCount > 0 Then
@@ -2296,7 +2304,7 @@ Public Class ClsDataExchange
                         SetCmdParaValue(_dbCmdSrcNstPrtAsmSel, "ASMPRTFILENAME", strFilenameSrc)
                         Dim dbDr As DbDataReader = _dbCmdSrcNstPrtAsmSel.ExecuteReader
                         While dbDr.Read
-                            If _intExpMode = IClsDataExchange.enumExpMode.ExpOnly Or _intExpMode = IClsDataExchange.enumExpMode.ExpDel Then bolErr = True
+                            If _intExpMode = IClsDataExchange.enumExpMode.DataCopyFilesMove Or _intExpMode = IClsDataExchange.enumExpMode.DataMoveFilesMove Then bolErr = True
                             _dtLog.Add(strFilenameSrc, vbTab & dbDr.GetString(0))
                         End While
                         dbDr.Close()
@@ -2309,7 +2317,7 @@ Public Class ClsDataExchange
                         SetCmdParaValue(_dbCmdSrcNstPrtOrdSel, "ORDPRTFILENAME", strFilenameSrc)
                         Dim dbDr As DbDataReader = _dbCmdSrcNstPrtOrdSel.ExecuteReader
                         While dbDr.Read
-                            If _intExpMode = IClsDataExchange.enumExpMode.ExpOnly Or _intExpMode = IClsDataExchange.enumExpMode.ExpDel Then bolErr = True
+                            If _intExpMode = IClsDataExchange.enumExpMode.DataCopyFilesMove Or _intExpMode = IClsDataExchange.enumExpMode.DataMoveFilesMove Then bolErr = True
                             _dtLog.Add(strFilenameSrc, vbTab & dbDr.GetString(0))
                         End While
                         dbDr.Close()
@@ -2322,13 +2330,13 @@ Public Class ClsDataExchange
                         SetCmdParaValue(_dbCmdSrcNstPrtPrgSel, "PRGPRTFILENAME", strFilenameSrc)
                         Dim dbDr As DbDataReader = _dbCmdSrcNstPrtPrgSel.ExecuteReader
                         While dbDr.Read
-                            If _intExpMode = IClsDataExchange.enumExpMode.ExpOnly Or _intExpMode = IClsDataExchange.enumExpMode.ExpDel Then bolErr = True
+                            If _intExpMode = IClsDataExchange.enumExpMode.DataCopyFilesMove Or _intExpMode = IClsDataExchange.enumExpMode.DataMoveFilesMove Then bolErr = True
                             _dtLog.Add(strFilenameSrc, vbTab & dbDr.GetString(0))
                         End While
                         dbDr.Close()
                     End If
 
-                ElseIf CamDataType = enumCamDataType.Auftrag Then
+                ElseIf CamDataType = enumCamDataType.Ord Then
                     SetCmdParaValue(_dbCmdSrcNstAsmOrdCnt, "ORDASMFILENAME", strFilenameSrc)
                     Dim intTmpCount As Integer = CInt(_dbCmdSrcNstAsmOrdCnt.ExecuteScalar)
                     If intTmpCount > 0 Then
@@ -2337,7 +2345,7 @@ Public Class ClsDataExchange
                         SetCmdParaValue(_dbCmdSrcNstAsmOrdSel, "ORDASMFILENAME", strFilenameSrc)
                         Dim dbDr As DbDataReader = _dbCmdSrcNstAsmOrdSel.ExecuteReader
                         While dbDr.Read
-                            If _intExpMode = IClsDataExchange.enumExpMode.ExpOnly Or _intExpMode = IClsDataExchange.enumExpMode.ExpDel Then bolErr = True
+                            If _intExpMode = IClsDataExchange.enumExpMode.DataCopyFilesMove Or _intExpMode = IClsDataExchange.enumExpMode.DataMoveFilesMove Then bolErr = True
                             _dtLog.Add(strFilenameSrc, vbTab & dbDr.GetString(0))
                         End While
                         dbDr.Close()
@@ -2350,12 +2358,12 @@ Public Class ClsDataExchange
                         SetCmdParaValue(_dbCmdSrcNstAsmPrgSel, "PRGASMFILENAME", strFilenameSrc)
                         Dim dbDr As DbDataReader = _dbCmdSrcNstAsmPrgSel.ExecuteReader
                         While dbDr.Read
-                            If _intExpMode = IClsDataExchange.enumExpMode.ExpOnly Or _intExpMode = IClsDataExchange.enumExpMode.ExpDel Then bolErr = True
+                            If _intExpMode = IClsDataExchange.enumExpMode.DataCopyFilesMove Or _intExpMode = IClsDataExchange.enumExpMode.DataMoveFilesMove Then bolErr = True
                             _dtLog.Add(strFilenameSrc, vbTab & dbDr.GetString(0))
                         End While
                         dbDr.Close()
                     End If
-                ElseIf CamDataType = enumCamDataType.Programm Then
+                ElseIf CamDataType = enumCamDataType.Prg Then
                     SetCmdParaValue(_dbCmdSrcNstOrdPrgCnt, "PRGORDFILENAME", strFilenameSrc)
                     Dim intTmpCount As Integer = CInt(_dbCmdSrcNstOrdPrgCnt.ExecuteScalar)
                     If intTmpCount > 0 Then
@@ -2364,7 +2372,7 @@ Public Class ClsDataExchange
                         SetCmdParaValue(_dbCmdSrcNstOrdPrgSel, "PRGORDFILENAME", strFilenameSrc)
                         Dim dbDr As DbDataReader = _dbCmdSrcNstOrdPrgSel.ExecuteReader
                         While dbDr.Read
-                            If _intExpMode = IClsDataExchange.enumExpMode.ExpOnly Or _intExpMode = IClsDataExchange.enumExpMode.ExpDel Then bolErr = True
+                            If _intExpMode = IClsDataExchange.enumExpMode.DataCopyFilesMove Or _intExpMode = IClsDataExchange.enumExpMode.DataMoveFilesMove Then bolErr = True
                             _dtLog.Add(strFilenameSrc, vbTab & dbDr.GetString(0))
                         End While
                         dbDr.Close()
@@ -2442,7 +2450,7 @@ Public Class ClsDataExchange
             ' Check if D was already INSERTED sometime in this Method before - just return true 
             SetCmdParaValue(_dbCmdDstDCnt, "Filename", strFilenameDst)
             Dim intCountD As Integer = CInt(_dbCmdDstDCnt.ExecuteScalar)
-            If intCountD = 1 And _intExpRowModeD = IClsDataExchange.enumExpRowModeD.Insert Then
+            If intCountD = 1 And _intExpRowModeD = IClsDataExchange.enumExpRowModeD.Add Then
                 ' Skip messages are keyed by the destination filename, while the machine-missing
                 ' and row-missing messages below are keyed by the source filename, so LogToKey
                 ' must be called with the matching name. Both names are joined with a semicolon,
@@ -2456,7 +2464,7 @@ Public Class ClsDataExchange
             End If
 
             Dim aryDir(2) As String
-            If _intDirDefaultMode = IClsDataExchange.enumExpDirDefaultMode.MachineFirst Then
+            If _intDirDefaultMode = IClsDataExchange.enumExpDirDefaultMode.DirDefM Then
                 aryDir(0) = EvteVik.EvteVik.PathCombine(_strDstDir, "$(Machine)\Job")
                 aryDir(1) = EvteVik.EvteVik.PathCombine(_strDstDir, "$(Machine)\Nc")
                 aryDir(2) = EvteVik.EvteVik.PathCombine(_strDstDir, "$(Machine)\Opt")
@@ -2470,7 +2478,7 @@ Public Class ClsDataExchange
             ' Check if M was already tried to INSERT sometime in the past
             SetCmdParaValue(_dbCmdDstMCnt, "Machine", strSrcMDst)
             Dim intCountM As Integer = CInt(_dbCmdDstMCnt.ExecuteScalar)
-            If intCountM = 0 And (_intExpRowModeM And IClsDataExchange.enumExpRowModeD.Insert) = IClsDataExchange.enumExpRowModeD.Insert Then
+            If intCountM = 0 And (_intExpRowModeM And IClsDataExchange.enumExpRowModeD.Add) = IClsDataExchange.enumExpRowModeD.Add Then
                 If _lstDstM.Contains(strSrcMDst, StringComparer.CurrentCultureIgnoreCase) = False Then
                     SetCmdParaValues(_dbCmdDstMIns, dtSrcMDst.Rows(0))
                     SetCmdParaValue(_dbCmdDstMIns, "PepsDirectory", aryDir(0))
@@ -2491,7 +2499,7 @@ Public Class ClsDataExchange
                 _dtLog.Add(strFilenameSrc, clsGlobal.Rm.GetString("Msg_ExportToDbMachineIsMissing", "Maschine: '{0}' fehlt im Ziel-Datenbank!", New Object() {strSrcM & ";" & strSrcMDst}))
                 Return True
             End If
-            If intCountD = 0 And (_intExpRowModeD And IClsDataExchange.enumExpRowModeD.Insert) = IClsDataExchange.enumExpRowModeD.Insert Then
+            If intCountD = 0 And (_intExpRowModeD And IClsDataExchange.enumExpRowModeD.Add) = IClsDataExchange.enumExpRowModeD.Add Then
                 SetCmdParaValues(_dbCmdDstDIns, dtSrcDDst.Rows(0))
                 _dbCmdDstDIns.Transaction = _DbCnnDst.BeginTransaction
                 Try
@@ -2538,7 +2546,7 @@ Public Class ClsDataExchange
                     If bolErr Then _dtLog.Add(camDataSrc.Filename, String.Join(vbCrLf, lstFilesError.ToArray))
                     If status = enumCamIoStatus.Cancel Then
                         _cancelAll = True
-                    ElseIf status = enumCamIoStatus.Successful AndAlso (_intExpMode = IClsDataExchange.enumExpMode.ExpOnly Or _intExpMode = IClsDataExchange.enumExpMode.ExpDel) Then
+                    ElseIf status = enumCamIoStatus.Successful AndAlso (_intExpMode = IClsDataExchange.enumExpMode.DataCopyFilesMove Or _intExpMode = IClsDataExchange.enumExpMode.DataMoveFilesMove) Then
                         ' Delete files
                         Dim lstFiles As List(Of String) = camFilesSrc.GetLstFileWithoutZipEntries()
                         Dim lstFilesError2 As New List(Of String)
@@ -2560,7 +2568,7 @@ Public Class ClsDataExchange
                 End If
             End If
             If Not bolErr Then
-                If _intExpMode = IClsDataExchange.enumExpMode.ExpOnly Then
+                If _intExpMode = IClsDataExchange.enumExpMode.DataCopyFilesMove Then
                     If Not bolErr Then
                         SetCmdParaValue(_dbCmdSrcDUpdDataArchive, "DATAARCHIVE", True)
                         SetCmdParaValue(_dbCmdSrcDUpdDataArchive, "FILENAME", strFilenameSrc)
@@ -2575,7 +2583,7 @@ Public Class ClsDataExchange
                         End Try
                     End If
                 End If
-                If (_intExpMode = IClsDataExchange.enumExpMode.CopyOnly Or _intExpMode = IClsDataExchange.enumExpMode.ExpOnly) And (_strSrcDataComment.Length > 0) Then
+                If (_intExpMode = IClsDataExchange.enumExpMode.DataCopyFilesCopy Or _intExpMode = IClsDataExchange.enumExpMode.DataCopyFilesMove) And (_strSrcDataComment.Length > 0) Then
                     ' Update DataComment
                     If Not bolErr Then
                         If strDataComment.Length = 0 Then
@@ -2596,7 +2604,7 @@ Public Class ClsDataExchange
                         End Try
                     End If
                 End If
-                If (_intExpMode = IClsDataExchange.enumExpMode.ExpDel) Then
+                If (_intExpMode = IClsDataExchange.enumExpMode.DataMoveFilesMove) Then
                     If Not bolErr Then
                         clsNst.NstPrgDelete(_DbDcSrc.Pf, _DbDcSrc.CnnStr, strFilenameSrc, CamDataType)
                         _bolDrSrcDel = True

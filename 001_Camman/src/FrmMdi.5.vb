@@ -82,7 +82,7 @@ Partial Public Class frmMdi
             ' new file.
             If IO.File.Exists(strZipDst) Then EvteVik.EvteVik.FileDelete(strZipDst, True)
             If _objTask Is Nothing Then
-                _objTask = New SolmeFen.MyTask(Me, SolmeFen.MyTask.enumMyTask.Main, Rm.GetString("msg_DsToZip", "Daten zippen"))
+                _objTask = New SolmeFen.MyTask(Me, SolmeFen.MyTask.enumMyTask.mtForm, Rm.GetString("msg_DsToZip", "Daten zippen"))
                 _objTask.TaskAdd(New Task(Sub() DsToZip(_objTask, strZipDst, True)))
                 _objTask.Run(Me, TaskTimeoutTask)
                 If _objTask.ErrMsg.Length = 0 Then
@@ -167,13 +167,13 @@ Partial Public Class frmMdi
                 Dim camData As New CamData(Country, dRow)
                 ' Attachement
                 ' Rekursiv fremde Verweise löschen (Deep=True)
-                ' zip-Verzeichnisstruktur = Standard (DatStruct=enumCamDatStructurMode.ZipFileCamDat)
+                ' zip-Verzeichnisstruktur = Standard (DatStruct=enumCamDatStructurMode.DatNc)
                 lstlstFiles.AddRange(camFile0.GetCamFilesCopy(camData,
                                                               True,
                                                               True,
-                                                              enumCamFileRenameMode.None,
-                                                              enumCamFileRenameMode.None,
-                                                              enumCamDatStructurMode.ZipFileCamDat))
+                                                              enumCamFileRenameMode.RenameIgnore,
+                                                              enumCamFileRenameMode.RenameIgnore,
+                                                              enumCamDatStructurMode.DatNc))
                 If objMyTask.Po.CancellationToken.IsCancellationRequested Then
                     objMyTask.Po.CancellationToken.ThrowIfCancellationRequested()
                 End If
@@ -219,7 +219,7 @@ Partial Public Class frmMdi
 
             ' Zip in die DB übertragen
             If _objTask Is Nothing Then
-                _objTask = New MyTask(Me, MyTask.enumMyTask.Main, Rm.GetString("msg_DsFromZip", "DsFromZip"))
+                _objTask = New MyTask(Me, MyTask.enumMyTask.mtForm, Rm.GetString("msg_DsFromZip", "DsFromZip"))
                 _objTask.TaskAdd(New Task(Sub() DsFromZip(_objTask, strZipSrc, False)))
                 _objTask.Run(Me, TaskTimeoutTask)
                 If _objTask.ErrMsg.Length = 0 Then
@@ -455,13 +455,13 @@ Partial Public Class frmMdi
                 Dim camData As New CamData(Country, dr)
                 ' Attachement
                 ' Rekursiv fremde Verweise löschen (Deep=True)
-                ' zip-Verzeichnisstruktur = Standard (DatStruct=enumCamDatStructurMode.ZipFileCamDat)
+                ' zip-Verzeichnisstruktur = Standard (DatStruct=enumCamDatStructurMode.DatNc)
                 lstlstFiles.AddRange(camFile0.GetCamFilesCopy(camData,
                                                               True,
                                                               True,
-                                                              enumCamFileRenameMode.None,
-                                                              enumCamFileRenameMode.None,
-                                                              enumCamDatStructurMode.ZipFileCamDat))
+                                                              enumCamFileRenameMode.RenameIgnore,
+                                                              enumCamFileRenameMode.RenameIgnore,
+                                                              enumCamDatStructurMode.DatNc))
             Next
             Dim lstError As New List(Of String)
             ' 20241022

@@ -35,6 +35,10 @@ Public Class PluginExeInfos
         Return MyBase.ContainsKey(key)
     End Function
 
+    Public Overloads Sub Clear() Implements IPluginExeInfos.Clear
+        MyBase.Clear()
+    End Sub
+
     Public Overloads Function Count() As Integer Implements IPluginExeInfos.Count
         Return MyBase.Count
     End Function

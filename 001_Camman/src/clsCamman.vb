@@ -29,17 +29,17 @@ Public Class clsCamman
 
     If camDataType = -1 Then
       Return strucUgKey.All
-    ElseIf camDataType = enumCamDataType.Part Then
+    ElseIf camDataType = enumCamDataType.Prt Then
       Return strucUgKey.Prt
-    ElseIf camDataType = enumCamDataType.Order Then
+    ElseIf camDataType = enumCamDataType.Ord Then
       Return strucUgKey.Ord
-    ElseIf camDataType = enumCamDataType.Assembly Then
+    ElseIf camDataType = enumCamDataType.Asm Then
       Return strucUgKey.Asm
-    ElseIf camDataType = enumCamDataType.Program Then
+    ElseIf camDataType = enumCamDataType.Prg Then
       Return strucUgKey.Prg
-    ElseIf camDataType = enumCamDataType.Sheet Then
+    ElseIf camDataType = enumCamDataType.Sht Then
       Return strucUgKey.Sht
-    ElseIf camDataType = enumCamDataType.Electro Then
+    ElseIf camDataType = enumCamDataType.Elc Then
       Return strucUgKey.Elc
     Else
       Return ""
@@ -54,17 +54,17 @@ Public Class clsCamman
 
     If camDataType = -1 Then
       strucUgKey.All = strUgKey
-    ElseIf camDataType = enumCamDataType.Part Then
+    ElseIf camDataType = enumCamDataType.Prt Then
       strucUgKey.Prt = strUgKey
-    ElseIf camDataType = enumCamDataType.Order Then
+    ElseIf camDataType = enumCamDataType.Ord Then
       strucUgKey.Ord = strUgKey
-    ElseIf camDataType = enumCamDataType.Assembly Then
+    ElseIf camDataType = enumCamDataType.Asm Then
       strucUgKey.Asm = strUgKey
-    ElseIf camDataType = enumCamDataType.Program Then
+    ElseIf camDataType = enumCamDataType.Prg Then
       strucUgKey.Prg = strUgKey
-    ElseIf camDataType = enumCamDataType.Sheet Then
+    ElseIf camDataType = enumCamDataType.Sht Then
       strucUgKey.Sht = strUgKey
-    ElseIf camDataType = enumCamDataType.Electro Then
+    ElseIf camDataType = enumCamDataType.Elc Then
       strucUgKey.Elc = strUgKey
     End If
 

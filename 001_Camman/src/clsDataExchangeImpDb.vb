@@ -1,5 +1,4 @@
 	Imports System.Windows.Forms
-	Imports JalleLia.IClsDataExchange
 	Imports JalleLia
 	Imports EvteVik
 	Imports BrariTro
@@ -319,15 +318,15 @@
 				With _StU
 					'----init local settings
 					_DcKey = .Item(_Key & "_DcKey", "")
-					_ImpMode = .Item(_Key & "_ImpMode", enumExpMode.OverWriteAll)
-					_ImpRowModeM = .Item(_Key & "_ImpRowModeM", enumExpRowModeM.OffsetKey)
-					_ImpRowModeD = .Item(_Key & "_ImpRowModeD", enumExpRowModeD.OffsetRowVersion)
-					_DatStructurMode = .Item(_Key & "_DatStructurMode", enumCamDatStructurMode.ExpStructure)
+					_ImpMode = .Item(_Key & "_ImpMode", enumExpMode.DataCopyFilesCopy)
+					_ImpRowModeM = .Item(_Key & "_ImpRowModeM", enumExpRowModeM.Add)
+					_ImpRowModeD = .Item(_Key & "_ImpRowModeD", enumExpRowModeD.AddUpdate)
+					_DatStructurMode = .Item(_Key & "_DatStructurMode", enumCamDatStructurMode.DatNc)
 					_ImpFileOverwrite = .Item(_Key & "_ImpFileOverwrite", False)
 					_ImpErrorIgnore = .Item(_Key & "_ImpErrorIgnore", False)
 					_ImpComment = .Item(_Key & "_ImpComment", "")
 					_DcFrmSize = .Item(_Key & "_DcFrmSize", New Size(0, 0))
-					_ImpDirDefaultMode = .Item(_Key & "_ImpDirDefaultMode", enumExpDirDefaultMode.DbDir)
+					_ImpDirDefaultMode = .Item(_Key & "_ImpDirDefaultMode", enumExpDirDefaultMode.DirDefF)
 					_ImpDsNcDataSchema = .Item(_Key & "_ImpDsNcDataSchema", "")
 					_PrimaryKeyMode = .Item(_Key & "_PrimaryKeyMode", clsPGAllUsersSettings.enumPrimaryKeyMode.Standard)
 
@@ -385,13 +384,13 @@
 				strKey = _Key & "_DcKey"
 				If Not _StU.ContainsKey(strKey) Then _StU.Item(strKey, Nothing) = ""
 				strKey = _Key & "_ImpMode"
-				If Not _StU.ContainsKey(strKey) Then _StU.Item(strKey, Nothing) = enumExpMode.OverWriteAll
+				If Not _StU.ContainsKey(strKey) Then _StU.Item(strKey, Nothing) = enumExpMode.DataCopyFilesCopy
 				strKey = _Key & "_ImpRowModeM"
-				If Not _StU.ContainsKey(strKey) Then _StU.Item(strKey, Nothing) = enumExpRowModeM.OffsetKey
+				If Not _StU.ContainsKey(strKey) Then _StU.Item(strKey, Nothing) = enumExpRowModeM.Add
 				strKey = _Key & "_ImpRowModeD"
-				If Not _StU.ContainsKey(strKey) Then _StU.Item(strKey, Nothing) = enumExpRowModeD.OffsetRowVersion
+				If Not _StU.ContainsKey(strKey) Then _StU.Item(strKey, Nothing) = enumExpRowModeD.AddUpdate
 				strKey = _Key & "_DatStructurMode"
-				If Not _StU.ContainsKey(strKey) Then _StU.Item(strKey, Nothing) = enumCamDatStructurMode.ExpStructure
+				If Not _StU.ContainsKey(strKey) Then _StU.Item(strKey, Nothing) = enumCamDatStructurMode.DatNc
 				strKey = _Key & "_ImpFileOverwrite"
 				If Not _StU.ContainsKey(strKey) Then _StU.Item(strKey, Nothing) = False
 				strKey = _Key & "_ImpErrorIgnore"
@@ -401,7 +400,7 @@
 				strKey = _Key & "_DcFrmSize"
 				If Not _StU.ContainsKey(strKey) Then _StU.Item(strKey, Nothing) = New Size(0, 0)
 				strKey = _Key & "_ImpDirDefaultMode"
-				If Not _StU.ContainsKey(strKey) Then _StU.Item(strKey, Nothing) = enumExpDirDefaultMode.DbDir
+				If Not _StU.ContainsKey(strKey) Then _StU.Item(strKey, Nothing) = enumExpDirDefaultMode.DirDefF
 				strKey = _Key & "_ImpDsNcDataSchema"
 				If Not _StU.ContainsKey(strKey) Then _StU.Item(strKey, Nothing) = ""
 				strKey = _Key & "_PrimaryKeyMode"

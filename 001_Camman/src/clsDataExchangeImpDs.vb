@@ -1,4 +1,3 @@
-Imports JalleLia.IClsDataExchange
 Imports BrariTro
 Imports GalbeVex
 Imports MelneNorSerializable
@@ -80,7 +79,7 @@ Imports MelneNorSettings.MelneNorSettings
 
       strKey = _Key & "_" & "ImpTableView"
       If Not (_StU.ContainsKey(strKey)) Then
-        _StU(strKey) = enumTable.DbTabEmployee
+        _StU(strKey) = enumTable.NcData
       End If
 
       strKey = _Key & "_" & "DcFrmSize"
@@ -285,8 +284,8 @@ Imports MelneNorSettings.MelneNorSettings
         _ImpDbClear = CBool(.Item(_Key & "_" & "ImpDbClear", False))
         _ImpDbOnlyMachines = CBool(.Item(_Key & "_" & "ImpDbOnlyMachines", False))
         _ImpDbMergePreserveChanges = CBool(.Item(_Key & "_" & "ImpDbMergePreserveChanges", False))
-        _ImpDbRowStatus = CType(.Item(_Key & "_" & "ImpDbRowStatus", enumImpDsRowState.DbAdded), enumImpDsRowState)
-        _ImpTableView = CType(.Item(_Key & "_" & "ImpTableView", enumTable.DbTabEmployee), enumTable)
+        _ImpDbRowStatus = CType(.Item(_Key & "_" & "ImpDbRowStatus", enumImpDsRowState.Added), enumImpDsRowState)
+        _ImpTableView = CType(.Item(_Key & "_" & "ImpTableView", enumTable.NcData), enumTable)
 
         ' The stored object must convert to Drawing.Size. Any other type throws and is reported in
         ' the message box.
@@ -314,7 +313,7 @@ Imports MelneNorSettings.MelneNorSettings
         .Item(_Key & "_" & "ImpDbClear") = _ImpDbClear
         .Item(_Key & "_" & "ImpDbOnlyMachines") = _ImpDbOnlyMachines
         .Item(_Key & "_" & "ImpDbMergePreserveChanges") = _ImpDbMergePreserveChanges
-        .Item(_Key & "_" & "ImpDbRowStatus") = enumImpDsRowState.DbAdded
+        .Item(_Key & "_" & "ImpDbRowStatus") = enumImpDsRowState.Added
         .Item(_Key & "_" & "ImpTableView") = _ImpTableView
 
         .Item(_Key & "_" & "DcFrmSize") = _DcFrmSize

@@ -286,7 +286,7 @@ Imports MelneNorSettings
             ' below find a stored value.
             SettingsDefault()
             st = _StU
-            _ImpModeFiles = st.Item(_Key & "_ImpModeFiles", IClsDataExchange.enumImpModeFiles.Files)
+            _ImpModeFiles = st.Item(_Key & "_ImpModeFiles", IClsDataExchange.enumImpModeFiles.DirJob)
             _ImpSearchOption = st.Item(_Key & "_ImpSearchOption", IO.SearchOption.TopDirectoryOnly)
             ' The list is cleared and refilled instead of replaced, so anything already
             ' holding this instance sees the reloaded items.
@@ -305,8 +305,8 @@ Imports MelneNorSettings
             _ImpDirNc = st.Item(_Key & "_ImpDirNc", "")
             _ImpDirOpt = st.Item(_Key & "_ImpDirOpt", "")
 
-            _ImpRowModeD = st.Item(_Key & "_ImpRowModeD", IClsDataExchange.enumExpRowModeD.RowOrigin)
-            _DatStructurMode = st.Item(_Key & "_DatStructurMode", enumCamDatStructurMode.PtgLines)
+            _ImpRowModeD = st.Item(_Key & "_ImpRowModeD", IClsDataExchange.enumExpRowModeD.AddUpdate)
+            _DatStructurMode = st.Item(_Key & "_DatStructurMode", enumCamDatStructurMode.Nc)
             _ImpFileOverwrite = st.Item(_Key & "_ImpFileOverwrite", False)
             _ImpErrorIgnore = st.Item(_Key & "_ImpErrorIgnore", False)
             st = Nothing
@@ -352,7 +352,7 @@ Imports MelneNorSettings
         Try
             Dim strName As String = ""
             strName = _Key & "_ImpModeFiles"
-            If Not _StU.ContainsKey(strName) Then _StU.Item(strName) = IClsDataExchange.enumImpModeFiles.Files
+            If Not _StU.ContainsKey(strName) Then _StU.Item(strName) = IClsDataExchange.enumImpModeFiles.DirJob
 
             strName = _Key & "_ImpSearchOption"
             If Not _StU.ContainsKey(strName) Then _StU.Item(strName) = IO.SearchOption.TopDirectoryOnly
@@ -383,10 +383,10 @@ Imports MelneNorSettings
             If Not _StU.ContainsKey(strName) Then _StU.Item(strName) = ("")
 
             strName = _Key & "_ImpRowModeD"
-            If Not _StU.ContainsKey(strName) Then _StU.Item(strName) = IClsDataExchange.enumExpRowModeD.RowOrigin
+            If Not _StU.ContainsKey(strName) Then _StU.Item(strName) = IClsDataExchange.enumExpRowModeD.AddUpdate
 
             strName = _Key & "_DatStructurMode"
-            If Not _StU.ContainsKey(strName) Then _StU.Item(strName) = enumCamDatStructurMode.PtgLines
+            If Not _StU.ContainsKey(strName) Then _StU.Item(strName) = enumCamDatStructurMode.Nc
 
             strName = _Key & "_ImpFileOverwrite"
             If Not _StU.ContainsKey(strName) Then _StU.Item(strName) = False

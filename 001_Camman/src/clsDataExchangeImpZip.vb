@@ -265,13 +265,13 @@ Imports System.Drawing.Design
 
                 ' Enums are stored as integers and converted back implicitly under Option Strict
                 ' Off. A stored number outside the enum is accepted as is.
-                _ImpModeZip = (CInt(.Item(_Key & "_ImpModeZip", IClsDataExchange.enumExpModeZip.Zip)))
-                _ImpRowModeM = (CInt(.Item(_Key & "_ImpRowModeM", IClsDataExchange.enumExpRowModeM.All)))
-                _ImpRowModeD = (CInt(.Item(_Key & "_ImpRowModeD", IClsDataExchange.enumExpRowModeD.AllMot)))
-                _DatStructurMode = (CInt(.Item(_Key & "_DatStructurMode", enumCamDatStructurMode.Module)))
+                _ImpModeZip = (CInt(.Item(_Key & "_ImpModeZip", IClsDataExchange.enumExpModeZip.Copy)))
+                _ImpRowModeM = (CInt(.Item(_Key & "_ImpRowModeM", IClsDataExchange.enumExpRowModeM.Add)))
+                _ImpRowModeD = (CInt(.Item(_Key & "_ImpRowModeD", IClsDataExchange.enumExpRowModeD.AddUpdate)))
+                _DatStructurMode = (CInt(.Item(_Key & "_DatStructurMode", enumCamDatStructurMode.DatNc)))
                 _ImpFileOverwrite = CBool(.Item(_Key & "_ImpFileOverwrite", False))
                 _ImpErrorIgnore = CBool(.Item(_Key & "_ImpErrorIgnore", False))
-                _ImpDirDefaultMode = (CInt(.Item(_Key & "_ImpDirDefaultMode", IClsDataExchange.enumExpDirDefaultMode.Default)))
+                _ImpDirDefaultMode = (CInt(.Item(_Key & "_ImpDirDefaultMode", IClsDataExchange.enumExpDirDefaultMode.DirDefT)))
             End With
 
             With _StA
@@ -347,19 +347,19 @@ Imports System.Drawing.Design
             End If
             strName = _Key & "_ImpModeZip"
             If _StU.ContainsKey(strName) = False Then
-                _StU.Item(strName) = IClsDataExchange.enumExpModeZip.Zip
+                _StU.Item(strName) = IClsDataExchange.enumExpModeZip.Copy
             End If
             strName = _Key & "_ImpRowModeM"
             If _StU.ContainsKey(strName) = False Then
-                _StU.Item(strName) = IClsDataExchange.enumExpRowModeM.All
+                _StU.Item(strName) = IClsDataExchange.enumExpRowModeM.Add
             End If
             strName = _Key & "_ImpRowModeD"
             If _StU.ContainsKey(strName) = False Then
-                _StU.Item(strName) = IClsDataExchange.enumExpRowModeD.AllMot
+                _StU.Item(strName) = IClsDataExchange.enumExpRowModeD.AddUpdate
             End If
             strName = _Key & "_DatStructurMode"
             If _StU.ContainsKey(strName) = False Then
-                _StU.Item(strName) = enumCamDatStructurMode.Module
+                _StU.Item(strName) = enumCamDatStructurMode.DatNc
             End If
             strName = _Key & "_ImpFileOverwrite"
             If _StU.ContainsKey(strName) = False Then
@@ -371,7 +371,7 @@ Imports System.Drawing.Design
             End If
             strName = _Key & "_ImpDirDefaultMode"
             If _StU.ContainsKey(strName) = False Then
-                _StU.Item(strName) = IClsDataExchange.enumExpDirDefaultMode.Default
+                _StU.Item(strName) = IClsDataExchange.enumExpDirDefaultMode.DirDefT
             End If
         Catch ex As Exception
             ' Shows only the message, while load and save show the full exception text.

@@ -327,17 +327,17 @@ System.ComponentModel.Browsable(True),
          ' SettingsDefault. Change both places together, or a first load and a later load will
          ' disagree.
          Me._DcKey = CType(objStU.Item(Me._Key & "_DcKey", ""), String)
-         Me._ExpMode = CType(objStU.Item(Me._Key & "_ExpMode", IClsDataExchange.enumExpMode.AutoDetect), IClsDataExchange.enumExpMode)
-         Me._ExpRowModeM = CType(objStU.Item(Me._Key & "_ExpRowModeM", IClsDataExchange.enumExpRowModeM.CommonDataVariantDirectInsert), IClsDataExchange.enumExpRowModeM)
-         Me._ExpRowModeD = CType(objStU.Item(Me._Key & "_ExpRowModeD", IClsDataExchange.enumExpRowModeD.FlatWoProductSchemaXml), IClsDataExchange.enumExpRowModeD)
-         Me._DatStructurMode = CType(objStU.Item(Me._Key & "_DatStructurMode", enumCamDatStructurMode.NcAllValues), enumCamDatStructurMode)
+         Me._ExpMode = CType(objStU.Item(Me._Key & "_ExpMode", IClsDataExchange.enumExpMode.DataCopyFilesCopy), IClsDataExchange.enumExpMode)
+         Me._ExpRowModeM = CType(objStU.Item(Me._Key & "_ExpRowModeM", IClsDataExchange.enumExpRowModeM.Add), IClsDataExchange.enumExpRowModeM)
+         Me._ExpRowModeD = CType(objStU.Item(Me._Key & "_ExpRowModeD", IClsDataExchange.enumExpRowModeD.AddUpdate), IClsDataExchange.enumExpRowModeD)
+         Me._DatStructurMode = CType(objStU.Item(Me._Key & "_DatStructurMode", enumCamDatStructurMode.Nc), enumCamDatStructurMode)
          Me._ExpFileOverwrite = CType(objStU.Item(Me._Key & "_ExpFileOverwrite", False), Boolean)
          Me._ExpErrorIgnore = CType(objStU.Item(Me._Key & "_ExpErrorIgnore", False), Boolean)
          Me._ExpComment = CType(objStU.Item(Me._Key & "_ExpComment", ""), String)
 
          ' Size(0, 0) is the value when no size has been stored yet.
          Me._DcFrmSize = CType(objStU.Item(Me._Key & "_DcFrmSize", New System.Drawing.Size(0, 0)), System.Drawing.Size)
-         Me._ExpDirDefaultMode = CType(objStU.Item(Me._Key & "_ExpDirDefaultMode", IClsDataExchange.enumExpDirDefaultMode.ShowDirSelectDlg), IClsDataExchange.enumExpDirDefaultMode)
+         Me._ExpDirDefaultMode = CType(objStU.Item(Me._Key & "_ExpDirDefaultMode", IClsDataExchange.enumExpDirDefaultMode.DirDefT), IClsDataExchange.enumExpDirDefaultMode)
          Me._ExpDsNcDataSchema = CType(objStU.Item(Me._Key & "_ExpDsNcDataSchema", ""), String)
          Me._PrimaryKeyMode = CType(objStU.Item(Me._Key & "_PrimaryKeyMode", clsPGAllUsersSettings.enumPrimaryKeyMode.Standard), clsPGAllUsersSettings.enumPrimaryKeyMode)
 
@@ -400,13 +400,13 @@ System.ComponentModel.Browsable(True),
          strKey = Me._Key & "_DcKey"
          If Not Me._StU.ContainsKey(strKey) Then Me._StU.Item(strKey) = ""
          strKey = Me._Key & "_ExpMode"
-         If Not Me._StU.ContainsKey(strKey) Then Me._StU.Item(strKey) = IClsDataExchange.enumExpMode.AutoDetect
+         If Not Me._StU.ContainsKey(strKey) Then Me._StU.Item(strKey) = IClsDataExchange.enumExpMode.DataCopyFilesCopy
          strKey = Me._Key & "_ExpRowModeM"
-         If Not Me._StU.ContainsKey(strKey) Then Me._StU.Item(strKey) = IClsDataExchange.enumExpRowModeM.CommonDataVariantDirectInsert
+         If Not Me._StU.ContainsKey(strKey) Then Me._StU.Item(strKey) = IClsDataExchange.enumExpRowModeM.Add
          strKey = Me._Key & "_ExpRowModeD"
-         If Not Me._StU.ContainsKey(strKey) Then Me._StU.Item(strKey) = IClsDataExchange.enumExpRowModeD.FlatWoProductSchemaXml
+         If Not Me._StU.ContainsKey(strKey) Then Me._StU.Item(strKey) = IClsDataExchange.enumExpRowModeD.AddUpdate
          strKey = Me._Key & "_DatStructurMode"
-         If Not Me._StU.ContainsKey(strKey) Then Me._StU.Item(strKey) = enumCamDatStructurMode.NcAllValues
+         If Not Me._StU.ContainsKey(strKey) Then Me._StU.Item(strKey) = enumCamDatStructurMode.Nc
          strKey = Me._Key & "_ExpFileOverwrite"
          If Not Me._StU.ContainsKey(strKey) Then Me._StU.Item(strKey) = False
          strKey = Me._Key & "_ExpErrorIgnore"
@@ -417,7 +417,7 @@ System.ComponentModel.Browsable(True),
          strKey = Me._Key & "_DcFrmSize"
          If Not Me._StU.ContainsKey(strKey) Then Me._StU.Item(strKey) = New System.Drawing.Size(0, 0)
          strKey = Me._Key & "_ExpDirDefaultMode"
-         If Not Me._StU.ContainsKey(strKey) Then Me._StU.Item(strKey) = IClsDataExchange.enumExpDirDefaultMode.ShowDirSelectDlg
+         If Not Me._StU.ContainsKey(strKey) Then Me._StU.Item(strKey) = IClsDataExchange.enumExpDirDefaultMode.DirDefT
          strKey = Me._Key & "_ExpDsNcDataSchema"
          If Not Me._StU.ContainsKey(strKey) Then Me._StU.Item(strKey) = ""
          strKey = Me._Key & "_PrimaryKeyMode"
@@ -581,7 +581,7 @@ LocalizedListBoxEditorAttribute("lstDirValues", EnumDlgStrArray.Dir)>
          ' Falls back to "" if the key is missing, although SettingsDefault normally fills it
          ' with the first directory in the list.
          Me._ExpDir = CType(objStU.Item(Me._Key & "_ExpDir", ""), String)
-         Me._ExpModeZip = CType(objStU.Item(Me._Key & "_ExpModeZip", IClsDataExchange.enumExpModeZip.ExpGzipBody), IClsDataExchange.enumExpModeZip)
+         Me._ExpModeZip = CType(objStU.Item(Me._Key & "_ExpModeZip", IClsDataExchange.enumExpModeZip.Copy), IClsDataExchange.enumExpModeZip)
          Me._ExpErrorIgnore = CType(objStU.Item(Me._Key & "_ExpErrorIgnore", False), Boolean)
          Me._ExpComment = CType(objStU.Item(Me._Key & "_ExpComment", ""), String)
 
@@ -644,7 +644,7 @@ LocalizedListBoxEditorAttribute("lstDirValues", EnumDlgStrArray.Dir)>
          ' line.
          If Not Me._StU.ContainsKey(strKey) Then Me._StU.Item(strKey) = Me._StU.Item(Me._Key & "_lstDirValues", New Collections.ObjectModel.ObservableCollection(Of String))(0)
          strKey = Me._Key & "_ExpModeZip"
-         If Not Me._StU.ContainsKey(strKey) Then Me._StU.Item(strKey) = IClsDataExchange.enumExpModeZip.ExpGzipBody
+         If Not Me._StU.ContainsKey(strKey) Then Me._StU.Item(strKey) = IClsDataExchange.enumExpModeZip.Copy
          strKey = Me._Key & "_ExpErrorIgnore"
          If Not Me._StU.ContainsKey(strKey) Then Me._StU.Item(strKey) = False
          strKey = Me._Key & "_ExpComment"

@@ -38,7 +38,7 @@ Public Class clsElectrode
                 .CommandType = CommandType.Text
                 .CommandText = sql
                 .Parameters.Add(BrariTro.clsDbPf.CreateParameter(_dbDc.Pf, "@DataType", DbType.Int16,
-                                             JalleLia.enumCamDataType.Electrode))
+                                             JalleLia.enumCamDataType.Elc))
                 .Connection = dbCnn
                 ' ### Open connection with this command
                 If dbCnn.State = ConnectionState.Closed Then dbCnn.Open()
@@ -82,7 +82,7 @@ Public Class clsElectrode
                 .CommandType = CommandType.Text
                 .CommandText = sql
                 .Parameters.Add(BrariTro.clsDbPf.CreateParameter(_dbDc.Pf, "@DataType", DbType.Int16,
-                                             JalleLia.enumCamDataType.Electrode))
+                                             JalleLia.enumCamDataType.Elc))
                 .Parameters.Add(BrariTro.clsDbPf.CreateParameter(_dbDc.Pf, "@PartNumber", DbType.String, 50, strPartNumber))
                 .Connection = dbCnn
                 ' ### Open connection with this command
@@ -127,7 +127,7 @@ Public Class clsElectrode
                 .CommandType = CommandType.Text
                 .CommandText = sql
                 .Parameters.Add(BrariTro.clsDbPf.CreateParameter(_dbDc.Pf, "@DataType", DbType.Int16,
-                                             JalleLia.enumCamDataType.Electrode))
+                                             JalleLia.enumCamDataType.Elc))
                 .Parameters.Add(BrariTro.clsDbPf.CreateParameter(_dbDc.Pf, "@PartNumber", DbType.String, 50, strPartNumber))
                 .Connection = dbCnn
                 ' ### Open connection with this command
@@ -173,7 +173,7 @@ Public Class clsElectrode
                 .CommandType = CommandType.Text
                 .CommandText = sql
                 .Parameters.Add(BrariTro.clsDbPf.CreateParameter(_dbDc.Pf, "@DataType", DbType.Int16,
-                                             JalleLia.enumCamDataType.Electrode))
+                                             JalleLia.enumCamDataType.Elc))
                 .Parameters.Add(BrariTro.clsDbPf.CreateParameter(_dbDc.Pf, "@PartNumber", DbType.String, 50, strPartnumber))
                 .Parameters.Add(BrariTro.clsDbPf.CreateParameter(_dbDc.Pf, "@ElecFamily", DbType.String, 50, strElecFamily))
                 .Parameters.Add(BrariTro.clsDbPf.CreateParameter(_dbDc.Pf, "@Filename", DbType.String, 255, strFileName))
@@ -228,7 +228,7 @@ Public Class clsElectrode
                 .CommandType = CommandType.Text
                 .CommandText = sql
                 .Parameters.Add(BrariTro.clsDbPf.CreateParameter(_dbDc.Pf, "@DataType", DbType.Int16,
-                                             JalleLia.enumCamDataType.Electrode))
+                                             JalleLia.enumCamDataType.Elc))
                 .Parameters.Add(BrariTro.clsDbPf.CreateParameter(_dbDc.Pf, "@PartNumber", DbType.String, 50, strPartnumber))
                 .Parameters.Add(BrariTro.clsDbPf.CreateParameter(_dbDc.Pf, "@Filename", DbType.String, 255, strFileName))
                 .Connection = dbCnn
@@ -316,7 +316,7 @@ Public Class clsElectrode
                 .CommandType = CommandType.Text
                 .CommandText = sql
                 .Parameters.Add(BrariTro.clsDbPf.CreateParameter(_dbDc.Pf, "@DataType", DbType.Int16,
-                                             JalleLia.enumCamDataType.Electrode))
+                                             JalleLia.enumCamDataType.Elc))
                 .Parameters.Add(BrariTro.clsDbPf.CreateParameter(_dbDc.Pf, "@PartNumber", DbType.String, 50, strPartnumber))
                 .Parameters.Add(BrariTro.clsDbPf.CreateParameter(_dbDc.Pf, "@ElecFamily", DbType.String, 50, strElecFamily))
                 .Parameters.Add(BrariTro.clsDbPf.CreateParameter(_dbDc.Pf, "@Filename", DbType.String, 255, strFileName))
@@ -398,7 +398,7 @@ Public Class clsElectrode
                 .CommandType = CommandType.Text
                 .CommandText = sql
                 .Parameters.Add(BrariTro.clsDbPf.CreateParameter(_dbDc.Pf, "@DataType", DbType.Int16,
-                                             JalleLia.enumCamDataType.Electrode))
+                                             JalleLia.enumCamDataType.Elc))
                 .Parameters.Add(BrariTro.clsDbPf.CreateParameter(_dbDc.Pf, "@Filename", DbType.String, 255, strElecRefFilename))
                 .Connection = dbCnn
                 ' ### Open connection with this command
@@ -460,7 +460,7 @@ Public Class clsElectrode
             Dim ugr As Infragistics.Win.UltraWinGrid.UltraGridRow = ugGrid.ActiveRow
 
             'Row raus
-            If ugr.Cells("DataType").Value = JalleLia.enumCamDataType.Electrode Then
+            If ugr.Cells("DataType").Value = JalleLia.enumCamDataType.Elc Then
                 strFilename = ugr.Cells("Filename").Value.ToString
                 strElecRefFilename = ugr.Cells("ElecRefFilename").Value.ToString
 
@@ -494,10 +494,10 @@ Public Class clsElectrode
                     cmd = _dbDc.Pf.CreateCommand
                     cmd.CommandType = CommandType.Text
                     cmd.CommandText = sql
-                    ' The part number is checked against Config records, not electrodes. An
+                    ' The part number is checked against Prt records, not electrodes. An
                     ' electrode may only use a part number for which a Config record exists.
                     cmd.Parameters.Add(BrariTro.clsDbPf.CreateParameter(_dbDc.Pf, "@DataType", DbType.Int16,
-                                                 JalleLia.enumCamDataType.Config))
+                                                 JalleLia.enumCamDataType.Prt))
                     cmd.Parameters.Add(BrariTro.clsDbPf.CreateParameter(_dbDc.Pf, "@Partnumber", DbType.String, 50, strPartnumber))
                     cmd.Connection = dbCnn
                     ' ### Fix command
@@ -520,7 +520,7 @@ Public Class clsElectrode
                     cmd.CommandType = CommandType.Text
                     cmd.CommandText = sql
                     cmd.Parameters.Add(BrariTro.clsDbPf.CreateParameter(_dbDc.Pf, "@DataType", DbType.Int16,
-                                                 JalleLia.enumCamDataType.Electrode))
+                                                 JalleLia.enumCamDataType.Elc))
                     cmd.Parameters.Add(BrariTro.clsDbPf.CreateParameter(_dbDc.Pf, "@Partnumber", DbType.String, 50, strPartnumber))
                     cmd.Parameters.Add(BrariTro.clsDbPf.CreateParameter(_dbDc.Pf, "@ElecFamily", DbType.String, 50, strElecFamily))
                     cmd.Connection = dbCnn
@@ -538,7 +538,7 @@ Public Class clsElectrode
                         cmd.CommandType = CommandType.Text
                         cmd.CommandText = sql
                         cmd.Parameters.Add(BrariTro.clsDbPf.CreateParameter(_dbDc.Pf, "@DataType", DbType.Int16,
-                                                     JalleLia.enumCamDataType.Electrode))
+                                                     JalleLia.enumCamDataType.Elc))
                         cmd.Parameters.Add(BrariTro.clsDbPf.CreateParameter(_dbDc.Pf, "@Partnumber", DbType.String, 50, strPartnumber))
                         cmd.Parameters.Add(BrariTro.clsDbPf.CreateParameter(_dbDc.Pf, "@ElecFamily", DbType.String, 50, strElecFamily))
                         cmd.Connection = dbCnn
@@ -572,7 +572,7 @@ Public Class clsElectrode
                         cmd.CommandType = CommandType.Text
                         cmd.CommandText = sql
                         cmd.Parameters.Add(BrariTro.clsDbPf.CreateParameter(_dbDc.Pf, "@DataType", DbType.Int16,
-                                                     JalleLia.enumCamDataType.Electrode))
+                                                     JalleLia.enumCamDataType.Elc))
                         cmd.Parameters.Add(BrariTro.clsDbPf.CreateParameter(_dbDc.Pf, "@Partnumber", DbType.String, 50, strPartnumber))
                         cmd.Parameters.Add(BrariTro.clsDbPf.CreateParameter(_dbDc.Pf, "@ElecFamily", DbType.String, 50, strElecFamily))
                         cmd.Parameters.Add(BrariTro.clsDbPf.CreateParameter(_dbDc.Pf, "@ElecPriorityPart", DbType.Int32,
@@ -703,7 +703,7 @@ Public Class clsElectrode
                     cmd.CommandText = "SELECT * FROM NCDATA WHERE Partnumber = @Partnumber AND DataType = @DataType"
                     cmd.Parameters.Add(BrariTro.clsDbPf.CreateParameter(_dbDc.Pf, "@Partnumber", DbType.String, strPartnumber))
                     cmd.Parameters.Add(BrariTro.clsDbPf.CreateParameter(_dbDc.Pf, "@DataType", DbType.Int16,
-                                                 JalleLia.enumCamDataType.Config))
+                                                 JalleLia.enumCamDataType.Prt))
                     cmd.Connection = dbCnn
                     ' ### Fix command
                     BrariTro.clsDbPf.CommandFix(cmd)

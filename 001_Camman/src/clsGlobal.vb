@@ -568,7 +568,7 @@ Public Class clsGlobal
 				BrariTro.clsDbPf.CommandFix(cmdData)
 				da.SelectCommand = cmdData
 
-				Dim T As New SolmeFen.MyTask(owner, SolmeFen.MyTask.enumMyTask.uResTool, Rm.GetString("msg_NstRun", "Nest run"))
+				Dim T As New SolmeFen.MyTask(owner, SolmeFen.MyTask.enumMyTask.mtForm, Rm.GetString("msg_NstRun", "Nest run"))
 				Dim intTaskId As Integer = T.TaskAdd(New Threading.Tasks.Task(Sub() SolmeFen.MyTask.DataAdapterFill(T, da, dsL.Tables.Item("NcData"))))
 				T.Item(intTaskId).ProgressMax = lngRowCount
 				T.Run(owner, clsGlobal.TaskTimeoutDvrr)
@@ -581,19 +581,19 @@ Public Class clsGlobal
 					If Not IsDBNull(dr.Item("DataType")) Then
 						Type = CType(dr.Item("DataType"), JalleLia.enumCamDataType)
 					End If
-					If Type = JalleLia.enumCamDataType.uAsm AndAlso dataformAsm IsNot Nothing Then
+					If Type = JalleLia.enumCamDataType.Asm AndAlso dataformAsm IsNot Nothing Then
 						' LoadDataRow with True updates the row with the same primary key or adds
 						' it, and accepts it, so the window does not see it as a pending change.
 						dataformAsm.objDs.Tables.Item("NCDATA").LoadDataRow(dr.ItemArray, True)
-					ElseIf Type = JalleLia.enumCamDataType.uElc AndAlso dataformElc IsNot Nothing Then
+					ElseIf Type = JalleLia.enumCamDataType.Elc AndAlso dataformElc IsNot Nothing Then
 						dataformElc.objDs.Tables.Item("NCDATA").LoadDataRow(dr.ItemArray, True)
-					ElseIf Type = JalleLia.enumCamDataType.uOrd AndAlso dataformOrd IsNot Nothing Then
+					ElseIf Type = JalleLia.enumCamDataType.Ord AndAlso dataformOrd IsNot Nothing Then
 						dataformOrd.objDs.Tables.Item("NCDATA").LoadDataRow(dr.ItemArray, True)
-					ElseIf Type = JalleLia.enumCamDataType.uPrg AndAlso dataformPrg IsNot Nothing Then
+					ElseIf Type = JalleLia.enumCamDataType.Prg AndAlso dataformPrg IsNot Nothing Then
 						dataformPrg.objDs.Tables.Item("NCDATA").LoadDataRow(dr.ItemArray, True)
-					ElseIf Type = JalleLia.enumCamDataType.uPrt AndAlso dataformPrt IsNot Nothing Then
+					ElseIf Type = JalleLia.enumCamDataType.Prt AndAlso dataformPrt IsNot Nothing Then
 						dataformPrt.objDs.Tables.Item("NCDATA").LoadDataRow(dr.ItemArray, True)
-					ElseIf Type = JalleLia.enumCamDataType.uSht AndAlso dataformSht IsNot Nothing Then
+					ElseIf Type = JalleLia.enumCamDataType.Sht AndAlso dataformSht IsNot Nothing Then
 						dataformSht.objDs.Tables.Item("NCDATA").LoadDataRow(dr.ItemArray, True)
 					End If
 					' The "All" window receives every row, in addition to the window for its data

@@ -1547,6 +1547,15 @@ Public Class clsNst
     End Sub
 
     ''' <summary>
+    ''' Recomputes the NestStatus of the record shown in frm (tool ToolNstStatus).
+    ''' </summary>
+    Public Shared Sub NstStatus(ByVal frm As Form, ByRef dbPf As System.Data.Common.DbProviderFactory, ByVal sCnnStr As String, ByVal objCamData As JalleLia.CamData)
+        Dim dbCnn As System.Data.Common.DbConnection = dbPf.CreateConnection
+        dbCnn.ConnectionString = sCnnStr
+        NstStatusUpdate(dbCnn, objCamData.Filename, objCamData.NcDataType)
+    End Sub
+
+    ''' <summary>
     ''' Keeps the NestStatus of one file in step with the files it references. The code treats
     ''' NestStatus as three bit flags in the range 0 to 7. Value 4 is set from part status 4 (the
     ''' 'Einlagig' checks). Value 2 is set from orders that carry flag 2 (the 'Vielfach' checks).

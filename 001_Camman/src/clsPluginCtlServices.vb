@@ -147,7 +147,7 @@ Public Class PluginCtlServices
 
             For Each kvp As KeyValuePair(Of String, PluginCtl) In _PluginCtls
                 If kvp.Value.Instance.MainInterface.GetType.GetProperty("DataMember") IsNot Nothing Then
-                    dm = kvp.Value.Instance.MainInterface.DataMember
+                    dm = CObj(kvp.Value.Instance.MainInterface).DataMember
                     If dm.Length > 0 Then hash.Add(dm.ToLower)
                 End If
             Next
@@ -162,7 +162,7 @@ Public Class PluginCtlServices
             ' Only plugins whose main interface has the member are called. The same check guards
             ' the members below.
             If kvp.Value.Instance.MainInterface.GetType.GetMethod("DataExitEditMode") IsNot Nothing Then
-                kvp.Value.Instance.MainInterface.DataExitEditMode()
+                CObj(kvp.Value.Instance.MainInterface).DataExitEditMode()
             End If
         Next
     End Sub
@@ -174,7 +174,7 @@ Public Class PluginCtlServices
             Dim result As Boolean = False
             For Each kvp As KeyValuePair(Of String, PluginCtl) In _PluginCtls
                 If kvp.Value.Instance.MainInterface.GetType.GetProperty("DataReadOnly") IsNot Nothing Then
-                    result = kvp.Value.Instance.MainInterface.DataReadOnly
+                    result = CObj(kvp.Value.Instance.MainInterface).DataReadOnly
                 End If
             Next
             Return result
@@ -182,7 +182,7 @@ Public Class PluginCtlServices
         Set(value As Boolean)
             For Each kvp As KeyValuePair(Of String, PluginCtl) In _PluginCtls
                 If kvp.Value.Instance.MainInterface.GetType.GetProperty("DataReadOnly") IsNot Nothing Then
-                    kvp.Value.Instance.MainInterface.DataReadOnly = value
+                    CObj(kvp.Value.Instance.MainInterface).DataReadOnly = value
                 End If
             Next
         End Set
@@ -191,7 +191,7 @@ Public Class PluginCtlServices
     Public Sub PluginCtlsDataUpdate() Implements IPluginCtlServices.PluginCtlsDataUpdate
         For Each kvp As KeyValuePair(Of String, PluginCtl) In _PluginCtls
             If kvp.Value.Instance.MainInterface.GetType.GetMethod("DataUpdate") IsNot Nothing Then
-                kvp.Value.Instance.MainInterface.DataUpdate()
+                CObj(kvp.Value.Instance.MainInterface).DataUpdate()
             End If
         Next
     End Sub
@@ -199,7 +199,7 @@ Public Class PluginCtlServices
     Public Sub PluginCtlsAfter_DataUpdate() Implements IPluginCtlServices.PluginCtlsAfter_DataUpdate
         For Each kvp As KeyValuePair(Of String, PluginCtl) In _PluginCtls
             If kvp.Value.Instance.MainInterface.GetType.GetMethod("After_DataUpdate") IsNot Nothing Then
-                kvp.Value.Instance.MainInterface.After_DataUpdate()
+                CObj(kvp.Value.Instance.MainInterface).After_DataUpdate()
             End If
         Next
     End Sub
@@ -211,7 +211,7 @@ Public Class PluginCtlServices
             Dim result As Boolean = False
             For Each kvp As KeyValuePair(Of String, PluginCtl) In _PluginCtls
                 If kvp.Value.Instance.MainInterface.GetType.GetProperty("EventsEnabled") IsNot Nothing Then
-                    result = kvp.Value.Instance.MainInterface.EventsEnabled
+                    result = CObj(kvp.Value.Instance.MainInterface).EventsEnabled
                 End If
             Next
             Return result
@@ -219,7 +219,7 @@ Public Class PluginCtlServices
         Set(value As Boolean)
             For Each kvp As KeyValuePair(Of String, PluginCtl) In _PluginCtls
                 If kvp.Value.Instance.MainInterface.GetType.GetProperty("EventsEnabled") IsNot Nothing Then
-                    kvp.Value.Instance.MainInterface.EventsEnabled = value
+                    CObj(kvp.Value.Instance.MainInterface).EventsEnabled = value
                 End If
             Next
         End Set

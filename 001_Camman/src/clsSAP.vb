@@ -123,7 +123,7 @@ Public Class clsSap
                     sapPrgArgs = sapPrgArgs.Replace("$(" & ii.ToString & ")", sapArgs(ii))
                 End If
             Next
-            sapPrgArgs = frmData1.objCamData.ReplaceParams(sapPrgArgs)
+            sapPrgArgs = frmData1.objCamData.ReplaceParams(sapPrgArgs, "", frmData1.ctlFilesActiveFile, frmData1.ctlFilesSelFiles)
             If (sapPrgArgs.IndexOf("$(hwnd)", StringComparison.CurrentCultureIgnoreCase) > -1) Then
                 hwnd = frmData1.ParentForm.Handle
                 sapPrgArgs = Replace(sapPrgArgs, "$(hwnd)", hwnd.ToString, , , CompareMethod.Text)
@@ -136,7 +136,7 @@ Public Class clsSap
                 End If
             End If
             If frmData1.ctlFilesSelFiles Is Nothing Then
-                clsCamInfo.Write(sapPrgArgs, frmData1.UltraGrid1, , frmData1.dbDc.CnnStr)
+                clsCamInfo.Write(sapPrgArgs, frmData1.UltraGrid1, Nothing, frmData1.dbDc.CnnStr)
             Else
                 clsCamInfo.Write(sapPrgArgs, frmData1.UltraGrid1, frmData1.ctlFilesSelFiles, frmData1.dbDc.CnnStr)
             End If

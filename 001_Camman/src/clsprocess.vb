@@ -199,7 +199,7 @@ Public Class clsProcess
                         If names.IndexOf(proc.ProcessName, StringComparison.CurrentCultureIgnoreCase) > -1 Then
                             Dim s = clsProcess.ProcessExecutablePath(proc)
                             s = WinApi.GetLongPath(s)
-                            For Each str In listFileNames
+                            For Each str As String In listFileNames
                                 ' A process matching several entries is added once per match.
                                 If s.EndsWith(str, StringComparison.CurrentCultureIgnoreCase) Then
                                     procList.Add(proc)

@@ -308,7 +308,7 @@ Partial Public Class ctlDnc
             objRowsMachineLocalDnc = objRowNcData.GetChildRows("FK_MachineLocalDnc_Machine")
             For Each itemDicFile As KeyValuePair(Of String, JalleLia.CamFile) In _pluginParent.objCamFiles.dicFile
                 ' Datei checken
-                If ((itemDicFile.Value.FileType = JalleLia.EnumCamFileType.enumCamFileNc) Or (itemDicFile.Value.FileType = JalleLia.EnumCamFileType.enumCamFileOpt)) And itemDicFile.Value.IsCurrent Then
+                If ((itemDicFile.Value.FileType = JalleLia.EnumCamFileType.nc) Or (itemDicFile.Value.FileType = JalleLia.EnumCamFileType.opt)) And itemDicFile.Value.IsCurrent Then
                     ' Datei eintragen
                     ' 1st column file name, 2nd column complete file name
                     _objDs.Tables("NcFiles").Rows.Add(New Object() {itemDicFile.Value.Filename, itemDicFile.Value.FullName})

@@ -88,6 +88,9 @@ Partial Public Class ctlFiles
   End Sub
 
 
+  ' Sub-item indexes in the order of the SubItemColumns made in ctlFiles.vb.
+  Private Const SubItemIndexFilePath As Integer = 0, SubItemIndexFileExt As Integer = 1, SubItemIndexFileType As Integer = 2, SubItemIndexFileName As Integer = 3, SubItemIndexMax As Integer = 3
+
   Private Sub ListViewItemAdd(ByRef objCamFile As CamFile)
     Try
       ' Thumbs.db is hidden unless enabled. Both sides are lowered, so the match ignores case.

@@ -40,13 +40,13 @@ Partial Public Class ctlFiles
                 ' The watcher is started again only when the target folder had to be created.
                 FileSystemWatcherStart()
             End If
-            If dirType = EnumCamDirType.SearchPath Or dirType = EnumCamDirType.PreviewPath Or dirType = EnumCamDirType.PreviewPath Then
-                dirType = EnumCamDirType.Data
+            If dirType = EnumCamDirType.dirAll Or dirType = EnumCamDirType.dirAll Or dirType = EnumCamDirType.dirAll Then
+                dirType = EnumCamDirType.dirAll
             End If
             Dim rename As Boolean = False
             ' Standard folders always get the job's file name. Elsewhere the name is changed only
             ' while F2 is held during the drop.
-            If dirType = EnumCamDirType.Standard Then
+            If dirType = EnumCamDirType.file Then
                 rename = True
             ElseIf MelneNor.WinApi.IsKeyDown(System.Windows.Forms.Keys.F2) Then
                 rename = True
@@ -204,11 +204,11 @@ Partial Public Class ctlFiles
                 System.IO.Directory.CreateDirectory(dstDir)
                 FileSystemWatcherStart()
             End If
-            If dirType = EnumCamDirType.SearchPath Or dirType = EnumCamDirType.PreviewPath Or dirType = EnumCamDirType.PreviewPath Then
-                dirType = EnumCamDirType.Data
+            If dirType = EnumCamDirType.dirAll Or dirType = EnumCamDirType.dirAll Or dirType = EnumCamDirType.dirAll Then
+                dirType = EnumCamDirType.dirAll
             End If
             Dim rename As Boolean = False
-            If dirType = EnumCamDirType.Standard Then
+            If dirType = EnumCamDirType.file Then
                 rename = True
             ElseIf MelneNor.WinApi.IsKeyDown(System.Windows.Forms.Keys.F2) Then
                 rename = True
@@ -308,11 +308,11 @@ Partial Public Class ctlFiles
                 System.IO.Directory.CreateDirectory(dstDir)
                 FileSystemWatcherStart()
             End If
-            If dirType = EnumCamDirType.SearchPath Or dirType = EnumCamDirType.PreviewPath Or dirType = EnumCamDirType.PreviewPath Then
-                dirType = EnumCamDirType.Data
+            If dirType = EnumCamDirType.dirAll Or dirType = EnumCamDirType.dirAll Or dirType = EnumCamDirType.dirAll Then
+                dirType = EnumCamDirType.dirAll
             End If
             Dim rename As Boolean = False
-            If dirType = EnumCamDirType.Standard Then
+            If dirType = EnumCamDirType.file Then
                 rename = True
             ElseIf MelneNor.WinApi.IsKeyDown(System.Windows.Forms.Keys.F2) Then
                 rename = True

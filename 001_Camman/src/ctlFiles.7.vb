@@ -321,13 +321,13 @@ Partial Public Class ctlFiles
                                 baseDir)
 
       dlg80._FilenameOrg = _CamFiles.Filename
-      dlg80._DirType = EnumCamDirType.Non
+      dlg80._DirType = EnumCamDirType.file
       ' The dialog gets Job only when baseDir lies under the matching base folder and the current
-      ' directory type allows it; otherwise it stays Non.
-      If (_CamFiles.DirJobBase.Length > 0 And baseDir.IndexOf(_CamFiles.DirJobBase, StringComparison.CurrentCultureIgnoreCase) > -1) And (_CamFiles.DirType = EnumCamDirType.Job Or (_CamFiles.DirType And EnumCamDirType.JobKomplett) = EnumCamDirType.JobKomplett) Then
-        dlg80._DirType = EnumCamDirType.Job
-      ElseIf _CamFiles.DirNcBase.Length > 0 And baseDir.IndexOf(_CamFiles.DirNcBase, StringComparison.CurrentCultureIgnoreCase) > -1 And (_CamFiles.DirType = EnumCamDirType.Job Or (_CamFiles.DirType And EnumCamDirType.Nc) = EnumCamDirType.Nc) Then
-        dlg80._DirType = EnumCamDirType.Job
+      ' directory type allows it; otherwise it stays file.
+      If (_CamFiles.DirJobBase.Length > 0 And baseDir.IndexOf(_CamFiles.DirJobBase, StringComparison.CurrentCultureIgnoreCase) > -1) And (_CamFiles.DirType = EnumCamDirType.dirAll Or (_CamFiles.DirType And EnumCamDirType.dirJob) = EnumCamDirType.dirJob) Then
+        dlg80._DirType = EnumCamDirType.dirJob
+      ElseIf _CamFiles.DirNcBase.Length > 0 And baseDir.IndexOf(_CamFiles.DirNcBase, StringComparison.CurrentCultureIgnoreCase) > -1 And (_CamFiles.DirType = EnumCamDirType.dirAll Or (_CamFiles.DirType And EnumCamDirType.dirNc) = EnumCamDirType.dirNc) Then
+        dlg80._DirType = EnumCamDirType.dirJob
       End If
       dlg80._IsSubDir = IsSubDorIsBaseD
       ' Clone copies only the schema; the dialog works on a copy of the matching rows and cannot

@@ -59,7 +59,7 @@ Partial Public Class ctlFiles
             If _CamFiles.DirJob.Length = 0 OrElse Not Directory.Exists(_CamFiles.DirJob) Then
                 _fwJob = Nothing
             Else
-                If _CamFiles.DirTypeJob = EnumCamDirType.FileOnly Then
+                If _CamFiles.DirTypeJob = EnumCamDirType.file Then
                     ' FileOnly watches only files of this job name. Filename "part1" matches
                     ' "part1.nc", "part1.zip" and the like, in the folder and its subfolders.
                     _fwJob = New FileSystemWatcher(_CamFiles.DirJob, _CamFiles.Filename & ".*")
@@ -84,7 +84,7 @@ Partial Public Class ctlFiles
             If _CamFiles.DirNc.Length = 0 OrElse Not Directory.Exists(_CamFiles.DirNc) Or _CamFiles.DirNc.ToLower = _CamFiles.DirJob.ToLower Then
                 _fwNc = Nothing
             Else
-                If _CamFiles.DirTypeNc = EnumCamDirType.FileOnly Then
+                If _CamFiles.DirTypeNc = EnumCamDirType.file Then
                     _fwNc = New FileSystemWatcher(_CamFiles.DirNc, _CamFiles.Filename & ".*")
                     _fwNc.InternalBufferSize = _FileSystemWatcherInternalBufferSize
                     _fwNc.SynchronizingObject = Me
@@ -104,7 +104,7 @@ Partial Public Class ctlFiles
             If _CamFiles.DirOpt.Length = 0 OrElse Not Directory.Exists(_CamFiles.DirOpt) Or _CamFiles.DirOpt.ToLower = _CamFiles.DirJob.ToLower Or _CamFiles.DirOpt.ToLower = _CamFiles.DirNc.ToLower Then
                 _fwOpt = Nothing
             Else
-                If _CamFiles.DirTypeOpt = EnumCamDirType.FileOnly Then
+                If _CamFiles.DirTypeOpt = EnumCamDirType.file Then
                     _fwOpt = New FileSystemWatcher(_CamFiles.DirOpt, _CamFiles.Filename & ".*")
                     _fwOpt.InternalBufferSize = _FileSystemWatcherInternalBufferSize
                     _fwOpt.SynchronizingObject = Me
@@ -180,7 +180,7 @@ Partial Public Class ctlFiles
                     TreeViewNodeAddFile(objCamFile)
                     ListViewItemAdd(objCamFile)
 
-                    If objCamFile.FileType = EnumCamFileType.FileOpt Then
+                    If objCamFile.FileType = EnumCamFileType.opt Then
                         'Optistruct -> Dateien einschliessen, die dort benötigt werden
                         For Each filename As String In objCamFile.lstIsoFiles
                             ' Referenced files not already in dicFile are left out.

@@ -314,7 +314,7 @@ Public Class ctlFilterOverColumns
         End Try
     End Sub
 
-    Private Sub FilterApplyToGrid()
+    Friend Sub FilterApplyToGrid()
         Try
             _FilterText = tsi_FilterTextBox.TextBox.Text
 

@@ -45,7 +45,7 @@ Public Class ctlNstAsm
     ''' Created by DataLoad. DataUpdate needs it as soon as there are pending changes, so DataLoad
     ''' must have run first.
     ''' </summary>
-    Private _objDaNestAsm As Common.DbDataAdapter = Nothing
+    Private _objDaNestAsm As System.Data.Common.DbDataAdapter = Nothing
     ''' <summary>
     ''' Resolved from GetParentForm on first use. Every member that needs it repeats the Nothing
     ''' check instead of relying on Init.
@@ -597,7 +597,7 @@ Public Class ctlNstAsm
                 dbCm.Connection = dbCn
 
                 _objDaNestAsm = dbPf.CreateDataAdapter()
-                Dim dbCbNestAsm As Common.DbCommandBuilder = dbPf.CreateCommandBuilder()
+                Dim dbCbNestAsm As System.Data.Common.DbCommandBuilder = dbPf.CreateCommandBuilder()
                 ' CbConflictOption decides which columns go into the WHERE clause of the generated
                 ' UPDATE and DELETE statements.
                 dbCbNestAsm.ConflictOption = CbConflictOption
@@ -819,7 +819,7 @@ Public Class ctlNstAsm
             End With
 
             ' -- Get First transaction object from connection object
-            Dim dbTa As Common.DbTransaction = dbCn.BeginTransaction
+            Dim dbTa As System.Data.Common.DbTransaction = dbCn.BeginTransaction
             Try
                 ' -- Take the transaction object we started on and plug it into our command.
                 _objDaNestAsm.DeleteCommand.Transaction = dbTa
@@ -927,9 +927,9 @@ Public Class ctlNstAsm
                     Me.UltraGrid1.DisplayLayout.Bands(0).SortedColumns.Clear()
 
                 Case "ToolPropertyColumns"
-                    UGrid.ShowPropertyColumns(Me.UltraGrid1, UGrid.enumGridLayoutMode.Standard, 0)
+                    UGrid.ShowPropertyColumns(Me.UltraGrid1, UGrid.enumGridLayoutMode.Table, 0)
                 Case "ToolPropertyGrid"
-                    UGrid.ShowPropertyGrid(Me.UltraGrid1, UGrid.enumGridLayoutMode.Standard, False, -1, StU, LayoutSave)
+                    UGrid.ShowPropertyGrid(Me.UltraGrid1, UGrid.enumGridLayoutMode.Table, False, -1, StU, LayoutSave)
                 Case "ToolResetLayoutUg"
                     ResetLayoutUg()
                 Case "ToolSaveLayoutUg"
@@ -1170,10 +1170,10 @@ Public Class ctlNstAsm
                 If _frmData1 Is Nothing Then _frmData1 = GetParentForm(Me)
 
                 With _frmData1.DbPf
-                    Dim db As Common.DbConnection = .CreateConnection()
+                    Dim db As System.Data.Common.DbConnection = .CreateConnection()
                     db.ConnectionString = _frmData1.dbDc.CnnStr
 
-                    Dim cmd As Common.DbCommand = .CreateCommand()
+                    Dim cmd As System.Data.Common.DbCommand = .CreateCommand()
                     Dim strSql As String = ""
                     Dim dt As DataTable = Nothing
                     Dim cDisplayMember As String = ""
@@ -1205,7 +1205,7 @@ Public Class ctlNstAsm
                             If db.State = ConnectionState.Closed Then db.Open()
 
                             clsDbPf.CommandFix(cmd)
-                            Dim dbDr As Common.DbDataReader = cmd.ExecuteReader
+                            Dim dbDr As System.Data.Common.DbDataReader = cmd.ExecuteReader
                             dt.Load(dbDr)
                             dbDr.Close()
 

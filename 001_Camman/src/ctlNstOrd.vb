@@ -853,9 +853,9 @@ Public Class ctlNstOrd
                 ElseIf e.Tool.Key = "ToolSortOff" Then
                     UltraGrid1.DisplayLayout.Bands(0).SortedColumns.Clear()
                 ElseIf e.Tool.Key = "ToolPropertyColumns" Then
-                    MelneNor.UGrid.ShowPropertyColumns(UltraGrid1, MelneNor.UGrid.enumGridLayoutMode.Xml, 0)
+                    MelneNor.UGrid.ShowPropertyColumns(UltraGrid1, MelneNor.UGrid.enumGridLayoutMode.Table, 0)
                 ElseIf e.Tool.Key = "ToolPropertyGrid" Then
-                    MelneNor.UGrid.ShowPropertyGrid(UltraGrid1, MelneNor.UGrid.enumGridLayoutMode.Xml, _
+                    MelneNor.UGrid.ShowPropertyGrid(UltraGrid1, MelneNor.UGrid.enumGridLayoutMode.Table, _
                                                   False, -1, clsGlobal.StU, clsGlobal.LayoutSave)
                 ElseIf e.Tool.Key = "ToolResetLayoutUg" Then
                     ResetLayoutUg()
@@ -1121,7 +1121,7 @@ Public Class ctlNstOrd
                     ' OrdDataType lists every enum value except NotSet, with underscores in the
                     ' name shown as spaces.
                     For Each iEnum As Integer In [Enum].GetValues(GetType(JalleLia.enumCamDataType))
-                        If iEnum <> JalleLia.enumCamDataType.NotSet Then dtDropDown.Rows.Add(iEnum, [Enum].GetName(GetType(JalleLia.enumCamDataType), iEnum).Replace("_", " "))
+                        If iEnum <> JalleLia.enumCamDataType.All Then dtDropDown.Rows.Add(iEnum, [Enum].GetName(GetType(JalleLia.enumCamDataType), iEnum).Replace("_", " "))
                     Next
                     strColValueMember = ugCol.Key
                     strColDisplayMember = ugCol.Key & "_Desc"

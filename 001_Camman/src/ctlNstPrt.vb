@@ -652,7 +652,7 @@ Public Class ctlNstPrt
 
             _objDaNestPrt = dbPf.CreateDataAdapter
             Dim cb As System.Data.Common.DbCommandBuilder = dbPf.CreateCommandBuilder
-            cb.ConflictOption = clsGlobal.CbConflictOption()
+            cb.ConflictOption = clsGlobal.CbConflictOption
             cb.DataAdapter = Me._objDaNestPrt
             With Me._objDaNestPrt
                 .MissingSchemaAction = System.Data.MissingSchemaAction.AddWithKey
@@ -961,9 +961,9 @@ Public Class ctlNstPrt
                 Case "ToolSortOff"
                     Me.UltraGrid1.DisplayLayout.Bands(0).SortedColumns.Clear()
                 Case "ToolPropertyColumns"
-                    MelneNor.UGrid.ShowPropertyColumns(Me.UltraGrid1, MelneNor.UGrid.enumGridLayoutMode.PropertyAll, 0)
+                    MelneNor.UGrid.ShowPropertyColumns(Me.UltraGrid1, MelneNor.UGrid.enumGridLayoutMode.Table, 0)
                 Case "ToolPropertyGrid"
-                    MelneNor.UGrid.ShowPropertyGrid(Me.UltraGrid1, MelneNor.UGrid.enumGridLayoutMode.PropertyAll, False, -1, clsGlobal.StU, clsGlobal.LayoutSave)
+                    MelneNor.UGrid.ShowPropertyGrid(Me.UltraGrid1, MelneNor.UGrid.enumGridLayoutMode.Table, False, -1, clsGlobal.StU, clsGlobal.LayoutSave)
                 Case "ToolResetLayoutUg"
                     Me.ResetLayoutUg()
                 Case "ToolSaveLayoutUg"

@@ -691,7 +691,7 @@ Public Class ctlNstRel
             ' a failed casing change never interrupts editing.
             If CharacterCasingCount = 0 Then Exit Sub
             Dim LayColName As String = clsNst.GetLayColName(e.Cell.Column.Key)
-            Dim LayCol As DataRow = DsLayCols.Tables("LayCol").Rows().Find(LayColName)
+            Dim LayCol As DataRow = clsGlobal.DsLayCols.Tables("LayCol").Rows().Find(LayColName)
             If IsNothing(LayCol) Then Exit Sub
             Dim CharacterCasing As CharacterCasing = CType(CInt(LayCol("CharacterCasing")), CharacterCasing)
             MelneNor.UGrid.CellValueCharacterCasing(e.Cell, CharacterCasing)
@@ -846,9 +846,9 @@ Public Class ctlNstRel
                 ' grouping until the layout is reset.
                 UltraGrid1.DisplayLayout.Bands(0).SortedColumns.Clear()
             ElseIf e.Tool.Key = "ToolPropertyColumns" Then
-                MelneNor.UGrid.ShowPropertyColumns(UltraGrid1, MelneNor.UGrid.enumGridLayoutMode.Standard, 0)
+                MelneNor.UGrid.ShowPropertyColumns(UltraGrid1, MelneNor.UGrid.enumGridLayoutMode.Table, 0)
             ElseIf e.Tool.Key = "ToolPropertyGrid" Then
-                MelneNor.UGrid.ShowPropertyGrid(UltraGrid1, MelneNor.UGrid.enumGridLayoutMode.Standard, False, -1, clsGlobal.StU, clsGlobal.LayoutSave)
+                MelneNor.UGrid.ShowPropertyGrid(UltraGrid1, MelneNor.UGrid.enumGridLayoutMode.Table, False, -1, clsGlobal.StU, clsGlobal.LayoutSave)
             ElseIf e.Tool.Key = "ToolResetLayoutUg" Then
                 Call ResetLayoutUg()
             ElseIf e.Tool.Key = "ToolSaveLayoutUg" Then

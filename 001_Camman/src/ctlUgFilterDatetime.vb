@@ -210,7 +210,7 @@ Public Class ctlUgFilterDatetime
                 ' This expects the grandparent to be the UltraGrid. Any failure is dropped by the
                 ' empty Catch.
                 Dim ugGrid As Infragistics.Win.UltraWinGrid.UltraGrid = CType(Me.Parent.Parent, Infragistics.Win.UltraWinGrid.UltraGrid)
-                Me.ParentForm.FastFilterDoubleClickCell(ugGrid, True)
+                CObj(Me.ParentForm).FastFilterDoubleClickCell(ugGrid, True)
             End If
         Catch ex As Exception
         End Try
@@ -240,7 +240,7 @@ Public Class ctlUgFilterDatetime
         Try
             If Not _ColumnFilter Is Nothing Then
                 Dim ugGrid As Infragistics.Win.UltraWinGrid.UltraGrid = CType(Me.Parent.Parent, Infragistics.Win.UltraWinGrid.UltraGrid)
-                Me.ParentForm.FastFilterDoubleClickCell(ugGrid, True)
+                CObj(Me.ParentForm).FastFilterDoubleClickCell(ugGrid, True)
             End If
         Catch ex As Exception
         End Try

@@ -1000,8 +1000,7 @@ Public Class dlgCamCadLog
                 Exit Sub
             End If
 
-            Dim drCadCam As DataRow = Nothing
-            For Each drCadCam In _dtTmp.Rows
+            For Each drCadCam As DataRow In _dtTmp.Rows
                 ' Only rows marked add are handed on. Equal, unequal and missing files are not
                 ' part of the list.
                 If drCadCam("CadStatus") = clsCamCadLog.enumCamCadLog.add Then

@@ -24,7 +24,7 @@ Partial Public Class dlgData
     ''' <summary>
     ''' DcKey
     ''' </summary>
-    Private ReadOnly _DcKey As String = ""
+    Private _DcKey As String = ""
 
     Private _dbDcCheckCnnTables As Boolean = False
     Private _bolIsEscape As Boolean = False
@@ -54,23 +54,23 @@ Partial Public Class dlgData
 #Region "IfrmData"
 #Region "Properties"
 
-    Public ReadOnly Property objDs As JalleLia.DsNcData Implements PluginIface.IFrmData.objDs
+    Public ReadOnly Property objDs As JalleLia.DsNcData
         Get
             Return _objDs
         End Get
     End Property
-    Public ReadOnly Property objDsDropDown As DataSet Implements PluginIface.IFrmData.objDsDropDown
+    Public ReadOnly Property objDsDropDown As DataSet
         Get
             Return _objDsDropDown
         End Get
     End Property
-    Public ReadOnly Property colUDropDown As Form.ControlCollection Implements PluginIface.IFrmData.colUDropDown
+    Public ReadOnly Property colUDropDown As Form.ControlCollection
         Get
             Return _colUDropDown
         End Get
     End Property
 
-    Public ReadOnly Property DcKey As String Implements PluginIface.IFrmData.DcKey
+    Public ReadOnly Property DcKey As String
         Get
             Return _DcKey
         End Get
@@ -80,12 +80,12 @@ Partial Public Class dlgData
             Return _dbDc
         End Get
     End Property
-    Public ReadOnly Property DbPf() As Common.DbProviderFactory Implements PluginIface.IFrmData.DbPf
+    Public ReadOnly Property DbPf() As System.Data.Common.DbProviderFactory Implements PluginIface.IFrmData.DbPf
         Get
             Return _pf
         End Get
     End Property
-    Public ReadOnly Property DbCnn() As Common.DbConnection Implements PluginIface.IFrmData.DbCnn
+    Public ReadOnly Property DbCnn() As System.Data.Common.DbConnection Implements PluginIface.IFrmData.DbCnn
         Get
             Return _cnn
         End Get
@@ -95,7 +95,7 @@ Partial Public Class dlgData
             Return _dv
         End Get
     End Property
-    Public ReadOnly Property BL() As MyBindingList Implements PluginIface.IFrmData.BL
+    Public ReadOnly Property BL() As MyBindingList
         Get
             Return _bl
         End Get
@@ -155,7 +155,7 @@ Partial Public Class dlgData
 #End Region
 #Region "Functions"
 
-    Public Sub BlToUg(ByRef ug As UltraGrid) Implements PluginIface.IFrmData.BlToUg
+    Public Sub BlToUg(ByRef ug As UltraGrid)
         ' When _bl is Nothing, the Equals test is always false, so the grid is bound to _dv again
         ' on every call.
         If (ug.DataSource Is Nothing) OrElse Not (ug.DataSource.Equals(_bl)) Then
@@ -171,7 +171,7 @@ Partial Public Class dlgData
     ''' first existing binding's member is compared. If it differs, every binding on the control is
     ''' cleared before rebinding.
     ''' </summary>
-    Public Sub BlToCtl(ByRef ctl As Control, dataMember As String) Implements PluginIface.IFrmData.BlToCtl
+    Public Sub BlToCtl(ByRef ctl As Control, dataMember As String)
         Const dataPropertyName As String = "Text"
         If _bl Is Nothing Then
             If ctl.DataBindings.Count = 0 Then
@@ -274,10 +274,10 @@ Partial Public Class dlgData
                 'Exception
                 MsgBox($"GetCamFiles", MsgBoxStyle.Critical Or MsgBoxStyle.SystemModal, "TASK")
             End If
-            _objTask = New SolmeFen.MyTask(Me, SolmeFen.MyTask.enumMyTask.Thread, Rm.GetString("msg_GetCamFiles", "Dateien laden"))
-            Me._objTask.TaskAdd(New Task(Sub() RunGetCamFilesAction()))
+            _objTask = New SolmeFen.MyTask(Me, SolmeFen.MyTask.enumMyTask.mtForm, Rm.GetString("msg_GetCamFiles", "Dateien laden"))
+            Me._objTask.TaskAdd(New Task(Sub() GetCamFilesAction(_objTask)))
             _objTask.Run(Me, TaskTimeoutCamFiles)
-            ' This relies on RunGetCamFilesAction having assigned _objCamFiles during Run.
+            ' This relies on GetCamFilesAction having assigned _objCamFiles during Run.
             _objCamFiles.ErrMsg = _objTask.ErrMsg
             ' Clearing the task lets the next call's check at the top see no load in progress.
             _objTask = Nothing
@@ -293,7 +293,7 @@ Partial Public Class dlgData
         Dim args As SolmeFen.LorvotroProgressChangedEventArgs = Nothing
         If objTask IsNot Nothing Then
             args = objTask(intTaskId)
-            args.ProgressState = enumProgressState.CamFiles
+            args.ProgressState = SolmeFen.LorvotroProgressChangedEventArgs.ProgressStateType.ProgressText
             args.ProgressText = $"CamFiles {FileSearchMode.ToString}"
             args.ProgressValue = 0
         End If
@@ -308,7 +308,7 @@ Partial Public Class dlgData
     ''' than keep an older reference.
     ''' </summary>
     Private _Datas As New Dictionary(Of String, Object)
-    Public ReadOnly Property Datas As Dictionary(Of String, Object) Implements PluginIface.IFrmData.Datas
+    Public ReadOnly Property Datas As Dictionary(Of String, Object)
         Get
             Return _Datas
         End Get

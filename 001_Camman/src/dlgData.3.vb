@@ -118,7 +118,7 @@ Partial Public Class dlgData
                 Me.Text = Rm.GetString(Me.Name & "_Text", "Datei(en) hinzufügen aus Datenbank- [{0}]", "")
             End If
 
-            LayoutLoad(Me, StU)
+            MyForm.LayoutLoad(Me, StU)
 
             'Init PluginServices
             Me._pluginCtlServices = New PluginCtlServices

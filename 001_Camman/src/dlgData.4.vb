@@ -36,7 +36,7 @@ Partial Public Class dlgData
       Dim objProgressArg As LorvotroProgressChangedEventArgs = Nothing
       If objMyTask IsNot Nothing Then
         objProgressArg = objMyTask.item(intThreadId)
-        objProgressArg.ProgressState = LorvotroProgressChangedEventArgs.EnumProgressState.Create
+        objProgressArg.ProgressState = SolmeFen.LorvotroProgressChangedEventArgs.ProgressStateType.ProgressText Or SolmeFen.LorvotroProgressChangedEventArgs.ProgressStateType.ProgressValue Or SolmeFen.LorvotroProgressChangedEventArgs.ProgressStateType.ProgressMax
         objProgressArg.ProgressText = "DataLoadDropDown: " & ugCol.Header.Caption
         objProgressArg.ProgressValue = 0
         objProgressArg.ProgressMax = 100
@@ -103,7 +103,7 @@ Partial Public Class dlgData
             objProgressArg.ProgressMax = dt.Rows.Count
             objProgressArg.ProgressValue = objProgressArg.ProgressMax
           End If
-        ElseIf ugCol.Key.ToLower = "partnumber" And intDataType = enumCamDataType.SheetMetal Then
+        ElseIf ugCol.Key.ToLower = "partnumber" And intDataType = enumCamDataType.Elc Then
           strDisplayMember = ugCol.Key
           strTableName = ugCol.Key
           blnInTableIncombatible = False
@@ -111,8 +111,8 @@ Partial Public Class dlgData
           dbCmd = dbCnn.CreateCommand
           dbCmd.CommandType = CommandType.Text
           dbCmd.CommandText = strSqlSelect
-          dbCmd.Parameters.Add(clsDbPf.CreateParameter(_dbDc.Pf, "@DataType", DbType.Int16, enumCamDataType.SheetMetal))
-        ElseIf ugCol.Key.ToLower = "elecreffilename" And intDataType = enumCamDataType.SheetMetal Then
+          dbCmd.Parameters.Add(clsDbPf.CreateParameter(_dbDc.Pf, "@DataType", DbType.Int16, enumCamDataType.Elc))
+        ElseIf ugCol.Key.ToLower = "elecreffilename" And intDataType = enumCamDataType.Elc Then
           strDisplayMember = ugCol.Key
           strTableName = ugCol.Key
           blnInTableIncombatible = True
@@ -127,16 +127,16 @@ Partial Public Class dlgData
             ' with one, only files of that row's part number. FileName is aliased so the result
             ' column matches the column key.
             strSqlSelect = "SELECT DISTINCT FileName as ElecRefFilename FROM NcData WHERE ElecRefFilename IS NULL AND DataType = @DataType ORDER BY FileName ASC"
-            dbCmd.Parameters.Add(clsDbPf.CreateParameter(_dbDc.Pf, "@DataType", DbType.Int16, CInt(enumCamDataType.SheetMetal)))
+            dbCmd.Parameters.Add(clsDbPf.CreateParameter(_dbDc.Pf, "@DataType", DbType.Int16, CInt(enumCamDataType.Elc)))
           Else
             strSqlSelect = "SELECT DISTINCT FileName as ElecRefFilename FROM NcData WHERE ElecRefFilename IS NULL AND DataType = @DataType AND PartNumber = @PartNumber ORDER BY FileName ASC"
-            dbCmd.Parameters.Add(clsDbPf.CreateParameter(_dbDc.Pf, "@DataType", DbType.Int16, CInt(enumCamDataType.SheetMetal)))
+            dbCmd.Parameters.Add(clsDbPf.CreateParameter(_dbDc.Pf, "@DataType", DbType.Int16, CInt(enumCamDataType.Elc)))
             dbCmd.Parameters.Add(clsDbPf.CreateParameter(_dbDc.Pf, "@PartNumber", DbType.String, 50, ugRow.Cells("PartNumber").Value.ToString))
           End If
 
           dbCmd.CommandText = strSqlSelect
 
-        ElseIf ugCol.Key.ToLower = "elecfamily" And intDataType = enumCamDataType.SheetMetal Then
+        ElseIf ugCol.Key.ToLower = "elecfamily" And intDataType = enumCamDataType.Elc Then
           strDisplayMember = ugCol.Key
           strTableName = ugCol.Key
           blnInTableIncombatible = True
@@ -147,10 +147,10 @@ Partial Public Class dlgData
           Dim ugRow As UltraGridRow = ugCol.Layout.ActiveRow
           If ugRow Is Nothing Then
             strSqlSelect = "SELECT DISTINCT ElecFamily FROM NcData WHERE NOT(ElecFamily IS NULL) AND DataType = @DataType ORDER BY ElecFamily ASC"
-            dbCmd.Parameters.Add(clsDbPf.CreateParameter(_dbDc.Pf, "@DataType", DbType.Int16, CInt(enumCamDataType.SheetMetal)))
+            dbCmd.Parameters.Add(clsDbPf.CreateParameter(_dbDc.Pf, "@DataType", DbType.Int16, CInt(enumCamDataType.Elc)))
           Else
             strSqlSelect = "SELECT DISTINCT ElecFamily FROM NcData WHERE NOT(ElecFamily IS NULL) AND DataType = @DataType AND PartNumber = @PartNumber ORDER BY ElecFamily ASC"
-            dbCmd.Parameters.Add(clsDbPf.CreateParameter(_dbDc.Pf, "@DataType", DbType.Int16, CInt(enumCamDataType.SheetMetal)))
+            dbCmd.Parameters.Add(clsDbPf.CreateParameter(_dbDc.Pf, "@DataType", DbType.Int16, CInt(enumCamDataType.Elc)))
             dbCmd.Parameters.Add(clsDbPf.CreateParameter(_dbDc.Pf, "@PartNumber", DbType.String, 50, ugRow.Cells("PartNumber").Value.ToString))
           End If
 
@@ -310,7 +310,7 @@ Partial Public Class dlgData
             ' IsNumeric also accepts forms like "1e5" or "1,5", so values holding d, e, a dot or a
             ' comma are treated as text here. A null gets key 0 and sorts ahead of all numbers.
             strSelect.Add(String.Format("IIf((IsNumeric([{0}]) AND NOT([{0}] like '%[de.,]%')), Val([{0}]), IIf(([{0}] Is Null), 0, 1.79E+308)) {1}, [{0}] {1}", ugSortedCol.Key, "ASC"))
-          ElseIf intPfType = BrariTro.EnumPfType.ASA Or intPfType = BrariTro.EnumPfType.Oracle Then
+          ElseIf intPfType = BrariTro.EnumPfType.OracleManaged Or intPfType = BrariTro.EnumPfType.Oracle Then
             ' The key is numeric only when nothing but digits and signs remains after TRANSLATE;
             ' anything else gets 1E+125. NULLS FIRST puts nulls where SQL Server and Access put
             ' them in ascending order.
@@ -320,7 +320,7 @@ Partial Public Class dlgData
             strSelect.Add(String.Format("CASE ISNUMERIC(REPLACE(ISNULL({0},''),',','.')) WHEN 1 THEN CAST(REPLACE(ISNULL({0},''),',','.') AS float) ELSE 1.79E+308  END {1}, {0} {1}", ugSortedCol.Key, "ASC"))
           End If
         Else
-          If intPfType = BrariTro.EnumPfType.ASA Or intPfType = BrariTro.EnumPfType.Oracle Then
+          If intPfType = BrariTro.EnumPfType.OracleManaged Or intPfType = BrariTro.EnumPfType.Oracle Then
             strSelect.Add(String.Format("{0} {1}", ugSortedCol.Key, "ASC NULLS FIRST"))
           Else
             strSelect.Add(String.Format("{0} {1}", ugSortedCol.Key, "ASC"))
@@ -332,14 +332,14 @@ Partial Public Class dlgData
         ElseIf blnUgColIsSortAlphaNumeric Then
           If intPfType = BrariTro.EnumPfType.Access Then
             strSelect.Add(String.Format("IIf((IsNumeric([{0}]) AND NOT([{0}] like '%[de.,]%')), Val([{0}]), IIf(([{0}] Is Null), 0, 1.79E+308)) {1}, [{0}] {1}", ugSortedCol.Key, "DESC"))
-          ElseIf intPfType = BrariTro.EnumPfType.ASA Or intPfType = BrariTro.EnumPfType.Oracle Then
+          ElseIf intPfType = BrariTro.EnumPfType.OracleManaged Or intPfType = BrariTro.EnumPfType.Oracle Then
             ' NULLS LAST mirrors the ascending case, so nulls stay at the low end.
             strSelect.Add(String.Format("TO_NUMBER(DECODE(TRIM(TRANSLATE(replace(NVL({0},''),'.',','),'+-.0123456789',' ')), NULL, replace(NVL({0},''),'.',',') ,TO_CHAR(1E+125))) {1}, {0} {1}", ugSortedCol.Key, "DESC NULLS LAST"))
           ElseIf intPfType = BrariTro.EnumPfType.SqlServer Then
             strSelect.Add(String.Format("CASE ISNUMERIC(REPLACE(ISNULL({0},''),',','.')) WHEN 1 THEN CAST(REPLACE(ISNULL({0},''),',','.') AS float) ELSE 1.79E+308  END {1}, {0} {1}", ugSortedCol.Key, "DESC"))
           End If
         Else
-          If intPfType = BrariTro.EnumPfType.ASA Or intPfType = BrariTro.EnumPfType.Oracle Then
+          If intPfType = BrariTro.EnumPfType.OracleManaged Or intPfType = BrariTro.EnumPfType.Oracle Then
             strSelect.Add(String.Format("{0} {1}", ugSortedCol.Key, "DESC NULLS LAST"))
           Else
             strSelect.Add(String.Format("{0} {1}", ugSortedCol.Key, "DESC"))
@@ -408,12 +408,12 @@ Partial Public Class dlgData
     Dim drCol As DataRow = clsGlobal.DsLayCols.Tables("LayCol").Rows.Find(strColumnName)
     If drCol IsNot Nothing Then
       If intDataType = -1 Then
-        Return drCol("Required" & enumCamDataType.Wire.ToString) Or
-          drCol("Required" & enumCamDataType.SheetMetal.ToString) Or
-          drCol("Required" & enumCamDataType.Punch.ToString) Or
-          drCol("Required" & enumCamDataType.Laser.ToString) Or
-          drCol("Required" & enumCamDataType.Winding.ToString) Or
-          drCol("Required" & enumCamDataType.UserDefined.ToString)
+        Return drCol("Required" & enumCamDataType.Prt.ToString) Or
+          drCol("Required" & enumCamDataType.Elc.ToString) Or
+          drCol("Required" & enumCamDataType.Asm.ToString) Or
+          drCol("Required" & enumCamDataType.Ord.ToString) Or
+          drCol("Required" & enumCamDataType.Prg.ToString) Or
+          drCol("Required" & enumCamDataType.Sht.ToString)
       Else
         Return drCol("Required" & intDataType.ToString)
       End If
@@ -471,9 +471,9 @@ Partial Public Class dlgData
         ElseIf e.Tool.Key = "ToolSortOff" Then
           UltraGrid1.DisplayLayout.Bands(0).SortedColumns.Clear()
         ElseIf e.Tool.Key = "ToolPropertyColumns" Then
-          MelneNor.UGrid.ShowPropertyColumns(UltraGrid1, MelneNor.UGrid.enumGridLayoutMode.Normal, 0)
+          MelneNor.UGrid.ShowPropertyColumns(UltraGrid1, MelneNor.UGrid.enumGridLayoutMode.Table, 0)
         ElseIf e.Tool.Key = "ToolPropertyGrid" Then
-          MelneNor.UGrid.ShowPropertyGrid(UltraGrid1, MelneNor.UGrid.enumGridLayoutMode.Normal, False, -1, StU, LayoutSave)
+          MelneNor.UGrid.ShowPropertyGrid(UltraGrid1, MelneNor.UGrid.enumGridLayoutMode.Table, False, -1, StU, LayoutSave)
         ElseIf e.Tool.Key = "ToolResetLayoutUg" Then
           ResetLayoutUg()
         ElseIf e.Tool.Key = "ToolSaveLayoutUg" Then

@@ -62,7 +62,7 @@ Partial Public Class dlgData
 					objDt = clsCamman.GetDtCamDataType(ugCol.Key)
 					_objDsDropDown.Tables.Add(objDt)
 				End If
-			ElseIf ugCol.Key.ToLower = "partnumber" And objNcDataFormType = enumCamDataType.ctDefault Then
+			ElseIf ugCol.Key.ToLower = "partnumber" And objNcDataFormType = JalleLia.enumCamDataType.Elc Then
 				strValueMember = ugCol.Key
 				strDisplayMember = ugCol.Key
 				bolUpdatable = False
@@ -80,7 +80,7 @@ Partial Public Class dlgData
 
 					_objDsDropDown.Tables.Add(objDt)
 				End If
-			ElseIf ugCol.Key.ToLower = "elecreffilename" And objNcDataFormType = enumCamDataType.ctDefault Then
+			ElseIf ugCol.Key.ToLower = "elecreffilename" And objNcDataFormType = JalleLia.enumCamDataType.Elc Then
 				strValueMember = ugCol.Key
 				strDisplayMember = ugCol.Key
 				bolUpdatable = True
@@ -98,7 +98,7 @@ Partial Public Class dlgData
 
 					_objDsDropDown.Tables.Add(objDt)
 				End If
-			ElseIf ugCol.Key.ToLower = "elecfamily" And objNcDataFormType = enumCamDataType.ctDefault Then
+			ElseIf ugCol.Key.ToLower = "elecfamily" And objNcDataFormType = JalleLia.enumCamDataType.Elc Then
 				strValueMember = ugCol.Key
 				strDisplayMember = ugCol.Key
 				bolUpdatable = True
@@ -497,7 +497,7 @@ Partial Public Class dlgData
 				With ctrl
 					.Name = strName
 					.Tag = ""
-					.Init(Me.Name, ComDocsAppUserDir)
+					CObj(ctrl).Init(Me.Name, ComDocsAppUserDir)
 				End With
 			End If
 

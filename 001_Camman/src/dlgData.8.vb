@@ -186,7 +186,7 @@ Partial Public Class dlgData
             Using New WaitCursor
                 ' The list is filled by a task run under MyTask with the drop-down timeout. The
                 ' cursor returns when the Using block ends, also on error.
-                Dim l As New MyTask(Me, MyTask.enumMyTask.GroupTask, clsGlobal.Rm.GetString("msg_FilterLoad", "Filter laden"))
+                Dim l As New MyTask(Me, MyTask.enumMyTask.mtForm, clsGlobal.Rm.GetString("msg_FilterLoad", "Filter laden"))
                 l.TaskAdd(New Task(Sub() DataLoadUgFilterComboValueList2(l, ugCol, ugValueList)))
                 l.Run(Me, clsGlobal.TaskTimeoutDropDown)
                 l = Nothing

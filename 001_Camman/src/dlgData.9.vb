@@ -563,6 +563,14 @@ Partial Public Class dlgData
     End Sub
 
 
+    ''' <summary>
+    ''' Filters over the columns with the given text, as if it was typed into the filter box.
+    ''' </summary>
+    Private Sub DataFilter(ByVal strFilter As String)
+        _CtlFilterOverColumns.FilterText = strFilter
+        _CtlFilterOverColumns.FilterApplyToGrid()
+    End Sub
+
     Private Sub CtlFilterOverColumnsShow()
         Try
             ' This only ever makes the control visible. Hiding it comes back through the event

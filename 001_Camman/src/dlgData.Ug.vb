@@ -170,7 +170,7 @@ Partial Public Class dlgData
                 End If
 
                 ' Start Task
-                _objTask = New MyTask(Me, MyTask.enumMyTask.SQL, clsGlobal.Rm.GetString("msg_DataLoad", "Daten laden"))
+                _objTask = New MyTask(Me, MyTask.enumMyTask.mtForm, clsGlobal.Rm.GetString("msg_DataLoad", "Daten laden"))
                 ' The lambda reads the field _objTask when it runs, so the field is cleared only
                 ' after Run returns.
                 _objTask.TaskAdd(New Task(Sub()
@@ -207,7 +207,7 @@ Partial Public Class dlgData
             Me.UseWaitCursor = False
         End Try
     End Sub
-    Function DataLoadAction(objMyTask As MyTask) As Boolean Implements PluginIface.IFrmData.DataLoadAction
+    Function DataLoadAction(objMyTask As MyTask) As Boolean
         ' Connect to db
         ' Create sql
         ' Load from db

@@ -75,7 +75,7 @@ Public Class clsDataExchangeExpDir
     _StU = objStU
     ExpDir = CStr(_StU(_Key & "_ExpDir", EvteVik.EvteVik.TmpDir))
     ExpFilter = CStr(_StU(_Key & "_ExpFilter", "*.*"))
-    DatStructurMode = CType(_StU(_Key & "_DatStructurMode", CInt(enumCamDatStructurMode.WithoutDir)), enumCamDatStructurMode)
+    DatStructurMode = CType(_StU(_Key & "_DatStructurMode", CInt(enumCamDatStructurMode.Nc)), enumCamDatStructurMode)
     ExpFileOverwrite = CBool(_StU(_Key & "_ExpFileOverwrite", False))
     ExpErrorIgnore = CBool(_StU(_Key & "_ExpErrorIgnore", False))
   End Sub

@@ -1,7 +1,7 @@
 Imports System.Data.Common
 Imports System.Threading.Tasks
 Imports MelneNor
-Imports JalleLia.IClsDataExchange
+Imports JalleLia
 Imports JalleLia.DsNcData
 Imports BrariTro
 
@@ -78,10 +78,10 @@ Partial Public Class dlgDataExchangeImpDs
         UltraToolbarsManager1.Customize()
 
       ElseIf e.Tool.Key = "ToolPropertyColumns" Then
-        MelneNor.UGrid.ShowPropertyColumns(UltraGrid1, MelneNor.UGrid.enumGridLayoutMode.ReadWrite, 0)
+        MelneNor.UGrid.ShowPropertyColumns(UltraGrid1, MelneNor.UGrid.enumGridLayoutMode.Table, 0)
 
       ElseIf e.Tool.Key = "ToolPropertyGrid" Then
-        MelneNor.UGrid.ShowPropertyGrid(UltraGrid1, MelneNor.UGrid.enumGridLayoutMode.ReadWrite, False, -1, StU, LayoutSave)
+        MelneNor.UGrid.ShowPropertyGrid(UltraGrid1, MelneNor.UGrid.enumGridLayoutMode.Table, False, -1, StU, LayoutSave)
 
       ElseIf e.Tool.Key = "ToolResetLayoutUg" Then
         ResetLayoutUg()
@@ -103,7 +103,7 @@ Partial Public Class dlgDataExchangeImpDs
       ' Names are compared case-insensitively. Import options reload the whole data set, while the
       ' table and row-status choices only reload the shown table.
       If (e.ChangedItem.PropertyDescriptor.Name.ToLower = "DcKey".ToLower) Then
-        DataLoadDs(enumTable.DataConnection)
+        DataLoadDs(enumTable.Machine)
       ElseIf (e.ChangedItem.PropertyDescriptor.Name.ToLower = "ImpDbClear".ToLower) Then
         DataLoadDs()
       ElseIf (e.ChangedItem.PropertyDescriptor.Name.ToLower = "ImpDbOnlyMachines".ToLower) Then
@@ -136,7 +136,7 @@ Partial Public Class dlgDataExchangeImpDs
           .Dock = DockStyle.Fill
           .Text = ""
           'Columns
-          .DataSource = _objDsDst.Tables(enumTable.Customer.ToString)
+          .DataSource = _objDsDst.Tables(enumTable.NcData.ToString)
 
           .DisplayLayout.LoadFromXml(strXmlFn)
           ' A stored height of 0 or less keeps the height from the layout file.
@@ -189,7 +189,7 @@ Partial Public Class dlgDataExchangeImpDs
         .DisplayLayout.MaxColScrollRegions = 1
         .DisplayLayout.MaxRowScrollRegions = 1
         'Columns
-        .DataSource = _objDsDst.Tables(enumTable.Customer.ToString)
+        .DataSource = _objDsDst.Tables(enumTable.NcData.ToString)
         MelneNor.UGrid.UseFixedHeaders(UltraGrid1)
       End With
     Catch ex As Exception
@@ -203,7 +203,7 @@ Partial Public Class dlgDataExchangeImpDs
   ''' </summary>
   Private Sub UltraGridColInit(ByRef ugGrid As Infragistics.Win.UltraWinGrid.UltraGrid)
     Try
-      For Each datar As DataRow In DsLayCols.Tables("LayCol").Rows
+      For Each datar As DataRow In clsGlobal.DsLayCols.Tables("LayCol").Rows
         If (ugGrid.DisplayLayout.Bands(0).Columns.Exists(CStr(datar("Key")))) Then
           Dim ugCol As Infragistics.Win.UltraWinGrid.UltraGridColumn
           ugCol = ugGrid.DisplayLayout.Bands(0).Columns(datar("Key"))
@@ -292,7 +292,7 @@ Partial Public Class dlgDataExchangeImpDs
 
         ' A task that is still set blocks a second import from starting.
         If (_objTask Is Nothing) Then
-          _objTask = New SolmeFen.MyTask(Me, SolmeFen.MyTask.enumMyTask.Task, rm.GetString("msg_ImportFromDs", "ImportFromDs"))
+          _objTask = New SolmeFen.MyTask(Me, SolmeFen.MyTask.enumMyTask.mtForm, rm.GetString("msg_ImportFromDs", "ImportFromDs"))
 
           Dim objActImpDs As Action = Sub()
                                         ' The backup is written before the connection opens. A
@@ -307,7 +307,7 @@ Partial Public Class dlgDataExchangeImpDs
 
                                         Try
 
-                                          clsDb.Connection_Open(dbCnnDst, _dbDc.DataCnnSetting, True)
+                                          clsDbPf.Connection_Open(dbCnnDst, _dbDc.DataCnnSetting, True)
                                           tr = dbCnnDst.BeginTransaction
 
                                           Dim strImpTablesTask() As String = [Enum].GetNames(GetType(enumTable))
@@ -378,5 +378,59 @@ Partial Public Class dlgDataExchangeImpDs
 
 
 #End Region 'ImportFromDs
+
+#Region "DataLoad"
+  ''' <summary>
+  ''' Reads the source database into _objDsDst as a task, then shows the import table.
+  ''' </summary>
+  Private Sub DataLoadDs(Optional ByVal impTable As enumTable = enumTable.NcData)
+    Using objWait As MelneNor.WaitCursor = New MelneNor.WaitCursor
+      _objTask = New SolmeFen.MyTask(Me, SolmeFen.MyTask.enumMyTask.mtForm, Text)
+      _objTask.TaskAdd(New Task(Sub() DataLoadDsDst(_objTask)))
+      _objTask.Run(Me, TaskTimeoutTask)
+      _objTask = Nothing
+    End Using
+    DataLoad(_objImpDs.ImpTable.ToString)
+  End Sub
+
+  ''' <summary>
+  ''' Shows one table of _objDsDst in the grid.
+  ''' </summary>
+  Private Sub DataLoad(ByVal strTable As String)
+    UltraGrid1.DataSource = _objDsDst.Tables(strTable)
+    StatusStripText()
+  End Sub
+
+  ''' <summary>
+  ''' Writes the added and changed rows of one table of _objDsDst inside the transaction tr.
+  ''' </summary>
+  Private Sub ImportFromDsDoIt(ByVal tr As DbTransaction, ByVal strTab As String, ByVal lngAdded As Long, ByVal lngModified As Long)
+    If lngAdded + lngModified = 0 Then Exit Sub
+    Dim da As DbDataAdapter = _dbDc.Pf.CreateDataAdapter
+    Dim cb As DbCommandBuilder = _dbDc.Pf.CreateCommandBuilder
+    da.SelectCommand = tr.Connection.CreateCommand
+    da.SelectCommand.Transaction = tr
+    da.SelectCommand.CommandText = "SELECT * FROM " & strTab
+    cb.DataAdapter = da
+    cb.ConflictOption = clsGlobal.CbConflictOption
+    da.Update(_objDsDst.Tables(strTab))
+  End Sub
+
+  ''' <summary>
+  ''' Sets the title from the task thread.
+  ''' </summary>
+  Private Sub MyText(ByVal value As String)
+    If InvokeRequired Then Invoke(Sub() Text = value) Else Text = value
+  End Sub
+
+  ''' <summary>
+  ''' The data set the column lists are taken from.
+  ''' </summary>
+  Private ReadOnly Property objDs As JalleLia.DsNcData
+    Get
+      Return _objDsDst
+    End Get
+  End Property
+#End Region 'DataLoad
 
 End Class

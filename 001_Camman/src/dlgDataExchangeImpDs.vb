@@ -62,7 +62,7 @@ Partial Public Class dlgDataExchangeImpDs
                                        _dbDc.DataCnnKey, "?", "?"))
 
       _objDsDst = New DsNcData
-      dcSrc = GetDc(_objImpDs.DcXml, _objImpDs.DcKey)
+      dcSrc = BrariTroGlobal.GetDc(_objImpDs.DcXml, _objImpDs.DcKey)
       ' Without a source connection definition nothing can be read, so the import ends with False.
       If dcSrc Is Nothing Then Return False
       dcSrc.Init()
@@ -73,7 +73,7 @@ Partial Public Class dlgDataExchangeImpDs
       ' An empty version string means the source schema is not recognised. The import stops before
       ' any connection is opened.
       If strSn.Length = 0 Then
-        MyMsgBox.Show(clsGlobal.Rm.GetString("Msg_DataExchangeImpDs_DbUnsupported", "Die Datenbank '{0}' wird nicht unterstützt!", _
+        MelneNor.MyMsgBox.Show(clsGlobal.Rm.GetString("Msg_DataExchangeImpDs_DbUnsupported", "Die Datenbank '{0}' wird nicht unterstützt!", _
                                              dcSrc.DataCnnKey _
                                             ), MsgBoxStyle.Information Or MsgBoxStyle.SystemModal)
         Return False

@@ -248,7 +248,7 @@ Public Class dlgDataExchangeImpFiles
       drU.Item("Filename") = ""
       drU.Item("ProgramNumber") = ""
       drU.Item("Machine") = ""
-      drU.Item("DataType") = enumCamDataType.PrgNC
+      drU.Item("DataType") = enumCamDataType.Prg
       drU.Item("Author") = EvteVik.EvteVik.Username
       drU.Item("CreateDate") = Now()
       drU.Item("Programmer") = EvteVik.EvteVik.Username
@@ -275,7 +275,7 @@ Public Class dlgDataExchangeImpFiles
   ''' <summary>
   ''' Each drop-down is widened to its column. DropDown-style columns reload their list on every
   ''' open. ElecRefFilename reloads only when it is DropDownValidate and the row's DataType is
-  ''' ElectrodeForm.
+  ''' Elc.
   ''' </summary>
   Private Sub CtlData1_UgBeforeCellListDropDown(ByVal sender As Object, ByVal e As Infragistics.Win.UltraWinGrid.CancelableCellEventArgs) Handles CtlData1.UgBeforeCellListDropDown
     Try
@@ -290,7 +290,7 @@ Public Class dlgDataExchangeImpFiles
         ElseIf e.Cell.Column.Key.ToLower = "elecreffilename" Then
           If e.Cell.Column.Style = ColumnStyle.DropDownValidate Then
             If IsDBNull(e.Cell.Row.Cells("datatype").Value) = False Then
-              If e.Cell.Row.Cells("datatype").Value = enumCamDataType.ElectrodeForm Then
+              If e.Cell.Row.Cells("datatype").Value = enumCamDataType.Elc Then
                 DataLoadUgDropDownCell(e.Cell.Column)
               End If
             End If
@@ -364,7 +364,7 @@ Public Class dlgDataExchangeImpFiles
       Try
         ' When no column uses character casing, the LayCol lookup is skipped.
         If clsGlobal.CharacterCasingCount = 0 Then Exit Sub
-        Dim drL As DataRow = DsLayCols.Tables("LayCol").Rows.Find(e.Cell.Column.Key)
+        Dim drL As DataRow = clsGlobal.DsLayCols.Tables("LayCol").Rows.Find(e.Cell.Column.Key)
         If IsNothing(drL) = False Then
           Dim enumCasing As CharacterCasing = CInt(drL.Item("CharacterCasing"))
           UGrid.CellValueCharacterCasing(e.Cell, enumCasing)
@@ -381,7 +381,7 @@ Public Class dlgDataExchangeImpFiles
     Try
       UGrid.SetUgError(e.Cell, Nothing)
       If clsGlobal.CharacterCasingCount = 0 Then Exit Sub
-      Dim drL As DataRow = DsLayCols.Tables("LayCol").Rows.Find(e.Cell.Column.Key)
+      Dim drL As DataRow = clsGlobal.DsLayCols.Tables("LayCol").Rows.Find(e.Cell.Column.Key)
       If IsNothing(drL) = False Then
         Dim enumCasing As CharacterCasing = CInt(drL.Item("CharacterCasing"))
         UGrid.CellValueCharacterCasing(e.Cell, enumCasing)
@@ -457,7 +457,7 @@ Public Class dlgDataExchangeImpFiles
         ' does not start a second one. _objTask is cleared afterwards so the next change can load
         ' again.
         If _objTask Is Nothing Then
-          _objTask = New MyTask(Me, MyTask.enumMyTask.Task,
+          _objTask = New MyTask(Me, MyTask.enumMyTask.mtForm,
                                 Rm.GetString("msg_DataLoadZipFiles", "DataLoadZipFiles"))
           _objTask.TaskAdd(New Task(Sub() DataLoadFilesAction(_objTask)))
           _objTask.Run(Me, TaskTimeoutTask)
@@ -500,7 +500,7 @@ Public Class dlgDataExchangeImpFiles
 
       ' The job folder is searched unless the mode is JobNcDir, which switches to the NC folder.
       Dim strFileDirNc As String = _objImpFiles.ImpDirJob
-      If _objImpFiles.ImpModeFiles = JalleLia.IClsDataExchange.enumImpModeFiles.JobNcDir Then
+      If _objImpFiles.ImpModeFiles = JalleLia.IClsDataExchange.enumImpModeFiles.DirNc Then
         strFileDirNc = _objImpFiles.ImpDirNc
       End If
       Dim strFilterNc As String = _objImpFiles.ImpFilter.Trim()
@@ -696,8 +696,8 @@ Public Class dlgDataExchangeImpFiles
   ''' </summary>
   Private Sub UltraGridColInit(ByRef ugGrid As UltraGrid)
     Try
-      If DsLayCols Is Nothing Then Exit Sub
-      For Each drL As DataRow In DsLayCols.Tables("LayCol").Rows
+      If clsGlobal.DsLayCols Is Nothing Then Exit Sub
+      For Each drL As DataRow In clsGlobal.DsLayCols.Tables("LayCol").Rows
         If ugGrid.DisplayLayout.Bands(0).Columns.Exists(CStr(drL.Item("Key"))) Then
           Dim ugCol As UltraGridColumn = ugGrid.DisplayLayout.Bands(0).Columns(CStr(drL.Item("Key")))
           With ugCol
@@ -771,10 +771,10 @@ Public Class dlgDataExchangeImpFiles
         .UpdateData()
 
         With .Rows(0)
-          ' An empty DataType defaults to PrgNC. The required-field check below depends on it
+          ' An empty DataType defaults to Prg. The required-field check below depends on it
           ' through the column name.
           If .Cells("DataType").Value Is DBNull.Value Then
-            .Cells("DataType").Value = enumCamDataType.PrgNC
+            .Cells("DataType").Value = enumCamDataType.Prg
           End If
           Dim enumDT As enumCamDataType = .Cells("DataType").Value
           ' Filename and ProgramNumber hold a placeholder here and are replaced per file in
@@ -786,7 +786,7 @@ Public Class dlgDataExchangeImpFiles
 
           If clsGlobal.CharacterCasingCount > 0 Then
             For Each ugc As UltraGridCell In .Cells
-              Dim drLay As DataRow = DsLayCols.Tables("LayCol").Rows.Find(ugc.Column.Key)
+              Dim drLay As DataRow = clsGlobal.DsLayCols.Tables("LayCol").Rows.Find(ugc.Column.Key)
               If IsNothing(drLay) = False Then
                 Dim enumCasing As CharacterCasing = CInt(drLay.Item("CharacterCasing"))
                 UGrid.CellValueCharacterCasing(ugc, enumCasing)
@@ -805,10 +805,10 @@ Public Class dlgDataExchangeImpFiles
           ' plus the data type name, for example RequiredPrgNC. Data types without such a column
           ' are not checked.
           For Each ugc As UltraGridCell In .Cells
-            Dim dr As DataRow = DsLayCols.Tables("LayCol").Rows.Find(ugc.Column.Key)
+            Dim dr As DataRow = clsGlobal.DsLayCols.Tables("LayCol").Rows.Find(ugc.Column.Key)
             If dr Is Nothing = False Then
               Dim strKey As String = $"Required{enumDT.ToString}"
-              If DsLayCols.Tables("LayCol").Columns.Contains(strKey) Then
+              If clsGlobal.DsLayCols.Tables("LayCol").Columns.Contains(strKey) Then
                 If CBool(dr.Item(strKey)) Then
                   If ugc.Value.ToString.Trim.Length = 0 Then
                     UGrid.SetUgError(ugc, "VarValMissing")
@@ -846,11 +846,11 @@ Public Class dlgDataExchangeImpFiles
         .DbDcDstInit()
 
         .strDstDir = "$(Temp)"
-        .intExpMode = JalleLia.IClsDataExchange.enumExpMode.DatabaseFilesystem
+        .intExpMode = JalleLia.IClsDataExchange.enumExpMode.DataCopyFilesCopy
         .intExpRowModeD = _objImpFiles.ImpRowModeD
-        .intExpRowModeM = JalleLia.IClsDataExchange.enumExpRowModeD.NC
-        .intFileRenameMode = JalleLia.enumCamFileRenameMode.Filename
-        .intFileRenameModeDat = JalleLia.enumCamFileRenameMode.Filename
+        .intExpRowModeM = JalleLia.IClsDataExchange.enumExpRowModeD.Add
+        .intFileRenameMode = JalleLia.enumCamFileRenameMode.RenameIgnore
+        .intFileRenameModeDat = JalleLia.enumCamFileRenameMode.RenameIgnore
         .intDatStructurMode = _objImpFiles.DatStructurMode
         .strSrcDataComment = Nothing
         ' Overwrite and error-ignore are only switched on here. When the options are off, the
@@ -869,7 +869,7 @@ Public Class dlgDataExchangeImpFiles
       _bolIsEscape = False
       Using New WaitCursor
         UltraGrid1.EventManager.AllEventsEnabled = False
-        _objTask = New MyTask(Me, MyTask.enumMyTask.Task,
+        _objTask = New MyTask(Me, MyTask.enumMyTask.mtForm,
                               "ImportFiles")
         _objTask.TaskAdd(New Task(Sub() ImportFilesAction(_objTask, li)))
         _objTask.Run(Me, TaskTimeoutTask)
@@ -938,7 +938,7 @@ Public Class dlgDataExchangeImpFiles
           Dim strNcDir As String = _objImpFiles.ImpDirNc
           Dim strOptDir As String = _objImpFiles.ImpDirOpt
           Dim strFilename As String = IO.Path.GetFileName(strF)
-          Dim intDirTypeSrc As EnumCamDirType = EnumCamDirType.Job
+          Dim intDirTypeSrc As EnumCamDirType = EnumCamDirType.dirJob
           ' A file counts as an NC-folder source only when it sits in a subfolder named after its
           ' own base name, under the job or the NC folder, directly or any depth below. For
           ' example, with job folder D:\Job, the file D:\Job\P100\P100.nc and
@@ -948,7 +948,7 @@ Public Class dlgDataExchangeImpFiles
             strF.ToLower Like (strJobDir & "\" & strFilenameWoE & "\" & "*\" & strFilename).ToLower OrElse
             strF.ToLower = (strNcDir & "\" & strFilenameWoE & "\" & strFilename).ToLower OrElse
             strF.ToLower Like (strNcDir & "\" & strFilenameWoE & "\" & "*\" & strFilename).ToLower Then
-            intDirTypeSrc = EnumCamDirType.Nc
+            intDirTypeSrc = EnumCamDirType.dirNc
           End If
 
           ' Row 0 of _objDt is the shared template for every file. Its name fields are set to this
@@ -1153,11 +1153,11 @@ Public Class dlgDataExchangeImpFiles
     Try
       Me.UseWaitCursor = True
 
-      If DsLayCols.Tables("LayCol").Rows.Contains(ugCol.Key) AndAlso
+      If clsGlobal.DsLayCols.Tables("LayCol").Rows.Contains(ugCol.Key) AndAlso
         (ugCol.Style = ColumnStyle.DropDown Or ugCol.Style = ColumnStyle.DropDownList Or
          ugCol.Style = ColumnStyle.DropDownValidate) Then
-        Dim enumDT As enumCamDataType = enumCamDataType.NotSet
-        'ElectrodeForm
+        Dim enumDT As enumCamDataType = enumCamDataType.All
+        'Elc
         Select Case ugCol.Key.ToLower
           ' For these columns, the active row's DataType decides whether the electrode queries
           ' below apply.
@@ -1207,7 +1207,7 @@ Public Class dlgDataExchangeImpFiles
           strValueMember = ugCol.Key
           strDisplayMember = ugCol.Key & "_Desc"
           bolUseNullableRow = False
-        ElseIf ugCol.Key.ToLower = "elecreffilename" And enumDT = enumCamDataType.ElectrodeForm Then
+        ElseIf ugCol.Key.ToLower = "elecreffilename" And enumDT = enumCamDataType.Elc Then
           'DsLayColUser
           strValueMember = ugCol.Key
           strDisplayMember = ugCol.Key
@@ -1219,10 +1219,10 @@ Public Class dlgDataExchangeImpFiles
           Dim ugr As UltraGridRow = ugCol.Layout.ActiveRow
           If ugr Is Nothing Then
             strSQL = "SELECT DISTINCT FileName as ElecRefFilename FROM NcData WHERE ElecRefFilename IS NULL AND DataType = @DataType ORDER BY FileName ASC"
-            dbCmd.Parameters.Add(clsDbPf.CreateParameter(_pf, "@DataType", DbType.Int16, CInt(enumCamDataType.ElectrodeForm)))
+            dbCmd.Parameters.Add(clsDbPf.CreateParameter(_pf, "@DataType", DbType.Int16, CInt(enumCamDataType.Elc)))
           Else
             strSQL = "SELECT DISTINCT FileName as ElecRefFilename FROM NcData WHERE ElecRefFilename IS NULL AND DataType = @DataType AND PartNumber = @PartNumber ORDER BY FileName ASC"
-            dbCmd.Parameters.Add(clsDbPf.CreateParameter(_pf, "@DataType", DbType.Int16, CInt(enumCamDataType.ElectrodeForm)))
+            dbCmd.Parameters.Add(clsDbPf.CreateParameter(_pf, "@DataType", DbType.Int16, CInt(enumCamDataType.Elc)))
             dbCmd.Parameters.Add(clsDbPf.CreateParameter(_pf, "@PartNumber", DbType.String, 50, ugr.Cells("PartNumber").Value.ToString))
           End If
           dbCmd.CommandText = strSQL
@@ -1233,7 +1233,7 @@ Public Class dlgDataExchangeImpFiles
           dt.Load(dbRead)
           dbRead.Close()
           If dbCnn.State = ConnectionState.Open Then dbCnn.Close()
-        ElseIf ugCol.Key.ToLower = "elecfamily" And enumDT = enumCamDataType.ElectrodeForm Then
+        ElseIf ugCol.Key.ToLower = "elecfamily" And enumDT = enumCamDataType.Elc Then
           'DsLayColUser
           strValueMember = ugCol.Key
           strDisplayMember = ugCol.Key
@@ -1244,10 +1244,10 @@ Public Class dlgDataExchangeImpFiles
           Dim ugr As UltraGridRow = ugCol.Layout.ActiveRow
           If ugr Is Nothing Then
             strSQL = "SELECT DISTINCT ElecFamily FROM NcData WHERE NOT(ElecFamily IS NULL) AND DataType = @DataType ORDER BY ElecFamily ASC"
-            dbCmd.Parameters.Add(clsDbPf.CreateParameter(_pf, "@DataType", DbType.Int16, CInt(enumCamDataType.ElectrodeForm)))
+            dbCmd.Parameters.Add(clsDbPf.CreateParameter(_pf, "@DataType", DbType.Int16, CInt(enumCamDataType.Elc)))
           Else
             strSQL = "SELECT DISTINCT ElecFamily FROM NcData WHERE NOT(ElecFamily IS NULL) AND DataType = @DataType AND PartNumber = @PartNumber ORDER BY ElecFamily ASC"
-            dbCmd.Parameters.Add(clsDbPf.CreateParameter(_pf, "@DataType", DbType.Int16, CInt(enumCamDataType.ElectrodeForm)))
+            dbCmd.Parameters.Add(clsDbPf.CreateParameter(_pf, "@DataType", DbType.Int16, CInt(enumCamDataType.Elc)))
             dbCmd.Parameters.Add(clsDbPf.CreateParameter(_pf, "@PartNumber", DbType.String, 50, ugr.Cells("PartNumber").Value.ToString))
           End If
           dbCmd.CommandText = strSQL
@@ -1258,9 +1258,9 @@ Public Class dlgDataExchangeImpFiles
           dt.Load(dbRead)
           dbRead.Close()
           If dbCnn.State = ConnectionState.Open Then dbCnn.Close()
-        ElseIf DsLayCols.Tables("LayCol").Rows.Contains(ugCol.Key) Then
+        ElseIf clsGlobal.DsLayCols.Tables("LayCol").Rows.Contains(ugCol.Key) Then
           'DsLayColUser
-          Dim drLay As DataRow = DsLayCols.Tables("LayCol").Rows.Find(ugCol.Key)
+          Dim drLay As DataRow = clsGlobal.DsLayCols.Tables("LayCol").Rows.Find(ugCol.Key)
 
           Dim intStyleEdit As Integer = drLay.Item("StyleEdit")
           strMemberDatasource = drLay.Item("DataSource").ToString

@@ -336,7 +336,7 @@ Public Class dlgNstAsmSel
 
     Public Sub DataLoad_Task()
         ' Objektinitialisierung
-        _objTask = New SolmeFen.MyTask(Me, MyTask.enumMyTask.General_SqlDataAdapter, Rm.GetString("msg_DataLoad", "Daten laden"))
+        _objTask = New SolmeFen.MyTask(Me, MyTask.enumMyTask.mtForm, Rm.GetString("msg_DataLoad", "Daten laden"))
         ' The task body is given the same MyTask instance, which it uses to find its own progress
         ' record.
         _objTask.TaskAdd(New Threading.Tasks.Task(Function() DataLoadAction(_objTask)))
@@ -367,7 +367,7 @@ Public Class dlgNstAsmSel
         Dim objTaskValue As SolmeFen.LorvotroProgressChangedEventArgs = Nothing
         If (Not objMyTask Is Nothing) Then
             objTaskValue = objMyTask(intTaskId)
-            objTaskValue.ProgressState = SolmeFen.LorvotroProgressChangedEventArgs.enumProgressState.Start
+            objTaskValue.ProgressState = SolmeFen.LorvotroProgressChangedEventArgs.ProgressStateType.ProgressText
             objTaskValue.ProgressText = "DataLoadAction_" & Me.Name
             objTaskValue.ProgressValue = 0
         End If
@@ -417,9 +417,9 @@ Public Class dlgNstAsmSel
         dbCmd1.CommandText = cmdText1
 
         If (Me._NstSelFlagAsmPrt = 0) Then
-            dbCmd1.Parameters.Add(BrariTro.clsDbPf.CreateParameter(dbPf, "@DataType", DbType.Int16, JalleLia.enumCamDataType.Nst))          'Reihenfolge der Parameter beachten
+            dbCmd1.Parameters.Add(BrariTro.clsDbPf.CreateParameter(dbPf, "@DataType", DbType.Int16, JalleLia.enumCamDataType.Asm))          'Reihenfolge der Parameter beachten
         Else
-            dbCmd1.Parameters.Add(BrariTro.clsDbPf.CreateParameter(dbPf, "@DataType", DbType.Int16, JalleLia.enumCamDataType.Nst))          'Reihenfolge der Parameter beachten
+            dbCmd1.Parameters.Add(BrariTro.clsDbPf.CreateParameter(dbPf, "@DataType", DbType.Int16, JalleLia.enumCamDataType.Asm))          'Reihenfolge der Parameter beachten
             dbCmd1.Parameters.Add(BrariTro.clsDbPf.CreateParameter(dbPf, "@DataArchive", DbType.Int16, 0))          'Reihenfolge der Parameter beachten
         End If
 
@@ -452,9 +452,9 @@ Public Class dlgNstAsmSel
         dbCmd2.CommandText = cmdText2
 
         If (Me._NstSelFlagAsmPrt = 0) Then
-            dbCmd2.Parameters.Add(BrariTro.clsDbPf.CreateParameter(dbPf, "@DataType", DbType.Int16, JalleLia.enumCamDataType.Nst))          'Reihenfolge der Parameter beachten
+            dbCmd2.Parameters.Add(BrariTro.clsDbPf.CreateParameter(dbPf, "@DataType", DbType.Int16, JalleLia.enumCamDataType.Asm))          'Reihenfolge der Parameter beachten
         Else
-            dbCmd2.Parameters.Add(BrariTro.clsDbPf.CreateParameter(dbPf, "@DataType", DbType.Int16, JalleLia.enumCamDataType.Nst))          'Reihenfolge der Parameter beachten
+            dbCmd2.Parameters.Add(BrariTro.clsDbPf.CreateParameter(dbPf, "@DataType", DbType.Int16, JalleLia.enumCamDataType.Asm))          'Reihenfolge der Parameter beachten
             dbCmd2.Parameters.Add(BrariTro.clsDbPf.CreateParameter(dbPf, "@DataArchive", DbType.Int16, 0))          'Reihenfolge der Parameter beachten
         End If
 
@@ -466,7 +466,7 @@ Public Class dlgNstAsmSel
         dbDa.SelectCommand = dbCmd2
 
         ' DataTable fill
-        DataLoadAction = SolmeFen.MyTask.DataAdapterFill(objMyTask, dbDa, Me._objDs.NcData)
+        DataLoadAction = SolmeFen.MyTask.DataAdapterFill(objMyTask, dbDa, Me._objDs.Tables("NcData"))
         ' The connection is closed here only after the fill has returned normally.
         If (dbCnn.State = ConnectionState.Open) Then
             dbCnn.Close()
@@ -475,7 +475,7 @@ Public Class dlgNstAsmSel
 
         Me._objDs.AcceptChanges()
         ' Spalteninitialisierung
-        Call objFrmData.UltraGridColInitCtl(Me.UltraGrid1, Me._objDs.NcData)
+        Call objFrmData.UltraGridColInitCtl(Me.UltraGrid1, Me._objDs.Tables("NcData"))
 
         ' Columns and drop-downs are set up after the fill, once the table is populated.
         Call objFrmData.DataLoadUgDropDown(Me.UltraGrid1)
@@ -575,7 +575,7 @@ Public Class dlgNstAsmSel
             Dim strLayColColumnname As String = clsNst.GetLayColName(e.Cell.Column.Key)
             ' LayCol rows are found by the name that clsNst.GetLayColName derives from the column
             ' key. Columns without a row keep their value unchanged.
-            Dim row As DataRow = DsLayCols.Tables("LayCol").Rows.Find(strLayColColumnname)
+            Dim row As DataRow = clsGlobal.DsLayCols.Tables("LayCol").Rows.Find(strLayColColumnname)
             If (Not IsNothing(row) = True) Then
                 Dim eCharacterCasing As System.Windows.Forms.CharacterCasing = CType(row("CharacterCasing"), Integer)
 
@@ -689,9 +689,9 @@ Public Class dlgNstAsmSel
                 'Sortierung aufheben
                 Me.UltraGrid1.DisplayLayout.Bands(0).SortedColumns.Clear()
             ElseIf (e.Tool.Key = "ToolPropertyColumns") Then
-                Call UGrid.ShowPropertyColumns(UltraGrid1, UGrid.enumGridLayoutMode.InsertOnly, 0)
+                Call UGrid.ShowPropertyColumns(UltraGrid1, UGrid.enumGridLayoutMode.Table, 0)
             ElseIf (e.Tool.Key = "ToolPropertyGrid") Then
-                Call UGrid.ShowPropertyGrid(UltraGrid1, UGrid.enumGridLayoutMode.InsertOnly, False, -1, StU, LayoutSave)
+                Call UGrid.ShowPropertyGrid(UltraGrid1, UGrid.enumGridLayoutMode.Table, False, -1, StU, LayoutSave)
             ElseIf (e.Tool.Key = "ToolResetLayoutUg") Then
                 Call ResetLayoutUg()
             ElseIf (e.Tool.Key = "ToolSaveLayoutUg") Then
@@ -1072,7 +1072,7 @@ Public Class dlgNstAsmSel
             Dim bolFlag As Boolean = True
 
             ' Files aktualisieren
-            Call clsNst.NstStatusUpdate(objDbCnn, strFilename, enumCamDataType.NstAsm)
+            Call clsNst.NstStatusUpdate(objDbCnn, strFilename, enumCamDataType.Asm)
 
             ' Warning
             If (stb.Length > 0) Then
@@ -1118,7 +1118,7 @@ Public Class dlgNstAsmSel
     End Sub
 
     Private Function ResetLayoutUg2(ByVal showDlg As Boolean) As Boolean
-        Dim lstTables As New List(Of String)(New String() {Me._objDs.NcData.TableName})
+        Dim lstTables As New List(Of String)(New String() {Me._objDs.Tables("NcData").TableName})
         ' The layout is stored under the fixed name and key in the fields _UgFilenameT and _UgKeyT
         ' and covers only the NcData table.
         ResetLayoutUg2 = UGrid.DefaultLayoutLoad(Me._UgFilenameT, StU, LayoutSave, StL, UltraGrid1, Me._UgKeyT, lstTables, showDlg)
@@ -1127,7 +1127,7 @@ Public Class dlgNstAsmSel
 
     Private Sub SaveLayoutUg()
         Try
-            Dim lstTables As New List(Of String)(New String() {Me._objDs.NcData.TableName})
+            Dim lstTables As New List(Of String)(New String() {Me._objDs.Tables("NcData").TableName})
             Call UGrid.DefaultLayoutSave(Me._UgFilenameT, StU, LayoutSave, StL, UltraGrid1, Me._UgKeyT, lstTables)
         Catch ex As Exception
             MsgBox(ex.ToString, MsgBoxStyle.Critical)

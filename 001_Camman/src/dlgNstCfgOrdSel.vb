@@ -492,7 +492,7 @@ Public Class dlgNstCfgOrdSel
 
         '##########
         '## Task
-        _objTask = New SolmeFen.MyTask(Me, SolmeFen.MyTask.enumMyTask.ExecuteReader, clsGlobal.Rm.GetString("msg_DataLoad", "Daten laden"))
+        _objTask = New SolmeFen.MyTask(Me, SolmeFen.MyTask.enumMyTask.mtForm, clsGlobal.Rm.GetString("msg_DataLoad", "Daten laden"))
         ' DataLoadAction receives this MyTask so it can find its own progress entry.
         _objTask.TaskAdd(New Task(Function() DataLoadAction(_objTask)))
 
@@ -534,7 +534,7 @@ Public Class dlgNstCfgOrdSel
             ' The progress entry is looked up by the current task id. Without a MyTask, no
             ' progress is reported.
             objPci = objMyTask(intTaskId)
-            objPci.ProgressState = SolmeFen.MyTask.enumProgressState.ExecuteReader
+            objPci.ProgressState = SolmeFen.LorvotroProgressChangedEventArgs.ProgressStateType.ProgressText
             objPci.ProgressText = $"DataLoadAction_{ Me.Name}"
             objPci.ProgressValue = 0
         End If
@@ -1113,9 +1113,9 @@ Public Class dlgNstCfgOrdSel
                 Me.UltraGrid1.DisplayLayout.Bands(0).SortedColumns.Clear()
 
             ElseIf e.Tool.Key = "ToolPropertyColumns" Then
-                MelneNor.UGrid.ShowPropertyColumns(UltraGrid1, MelneNor.UGrid.enumGridLayoutMode.Ug2, 0)
+                MelneNor.UGrid.ShowPropertyColumns(UltraGrid1, MelneNor.UGrid.enumGridLayoutMode.Table, 0)
             ElseIf e.Tool.Key = "ToolPropertyGrid" Then
-                MelneNor.UGrid.ShowPropertyGrid(UltraGrid1, MelneNor.UGrid.enumGridLayoutMode.Ug2, False, -1, clsGlobal.StU, clsGlobal.LayoutSave)
+                MelneNor.UGrid.ShowPropertyGrid(UltraGrid1, MelneNor.UGrid.enumGridLayoutMode.Table, False, -1, clsGlobal.StU, clsGlobal.LayoutSave)
 
             ElseIf e.Tool.Key = "ToolResetLayoutUg" Then
                 ResetLayoutUg()

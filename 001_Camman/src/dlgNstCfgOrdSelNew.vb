@@ -364,7 +364,7 @@ Public Class dlgNstCfgOrdSelNew
 
     Public Sub DataLoad_Task()
         'We create and start now a DataLoad-task
-        _objTask = New SolmeFen.MyTask(Me, SolmeFen.MyTask.enumMyTask.DataLoad, Rm.GetString("msg_DataLoad", "Daten laden"))
+        _objTask = New SolmeFen.MyTask(Me, SolmeFen.MyTask.enumMyTask.mtForm, Rm.GetString("msg_DataLoad", "Daten laden"))
         _objTask.TaskAdd(New Task(Sub() DataLoadAction(_objTask)))
         _objTask.Run(Me, TaskTimeoutDataLoad)
         _objTask = Nothing
@@ -391,7 +391,7 @@ Public Class dlgNstCfgOrdSelNew
         If objMyTask IsNot Nothing Then
             'Set Values
             With objMyTask(id)
-                .ProgressState = SolmeFen.LorvotroProgressChangedEventArgs.enumGicProgressState.Percentage
+                .ProgressState = SolmeFen.LorvotroProgressChangedEventArgs.ProgressStateType.ProgressText
                 .ProgressText = "DataLoadAction_" & Me.Name
                 .ProgressValue = 0
             End With
@@ -645,13 +645,13 @@ Public Class dlgNstCfgOrdSelNew
             If col.SortIndicator = Infragistics.Win.UltraWinGrid.SortIndicator.Ascending Then
                 ' For OleDb and SqlServerCe40, ascending adds NULLS FIRST and descending adds
                 ' NULLS LAST. Other providers get plain ASC or DESC.
-                If (intPfType = BrariTro.EnumPfType.OleDb Or intPfType = BrariTro.EnumPfType.SqlServerCe40) Then
+                If (intPfType = BrariTro.EnumPfType.OleDb Or intPfType = BrariTro.EnumPfType.Sqlite) Then
                     lstOrderBy.Add(String.Format("{0} {1}", strColName, "ASC NULLS FIRST"))
                 Else
                     lstOrderBy.Add(String.Format("{0} {1}", strColName, "ASC"))
                 End If
             ElseIf col.SortIndicator = Infragistics.Win.UltraWinGrid.SortIndicator.Descending Then
-                If (intPfType = BrariTro.EnumPfType.OleDb Or intPfType = BrariTro.EnumPfType.SqlServerCe40) Then
+                If (intPfType = BrariTro.EnumPfType.OleDb Or intPfType = BrariTro.EnumPfType.Sqlite) Then
                     lstOrderBy.Add(String.Format("{0} {1}", strColName, "DESC NULLS LAST"))
                 Else
                     lstOrderBy.Add(String.Format("{0} {1}", strColName, "DESC"))
@@ -875,10 +875,10 @@ Public Class dlgNstCfgOrdSelNew
                 UltraGrid1.DisplayLayout.Bands(0).SortedColumns.Clear()
 
             ElseIf e.Tool.Key = "ToolPropertyColumns" Then
-                ShowPropertyColumns(UltraGrid1, enumGridLayoutMode.Standardmode, 0)
+                ShowPropertyColumns(UltraGrid1, enumGridLayoutMode.Table, 0)
 
             ElseIf e.Tool.Key = "ToolPropertyGrid" Then
-                ShowPropertyGrid(UltraGrid1, enumGridLayoutMode.Standardmode, False, -1, StU, LayoutSave)
+                ShowPropertyGrid(UltraGrid1, enumGridLayoutMode.Table, False, -1, StU, LayoutSave)
 
             ElseIf e.Tool.Key = "ToolResetLayoutUg" Then
                 Call ResetLayoutUg()

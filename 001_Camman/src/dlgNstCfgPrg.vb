@@ -49,7 +49,7 @@ Public Class dlgNstCfgPrg
         Try
             'Save Form Layout
             Dim myForm As System.Windows.Forms.Form = Me
-            MyForm.LayoutSave(myForm, StU, LayoutSave)
+            MelneNor.MyForm.LayoutSave(myForm, StU, LayoutSave)
 
             If bolLayoutRemove = False Then
                 If LayoutSave Then
@@ -94,7 +94,7 @@ Public Class dlgNstCfgPrg
             _UserId = EvteVik.Username.ToUpper
 
             Dim myForm As System.Windows.Forms.Form = Me
-            MyForm.LayoutLoad(myForm, StU)
+            MelneNor.MyForm.LayoutLoad(myForm, StU)
 
             'Initialize custom objects.
             With TimerUpdate
@@ -724,7 +724,7 @@ Public Class dlgNstCfgPrg
             With UltraGrid1
 
                 'Set LayoutLine Settings
-                For Each drLayoutCol As DataRow In DsLayCols.Tables("LayCol").Rows
+                For Each drLayoutCol As DataRow In clsGlobal.DsLayCols.Tables("LayCol").Rows
 
                     For Each objBand As UltraGridBand In .DisplayLayout.Bands
                         'Initialisierung der Teiletabelle-----------------------------------------------------
@@ -949,13 +949,13 @@ Public Class dlgNstCfgPrg
             ElseIf e.Tool.Key = "ToolCustomize" Then
                 UltraToolbarsManager1.Customize()
             ElseIf e.Tool.Key = "ToolPropertyColumns" Then
-                ShowPropertyColumns(UltraGrid1, enumGridLayoutMode.All, _BandIndex)
+                ShowPropertyColumns(UltraGrid1, enumGridLayoutMode.Table, _BandIndex)
             ElseIf e.Tool.Key = "ToolPropertyGrid" Then
                 If _BandIndex = 0 Then
                     ' The root band is passed as -1.
-                    ShowPropertyGrid(UltraGrid1, enumGridLayoutMode.All, False, -1, StU, LayoutSave)
+                    ShowPropertyGrid(UltraGrid1, enumGridLayoutMode.Table, False, -1, StU, LayoutSave)
                 Else
-                    ShowPropertyGrid(UltraGrid1, enumGridLayoutMode.All, False, _BandIndex, StU, LayoutSave)
+                    ShowPropertyGrid(UltraGrid1, enumGridLayoutMode.Table, False, _BandIndex, StU, LayoutSave)
                 End If
 
             ElseIf e.Tool.Key = "ToolResetLayoutUg" Then
@@ -1239,9 +1239,9 @@ Public Class dlgNstCfgPrg
             Dim dbPt = myOwner.dbDc.DataProviderType
             Dim cnnStr = myOwner.dbDc.CnnStr
 
-            Dim dbTrans As Common.DbTransaction
-            Dim dbCnn As Common.DbConnection
-            Dim dbCmd As Common.DbCommand
+            Dim dbTrans As System.Data.Common.DbTransaction
+            Dim dbCnn As System.Data.Common.DbConnection
+            Dim dbCmd As System.Data.Common.DbCommand
             dbCnn = dbPf.CreateConnection
             dbCnn.ConnectionString = cnnStr
 
@@ -1296,7 +1296,7 @@ Public Class dlgNstCfgPrg
                     dbCmd.Parameters.Add(CreateParameter(dbPf, "@Filename", DbType.String, 255, sFilename))
                     dbCmd.Parameters.Add(CreateParameter(dbPf, "@Programnumber", DbType.String, 255, sFilename))
                     dbCmd.Parameters.Add(CreateParameter(dbPf, "@Machine", DbType.String, 100, sMachine))
-                    dbCmd.Parameters.Add(CreateParameter(dbPf, "@DataType", DbType.Int16, enumCamDataType.Nst))
+                    dbCmd.Parameters.Add(CreateParameter(dbPf, "@DataType", DbType.Int16, enumCamDataType.Prg))
                     dbCmd.Parameters.Add(CreateParameter(dbPf, "@Author", DbType.String, 50, sAuthor))
                     dbCmd.Parameters.Add(CreateParameter(dbPf, "@Programmer", DbType.String, 50, sProgrammer))
                     dbCmd.Parameters.Add(CreateParameter(dbPf, "@Createdate", DbType.DateTime, clsNst.GetDateTime(Now)))
@@ -1335,7 +1335,7 @@ Public Class dlgNstCfgPrg
                         dbCmd.Parameters.Add(CreateParameter(dbPf, "@Filename", DbType.String, 255, sFilename))
                         dbCmd.Parameters.Add(CreateParameter(dbPf, "@Programnumber", DbType.String, 255, sFilename))
                         dbCmd.Parameters.Add(CreateParameter(dbPf, "@Machine", DbType.String, 100, sMachine))
-                        dbCmd.Parameters.Add(CreateParameter(dbPf, "@DataType", DbType.Int16, enumCamDataType.Nst))
+                        dbCmd.Parameters.Add(CreateParameter(dbPf, "@DataType", DbType.Int16, enumCamDataType.Prg))
                         dbCmd.Parameters.Add(CreateParameter(dbPf, "@Author", DbType.String, 50, sAuthor))
                         dbCmd.Parameters.Add(CreateParameter(dbPf, "@Programmer", DbType.String, 50, sProgrammer))
                         dbCmd.Parameters.Add(CreateParameter(dbPf, "@Createdate", DbType.DateTime, clsNst.GetDateTime(Now)))
@@ -1405,7 +1405,7 @@ Public Class dlgNstCfgPrg
                 drDtl("Filename") = sFilename
                 drDtl("ProgramNumber") = sFilename
                 drDtl("Machine") = sMachine
-                drDtl("DataType") = JalleLia.enumCamDataType.Nst
+                drDtl("DataType") = JalleLia.enumCamDataType.Prg
 
                 ' The CamData built from this row supplies the job directory and the target file
                 ' that the program is copied to below.
@@ -1488,7 +1488,7 @@ Public Class dlgNstCfgPrg
                 sFilename = dicNstFilename(kvp.Value.key)
 
                 '####################################### D: NstPrgComment update ######
-                NstPrgCommentUpdate(dbCnn, sFilename)
+                clsNst.NstPrgCommentUpdate(dbCnn, sFilename)
 
                 '####################################### E: Updaten des Datenladungsverzeichnisses ########
                 clsGlobal.LoadDataRowsAdd(sFilename)
@@ -1501,7 +1501,7 @@ Public Class dlgNstCfgPrg
             For Each kvp As KeyValuePair(Of String, clsNstPrt) In myOwner.CNstOrdPrt
                 If listOrdered.Contains(kvp.Value.Ord) = False Then
                     listOrdered.Add(kvp.Value.Ord)
-                    NstOrdUpdate(dbPf, cnnStr, kvp.Value.Ord, enumCamDataType.Ord)
+                    clsNst.NstOrdUpdate(dbPf, cnnStr, kvp.Value.Ord, enumCamDataType.Ord)
                     clsGlobal.LoadDataRowsAdd(kvp.Value.Ord)
                 End If
             Next
@@ -1536,8 +1536,8 @@ Public Class dlgNstCfgPrg
             Dim dbPf = myOwner.dbDc.Pf
             Dim dbPt = myOwner.dbDc.DataProviderType
 
-            Dim dbCmd As Common.DbCommand
-            Dim dbCnn As Common.DbConnection
+            Dim dbCmd As System.Data.Common.DbCommand
+            Dim dbCnn As System.Data.Common.DbConnection
             dbCnn = dbPf.CreateConnection()
             dbCnn.ConnectionString = myOwner.dbDc.CnnStr
             'Open Connection
@@ -1547,7 +1547,7 @@ Public Class dlgNstCfgPrg
             'Hole die Daten
             dbCmd = dbPf.CreateCommand
 
-            If myOwner.dbDc.DataProviderType = BrariTro.enumDcPfType.OracleDbPf Then
+            If myOwner.dbDc.DataProviderType = BrariTro.enumDcPfType.Oracle Then
                 ' Both Filename and ProgramNumber are searched because NstPrgAdd writes the same
                 ' generated name into both columns.
                 dbCmd.CommandText = "SELECT MAX(T.V) FROM (SELECT Filename as V FROM NCDATA UNION SELECT ProgramNumber as V FROM NCDATA) T WHERE regexp_like (T.V, @Filename)"
@@ -1559,7 +1559,7 @@ Public Class dlgNstCfgPrg
             dbCmd.Connection = dbCnn
             CommandFix(dbCmd)
 
-            Dim drHlp As Common.DbDataReader = Nothing
+            Dim drHlp As System.Data.Common.DbDataReader = Nothing
             drHlp = dbCmd.ExecuteReader()
 
             If drHlp.HasRows Then

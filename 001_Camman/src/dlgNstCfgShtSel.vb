@@ -343,7 +343,7 @@ Public Class dlgNstCfgShtSel
         UltraGrid1.SuspendRowSynchronization()
     End Sub
     Public Sub DataLoad_Task()
-        _objTask = New SolmeFen.MyTask(Me, SolmeFen.MyTask.enumMyTask.Modal, clsGlobal.Rm.GetString("msg_DataLoad", "Daten laden"))
+        _objTask = New SolmeFen.MyTask(Me, SolmeFen.MyTask.enumMyTask.mtDialog, clsGlobal.Rm.GetString("msg_DataLoad", "Daten laden"))
 
         '1 Task
         _objTask.TaskAdd(New Threading.Tasks.Task(Sub() DataLoadAction(_objTask)))
@@ -461,7 +461,7 @@ Public Class dlgNstCfgShtSel
             objDbCmdRec.CommandText = strSqlRec
             objDbCmdRec.Parameters.Add(BrariTro.clsDbPf.CreateParameter(objDbCmdRec, "@WsId", DbType.String, 50, _WsId))
             objDbCmdRec.Parameters.Add(BrariTro.clsDbPf.CreateParameter(objDbCmdRec, "@UserId", DbType.String, 50, _UserId))
-            objDbCmdRec.Parameters.Add(BrariTro.clsDbPf.CreateParameter(objDbCmdRec, "@DataType", DbType.Int16, JalleLia.enumCamDataType.Sheet))
+            objDbCmdRec.Parameters.Add(BrariTro.clsDbPf.CreateParameter(objDbCmdRec, "@DataType", DbType.Int16, JalleLia.enumCamDataType.Sht))
             objDbCmdRec.Parameters.Add(BrariTro.clsDbPf.CreateParameter(objDbCmdRec, "@Material", DbType.String, 50, _NstMaterial))
             objDbCmdRec.Parameters.Add(BrariTro.clsDbPf.CreateParameter(objDbCmdRec, "@Materialthickness", DbType.Double, _NstMaterialthickness))
             objDbCmdRec.Connection = objDbCnn
@@ -489,7 +489,7 @@ Public Class dlgNstCfgShtSel
             objDbCmdSel.Connection = objDbCnn
             objDbCmdSel.Parameters.Add(BrariTro.clsDbPf.CreateParameter(objDbCmdSel, "@WsId", DbType.String, 50, _WsId))
             objDbCmdSel.Parameters.Add(BrariTro.clsDbPf.CreateParameter(objDbCmdSel, "@UserId", DbType.String, 50, _UserId))
-            objDbCmdSel.Parameters.Add(BrariTro.clsDbPf.CreateParameter(objDbCmdSel, "@DataType", DbType.Int16, JalleLia.enumCamDataType.Sheet))
+            objDbCmdSel.Parameters.Add(BrariTro.clsDbPf.CreateParameter(objDbCmdSel, "@DataType", DbType.Int16, JalleLia.enumCamDataType.Sht))
             objDbCmdSel.Parameters.Add(BrariTro.clsDbPf.CreateParameter(objDbCmdSel, "@Material", DbType.String, 50, _NstMaterial))
             objDbCmdSel.Parameters.Add(BrariTro.clsDbPf.CreateParameter(objDbCmdSel, "@Materialthickness", DbType.Double, _NstMaterialthickness))
             BrariTro.clsDbPf.CommandFix(objDbCmdSel)

@@ -369,7 +369,7 @@ Public Class dlgNstCut
         _objDs.Clear()
     End Sub
     Public Sub DataLoad_Task()
-        _objTask = New MyTask(Me, MyTask.enumMyTask.ProgressWin32, Rm.GetString("msg_DataLoad", "Daten laden"))
+        _objTask = New MyTask(Me, MyTask.enumMyTask.mtForm, Rm.GetString("msg_DataLoad", "Daten laden"))
         _objTask.TaskAdd(New Task(Sub() DataLoadAction(_objTask)))
         _objTask.Run(Me, TaskTimeoutDataLoad)
         _objTask = Nothing
@@ -395,7 +395,7 @@ Public Class dlgNstCut
         Dim tid As Integer = Task.CurrentId.Value
         If objMyTask Is Nothing = False Then
             With objMyTask.Item(tid)
-                .ProgressState = LorvotroProgressChangedEventArgs.enumState.MarqueeProgressBar
+                .ProgressState = SolmeFen.LorvotroProgressChangedEventArgs.ProgressStateType.ProgressText
                 .ProgressText = "DataLoadAction_" & Me.Name
                 .ProgressValue = 0
             End With
@@ -489,7 +489,7 @@ Public Class dlgNstCut
         For Each col As UltraGridColumn In sc
             ss = col.SortIndicator
             If ss = Infragistics.Win.UltraWinGrid.SortIndicator.Ascending Then
-                If intPfType = BrariTro.EnumPfType.Pf21 Or intPfType = BrariTro.EnumPfType.Pf23 Then
+                If intPfType = BrariTro.EnumPfType.Oracle Or intPfType = BrariTro.EnumPfType.OracleManaged Then
                     strOrderBy2 = "ASC NULLS FIRST"
                 Else
                     strOrderBy2 = "ASC"
@@ -497,7 +497,7 @@ Public Class dlgNstCut
                 strOrderBy1 = String.Format("{0} {1}", col.Key, strOrderBy2)
                 li.Add(strOrderBy1)
             ElseIf ss = Infragistics.Win.UltraWinGrid.SortIndicator.Descending Then
-                If intPfType = BrariTro.EnumPfType.Pf21 Or intPfType = BrariTro.EnumPfType.Pf23 Then
+                If intPfType = BrariTro.EnumPfType.Oracle Or intPfType = BrariTro.EnumPfType.OracleManaged Then
                     strOrderBy2 = "DESC NULLS LAST"
                 Else
                     strOrderBy2 = "DESC"
@@ -677,7 +677,7 @@ Public Class dlgNstCut
             ' never shown.
             If CharacterCasingCount = 0 Then Return
             Dim uk As String = clsNst.GetLayColName(e.Cell.Column.Key)
-            Dim dr As DataRow = DsLayCols.Tables("LayCol").Rows.Find(uk)
+            Dim dr As DataRow = clsGlobal.DsLayCols.Tables("LayCol").Rows.Find(uk)
             If IsNothing(dr) Then Return
             Dim cc As CharacterCasing = CType(dr.Item("CharacterCasing"), CharacterCasing)
             CellValueCharacterCasing(e.Cell, cc)
@@ -778,9 +778,9 @@ Public Class dlgNstCut
                 UltraGrid1.DisplayLayout.Bands(0).SortedColumns.Clear()
 
             ElseIf e.Tool.Key = "ToolPropertyColumns" Then
-                ShowPropertyColumns(UltraGrid1, UGrid.enumGridLayoutMode.Standard, 0)
+                ShowPropertyColumns(UltraGrid1, UGrid.enumGridLayoutMode.Table, 0)
             ElseIf e.Tool.Key = "ToolPropertyGrid" Then
-                ShowPropertyGrid(UltraGrid1, UGrid.enumGridLayoutMode.Standard, False, -1, StU, LayoutSave)
+                ShowPropertyGrid(UltraGrid1, UGrid.enumGridLayoutMode.Table, False, -1, StU, LayoutSave)
             ElseIf e.Tool.Key = "ToolResetLayoutUg" Then
                 ResetLayoutUg()
             ElseIf e.Tool.Key = "ToolSaveLayoutUg" Then

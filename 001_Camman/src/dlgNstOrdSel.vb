@@ -297,7 +297,7 @@ Public Class dlgNstOrdSel
         UltraGrid1.SuspendRowSynchronization()
     End Sub
     Public Sub DataLoad_Task()
-        _objTask = New SolmeFen.MyTask(Me, SolmeFen.MyTask.enumMyTask.DataBind, Rm.GetString("msg_DataLoad", "Daten laden"))
+        _objTask = New SolmeFen.MyTask(Me, SolmeFen.MyTask.enumMyTask.mtForm, Rm.GetString("msg_DataLoad", "Daten laden"))
         _objTask.TaskAdd(New System.Threading.Tasks.Task(Sub() DataLoadAction(_objTask)))
         _objTask.Run(Me, TaskTimeoutDataLoad)
         ' Cleared after Run returns, so the next DataLoad_Before sees no pending load.
@@ -399,13 +399,13 @@ Public Class dlgNstOrdSel
         Dim lstSqlsOrderBy As New List(Of String)
         For Each objColumn As UltraGridColumn In UltraGrid1.DisplayLayout.Bands(0).SortedColumns
             If objColumn.SortIndicator = SortIndicator.Ascending Then
-                If intPfType = EnumPfType.Ql Or intPfType = EnumPfType.Sl Then
+                If intPfType = EnumPfType.Postgres Or intPfType = EnumPfType.Sqlite Then
                     lstSqlsOrderBy.Add(String.Format("{0} {1}", objColumn.Key, "ASC NULLS FIRST"))
                 Else
                     lstSqlsOrderBy.Add(String.Format("{0} {1}", objColumn.Key, "ASC"))
                 End If
             ElseIf objColumn.SortIndicator = SortIndicator.Descending Then
-                If intPfType = EnumPfType.Ql Or intPfType = EnumPfType.Sl Then
+                If intPfType = EnumPfType.Postgres Or intPfType = EnumPfType.Sqlite Then
                     lstSqlsOrderBy.Add(String.Format("{0} {1}", objColumn.Key, "DESC NULLS LAST"))
                 Else
                     lstSqlsOrderBy.Add(String.Format("{0} {1}", objColumn.Key, "DESC"))
@@ -460,7 +460,7 @@ Public Class dlgNstOrdSel
         Try
             If CharacterCasingCount = 0 Then Return
             Dim strLayColName As String = clsNst.GetLayColName(e.Cell.Column.Key)
-            Dim objRowCol As DataRow = DsLayCols.Tables("LayCol").Rows.Find(strLayColName)
+            Dim objRowCol As DataRow = clsGlobal.DsLayCols.Tables("LayCol").Rows.Find(strLayColName)
             If Not IsNothing(objRowCol) Then
                 Dim myCharacterCasing As Windows.Forms.CharacterCasing = CType(objRowCol("CharacterCasing"), Integer)
                 UGrid.CellValueCharacterCasing(e.Cell, myCharacterCasing)
@@ -536,9 +536,9 @@ Public Class dlgNstOrdSel
                 Case "ToolSortOff"
                     UltraGrid1.DisplayLayout.Bands(0).SortedColumns.Clear()
                 Case "ToolPropertyColumns"
-                    UGrid.ShowPropertyColumns(UltraGrid1, UGrid.enumGridLayoutMode.Columns, 0)
+                    UGrid.ShowPropertyColumns(UltraGrid1, UGrid.enumGridLayoutMode.Table, 0)
                 Case "ToolPropertyGrid"
-                    UGrid.ShowPropertyGrid(UltraGrid1, UGrid.enumGridLayoutMode.Columns, False, -1, StU, LayoutSave)
+                    UGrid.ShowPropertyGrid(UltraGrid1, UGrid.enumGridLayoutMode.Table, False, -1, StU, LayoutSave)
                 Case "ToolResetLayoutUg"
                     ResetLayoutUg()
                 Case "ToolSaveLayoutUg"
@@ -910,7 +910,7 @@ Public Class dlgNstOrdSel
             tspBase.Visible = False
             UltraGrid1.EventManager.AllEventsEnabled = True
             Dim bolReturn As Boolean = True
-            clsNst.NstStatusUpdate(cnn, strFilenameNst, enumCamDataType.Nst)
+            clsNst.NstStatusUpdate(cnn, strFilenameNst, enumCamDataType.Ord)
             If strMsg.Length > 0 Then MyMsgBox.Show(Rm.GetString("Msg_InfoNestOrdCheck01", "Parameter überprüfen") & vbCrLf & _
                                                     strMsg.ToString, MsgBoxStyle.Information)
             ' Reloads the owner's order list, if it is open, so the new counts show there.

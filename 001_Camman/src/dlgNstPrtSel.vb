@@ -13,7 +13,7 @@ Imports Infragistics.Win
 Imports Infragistics.Win.UltraWinGrid
 
 ''' <summary>
-''' Selection dialog over NestOptimized NcData records. It must be shown with a frmData owner,
+''' Selection dialog over Prt NcData records. It must be shown with a frmData owner,
 ''' because loading, adding and the timer update all cast Owner to frmData.
 ''' </summary>
 Public Class dlgNstPrtSel
@@ -69,7 +69,7 @@ Public Class dlgNstPrtSel
       OK_Button.Image = Rm.GetImage("Button_Accept", Size16)
       Cancel_Button.Image = Rm.GetImage("Button_Cancel", Size16)
 
-      LayoutLoad(Me, StU)
+      MyForm.LayoutLoad(Me, StU)
       With TimerUpdate
         .Stop()
         ' Timer.Interval must be at least 1, so a setting of zero or below becomes 1 ms. The
@@ -355,7 +355,7 @@ Public Class dlgNstPrtSel
     UltraGrid1.SuspendRowSynchronization()
   End Sub
   Public Sub DataLoad_Task()
-    _objTask = New MyTask(Me, MyTask.enumMyTask.ProgressBar, Rm.GetString("msg_DataLoad", "Daten laden"))
+    _objTask = New MyTask(Me, MyTask.enumMyTask.mtForm, Rm.GetString("msg_DataLoad", "Daten laden"))
     _objTask.TaskAdd(New Task(Function() DataLoadAction(_objTask)))
     _objTask.Run(Me, TaskTimeoutDataLoad)
     _objTask = Nothing
@@ -375,7 +375,7 @@ Public Class dlgNstPrtSel
     Dim intTaskId As Integer = Task.CurrentId
     If objMyTask IsNot Nothing Then
       With objMyTask(intTaskId)
-        .ProgressState = MyTask.enumState.Init
+        .ProgressState = SolmeFen.LorvotroProgressChangedEventArgs.ProgressStateType.ProgressText
         .ProgressText = String.Format("DataLoadAction_{0}", Me.Name)
         .ProgressValue = 0
       End With
@@ -419,7 +419,7 @@ Public Class dlgNstPrtSel
     End If
     c = pf.CreateCommand
     c.CommandText = strCntCmd
-    c.Parameters.Add(clsDbPf.CreateParameter(pf, "@DataType", DbType.Int16, enumCamDataType.NestOptimized))
+    c.Parameters.Add(clsDbPf.CreateParameter(pf, "@DataType", DbType.Int16, enumCamDataType.Prt))
     c.Connection = cnn
     CommandFix(c)
     ' The total count drives the status strip, which compares it with the rows the grid shows.
@@ -437,7 +437,7 @@ Public Class dlgNstPrtSel
 
     adp.CommandText = strAdpCmd
     ' The select is a separate command object, so it needs its own DataType parameter.
-    adp.Parameters.Add(clsDbPf.CreateParameter(pf, "@DataType", DbType.Int16, enumCamDataType.NestOptimized))
+    adp.Parameters.Add(clsDbPf.CreateParameter(pf, "@DataType", DbType.Int16, enumCamDataType.Prt))
 
     adp.Connection = cnn
     CommandFix(adp)
@@ -528,8 +528,8 @@ Public Class dlgNstPrtSel
       ' With no casing rules defined, the lookup is skipped.
       If CharacterCasingCount = 0 Then Return
 
-      Dim strLayoutColKey As String = GetLayColName(e.Cell.Column.Key)
-      Dim objDataRow As DataRow = DsLayCols.Tables("LayCol").Rows.Find(strLayoutColKey)
+      Dim strLayoutColKey As String = clsNst.GetLayColName(e.Cell.Column.Key)
+      Dim objDataRow As DataRow = clsGlobal.DsLayCols.Tables("LayCol").Rows.Find(strLayoutColKey)
       ' Columns with no entry in the layout column table keep their value unchanged.
       If IsNothing(objDataRow) Then Return
 
@@ -638,9 +638,9 @@ Public Class dlgNstPrtSel
         Case "ToolSortOff"
           UltraGrid1.DisplayLayout.Bands(0).SortedColumns.Clear()
         Case "ToolPropertyColumns"
-          ShowPropertyColumns(UltraGrid1, UGrid.enumGridLayoutMode.Std, 0)
+          ShowPropertyColumns(UltraGrid1, UGrid.enumGridLayoutMode.Table, 0)
         Case "ToolPropertyGrid"
-          ShowPropertyGrid(UltraGrid1, UGrid.enumGridLayoutMode.Std, False, -1, StU, LayoutSave)
+          ShowPropertyGrid(UltraGrid1, UGrid.enumGridLayoutMode.Table, False, -1, StU, LayoutSave)
         Case "ToolResetLayoutUg"
           ResetLayoutUg()
         Case "ToolSaveLayoutUg"
@@ -893,8 +893,8 @@ Public Class dlgNstPrtSel
         If Not objUltraGridRow.Selected Then Continue For
         objUltraGridRow.Activate()
         prog.Value += 1
-        ' Only NestOptimized rows get a part entry. Other rows still advance the progress bar.
-        If CInt(NZ(objUltraGridRow.Cells("DataType").Value, 0)) <> enumCamDataType.NestOptimized Then
+        ' Only Prt rows get a part entry. Other rows still advance the progress bar.
+        If CInt(NZ(objUltraGridRow.Cells("DataType").Value, 0)) <> enumCamDataType.Prt Then
           Continue For
         End If
 
@@ -956,7 +956,7 @@ Public Class dlgNstPrtSel
           If cnn.State = ConnectionState.Open Then cnn.Close()
 
           ' Status: Informieren?
-          NstStatusUpdate(cnn, strAsmFile, enumCamDataType.NestOptimized)
+          clsNst.NstStatusUpdate(cnn, strAsmFile, enumCamDataType.Asm)
         Else
           sb.AppendLine(Rm.GetString("Msg_InfoNestPrtAsmCheck01", " - Zusammenbau: {0}; Material: {1}; Dicke: {2}", strAsmFile, Material, MaterialThickness))
         End If

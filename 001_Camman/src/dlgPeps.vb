@@ -18,6 +18,13 @@ Public Class dlgPeps
     Private _ProId As Int32 = 0
     Private _CfgFile As String = ""
 
+    ''' <summary>The values of Mode that the callers name: shut down, start with a file, open a file.</summary>
+    Public Enum enumMode As Int32
+        Close = 0
+        ChangeStart = 1
+        Change = 2
+    End Enum
+
 
     ''' <summary>
     ''' 1 starts the program, 2 opens a file in a running instance, 3 and 4 start a nesting run, and

@@ -535,7 +535,7 @@ Public Class dlgReport
 
                 dt.Columns.Add("Image", GetType(System.Byte()))
 
-                _objTask = New MyTask(Me, MyTask.enumMyTask.Activities, "DataLoad")
+                _objTask = New MyTask(Me, MyTask.enumMyTask.mtForm, "DataLoad")
                 ' The lambda reads the field _objTask when the task body starts, not when the
                 ' lambda is created. DataLoadAction therefore accepts Nothing for objMyTask and
                 ' then skips all progress and cancel handling.
@@ -572,7 +572,7 @@ Public Class dlgReport
         If objMyTask IsNot Nothing Then
             objGicProgressChangedEventArgs = objMyTask.Item(nId)
 
-            objGicProgressChangedEventArgs.ProgressState = SolmeFen.MyTask.enumMyTask.DataLoad
+            objGicProgressChangedEventArgs.ProgressState = SolmeFen.LorvotroProgressChangedEventArgs.ProgressStateType.ProgressText Or SolmeFen.LorvotroProgressChangedEventArgs.ProgressStateType.ProgressValue Or SolmeFen.LorvotroProgressChangedEventArgs.ProgressStateType.ProgressMax
             objGicProgressChangedEventArgs.ProgressText = ("DataLoad")
             objGicProgressChangedEventArgs.ProgressValue = 0
             objGicProgressChangedEventArgs.ProgressMax = _ug.Selected.Rows.Count
@@ -694,17 +694,17 @@ Public Class dlgReport
                     ' Column and grid properties are editable only in column layout; otherwise
                     ' they are opened read only.
                     If UltraGrid1.DisplayLayout.Bands(0).RowLayoutStyle = RowLayoutStyle.ColumnLayout Then
-                        UGrid.ShowPropertyColumns(UltraGrid1, UGrid.enumGridLayoutMode.edit, 0)
+                        UGrid.ShowPropertyColumns(UltraGrid1, UGrid.enumGridLayoutMode.Detail, 0)
                     Else
-                        UGrid.ShowPropertyColumns(UltraGrid1, UGrid.enumGridLayoutMode.readonly, 0)
+                        UGrid.ShowPropertyColumns(UltraGrid1, UGrid.enumGridLayoutMode.Table, 0)
                     End If
 
                 ElseIf e.Tool.Key = "ToolPropertyGrid" Then        ' Show Property Grid
 
                     If UltraGrid1.DisplayLayout.Bands(0).RowLayoutStyle = RowLayoutStyle.ColumnLayout Then
-                        UGrid.ShowPropertyGrid(UltraGrid1, UGrid.enumGridLayoutMode.edit, False, -1, clsGlobal.StU, clsGlobal.LayoutSave)
+                        UGrid.ShowPropertyGrid(UltraGrid1, UGrid.enumGridLayoutMode.Detail, False, -1, clsGlobal.StU, clsGlobal.LayoutSave)
                     Else
-                        UGrid.ShowPropertyGrid(UltraGrid1, UGrid.enumGridLayoutMode.readonly, False, -1, clsGlobal.StU, clsGlobal.LayoutSave)
+                        UGrid.ShowPropertyGrid(UltraGrid1, UGrid.enumGridLayoutMode.Table, False, -1, clsGlobal.StU, clsGlobal.LayoutSave)
                     End If
 
                 ElseIf e.Tool.Key = "ToolResetLayoutUg" Then                    ' Reset to Standard-Layout
@@ -889,7 +889,7 @@ Public Class dlgReport
         Dim rv As Boolean = UGrid.DefaultLayoutLoad(_UgFilenameT, clsGlobal.StU, clsGlobal.LayoutSave, clsGlobal.StL, UltraGrid1, _UgKeyT, lTableT, showDlg)
 
         If rv = False Then
-            If UltraGrid1.DisplayLayout.Bands(0).RowLayoutStyle = RowLayoutStyle.ColumnLayout Then UGrid.ToggleLayout(UltraGrid1, 10, UGrid.enumGridLayoutMode.edit)
+            If UltraGrid1.DisplayLayout.Bands(0).RowLayoutStyle = RowLayoutStyle.ColumnLayout Then UGrid.ToggleLayout(UltraGrid1, 10, UGrid.enumGridLayoutMode.Detail)
         End If
 
         Me.Text = clsGlobal.Rm.GetString(Me.Name & "_Text", "Bericht") & " - [" & _UgKeyT & "]"

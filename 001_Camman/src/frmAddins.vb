@@ -84,9 +84,9 @@ Public Class frmAddins
           UltraToolbarsManager1.Customize()
         ElseIf e.Tool.Key = "ToolTableView" Then
           If CType(e.Tool, StateButtonTool).Checked Then
-            UGrid.ToggleLayout(UltraGrid1, 5, UGrid.enumGridLayoutMode.Mitte_tabellarisch)
+            UGrid.ToggleLayout(UltraGrid1, 5, UGrid.enumGridLayoutMode.Table)
           Else
-            UGrid.ToggleLayout(UltraGrid1, 5, UGrid.enumGridLayoutMode.Normal)
+            UGrid.ToggleLayout(UltraGrid1, 5, UGrid.enumGridLayoutMode.Detail)
           End If
         ElseIf e.Tool.Key = "ToolOpen" Then
           DataLoad()
@@ -117,9 +117,9 @@ Public Class frmAddins
         ElseIf e.Tool.Key = "ToolClose" Then
           Me.Close()
         ElseIf e.Tool.Key = "ToolPropertyColumns" Then
-          UGrid.ShowPropertyColumns(UltraGrid1, UGrid.enumGridLayoutMode.Normal, 0)
+          UGrid.ShowPropertyColumns(UltraGrid1, UGrid.enumGridLayoutMode.Detail, 0)
         ElseIf e.Tool.Key = "ToolPropertyGrid" Then
-          UGrid.ShowPropertyGrid(UltraGrid1, UGrid.enumGridLayoutMode.Normal, False, -1, clsGlobal.StU, clsGlobal.LayoutSave)
+          UGrid.ShowPropertyGrid(UltraGrid1, UGrid.enumGridLayoutMode.Detail, False, -1, clsGlobal.StU, clsGlobal.LayoutSave)
         ElseIf e.Tool.Key = "ToolAddinImage" Then
           AddinImage()
         ElseIf e.Tool.Key = "ToolPluginProps" Then

@@ -102,9 +102,9 @@ Public Class frmCtlFileDirSettings
 
                 ' The state button's Checked value chooses between the tabular layout and none.
                 If CType(e.Tool, Infragistics.Win.UltraWinToolbars.StateButtonTool).Checked = True Then
-                    MelneNor.UGrid.ToggleLayout(Me.UltraGrid1, 5, MelneNor.UGrid.enumGridLayoutMode.Tabellarisch)
+                    MelneNor.UGrid.ToggleLayout(Me.UltraGrid1, 5, MelneNor.UGrid.enumGridLayoutMode.Table)
                 Else
-                    MelneNor.UGrid.ToggleLayout(Me.UltraGrid1, 5, MelneNor.UGrid.enumGridLayoutMode.Kein)
+                    MelneNor.UGrid.ToggleLayout(Me.UltraGrid1, 5, MelneNor.UGrid.enumGridLayoutMode.Detail)
                 End If
 
             ElseIf e.Tool.Key = "ToolOpen" Then
@@ -146,12 +146,12 @@ Public Class frmCtlFileDirSettings
                 Me.Close()
             ElseIf e.Tool.Key = "ToolPropertyColumns" Then
 
-                MelneNor.UGrid.ShowPropertyColumns(Me.UltraGrid1, MelneNor.UGrid.enumGridLayoutMode.Kein, 0)
+                MelneNor.UGrid.ShowPropertyColumns(Me.UltraGrid1, MelneNor.UGrid.enumGridLayoutMode.Detail, 0)
 
                 Exit Sub
             ElseIf e.Tool.Key = "ToolPropertyGrid" Then
 
-                MelneNor.UGrid.ShowPropertyGrid(Me.UltraGrid1, MelneNor.UGrid.enumGridLayoutMode.Kein, False, -1, clsGlobal.StU, clsGlobal.LayoutSave)
+                MelneNor.UGrid.ShowPropertyGrid(Me.UltraGrid1, MelneNor.UGrid.enumGridLayoutMode.Detail, False, -1, clsGlobal.StU, clsGlobal.LayoutSave)
 
                 Exit Sub
             End If

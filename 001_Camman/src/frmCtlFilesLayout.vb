@@ -106,9 +106,9 @@ Public Class frmCtlFilesLayout
 
       ElseIf e.Tool.Key = "ToolTableView" Then
         If DirectCast(e.Tool, Infragistics.Win.UltraWinToolbars.StateButtonTool).Checked Then
-          Call MelneNor.UGrid.ToggleLayout(Me.UltraGrid1, 5, MelneNor.UGrid.enumGridLayoutMode.TableView)
+          Call MelneNor.UGrid.ToggleLayout(Me.UltraGrid1, 5, MelneNor.UGrid.enumGridLayoutMode.Table)
         Else
-          Call MelneNor.UGrid.ToggleLayout(Me.UltraGrid1, 5, MelneNor.UGrid.enumGridLayoutMode.CardView)
+          Call MelneNor.UGrid.ToggleLayout(Me.UltraGrid1, 5, MelneNor.UGrid.enumGridLayoutMode.Detail)
         End If
 
       ElseIf e.Tool.Key = "ToolOpen" Then
@@ -148,10 +148,10 @@ Public Class frmCtlFilesLayout
         Me.Close()
 
       ElseIf e.Tool.Key = "ToolPropertyColumns" Then
-        MelneNor.UGrid.ShowPropertyColumns(Me.UltraGrid1, MelneNor.UGrid.enumGridLayoutMode.CardView, 0)
+        MelneNor.UGrid.ShowPropertyColumns(Me.UltraGrid1, MelneNor.UGrid.enumGridLayoutMode.Detail, 0)
 
       ElseIf e.Tool.Key = "ToolPropertyGrid" Then
-        MelneNor.UGrid.ShowPropertyGrid(Me.UltraGrid1, MelneNor.UGrid.enumGridLayoutMode.CardView, False, -1, _
+        MelneNor.UGrid.ShowPropertyGrid(Me.UltraGrid1, MelneNor.UGrid.enumGridLayoutMode.Detail, False, -1, _
                                     StU, LayoutSave)
 
       End If

@@ -18,7 +18,7 @@ Partial Public Class frmData
     ''' <param name="objMyTask"></param>
     ''' <param name="ugCol"></param>
     ''' <returns></returns>
-    Public Function DataLoadActionUgDropDownCell(ByVal objMyTask As MyTask, ByVal ugCol As UltraGridColumn) As Boolean Implements IFrmData.DataLoadActionUgDropDownCell
+    Public Function DataLoadActionUgDropDownCell(ByVal objMyTask As MyTask, ByVal ugCol As UltraGridColumn) As Boolean
         Try
             ' The progress entry is looked up by the id of the running task, so with a MyTask this
             ' is expected to run inside one of its tasks.
@@ -28,7 +28,7 @@ Partial Public Class frmData
 
             If objMyTask IsNot Nothing Then
                 pro = objMyTask.Item(intTaskID)
-                pro.ProgressState = SolmeFen.enumProgressState.LoadData
+                pro.ProgressState = SolmeFen.LorvotroProgressChangedEventArgs.ProgressStateType.ProgressText
                 pro.ProgressText = String.Concat("DataLoadDropDown: ", ugCol.Header.Caption)
                 pro.ProgressValue = 0
             End If
@@ -36,7 +36,7 @@ Partial Public Class frmData
             ' Only columns listed in LayCol with a dropdown style get a list. Any other column
             ' skips the whole load and the method returns False.
             If clsGlobal.DsLayCols.Tables("LayCol").Rows.Contains(ugCol.Key) AndAlso (ugCol.Style = ColumnStyle.DropDown Or ugCol.Style = ColumnStyle.DropDownList Or ugCol.Style = ColumnStyle.DropDownValidate) Then
-                Dim intDataType As enumCamDataType = enumCamDataType.unknown
+                Dim intDataType As enumCamDataType = enumCamDataType.All
 
                 Select Case ugCol.Key.ToLower
                     Case "partnumber", "elecreffilename", "elecfamily", "elecprioritypart", "elecpriority"
@@ -96,7 +96,7 @@ Partial Public Class frmData
                         pro.ProgressValue = pro.ProgressMax
                     End If
 
-                ElseIf ugCol.Key.ToLower = "partnumber" And intDataType = enumCamDataType.Nc Then
+                ElseIf ugCol.Key.ToLower = "partnumber" And intDataType = enumCamDataType.Elc Then
                     ValueMember = ugCol.Key
                     Dim DisplayMember As String = ugCol.Key
                     ordinarySource = False
@@ -105,9 +105,9 @@ Partial Public Class frmData
                     cmd = cnn.CreateCommand()
                     cmd.CommandType = CommandType.Text
                     cmd.CommandText = strSQL
-                    cmd.Parameters.Add(BrariTro.clsDbPf.CreateParameter(_dbDc.Pf, "@DataType", DbType.Int16, enumCamDataType.Nc))
+                    cmd.Parameters.Add(BrariTro.clsDbPf.CreateParameter(_dbDc.Pf, "@DataType", DbType.Int16, enumCamDataType.Elc))
 
-                ElseIf ugCol.Key.ToLower = "elecreffilename" And intDataType = enumCamDataType.Nc Then
+                ElseIf ugCol.Key.ToLower = "elecreffilename" And intDataType = enumCamDataType.Elc Then
                     ValueMember = ugCol.Key
                     Dim DisplayMember As String = ugCol.Key
                     ordinarySource = True
@@ -121,17 +121,17 @@ Partial Public Class frmData
                     Dim AktRow As UltraGridRow = ugCol.Layout.ActiveRow
                     If AktRow Is Nothing Then
                         strSQL = "SELECT DISTINCT FileName as ElecRefFilename FROM NcData WHERE ElecRefFilename IS NULL AND DataType = @DataType ORDER BY FileName ASC"
-                        cmd.Parameters.Add(BrariTro.clsDbPf.CreateParameter(_pf, "@DataType", DbType.Int16, CInt(enumCamDataType.Nc)))
+                        cmd.Parameters.Add(BrariTro.clsDbPf.CreateParameter(_pf, "@DataType", DbType.Int16, CInt(enumCamDataType.Elc)))
                     Else
                         strSQL = "SELECT DISTINCT FileName as ElecRefFilename FROM NcData WHERE ElecRefFilename IS NULL AND DataType = @DataType AND PartNumber = @PartNumber ORDER BY FileName ASC"
-                        cmd.Parameters.Add(BrariTro.clsDbPf.CreateParameter(_pf, "@DataType", DbType.Int16, CInt(enumCamDataType.Nc)))
+                        cmd.Parameters.Add(BrariTro.clsDbPf.CreateParameter(_pf, "@DataType", DbType.Int16, CInt(enumCamDataType.Elc)))
                         ' The list is narrowed to files of the active row's part number. The
                         ' parameter is sized to 50 characters.
                         cmd.Parameters.Add(BrariTro.clsDbPf.CreateParameter(_pf, "@PartNumber", DbType.String, 50, AktRow.Cells("PartNumber").Value.ToString))
                     End If
                     cmd.CommandText = strSQL
 
-                ElseIf ugCol.Key.ToLower = "elecfamily" And intDataType = enumCamDataType.Nc Then
+                ElseIf ugCol.Key.ToLower = "elecfamily" And intDataType = enumCamDataType.Elc Then
                     ValueMember = ugCol.Key
                     Dim DisplayMember As String = ugCol.Key
                     ordinarySource = True
@@ -143,10 +143,10 @@ Partial Public Class frmData
                     Dim AktRow As UltraGridRow = ugCol.Layout.ActiveRow
                     If AktRow Is Nothing Then
                         strSQL = "SELECT DISTINCT ElecFamily FROM NcData WHERE NOT(ElecFamily IS NULL) AND DataType = @DataType ORDER BY ElecFamily ASC"
-                        cmd.Parameters.Add(BrariTro.clsDbPf.CreateParameter(_pf, "@DataType", DbType.Int16, CInt(enumCamDataType.Nc)))
+                        cmd.Parameters.Add(BrariTro.clsDbPf.CreateParameter(_pf, "@DataType", DbType.Int16, CInt(enumCamDataType.Elc)))
                     Else
                         strSQL = "SELECT DISTINCT ElecFamily FROM NcData WHERE NOT(ElecFamily IS NULL) AND DataType = @DataType AND PartNumber = @PartNumber ORDER BY ElecFamily ASC"
-                        cmd.Parameters.Add(BrariTro.clsDbPf.CreateParameter(_pf, "@DataType", DbType.Int16, CInt(enumCamDataType.Nc)))
+                        cmd.Parameters.Add(BrariTro.clsDbPf.CreateParameter(_pf, "@DataType", DbType.Int16, CInt(enumCamDataType.Elc)))
                         cmd.Parameters.Add(BrariTro.clsDbPf.CreateParameter(_pf, "@PartNumber", DbType.String, 50, AktRow.Cells("PartNumber").Value.ToString))
                     End If
                     cmd.CommandText = strSQL
@@ -294,17 +294,17 @@ Partial Public Class frmData
                     ColOrderBy.Add(String.Format("SUBSTRING({0}, 1, 255) {1}", col.Key, "ASC"))
                 Else
                     If IsSortAlphaNumeric Then
-                        If intPfType = EnumPfType.Acc Then
+                        If intPfType = EnumPfType.Access Then
                             'Teile mit Zahlen kommen vor denen mit Text
                             ColOrderBy.Add(String.Format("IIf((IsNumeric([{0}]) And Not([{0}] Like '%[de.,]%')), Val([{0}]), IIf(([{0}] Is Null), 0, 1.79E+308)) {1}, [{0}] {1}", col.Key, "ASC"))
-                        ElseIf intPfType = EnumPfType.Ora Or intPfType = EnumPfType.Ote Then
+                        ElseIf intPfType = EnumPfType.Oracle Or intPfType = EnumPfType.OracleManaged Then
                             ' Values made only of digits, signs and dots convert to numbers after
                             ' each dot becomes a comma, so the session's decimal separator must be
                             ' a comma. Any other text gets 1E+125 and sorts after all numbers,
                             ' then by its own value. Example: "2", "10", "A" sort as 2, 10, A
                             ' instead of "10", "2", "A".
                             ColOrderBy.Add(String.Format("TO_NUMBER(DECODE(TRIM(TRANSLATE(replace(NVL({0},''),'.',','),'+-.0123456789',' ')), NULL, replace(NVL({0},''),'.',',') ,TO_CHAR(1E+125))) {1}, {0} {1}", col.Key, "ASC NULLS FIRST"))
-                        ElseIf intPfType = EnumPfType.Sql Then
+                        ElseIf intPfType = EnumPfType.SqlClient Then
                             ' Commas become dots, so "1,5" sorts as 1.5. Null becomes '', which
                             ' ISNUMERIC rejects, so nulls and text share the 1.79E+308 key and are
                             ' ordered by the second key.
@@ -314,7 +314,7 @@ Partial Public Class frmData
                         ' Oracle sorts nulls last ascending by default. NULLS FIRST and NULLS LAST
                         ' give the same null position as Access and SQL Server, where nulls come
                         ' lowest.
-                        If intPfType = EnumPfType.Ora Or intPfType = EnumPfType.Ote Then
+                        If intPfType = EnumPfType.Oracle Or intPfType = EnumPfType.OracleManaged Then
                             ColOrderBy.Add(String.Format("{0} {1}", col.Key, "ASC NULLS FIRST"))
                         Else
                             ColOrderBy.Add(String.Format("{0} {1}", col.Key, "ASC"))
@@ -326,16 +326,16 @@ Partial Public Class frmData
                     ColOrderBy.Add(String.Format("SUBSTRING({0}, 1, 255) {1}", col.Key, "DESC"))
                 Else
                     If IsSortAlphaNumeric Then
-                        If intPfType = EnumPfType.Acc Then
+                        If intPfType = EnumPfType.Access Then
                             'Teile mit Zahlen kommen vor denen mit Text
                             ColOrderBy.Add(String.Format("IIf((IsNumeric([{0}]) AND NOT([{0}] like '%[de.,]%')), Val([{0}]), IIf(([{0}] Is Null), 0, 1.79E+308)) {1}, [{0}] {1}", col.Key, "DESC"))
-                        ElseIf intPfType = EnumPfType.Ora Or intPfType = EnumPfType.Ote Then
+                        ElseIf intPfType = EnumPfType.Oracle Or intPfType = EnumPfType.OracleManaged Then
                             ColOrderBy.Add(String.Format("TO_NUMBER(DECODE(TRIM(TRANSLATE(replace(NVL({0},''),'.',','),'+-.0123456789',' ')), NULL, replace(NVL({0},''),'.',',') ,TO_CHAR(1E+125))) {1}, {0} {1}", col.Key, "DESC NULLS LAST"))
-                        ElseIf intPfType = EnumPfType.Sql Then
+                        ElseIf intPfType = EnumPfType.SqlClient Then
                             ColOrderBy.Add(String.Format("CASE ISNUMERIC(REPLACE(ISNULL({0},''),',','.')) WHEN 1 THEN CAST(REPLACE(ISNULL({0},''),',','.') AS float) ELSE 1.79E+308  END {1}, {0} {1}", col.Key, "DESC"))
                         End If
                     Else
-                        If intPfType = EnumPfType.Ora Or intPfType = EnumPfType.Ote Then
+                        If intPfType = EnumPfType.Oracle Or intPfType = EnumPfType.OracleManaged Then
                             ColOrderBy.Add(String.Format("{0} {1}", col.Key, "DESC NULLS LAST"))
                         Else
                             ColOrderBy.Add(String.Format("{0} {1}", col.Key, "DESC"))
@@ -430,12 +430,12 @@ Partial Public Class frmData
                 ' Each LayCol row needs a Required column per type name, for example RequiredNc. A
                 ' DBNull there makes CBool throw.
                 Return _
-                CBool(rowLayCol("Required" & enumCamDataType.CollNc.ToString)) Or
-                CBool(rowLayCol("Required" & enumCamDataType.Nc.ToString)) Or
-                CBool(rowLayCol("Required" & enumCamDataType.Text.ToString)) Or
-                CBool(rowLayCol("Required" & enumCamDataType.Picture.ToString)) Or
-                CBool(rowLayCol("Required" & enumCamDataType.Pdf.ToString)) Or
-                CBool(rowLayCol("Required" & enumCamDataType.Misc.ToString))
+                CBool(rowLayCol("Required" & enumCamDataType.Prt.ToString)) Or
+                CBool(rowLayCol("Required" & enumCamDataType.Elc.ToString)) Or
+                CBool(rowLayCol("Required" & enumCamDataType.Asm.ToString)) Or
+                CBool(rowLayCol("Required" & enumCamDataType.Ord.ToString)) Or
+                CBool(rowLayCol("Required" & enumCamDataType.Prg.ToString)) Or
+                CBool(rowLayCol("Required" & enumCamDataType.Sht.ToString))
             Else
                 Return CBool(rowLayCol("Required" & intDataType.ToString))
             End If
@@ -456,7 +456,7 @@ Partial Public Class frmData
     ''' Binds each dropdown-styled column to the UltraDropDown with the same key. Every other column
     ''' loses its value list, so a list never stays on a column whose style changed.
     ''' </summary>
-    Public Sub DataLoadUgDropDown(ByVal objUltraGrid As UltraGrid) Implements IFrmData.DataLoadUgDropDown
+    Public Sub DataLoadUgDropDown(ByVal objUltraGrid As UltraGrid)
         Try
             objUltraGrid.BeginUpdate()
             objUltraGrid.SuspendRowSynchronization()
@@ -483,7 +483,7 @@ Partial Public Class frmData
     Private Sub DataLoadUgFilterComboValueList(ByVal ugCol As UltraGridColumn, ByVal ugValueList As Infragistics.Win.ValueList)
         Try
             Using New MelneNor.WaitCursor
-                Dim objMyTask As New SolmeFen.MyTask(Me, SolmeFen.MyTask.enumMyTask.AllNcClear, clsGlobal.Rm.GetString("msg_FilterLoad", "Filter laden"))
+                Dim objMyTask As New SolmeFen.MyTask(Me, SolmeFen.MyTask.enumMyTask.mtForm, clsGlobal.Rm.GetString("msg_FilterLoad", "Filter laden"))
                 objMyTask.TaskAdd(New Task(New Action(Sub()
                                                       End Sub)))
 

@@ -102,11 +102,11 @@ Partial Public Class frmData
                 CtrlUpdateByName("QuadaVo")
 
             ElseIf e.Tool.Key = "ToolPropertyColumns" Then
-                UGrid.ShowPropertyColumns(UltraGrid1, UGrid.enumGridLayoutMode.Master, 0)
+                UGrid.ShowPropertyColumns(UltraGrid1, UGrid.enumGridLayoutMode.Table, 0)
 
             ElseIf e.Tool.Key = "ToolPropertyGrid" Then
 
-                UGrid.ShowPropertyGrid(UltraGrid1, UGrid.enumGridLayoutMode.Master, False, -1, clsGlobal.StU, clsGlobal.LayoutSave)
+                UGrid.ShowPropertyGrid(UltraGrid1, UGrid.enumGridLayoutMode.Table, False, -1, clsGlobal.StU, clsGlobal.LayoutSave)
 
             ElseIf e.Tool.Key = "ToolResetLayout" Then
                 ResetLayout(True)

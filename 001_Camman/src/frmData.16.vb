@@ -201,7 +201,7 @@ Partial Public Class frmData
                 _CtlData = ctrl    ' zur Entladeprüfung
                 With _CtlData
                     .Name = name
-                    UGridCam.LoadColCellApperance(.UltraGrid1, DsLayCols.DicLay)
+                    UGridCam.LoadColCellApperance(.UltraGrid1, clsGlobal.DsLayCols.DicLay)
                     BlToUg(.UltraGrid1)
                 End With
                 ' Spalten je nach Regel einfärben
@@ -259,7 +259,7 @@ Partial Public Class frmData
                 ctrl.Tag = ""
                 ' Init is called late-bound on a Control, so it only resolves at run time against
                 ' the plug-in's own members.
-                ctrl.Init(Me.Name, ComDocsAppUserDir)
+                CObj(ctrl).Init(Me.Name, ComDocsAppUserDir)
             End If
 
             Return ctrl

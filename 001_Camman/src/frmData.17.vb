@@ -487,7 +487,7 @@ Partial Public Class frmData
     ''' strText prefixes every caption as "&lt;strText&gt;/&lt;pane text&gt;", e.g. "Job1/Dateien -
     ''' [a.nc]".
     ''' </summary>
-    Public Sub NstCtrlsUpdate(strText As String, ByRef objCamData As JalleLia.CamData, ByRef objCamFiles As JalleLia.CamFiles) Implements PluginIface.IFrmData.NstCtrlsUpdate
+    Public Sub NstCtrlsUpdate(strText As String, ByRef objCamData As JalleLia.CamData, ByRef objCamFiles As JalleLia.CamFiles)
         Try
             If _CtlFiles IsNot Nothing Then
                 With _CtlFiles
@@ -555,7 +555,7 @@ Partial Public Class frmData
 
     End Sub
 
-    Public Sub NstCtrlsClear(strText As String) Implements PluginIface.IFrmData.NstCtrlsClear
+    Public Sub NstCtrlsClear(strText As String)
         Try
             If _CtlFiles IsNot Nothing Then
                 CtrlCaption(_CtlFiles.Name, strText & "/" & Rm.GetString("CtlFiles_Text", "Dateien"))
@@ -586,7 +586,7 @@ Partial Public Class frmData
     End Sub
 
 
-    Public Sub CamCadLogCtrlsUpdate(strText As String, strFullFilename As String) Implements PluginIface.IFrmData.CamCadLogCtrlsUpdate
+    Public Sub CamCadLogCtrlsUpdate(strText As String, strFullFilename As String)
         Try
 
 
@@ -619,7 +619,7 @@ Partial Public Class frmData
 
 
     End Sub
-    Public Sub CamCadLogCtrlsClear(strText As String) Implements PluginIface.IFrmData.CamCadLogCtrlsClear
+    Public Sub CamCadLogCtrlsClear(strText As String)
         Try
             ' Nst-Camcad-Logs (Plugins)
             For Each kvp In _pluginCtlServices.PluginCtls

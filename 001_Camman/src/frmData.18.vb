@@ -348,8 +348,7 @@ Partial Public Class frmData
                     ' detected.
                     _strLastCellListDropDown = e.Cell.Column.Key
 
-                    ' DropDown columns load through LoadDropDownLists. DropDownList and
-                    ' DropDownValidate columns load through LoadDropDown. Both are bounded by
+                    ' Every drop-down style loads its list through DataLoadActionUgDropDownCell, bounded by
                     ' TaskTimeoutDropDown.
                     If e.Cell.Column.Style = ColumnStyle.DropDown Then
                         ' _objTask is set only while a load runs. A message here means a second
@@ -359,8 +358,8 @@ Partial Public Class frmData
                         ' task always has an owner.
                         Dim frm As Form = CType(sender, Control).FindForm
                         If frm Is Nothing Then frm = Me
-                        _objTask = New SolmeFen.MyTask(Me, SolmeFen.MyTask.enumMyTask.DropDown, clsGlobal.Rm.GetString("msg_DropDownLoad", "Liste laden"))
-                        _objTask.TaskAdd(New Task(AddressOf ugColumn.LoadDropDownLists))
+                        _objTask = New SolmeFen.MyTask(Me, SolmeFen.MyTask.enumMyTask.mtForm, clsGlobal.Rm.GetString("msg_DropDownLoad", "Liste laden"))
+                        _objTask.TaskAdd(New Task(Sub() DataLoadActionUgDropDownCell(_objTask, ugColumn)))
                         _objTask.Run(frm, clsGlobal.TaskTimeoutDropDown)
                         _objTask = Nothing
 
@@ -370,8 +369,8 @@ Partial Public Class frmData
                         If _objTask IsNot Nothing Then MsgBox("UltraGrid_BeforeCellListDropDown", MsgBoxStyle.SystemModal Or MsgBoxStyle.Critical, "TASK")
                         Dim frm As Form = CType(sender, Control).FindForm
                         If frm Is Nothing Then frm = Me
-                        _objTask = New SolmeFen.MyTask(Me, SolmeFen.MyTask.enumMyTask.DropDown, clsGlobal.Rm.GetString("msg_DropDownLoad", "Liste laden"))
-                        _objTask.TaskAdd(New Task(AddressOf ugColumn.LoadDropDown))
+                        _objTask = New SolmeFen.MyTask(Me, SolmeFen.MyTask.enumMyTask.mtForm, clsGlobal.Rm.GetString("msg_DropDownLoad", "Liste laden"))
+                        _objTask.TaskAdd(New Task(Sub() DataLoadActionUgDropDownCell(_objTask, ugColumn)))
                         _objTask.Run(frm, clsGlobal.TaskTimeoutDropDown)
                         _objTask = Nothing
                     End If

@@ -415,7 +415,7 @@ Partial Public Class frmData
             intRowCount = UltraGrid1.Selected.Rows.Count
 
             Dim objdlgDataExchangeExp As _
-                    New dlgDataExchangeExp(IClsDataExchange.enumExpCallMode.FromDatabase,
+                    New dlgDataExchangeExp(IClsDataExchange.enumExpCallMode.ToDir,
                                            UltraGrid1.Selected.Rows.Count)
             If objdlgDataExchangeExp.ShowDialog(Me) = Windows.Forms.DialogResult.Cancel Then
                 Exit Sub
@@ -439,7 +439,7 @@ Partial Public Class frmData
                     .ErrIgnore = True
                     .ErrIterate = True
                 End If
-                .intExpDirMode = IClsDataExchange.enumExpDirMode.FileFromDatabaseToFolder
+                .intExpDirMode = IClsDataExchange.enumExpDirMode.SelDir
                 .strDstDir = objdlgDataExchangeExp.ObjExpDir.ExpDir
                 .strExpFileExts = objdlgDataExchangeExp.ObjExpDir.ExpFilter
                 .intDatStructurMode = objdlgDataExchangeExp.ObjExpDir.DatStructurMode
@@ -463,7 +463,7 @@ Partial Public Class frmData
                 ' other handlers do not run mid-export. The Finally block turns them back on if
                 ' anything throws.
                 Me.UltraGrid1.EventManager.AllEventsEnabled = False
-                _objTask = New MyTask(Me, MyTask.enumMyTask.PluginTest, "ExportFilesToDir")
+                _objTask = New MyTask(Me, MyTask.enumMyTask.mtForm, "ExportFilesToDir")
                 ' The lambda reads the _objTask field when the task starts, not when it is built.
                 ' The field must therefore still hold this MyTask at that moment.
                 _objTask.TaskAdd(New Task(Sub() ExportFilesToDirAction(_objTask, objDataExchange)))
@@ -506,7 +506,7 @@ Partial Public Class frmData
 
         If objMyTask IsNot Nothing Then
             objParent = objMyTask.Item(intTaskId)
-            objParent.ProgressState = LorvotroProgressChangedEventArgs.enumProgressState.TaskTxt
+            objParent.ProgressState = SolmeFen.LorvotroProgressChangedEventArgs.ProgressStateType.ProgressText Or SolmeFen.LorvotroProgressChangedEventArgs.ProgressStateType.ProgressValue Or SolmeFen.LorvotroProgressChangedEventArgs.ProgressStateType.ProgressMax
             objParent.ProgressText = "ExportFilesToDir"
             objParent.ProgressValue = 0
             objParent.ProgressMax = UltraGrid1.Selected.Rows.Count
@@ -576,7 +576,7 @@ Partial Public Class frmData
 
                 ' Unlike the dialog export, this one never overwrites, never ignores errors and
                 ' leaves the data structure mode undefined.
-                .intDatStructurMode = enumCamDatStructurMode.Undefiniert
+                .intDatStructurMode = enumCamDatStructurMode.Nc
                 .OverWriteIterate = False
                 .OverWrite = False
                 .ErrIterate = False
@@ -592,8 +592,8 @@ Partial Public Class frmData
 
             Using New WaitCursor
                 Me.UltraGrid1.EventManager.AllEventsEnabled = False
-                _objTask = New MyTask(Me, MyTask.enumMyTask.PluginTest, "ExportFilesToDirNc")
-                _objTask.TaskAdd(New Task(Sub() ExportFilesToDirNcAction(objDataExchange)))
+                _objTask = New MyTask(Me, MyTask.enumMyTask.mtForm, "ExportFilesToDirNc")
+                _objTask.TaskAdd(New Task(Sub() ExportFilesToDirNcAction(_objTask, objDataExchange)))
                 _objTask.Run(Me, clsGlobal.TaskTimeoutTask)
                 If _objTask.ErrMsg.Length > 0 Then MsgBox(_objTask.ErrMsg)
                 _objTask = Nothing

@@ -22,7 +22,7 @@ Partial Public Class frmData
 
         If Not objMyTask Is Nothing Then
             e = objMyTask.Item(i_IntId)
-            e.ProgressState = enumActionState.DeleteAction
+            e.ProgressState = SolmeFen.LorvotroProgressChangedEventArgs.ProgressStateType.ProgressText Or SolmeFen.LorvotroProgressChangedEventArgs.ProgressStateType.ProgressValue Or SolmeFen.LorvotroProgressChangedEventArgs.ProgressStateType.ProgressMax
             e.ProgressText = "ExportToZip"
             e.ProgressValue = 0
             e.ProgressMax = Me.UltraGrid1.Selected.Rows.Count
@@ -139,10 +139,10 @@ Partial Public Class frmData
                                 objCamFiles.dicFile.Remove(strKey)
                             End If
                         Next
-                        colListOfCamFile = objCamFiles.GetCamFilesCopy(objCamData, True, True, enumCamFileRenameMode.enumAll, enumCamFileRenameMode.enumAll, enumCamDatStructurMode.enumSub)
+                        colListOfCamFile = objCamFiles.GetCamFilesCopy(objCamData, True, True, enumCamFileRenameMode.RenameAll, enumCamFileRenameMode.RenameAll, enumCamDatStructurMode.DatNc)
                         objCamFiles.SubDirReplace(colListOfCamFile, objCamData)
                     Else
-                        colListOfCamFile = objCamFiles.GetCamFilesCopyToDir2(objCamData, dicFileInList, objCamData.DirJob, enumCamDatStructurMode.enumSub)
+                        colListOfCamFile = objCamFiles.GetCamFilesCopyToDir2(objCamData, dicFileInList, objCamData.DirJob, enumCamDatStructurMode.DatNc)
                     End If
                     Dim CopyErrorNames As New List(Of String)
                     EvteVik.EvteVik.FilesCopy(colListOfCamFile, False, False, False, False, CopyErrorNames, Nothing)

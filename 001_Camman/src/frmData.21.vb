@@ -173,7 +173,7 @@ Partial Public Class frmData
 
             If bolIsPepsCall Then
 
-                If objCamData.NcDataType <> enumCamDataType.gs4 Then
+                If objCamData.NcDataType <> enumCamDataType.Sht Then
 
                     If pepsCamCadMode <> enumPepsCamCadMode.CamCadLog Then
 
@@ -368,7 +368,7 @@ Partial Public Class frmData
                 Dim bolPepsMacroKbf As Boolean = False
                 Dim strPepsMacro As String = ""
 
-                If objCamData.NcDataType = enumCamDataType.gs4 Then
+                If objCamData.NcDataType = enumCamDataType.Sht Then
 
                     bolPepsMacroKbf = StA("PepsMacroSheetOpenKbf", False)
                     strPepsMacro = StA("PepsMacroSheetOpen", "")
@@ -378,7 +378,7 @@ Partial Public Class frmData
                 Dim bolPepsMacroImportKbf As Boolean = False
                 Dim strPepsMacroImport As String = ""
 
-                If objCamData.NcDataType <> enumCamDataType.gs4 Then
+                If objCamData.NcDataType <> enumCamDataType.Sht Then
 
                     If pepsCamCadMode = enumPepsCamCadMode.CamCadLog AndAlso lstCadFiles IsNot Nothing AndAlso lstCadFiles.Count > 0 Then
 
@@ -404,7 +404,7 @@ Partial Public Class frmData
                 ' extended arguments.
                 If intProId = 0 Then
 
-                    If objCamData.NcDataType = enumCamDataType.gs4 And bolPepsMacroKbf And strPepsMacro.Length > 0 Then
+                    If objCamData.NcDataType = enumCamDataType.Sht And bolPepsMacroKbf And strPepsMacro.Length > 0 Then
 
                         Dim strPepsMacroFile As String
 
@@ -416,7 +416,7 @@ Partial Public Class frmData
 
                     End If
 
-                    If objCamData.NcDataType <> enumCamDataType.gs4 Then
+                    If objCamData.NcDataType <> enumCamDataType.Sht Then
 
                         If bolPepsMacroImportKbf AndAlso strPepsMacroImport.Length > 0 AndAlso
                             pepsCamCadMode = enumPepsCamCadMode.CamCadLog AndAlso
@@ -438,7 +438,7 @@ Partial Public Class frmData
                             strPepsCall &= " -k """ & strPepsMacroImportFile & """"
                             dicPrgCall = clsPeps.GetPrgCallDic(strPepsCall)
 
-                        ElseIf objCamData.NcDataType <> enumCamDataType.gs4 Then
+                        ElseIf objCamData.NcDataType <> enumCamDataType.Sht Then
 
                             If bolPepsMacroImportKbf AndAlso strPepsMacroImport.Length > 0 AndAlso
                                 pepsCamCadMode <> enumPepsCamCadMode.CamCadLog AndAlso
@@ -495,15 +495,15 @@ Partial Public Class frmData
 
                 End If
 
-                ' The gs4 sheet-open macro is posted only when it was not passed as a .kbf file.
+                ' The Sht sheet-open macro is posted only when it was not passed as a .kbf file.
                 ' This covers a reused process and the case where PepsMacroSheetOpenKbf is off.
-                If objCamData.NcDataType = enumCamDataType.gs4 And Not bolPepsMacroKbf And strPepsMacro.Length > 0 Then
+                If objCamData.NcDataType = enumCamDataType.Sht And Not bolPepsMacroKbf And strPepsMacro.Length > 0 Then
 
                     WinApi.PostMessage(hwndProcess, strPepsMacro, clsGlobal.WinApiPostMessageSleep, clsGlobal.WinApiPostMessageDoEvents)
 
                 End If
 
-                If objCamData.NcDataType <> enumCamDataType.gs4 Then
+                If objCamData.NcDataType <> enumCamDataType.Sht Then
 
                     If Not bolPepsMacroImportKbf AndAlso strPepsMacroImport.Length > 0 AndAlso
                         pepsCamCadMode = enumPepsCamCadMode.CamCadLog AndAlso
@@ -516,7 +516,7 @@ Partial Public Class frmData
 
                         Next
 
-                    ElseIf objCamData.NcDataType <> enumCamDataType.gs4 Then
+                    ElseIf objCamData.NcDataType <> enumCamDataType.Sht Then
 
                         If Not bolPepsMacroImportKbf AndAlso strPepsMacroImport.Length > 0 AndAlso
                             pepsCamCadMode <> enumPepsCamCadMode.CamCadLog AndAlso
@@ -589,7 +589,7 @@ Partial Public Class frmData
                 Dim bolPepsMacroImportKbf As Boolean = False
                 Dim strPepsMacroImport As String = ""
 
-                If objCamData.NcDataType <> enumCamDataType.gs4 Then
+                If objCamData.NcDataType <> enumCamDataType.Sht Then
 
                     If pepsCamCadMode = enumPepsCamCadMode.CamCadLog AndAlso lstCadFiles IsNot Nothing AndAlso lstCadFiles.Count > 0 Then
 
@@ -604,7 +604,7 @@ Partial Public Class frmData
 
                 If intProId = 0 Then
 
-                    If objCamData.NcDataType <> enumCamDataType.gs4 Then
+                    If objCamData.NcDataType <> enumCamDataType.Sht Then
 
                         If bolPepsMacroImportKbf AndAlso strPepsMacroImport.Length > 0 AndAlso
                             pepsCamCadMode = enumPepsCamCadMode.CamCadLog AndAlso
@@ -661,7 +661,7 @@ Partial Public Class frmData
 
                 End If
 
-                If objCamData.NcDataType <> enumCamDataType.gs4 Then
+                If objCamData.NcDataType <> enumCamDataType.Sht Then
 
                     If Not bolPepsMacroImportKbf AndAlso strPepsMacroImport.Length > 0 AndAlso
                         pepsCamCadMode = enumPepsCamCadMode.CamCadLog AndAlso

@@ -11,7 +11,7 @@ Partial Public Class frmData
   Inherits System.Windows.Forms.Form
   Implements PluginIface.IFrmData
 
-  Public Sub CamCadLogShow() Implements PluginIface.IFrmData.CamCadLogShow
+  Public Sub CamCadLogShow()
     Try
       ' Only one log window exists at a time. A second call brings the open one to the front.
       If _DlgCamCadLog Is Nothing Then
@@ -28,7 +28,7 @@ Partial Public Class frmData
     End Try
   End Sub 'CamCadLogShow
 
-  Public Sub CamCadLogUpdate(ByVal strFullFilename As String, ByVal strMachine As String, ByVal bolIsMultiProgramCallFilename As Boolean) Implements PluginIface.IFrmData.CamCadLogUpdate
+  Public Sub CamCadLogUpdate(ByVal strFullFilename As String, ByVal strMachine As String, ByVal bolIsMultiProgramCallFilename As Boolean)
     Try
       If _DlgCamCadLog Is Nothing Then
         Exit Sub
@@ -119,7 +119,7 @@ Partial Public Class frmData
     End Try
   End Sub
 
-  Public Sub NstAsmSelShow() Implements PluginIface.IFrmData.NstAsmSelShow
+  Public Sub NstAsmSelShow()
     Try
       If _DlgNstAsmSel Is Nothing Then
         _DlgNstAsmSel = New dlgNstAsmSel
@@ -145,7 +145,7 @@ Partial Public Class frmData
     End Try
   End Sub
 
-  Public Sub NstOrdSelShow() Implements PluginIface.IFrmData.NstOrdSelShow
+  Public Sub NstOrdSelShow()
     Try
       If _DlgNstOrdSel Is Nothing Then
         _DlgNstOrdSel = New dlgNstOrdSel
@@ -171,7 +171,7 @@ Partial Public Class frmData
     End Try
   End Sub
 
-  Public Sub NstPrtSelShow() Implements PluginIface.IFrmData.NstPrtSelShow
+  Public Sub NstPrtSelShow()
     Try
       If _DlgNstPrtSel Is Nothing Then
         _DlgNstPrtSel = New dlgNstPrtSel
@@ -186,7 +186,7 @@ Partial Public Class frmData
     End Try
   End Sub
 
-  Public Sub PreFilterDlgShow() Implements PluginIface.IFrmData.PreFilterDlgShow
+  Public Sub PreFilterDlgShow()
     Try
       Dim dlg As New dlgPreFilter
       dlg.PreFilterMode = _PreFilterMode

@@ -241,7 +241,7 @@ Partial Public Class frmData
             If _InAction Or MelneNor.WinApi.PopupOpen(hwndMdi) Then Exit Sub
             If Not _objTask Is Nothing Then Exit Sub
             If Not _objTaskDvrr Is Nothing Then Exit Sub
-            _objTaskDvrr = New MyTask(Me, MyTask.enumMyTask.TaskFillDvrrList, clsGlobal.Rm.GetString("msg_VisibleRowsLoad", "Daten aktualisieren"))
+            _objTaskDvrr = New MyTask(Me, MyTask.enumMyTask.mtForm, clsGlobal.Rm.GetString("msg_VisibleRowsLoad", "Daten aktualisieren"))
             _objTaskDvrr.TaskAdd(New Task(Function() DvrrBgw_DoWork2(_objTaskDvrr)))
             Await _objTaskDvrr.RunAsync(clsGlobal.TaskTimeoutDvrr)
             ' Clearing the field lets the next timer tick start a new refresh.

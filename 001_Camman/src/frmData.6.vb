@@ -84,9 +84,9 @@ Partial Public Class frmData
                 End If
                 '--- ELC
 
-                If (Not _objNcDataFormType = enumCamDataType.NotDefined) Then
+                If (Not _objNcDataFormType = enumCamDataType.All) Then
                     ' DNC and CamCadLog tools are hidden for every defined type. Only the
-                    ' NotDefined branch below sets them, from the mode settings.
+                    ' All branch below sets them, from the mode settings.
                     For Each strToolKey In objToolsDnc
                         If .Tools.Exists(strToolKey) AndAlso .Tools(strToolKey).SharedProps.Visible Then
                             .Tools(strToolKey).SharedProps.Visible = False
@@ -94,7 +94,7 @@ Partial Public Class frmData
                     Next
                 End If
 
-                If (Not _objNcDataFormType = enumCamDataType.NotDefined) Then
+                If (Not _objNcDataFormType = enumCamDataType.All) Then
                     For Each strToolKey In objToolsCamCadLog
                         If .Tools.Exists(strToolKey) AndAlso .Tools(strToolKey).SharedProps.Visible Then
                             .Tools(strToolKey).SharedProps.Visible = False
@@ -118,7 +118,7 @@ Partial Public Class frmData
                 '--- NST
 
                 '+++ Set Mode
-                If _objNcDataFormType = enumCamDataType.NotDefined Then
+                If _objNcDataFormType = enumCamDataType.All Then
 
                     ' The only place DNC and CamCadLog tools are set from the settings, so both
                     ' can be hidden again here as well as shown.
@@ -146,7 +146,7 @@ Partial Public Class frmData
                             "ToolNstPrt", "ToolNstPrtSel", "ToolNstPrgUpt", "ToolNstStatus"
                         }
                         ' The tools in this list are set hidden, despite the list's name. For
-                        ' NotDefined the only NST tool switched on is ToolNstRel.
+                        ' All the only NST tool switched on is ToolNstRel.
                         For Each strToolKey In objToolsNstVisible
                             If .Tools.Exists(strToolKey) AndAlso .Tools(strToolKey).SharedProps.Visible Then
                                 .Tools(strToolKey).SharedProps.Visible = False
@@ -170,7 +170,7 @@ Partial Public Class frmData
                         End If
                     Next
 
-                ElseIf _objNcDataFormType = enumCamDataType.Nc Then
+                ElseIf _objNcDataFormType = enumCamDataType.Asm Then
                     If blnNstMode Then
                         If Not blnCaptionVisible AndAlso .Toolbars.Exists("TbBarNst") AndAlso Not .Toolbars("TbBarNst").Visible Then .Toolbars("TbBarNst").Visible = True
 
@@ -179,7 +179,7 @@ Partial Public Class frmData
                             "ToolNstPrt", "ToolNstPrtSel", "ToolNstPrgUpt"
                         }
                         ' Same pattern as every NST branch: the first list is hidden, the second
-                        ' shown. Nc shows the Asm tools, ToolNstRel and ToolNstStatus.
+                        ' shown. Asm shows the Asm tools, ToolNstRel and ToolNstStatus.
                         For Each strToolKey In objToolsNstVisible
                             If .Tools.Exists(strToolKey) AndAlso .Tools(strToolKey).SharedProps.Visible Then
                                 .Tools(strToolKey).SharedProps.Visible = False
@@ -195,14 +195,14 @@ Partial Public Class frmData
                             End If
                         Next
                     End If
-                ElseIf _objNcDataFormType = enumCamDataType.Cacp Then
+                ElseIf _objNcDataFormType = enumCamDataType.Ord Then
                     If blnNstMode Then
                         If Not blnCaptionVisible AndAlso .Toolbars.Exists("TbBarNst") AndAlso Not .Toolbars("TbBarNst").Visible Then .Toolbars("TbBarNst").Visible = True
                         Dim objToolsNstVisible As New List(Of String) From {
                             "ToolNstAsm", "ToolNstAsmSel", "ToolNstAsmUpt",
                             "ToolNstPrt", "ToolNstPrtSel", "ToolNstPrgUpt"
                         }
-                        ' Cacp shows the Ord tools, ToolNstRel and ToolNstStatus.
+                        ' Ord shows the Ord tools, ToolNstRel and ToolNstStatus.
                         For Each strToolKey In objToolsNstVisible
                             If .Tools.Exists(strToolKey) AndAlso .Tools(strToolKey).SharedProps.Visible Then
                                 .Tools(strToolKey).SharedProps.Visible = False
@@ -218,7 +218,7 @@ Partial Public Class frmData
                             End If
                         Next
                     End If
-                ElseIf _objNcDataFormType = enumCamDataType.MasterDataCadPart Then
+                ElseIf _objNcDataFormType = enumCamDataType.Prg Then
                     If blnNstMode Then
                         If Not blnCaptionVisible AndAlso .Toolbars.Exists("TbBarNst") AndAlso Not .Toolbars("TbBarNst").Visible Then .Toolbars("TbBarNst").Visible = True
                         Dim objToolsNstVisible As New List(Of String) From {
@@ -226,7 +226,7 @@ Partial Public Class frmData
                             "ToolNstOrd", "ToolNstOrdSel", "ToolNstOrdUpt",
                             "ToolNstPrt", "ToolNstPrtSel"
                         }
-                        ' MasterDataCadPart shows only ToolNstPrgUpt, ToolNstRel and
+                        ' Prg shows only ToolNstPrgUpt, ToolNstRel and
                         ' ToolNstStatus.
                         For Each strToolKey In objToolsNstVisible
                             If .Tools.Exists(strToolKey) AndAlso .Tools(strToolKey).SharedProps.Visible Then
@@ -243,7 +243,7 @@ Partial Public Class frmData
                         Next
                     End If
 
-                ElseIf _objNcDataFormType = enumCamDataType.MasterDataLocalPart Then
+                ElseIf _objNcDataFormType = enumCamDataType.Prt Then
                     If blnNstMode Then
                         If Not blnCaptionVisible AndAlso .Toolbars.Exists("TbBarNst") AndAlso Not .Toolbars("TbBarNst").Visible Then .Toolbars("TbBarNst").Visible = True
                         Dim objToolsNstVisible As New List(Of String) From {
@@ -251,7 +251,7 @@ Partial Public Class frmData
                              "ToolNstOrd", "ToolNstOrdSel", "ToolNstOrdUpt",
                              "ToolNstPrgUpt"
                         }
-                        ' MasterDataLocalPart shows ToolNstPrt, ToolNstPrtSel, ToolNstRel and
+                        ' Prt shows ToolNstPrt, ToolNstPrtSel, ToolNstRel and
                         ' ToolNstStatus.
                         For Each strToolKey In objToolsNstVisible
                             If .Tools.Exists(strToolKey) AndAlso .Tools(strToolKey).SharedProps.Visible Then
@@ -268,7 +268,7 @@ Partial Public Class frmData
                         Next
                     End If
 
-                ElseIf _objNcDataFormType = enumCamDataType.Prd Then
+                ElseIf _objNcDataFormType = enumCamDataType.Sht Then
                     If blnNstMode Then
                         If Not blnCaptionVisible AndAlso .Toolbars.Exists("TbBarNst") AndAlso Not .Toolbars("TbBarNst").Visible Then .Toolbars("TbBarNst").Visible = True
                         Dim objToolsNstVisible As New List(Of String) From {
@@ -276,7 +276,7 @@ Partial Public Class frmData
                              "ToolNstOrd", "ToolNstOrdSel", "ToolNstOrdUpt",
                              "ToolNstPrt", "ToolNstPrtSel", "ToolNstPrgUpt"
                         }
-                        ' Prd and Workplan use identical lists. Only ToolNstRel and ToolNstStatus
+                        ' Sht uses these lists. Only ToolNstRel and ToolNstStatus
                         ' are shown.
                         For Each strToolKey In objToolsNstVisible
                             If .Tools.Exists(strToolKey) AndAlso .Tools(strToolKey).SharedProps.Visible Then
@@ -293,7 +293,7 @@ Partial Public Class frmData
                         Next
                     End If
 
-                ElseIf _objNcDataFormType = enumCamDataType.Workplan Then
+                ElseIf _objNcDataFormType = enumCamDataType.Sht Then
                     If blnNstMode Then
                         If Not blnCaptionVisible AndAlso .Toolbars.Exists("TbBarNst") AndAlso Not .Toolbars("TbBarNst").Visible Then .Toolbars("TbBarNst").Visible = True
                         Dim objToolsNstVisible As New List(Of String) From {
@@ -368,9 +368,9 @@ Partial Public Class frmData
                 Dim objToolsMultiProgramCall As New List(Of String) From {
                     "ToolMultiProgramCallFilenamesUpdateRows"
                 }
-                ' The tool is shown only for NotDefined data with both settings present. In every
+                ' The tool is shown only for All data with both settings present. In every
                 ' other case it is hidden.
-                If _objNcDataFormType = enumCamDataType.NotDefined And blnMultiProgramCall Then
+                If _objNcDataFormType = enumCamDataType.All And blnMultiProgramCall Then
                     For Each strToolKey In objToolsMultiProgramCall
                         If .Tools.Exists(strToolKey) AndAlso Not .Tools(strToolKey).SharedProps.Visible Then
                             .Tools(strToolKey).SharedProps.Visible = True
@@ -399,7 +399,7 @@ Partial Public Class frmData
     ''' changes. Enabled is assigned on every call, whatever its current value. Visibility is never
     ''' touched here.
     ''' </summary>
-    Public Sub UltraTbsMngToolsEnabledDc() Implements PluginIface.IFrmData.UltraTbsMngToolsEnabledDc
+    Public Sub UltraTbsMngToolsEnabledDc()
         Try
             With Me.UltraToolbarsManager1
 

@@ -278,7 +278,7 @@ Partial Public Class frmData
     Private Sub UltraGridColInit()
         Dim BandNr As Integer = 0
         Try
-            If DsLayCols Is Nothing Then Exit Sub
+            If clsGlobal.DsLayCols Is Nothing Then Exit Sub
 
             With UltraGrid1
                 'DropDowns
@@ -286,7 +286,7 @@ Partial Public Class frmData
                 _colUDropDown.Clear()
 
                 'Spaltennamen in DataSet eintragen und Spalten formatieren
-                For Each objRow As DataRow In DsLayCols.Tables("LayCol").Rows
+                For Each objRow As DataRow In clsGlobal.DsLayCols.Tables("LayCol").Rows
                     ' LayCol rows whose Key is not a grid column are skipped without error.
                     If .DisplayLayout.Bands(BandNr).Columns.Exists(objRow.Item("Key")) Then
                         Dim objCol As UltraGridColumn = .DisplayLayout.Bands(BandNr).Columns(objRow.Item("Key"))

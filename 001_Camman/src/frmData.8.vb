@@ -8,7 +8,7 @@ Partial Public Class frmData
 
 
 
-	Public Sub UltraGridColInit2(ByRef ugCol As Infragistics.Win.UltraWinGrid.UltraGridColumn, ByRef drLayCol As DataRow, ByVal objNcDataFormType As JalleLia.enumCamDataType) Implements PluginIface.IFrmData.UltraGridColInit2
+	Public Sub UltraGridColInit2(ByRef ugCol As Infragistics.Win.UltraWinGrid.UltraGridColumn, ByRef drLayCol As DataRow, ByVal objNcDataFormType As JalleLia.enumCamDataType)
 		Try
 			Dim objCnn As Data.Common.DbConnection
 			Dim objCmd As Data.Common.DbCommand
@@ -63,7 +63,7 @@ Partial Public Class frmData
 				End If
 
 
-			ElseIf ugCol.Key.ToLower = "partnumber" And objNcDataFormType = JalleLia.enumCamDataType.NcData Then
+			ElseIf ugCol.Key.ToLower = "partnumber" And objNcDataFormType = JalleLia.enumCamDataType.Elc Then
 				strValueMember = ugCol.Key
 				strDisplayMember = ugCol.Key
 				blAllowDBNull = False
@@ -81,7 +81,7 @@ Partial Public Class frmData
 					Me._objDsDropDown.Tables.Add(objDt)
 				End If
 
-			ElseIf ugCol.Key.ToLower = "elecreffilename" And objNcDataFormType = JalleLia.enumCamDataType.NcData Then
+			ElseIf ugCol.Key.ToLower = "elecreffilename" And objNcDataFormType = JalleLia.enumCamDataType.Elc Then
 				strValueMember = ugCol.Key
 				strDisplayMember = ugCol.Key
 				blAllowDBNull = True
@@ -99,7 +99,7 @@ Partial Public Class frmData
 					Me._objDsDropDown.Tables.Add(objDt)
 				End If
 
-			ElseIf ugCol.Key.ToLower = "elecfamily" And objNcDataFormType = JalleLia.enumCamDataType.NcData Then
+			ElseIf ugCol.Key.ToLower = "elecfamily" And objNcDataFormType = JalleLia.enumCamDataType.Elc Then
 				strValueMember = ugCol.Key
 				strDisplayMember = ugCol.Key
 				blAllowDBNull = True
@@ -272,7 +272,7 @@ Partial Public Class frmData
 		End Try
 	End Sub
 
-	Public Sub UltraGridColInitCtl(ByRef ugGrid As Infragistics.Win.UltraWinGrid.UltraGrid, ByRef dt As DataTable) Implements PluginIface.IFrmData.UltraGridColInitCtl
+	Public Sub UltraGridColInitCtl(ByRef ugGrid As Infragistics.Win.UltraWinGrid.UltraGrid, ByRef dt As DataTable)
 
 		Dim ugCol As Infragistics.Win.UltraWinGrid.UltraGridColumn
 
@@ -384,17 +384,17 @@ Partial Public Class frmData
 
 	Public Sub DataLoad_Task()
 
-		Me._objTask = New SolmeFen.MyTask(Me, SolmeFen.MyTask.enumMyTask.DataLoad, clsGlobal.rm.GetString("msg_DataLoad", "Daten laden"))
+		Me._objTask = New SolmeFen.MyTask(Me, SolmeFen.MyTask.enumMyTask.mtForm, clsGlobal.rm.GetString("msg_DataLoad", "Daten laden"))
 
-		Me._objTask.TaskAdd(New Task(Sub() Call TaskDataLoad()))
+		Me._objTask.TaskAdd(New Task(Sub() Call DataLoadAction(Me._objTask)))
 
 		For Each ugCol As Infragistics.Win.UltraWinGrid.UltraGridColumn In Me.UltraGrid1.DisplayLayout.Bands(0).Columns
 			If ugCol.Style = Infragistics.Win.UltraWinGrid.ColumnStyle.DropDownList Or
 					ugCol.Style = Infragistics.Win.UltraWinGrid.ColumnStyle.DropDownValidate Then
 				' Requires a LayCol row for the key, otherwise (0) throws. The key is passed
-				' through NCrundung.SqlString before it goes into the filter. Each task gets its
+				' quoted as a string before it goes into the filter. Each task gets its
 				' own ugCol because a For Each variable is new in every iteration.
-				Me._objTask.TaskAdd(New Task(Sub() Call UltraGridColInit2(ugCol, clsGlobal.DsLayCols.Tables("LayCol").Select("[Key]=" & NCrundung.SqlString(ugCol.Key))(0), Me.objNcDataFormType)))
+				Me._objTask.TaskAdd(New Task(Sub() Call UltraGridColInit2(ugCol, clsGlobal.DsLayCols.Tables("LayCol").Select("[Key]=" & "'" & ugCol.Key.Replace("'", "''") & "'")(0), Me.objNcDataFormType)))
 			End If
 		Next
 

@@ -24,14 +24,14 @@ Partial Public Class frmData
 
 #Region "Data"
 
-    Public Function DataLoadAction(objMyTask As MyTask) As Boolean Implements PluginIface.IFrmData.DataLoadAction
+    Public Function DataLoadAction(objMyTask As MyTask) As Boolean
 
         ' Must run inside a Task: outside one, Task.CurrentId is Nothing and reading .Value
         ' throws.
         Dim intTaskId As Integer = Task.CurrentId.Value
         If Not objMyTask Is Nothing Then
             With objMyTask.Item(intTaskId)
-                .ProgressState = enumTaskState.Running
+                .ProgressState = SolmeFen.LorvotroProgressChangedEventArgs.ProgressStateType.ProgressText
                 .ProgressText = "DataLoadAction_" & Name
                 .ProgressValue = 0
             End With
@@ -76,7 +76,7 @@ Partial Public Class frmData
         _strFilterSqlD = Nothing
         If _dicFilterParD Is Nothing Then _dicFilterParD = New SerializableDictionary(Of String, Object)
         _dicFilterParD.Clear()
-        If _objNcDataFormType = EnumCamDataType.None Then
+        If _objNcDataFormType = EnumCamDataType.All Then
             _bolFilterOnD = False
         Else
             ' The Row text is the in-memory filter form and the Sql text is the parameterised
@@ -97,7 +97,7 @@ Partial Public Class frmData
         If _dicFilterParE Is Nothing Then _dicFilterParE = New SerializableDictionary(Of String, Object)
         _dicFilterParE.Clear()
         _bolFilterOnE = False
-        If _objNcDataFormType = EnumCamDataType.Electrode Then
+        If _objNcDataFormType = EnumCamDataType.Elc Then
             If _dataElcMode = EnumDataElcMode.Prt And _strElcPartnumber.Length > 0 Then
                 ' Quotes are doubled so names containing an apostrophe stay literal in the row
                 ' filter. For example, A'B becomes 'A''B'.

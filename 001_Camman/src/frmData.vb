@@ -66,7 +66,7 @@ Partial Public Class frmData
     ''' <summary>
     ''' Wildcards are allowed at both ends of filter-row text unless settings change this.
     ''' </summary>
-    Private _FrmNcDataFilterRowWildcardMode As clsPGAllUsersSettings.enumFilterRowWildcard = enumFilterRowWildcard.frwBoth
+    Private _FrmNcDataFilterRowWildcardMode As clsPGAllUsersSettings.enumFilterRowWildcard = clsPGAllUsersSettings.enumFilterRowWildcard.frwBoth
     Private _FrmNcDataFilterSpecialCharFields As String = ""
     Private _FrmNcDataFilterSpecialCharMaxResultCount As Integer = 0
     Private _FrmNcDataFilterRowDlg As Boolean = False
@@ -106,8 +106,8 @@ Partial Public Class frmData
     ''' These edit and save modes apply until user settings override them.
     ''' </summary>
     Private _dataEditMode As clsPGAllUsersSettings.enumDataEditMode = enumDataEditMode.SingleEdit
-    Private _dataSaveMode As clsPGAllUsersSettings.enumDataSaveMode = enumDataSaveMode.Question
-    Private _dataLastEdit As clsPGAllUsersSettings.enumDataLastEdit = enumDataLastEdit.LastEditRowAndPrg
+    Private _dataSaveMode As clsPGAllUsersSettings.enumDataSaveMode = clsPGAllUsersSettings.enumDataSaveMode.Question
+    Private _dataLastEdit As clsPGAllUsersSettings.enumDataLastEdit = clsPGAllUsersSettings.enumDataLastEdit.LastEditRowAndPrg
     Private _dataLeftMouseClickEdit As Boolean = False
 
     Private _dataElcMode As frmData.EnumDataElcMode = EnumDataElcMode.All
@@ -155,7 +155,7 @@ Partial Public Class frmData
     Private _strFilterKeyF As String = Nothing
     'Find C
     Private _bolFilterVisibleC As Boolean = False
-    Private _intFilterWildcardModeC As clsPGAllUsersSettings.enumFilterRowWildcard = enumFilterRowWildcard.frwOff
+    Private _intFilterWildcardModeC As clsPGAllUsersSettings.enumFilterRowWildcard = clsPGAllUsersSettings.enumFilterRowWildcard.frwOff
     Private _intFilterModeC As Integer = 0
     Private _strFilterTextC As String = True
     Private _lstFilterColumnsC As List(Of String)
@@ -187,7 +187,7 @@ Partial Public Class frmData
     Private _UgCellSelStart As Integer = 0
     Private _UgCellSelText As String = String.Empty
 
-    Private _PreFilterMode As clsPGAllUsersSettings.enumPreFilter = enumPreFilter.XDaysAgo
+    Private _PreFilterMode As clsPGAllUsersSettings.enumPreFilter = clsPGAllUsersSettings.enumPreFilter.XDaysAgo
     Private _PreFilterXDaysAgo As Integer = 30
     ''' <summary>
     ''' The LastX and FirstX pre-filter counts default to the demo limit of 100 rows; XDaysAgo

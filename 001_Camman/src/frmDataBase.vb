@@ -315,7 +315,7 @@ Partial Public Class frmData
 
       Dim timer As Threading.Timer = Nothing
       If objMyTask IsNot Nothing Then
-        timer = New Threading.Timer(New Threading.TimerCallback(Sub() MyTask.ProgressIncrement(objMyTask, prgInfo)), Nothing, objMyTask.DueTime, objMyTask.Periode)
+        timer = New Threading.Timer(New Threading.TimerCallback(Sub() objMyTask.FillProgress(prgInfo)), Nothing, objMyTask.DueTime, objMyTask.Periode)
       End If
 
       For Each objRow As DataRow In tbl.Rows
@@ -378,7 +378,7 @@ Partial Public Class frmData
     End If
     Return CStr(objRow.Cells("Filename").Value)
   End Function
-  Public Function IndexGet() As Integer Implements IFrmData.IndexGet
+  Public Function IndexGet() As Integer
     Dim objRow As UltraGridRow = UltraGrid1.ActiveRow
     If objRow Is Nothing Then
       Return -1

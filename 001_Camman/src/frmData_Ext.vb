@@ -18,7 +18,6 @@ Imports MelneNorSerializable.ClsCollection
 Imports SolmeFen
 
 Imports JalleLia
-Imports JalleLia.IClsDataExchange
 
 Partial Public Class frmData
 	Inherits System.Windows.Forms.Form
@@ -139,7 +138,7 @@ Partial Public Class frmData
 
 			With objDataExchange
 				.DbDcSrcInit()
-				.intDatStructurMode = enumCamDatStructurMode.WithDir
+				.intDatStructurMode = enumCamDatStructurMode.DirDatNc
 			End With
 
 			_InAction = True
@@ -221,7 +220,7 @@ Partial Public Class frmData
 				Exit Sub
 			End If
 
-			Dim dlgDbExp As New dlgDataExchangeExp(enumExpCallMode.Db, UltraGrid1.Selected.Rows.Count)
+			Dim dlgDbExp As New dlgDataExchangeExp(enumExpCallMode.ToDb, UltraGrid1.Selected.Rows.Count)
 
 			If (dlgDbExp.ShowDialog(Me) = DialogResult.Cancel) Then
 				Exit Sub
@@ -250,8 +249,8 @@ Partial Public Class frmData
 				.intExpRowModeD = dlgDbExp.ObjExpDb.ExpRowModeD
 				.intExpRowModeM = dlgDbExp.ObjExpDb.ExpRowModeM
 
-				.intFileRenameMode = enumCamFileRenameMode.Off
-				.intFileRenameModeDat = enumCamFileRenameMode.Off
+				.intFileRenameMode = enumCamFileRenameMode.RenameIgnore
+				.intFileRenameModeDat = enumCamFileRenameMode.RenameIgnore
 				.intDatStructurMode = dlgDbExp.ObjExpDb.DatStructurMode
 
 				.strSrcDataComment = dlgDbExp.ObjExpDb.ExpComment
@@ -263,11 +262,11 @@ Partial Public Class frmData
 				' An Access destination in RetrieveActiveDataSource or Neutral mode writes its
 				' files next to the database file. Every other case passes the literal text
 				' "$(Temp)" on to the exchange.
-				If (.intDirDefaultMode = enumExpDirDefaultMode.RetrieveActiveDataSource) And
+				If (.intDirDefaultMode = enumExpDirDefaultMode.DirDefF) And
 					(.DbDcDst.DataProviderType = enumDcPfType.Access) Then
 
 					.strDstDir = IO.Path.GetDirectoryName(.DbDcDst.DataSourceFile)
-				ElseIf (.intDirDefaultMode = enumExpDirDefaultMode.Neutral) And
+				ElseIf (.intDirDefaultMode = enumExpDirDefaultMode.DirDefM) And
 					(.DbDcDst.DataProviderType = enumDcPfType.Access) Then
 
 					.strDstDir = IO.Path.GetDirectoryName(.DbDcDst.DataSourceFile)
@@ -307,7 +306,7 @@ Partial Public Class frmData
 					_bl.Index = -1
 				End If
 
-				_objTask = New MyTask(Me, MyTask.enumMyTask.Unspecified, "ExportToDb")
+				_objTask = New MyTask(Me, MyTask.enumMyTask.mtForm, "ExportToDb")
 				_objTask.TaskAdd(New Task(Sub() Call ExportToDbAction(_objTask, objDataExchange)))
 				' Run returns before the results below are read. A task failure comes back as
 				' ErrMsg text, not as an exception.
@@ -324,8 +323,8 @@ Partial Public Class frmData
 				objDataExchange.ShowDialog()
 			End If
 
-			' The record count is re-read only in SingleBlockFiles mode.
-			If objDataExchange.intExpMode = IClsDataExchange.enumExpMode.SingleBlockFiles Then
+			' The record count is re-read only when the records were moved.
+			If objDataExchange.intExpMode = IClsDataExchange.enumExpMode.DataMoveFilesMove Then
 				_intRecords = CInt(_objDs.Tables("NcData").Rows.Count)
 			End If
 
@@ -434,7 +433,7 @@ Partial Public Class frmData
 				Exit Sub
 			End If
 
-			Dim dlgZipExp As New dlgDataExchangeExp(enumExpCallMode.Zip, UltraGrid1.Selected.Rows.Count)
+			Dim dlgZipExp As New dlgDataExchangeExp(enumExpCallMode.ToZip, UltraGrid1.Selected.Rows.Count)
 
 			If (dlgZipExp.ShowDialog(Me) = DialogResult.Cancel) Then
 				Exit Sub
@@ -450,20 +449,20 @@ Partial Public Class frmData
 
 				.strDstDir = dlgZipExp.ObjExpZip.ExpDir
 
-				' Only DirectInZip writes into the archive directly; every other choice writes
-				' single block files.
-				If dlgZipExp.ObjExpZip.ExpModeZip = enumExpModeZip.DirectInZip Then
-					.intExpMode = enumExpMode.Zip
+				' Move moves data and files into the archive; every other choice copies
+				' them.
+				If dlgZipExp.ObjExpZip.ExpModeZip = enumExpModeZip.Move Then
+					.intExpMode = enumExpMode.DataMoveFilesMove
 				Else
-					.intExpMode = enumExpMode.SingleBlockFiles
+					.intExpMode = enumExpMode.DataCopyFilesCopy
 				End If
 
-				.intExpRowModeD = enumExpRowModeD.[Byte]
-				.intExpRowModeM = enumExpRowModeD.[Byte]
+				.intExpRowModeD = enumExpRowModeD.AddUpdate
+				.intExpRowModeM = enumExpRowModeD.Add
 
-				.intFileRenameMode = enumCamFileRenameMode.Off
-				.intFileRenameModeDat = enumCamFileRenameMode.Off
-				.intDatStructurMode = enumCamDatStructurMode.WithoutDir
+				.intFileRenameMode = enumCamFileRenameMode.RenameIgnore
+				.intFileRenameModeDat = enumCamFileRenameMode.RenameIgnore
+				.intDatStructurMode = enumCamDatStructurMode.Nc
 				.strSrcDataComment = dlgZipExp.ObjExpZip.ExpComment
 
 				If dlgZipExp.ObjExpZip.ExpErrorIgnore Then
@@ -485,7 +484,7 @@ Partial Public Class frmData
 					_bl.Index = -1
 				End If
 
-				_objTask = New MyTask(Me, MyTask.enumMyTask.Unspecified, "ExportToZip")
+				_objTask = New MyTask(Me, MyTask.enumMyTask.mtForm, "ExportToZip")
 				_objTask.TaskAdd(New Task(Sub() Call ExportToZipAction(_objTask, objDataExchange)))
 				Call _objTask.Run(Me, clsGlobal.TaskTimeoutTask)
 				If _objTask.ErrMsg.Length > 0 Then
@@ -500,7 +499,7 @@ Partial Public Class frmData
 				objDataExchange.ShowDialog()
 			End If
 
-			If objDataExchange.intExpMode = IClsDataExchange.enumExpMode.SingleBlockFiles Then
+			If objDataExchange.intExpMode = IClsDataExchange.enumExpMode.DataMoveFilesMove Then
 				_intRecords = CInt(_objDs.Tables("NcData").Rows.Count)
 			End If
 
@@ -727,13 +726,13 @@ Partial Public Class frmData
 				End If
 
 				'Recyclebin
-				.intExpMode = enumExpMode.SingleBlockFiles
-				.intExpRowModeD = enumExpRowModeD.[Byte]
-				.intExpRowModeM = enumExpRowModeD.[Byte]
-				.intFileRenameMode = enumCamFileRenameMode.Off
-				.intFileRenameModeDat = enumCamFileRenameMode.Off
+				.intExpMode = enumExpMode.DataMoveFilesMove
+				.intExpRowModeD = enumExpRowModeD.AddUpdate
+				.intExpRowModeM = enumExpRowModeD.Add
+				.intFileRenameMode = enumCamFileRenameMode.RenameIgnore
+				.intFileRenameModeDat = enumCamFileRenameMode.RenameIgnore
 
-				.intDatStructurMode = enumCamDatStructurMode.WithoutDir
+				.intDatStructurMode = enumCamDatStructurMode.Nc
 				.strSrcDataComment = ""
 			End With
 
@@ -748,7 +747,7 @@ Partial Public Class frmData
 					_bl.Index = -1
 				End If
 
-				_objTask = New MyTask(Me, MyTask.enumMyTask.Unspecified, "DeleteFromDb")
+				_objTask = New MyTask(Me, MyTask.enumMyTask.mtForm, "DeleteFromDb")
 				' DeleteFromDb receives the grid itself and reads the selected rows from inside
 				' the task.
 				_objTask.TaskAdd(New Task(Sub() Call objDataExchange.DeleteFromDb(UltraGrid1)))
@@ -765,8 +764,8 @@ Partial Public Class frmData
 				objDataExchange.ShowDialog()
 			End If
 
-			' The mode is always SingleBlockFiles here, so the count is always re-read.
-			If objDataExchange.intExpMode = IClsDataExchange.enumExpMode.SingleBlockFiles Then
+			' The mode is always DataMoveFilesMove here, so the count is always re-read.
+			If objDataExchange.intExpMode = IClsDataExchange.enumExpMode.DataMoveFilesMove Then
 				_intRecords = CInt(_objDs.Tables("NcData").Rows.Count)
 			End If
 

@@ -182,25 +182,25 @@ Partial Public Class frmData
   Private Sub SetNcDataFormType()
     Try
       ' The type comes from the second "_"-separated part of the form name, e.g. "frmData_Prt"
-      ' gives NcDataPrtFile. "All" and unmatched names give Unknown. A name without "_" throws,
+      ' gives Prt. "All" and unmatched names give All. A name without "_" throws,
       ' and the exception is rethrown.
       Dim strTypeName As String = (Me.Name.Split("_"c))(1).ToLower
       If strTypeName = "All".ToLower Then
-        _objNcDataFormType = JalleLia.enumCamDataType.Unknown
+        _objNcDataFormType = JalleLia.enumCamDataType.All
       ElseIf strTypeName = "Asm".ToLower Then
-        _objNcDataFormType = JalleLia.enumCamDataType.NcDataAsmFile
+        _objNcDataFormType = JalleLia.enumCamDataType.Asm
       ElseIf strTypeName = "Elc".ToLower Then
-        _objNcDataFormType = JalleLia.enumCamDataType.NcDataElcFile
+        _objNcDataFormType = JalleLia.enumCamDataType.Elc
       ElseIf strTypeName = "Ord".ToLower Then
-        _objNcDataFormType = JalleLia.enumCamDataType.NcDataOrdFile
+        _objNcDataFormType = JalleLia.enumCamDataType.Ord
       ElseIf strTypeName = "Prg".ToLower Then
-        _objNcDataFormType = JalleLia.enumCamDataType.NcDataPrgFile
+        _objNcDataFormType = JalleLia.enumCamDataType.Prg
       ElseIf strTypeName = "Prt".ToLower Then
-        _objNcDataFormType = JalleLia.enumCamDataType.NcDataPrtFile
+        _objNcDataFormType = JalleLia.enumCamDataType.Prt
       ElseIf strTypeName = "Sht".ToLower Then
-        _objNcDataFormType = JalleLia.enumCamDataType.NcDataShtFile
+        _objNcDataFormType = JalleLia.enumCamDataType.Sht
       Else
-        _objNcDataFormType = JalleLia.enumCamDataType.Unknown
+        _objNcDataFormType = JalleLia.enumCamDataType.All
       End If
     Catch ex As Exception
       Throw
@@ -343,7 +343,7 @@ Partial Public Class frmData
         ' replaces the task.
         MsgBox("GetCamFiles", MsgBoxStyle.Critical Or MsgBoxStyle.SystemModal, "TASK")
       End If
-      _objTask = New SolmeFen.MyTask(Me, SolmeFen.MyTask.enumMyTask.Modal, clsGlobal.Rm.GetString("msg_GetCamFiles", "Dateien laden"))
+      _objTask = New SolmeFen.MyTask(Me, SolmeFen.MyTask.enumMyTask.mtDialog, clsGlobal.Rm.GetString("msg_GetCamFiles", "Dateien laden"))
       _objTask.TaskAdd(New System.Threading.Tasks.Task(Function() GetCamFilesAction(_objTask)))
       _objTask.Run(Me, clsGlobal.TaskTimeoutCamFiles)
       ' The field is cleared after Run, so the check above sees no task on the next load.

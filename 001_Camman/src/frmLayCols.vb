@@ -113,7 +113,7 @@ Public Class frmLayCols
                     If CType(e.Tool, StateButtonTool).Checked Then
                         MelneNor.UGrid.ToggleLayout(UltraGrid1, 5, MelneNor.UGrid.enumGridLayoutMode.Table)
                     Else
-                        MelneNor.UGrid.ToggleLayout(UltraGrid1, 5, MelneNor.UGrid.enumGridLayoutMode.Layout)
+                        MelneNor.UGrid.ToggleLayout(UltraGrid1, 5, MelneNor.UGrid.enumGridLayoutMode.Detail)
                     End If
                 ElseIf e.Tool.Key = "ToolOpen" Then
                     ' The dataset is cleared and reloaded without a save prompt, so unsaved edits
@@ -145,9 +145,9 @@ Public Class frmLayCols
                 ElseIf e.Tool.Key = "ToolClose" Then
                     Me.Close()
                 ElseIf e.Tool.Key = "ToolPropertyColumns" Then
-                    MelneNor.UGrid.ShowPropertyColumns(UltraGrid1, MelneNor.UGrid.enumGridLayoutMode.Layout, 0)
+                    MelneNor.UGrid.ShowPropertyColumns(UltraGrid1, MelneNor.UGrid.enumGridLayoutMode.Detail, 0)
                 ElseIf e.Tool.Key = "ToolPropertyGrid" Then
-                    MelneNor.UGrid.ShowPropertyGrid(UltraGrid1, MelneNor.UGrid.enumGridLayoutMode.Layout, False, -1, StU, LayoutSave)
+                    MelneNor.UGrid.ShowPropertyGrid(UltraGrid1, MelneNor.UGrid.enumGridLayoutMode.Detail, False, -1, StU, LayoutSave)
                 End If
             End If
 

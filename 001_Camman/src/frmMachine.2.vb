@@ -83,9 +83,9 @@ Partial Public Class frmMachine
             ElseIf e.Tool.Key = "ToolTableView" Then                            'Tabellenansicht ==========================
                 ' Checked shows all records in table view. Unchecked shows only part of them.
                 If CType(e.Tool, StateButtonTool).Checked Then
-                    ToggleLayout(UltraGrid1, 4, UGrid.enumGridLayoutMode.TableViewAllRec)
+                    ToggleLayout(UltraGrid1, 4, UGrid.enumGridLayoutMode.Table)
                 Else
-                    ToggleLayout(UltraGrid1, 4, UGrid.enumGridLayoutMode.TableViewPartRec)
+                    ToggleLayout(UltraGrid1, 4, UGrid.enumGridLayoutMode.Detail)
                 End If
             ElseIf e.Tool.Key = "ToolOpen" Then                                 'Neu laden - aktualisieren ===============
                 DataLoad()
@@ -122,9 +122,9 @@ Partial Public Class frmMachine
             ElseIf e.Tool.Key = "ToolClose" Then                                'X-Form schliessen =======================
                 Close()
             ElseIf e.Tool.Key = "ToolPropertyColumns" Then                      'Eingabefelder oberes Grid ===============
-                ShowPropertyColumns(UltraGrid1, UGrid.enumGridLayoutMode.TableViewPartRec, _BandIndex)
+                ShowPropertyColumns(UltraGrid1, UGrid.enumGridLayoutMode.Detail, _BandIndex)
             ElseIf e.Tool.Key = "ToolPropertyGrid" Then                         'PropertyGrid ============================
-                ShowPropertyGrid(UltraGrid1, UGrid.enumGridLayoutMode.TableViewPartRec, False, -1, StU, LayoutSave)
+                ShowPropertyGrid(UltraGrid1, UGrid.enumGridLayoutMode.Detail, False, -1, StU, LayoutSave)
             ElseIf e.Tool.Key = "ToolPluginProps" Then                          'Plugin-Eigenschaften ================================
                 PluginProps()
             ElseIf e.Tool.Key.StartsWith("ToolRowColResize") Then               'Zeile und Spalte in die Breite anpassen =

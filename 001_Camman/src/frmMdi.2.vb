@@ -312,12 +312,18 @@ Partial Public Class frmMdi
       ElseIf e.Tool.Key = "ToolClose" Then
         Close()
       ElseIf e.Tool.Key = "ToolSettings" Then
-        Dim dlg As New dlgSettings
-        If dlg.ShowDialog(Me) = DialogResult.OK Then
+        ' The settings dialog is the property grid on the all-users settings; TimerLock knows it by
+        ' its name.
+        Dim objSettings As New clsPGAllUsersSettings(StA)
+        Dim dlg As New dlgPropertyGrid With {.Name = "dlgSettings"}
+        dlg.GalsaRen1.SelectedObject = objSettings
+        dlg.ShowDialog(Me)
+        dlg.Dispose()
+        If objSettings.HasChanges Then
+          objSettings.SaveSettings()
           Init()
           UltraTbsMngToolsVisible()
         End If
-        dlg.Dispose()
       ElseIf e.Tool.Key = "ToolPlugins" Then
         PluginsShow()
       ElseIf e.Tool.Key = "ToolAddins" Then

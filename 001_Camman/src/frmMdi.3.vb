@@ -27,7 +27,7 @@ Partial Public Class frmMdi
         Try
             FormText()
             UltraTbsMngToolsVisible()
-            Dim objTask As MyTask = New MyTask(Me, MyTask.enumMyTask.Task, Rm.GetString("msg_DataLoad", "Daten laden"))
+            Dim objTask As MyTask = New MyTask(Me, MyTask.enumMyTask.mtForm, Rm.GetString("msg_DataLoad", "Daten laden"))
             For Each frm As Form In MdiChildren
                 ' IndexOf = 0 means the name starts with this prefix, case-insensitively, so
                 ' numbered instances of the window match too.
@@ -223,7 +223,7 @@ Partial Public Class frmMdi
 
             ' Write XML
             If _objTask Is Nothing Then
-                _objTask = New MyTask(Me, MyTask.enumMyTask.Task, Rm.GetString("msg_DataSave", "Daten sichern"))
+                _objTask = New MyTask(Me, MyTask.enumMyTask.mtForm, Rm.GetString("msg_DataSave", "Daten sichern"))
                 _objTask.TaskAdd(New Task(Sub() DsToXml(_objTask, xmlFile, True)))
                 _objTask.Run(Me, TaskTimeoutTask)
                 ' An empty ErrMsg means every task succeeded.
@@ -350,7 +350,7 @@ Partial Public Class frmMdi
             Dim ds As DsNcData = GetDsFromDb(objMyTask)
             If Not ds Is Nothing Then
                 If Not e Is Nothing Then
-                    e.ProgressState = MyTask.enumMyTaskState.Write
+                    e.ProgressState = SolmeFen.LorvotroProgressChangedEventArgs.ProgressStateType.ProgressText
                     e.ProgressText = "DsToXml: " + xmlFile
                 End If
                 ds.WriteXml(xmlFile)
@@ -383,7 +383,7 @@ Partial Public Class frmMdi
             dlg.Dispose()
 
             If _objTask Is Nothing Then
-                _objTask = New MyTask(Me, MyTask.enumMyTask.Task, Rm.GetString("msg_DataSave", "Daten sichern"))
+                _objTask = New MyTask(Me, MyTask.enumMyTask.mtForm, Rm.GetString("msg_DataSave", "Daten sichern"))
                 _objTask.TaskAdd(New Task(Sub() DsFromXml(_objTask, xmlFile)))
                 _objTask.Run(Me, TaskTimeoutTask)
                 If _objTask.ErrMsg.Length = 0 Then
@@ -419,7 +419,7 @@ Partial Public Class frmMdi
             Dim e As LorvotroProgressChangedEventArgs = Nothing
             If Not objMyTask Is Nothing Then
                 e = objMyTask(intTaskID)
-                e.ProgressState = MyTask.enumMyTaskState.Read
+                e.ProgressState = SolmeFen.LorvotroProgressChangedEventArgs.ProgressStateType.ProgressText
                 e.ProgressText = "ReadXml"
                 e.ProgressValue = 0
             End If
@@ -437,7 +437,7 @@ Partial Public Class frmMdi
                dsNew.Tables("Data").Rows.Count > 0 Then
                 ' Data Tables Merge
                 If Not e Is Nothing Then
-                    e.ProgressState = MyTask.enumMyTaskState.Read
+                    e.ProgressState = SolmeFen.LorvotroProgressChangedEventArgs.ProgressStateType.ProgressText
                     e.ProgressText = "DataTable Merge"
                     e.ProgressValue = 0
                 End If
@@ -461,7 +461,7 @@ Partial Public Class frmMdi
 
             ' Merge Ds
             If Not e Is Nothing Then
-                e.ProgressState = MyTask.enumMyTaskState.Read
+                e.ProgressState = SolmeFen.LorvotroProgressChangedEventArgs.ProgressStateType.ProgressText
                 e.ProgressText = "DataSet Merge"
                 e.ProgressValue = 0
             End If

@@ -36,7 +36,7 @@ Partial Public Class frmMdi
             ClsDataExchange.DataSetSetDbNullAndDateTimeAndDatatype(objDs)
 
             Dim bolNcDataIsTable As Boolean = _dbDc.NcDataIsTable()
-            Dim dbCnn As Common.DbConnection = _dbDc.Pf.CreateConnection
+            Dim dbCnn As System.Data.Common.DbConnection = _dbDc.Pf.CreateConnection
             dbCnn.ConnectionString = _dbDc.CnnStr
             If dbCnn.State = ConnectionState.Closed Then dbCnn.Open()
 
@@ -172,60 +172,60 @@ Partial Public Class frmMdi
 
 
                 If strTable.ToLower = strDataTable.ToLower And bolNcDataIsTable = False Then
-                    Dim dbCmdData As Common.DbCommand = _dbDc.Pf.CreateCommand
+                    Dim dbCmdData As System.Data.Common.DbCommand = _dbDc.Pf.CreateCommand
                     ' The SELECT serves as the template from which the command builder derives the
                     ' INSERT. Its column list comes from the data set definition.
                     Dim strColumn As String = objDs.GetStrDataColumns("DATA", "")
                     dbCmdData.CommandText = "SELECT " + strColumn + " FROM DATA"
                     dbCmdData.Connection = dbCnn
 
-                    Dim dbDaData As Common.DbDataAdapter = _dbDc.Pf.CreateDataAdapter
+                    Dim dbDaData As System.Data.Common.DbDataAdapter = _dbDc.Pf.CreateDataAdapter
                     dbDaData.MissingSchemaAction = MissingSchemaAction.AddWithKey
                     dbDaData.SelectCommand = dbCmdData
 
-                    Dim dbCmbData As Common.DbCommandBuilder = _dbDc.Pf.CreateCommandBuilder
+                    Dim dbCmbData As System.Data.Common.DbCommandBuilder = _dbDc.Pf.CreateCommandBuilder
                     dbCmbData.ConflictOption = clsGlobal.CbConflictOption
                     dbCmbData.DataAdapter = dbDaData
                     dbDaData.InsertCommand = dbCmbData.GetInsertCommand()
 
-                    Dim dbCmdElectrode As Common.DbCommand = _dbDc.Pf.CreateCommand
+                    Dim dbCmdElectrode As System.Data.Common.DbCommand = _dbDc.Pf.CreateCommand
                     Dim strColumnEl As String = objDs.GetStrDataColumns("ELECTRODE", "")
                     dbCmdElectrode.CommandText = "SELECT " + strColumnEl + " FROM ELECTRODE"
                     dbCmdElectrode.Connection = dbCnn
 
-                    Dim dbDaElectrode As Common.DbDataAdapter = _dbDc.Pf.CreateDataAdapter
+                    Dim dbDaElectrode As System.Data.Common.DbDataAdapter = _dbDc.Pf.CreateDataAdapter
                     dbDaElectrode.MissingSchemaAction = MissingSchemaAction.AddWithKey
                     dbDaElectrode.SelectCommand = dbCmdElectrode
 
-                    Dim dbCmbElectrode As Common.DbCommandBuilder = _dbDc.Pf.CreateCommandBuilder
+                    Dim dbCmbElectrode As System.Data.Common.DbCommandBuilder = _dbDc.Pf.CreateCommandBuilder
                     dbCmbElectrode.ConflictOption = clsGlobal.CbConflictOption
                     dbCmbElectrode.DataAdapter = dbDaElectrode
                     dbDaElectrode.InsertCommand = dbCmbElectrode.GetInsertCommand()
 
-                    Dim dbCmdNest As Common.DbCommand = _dbDc.Pf.CreateCommand
+                    Dim dbCmdNest As System.Data.Common.DbCommand = _dbDc.Pf.CreateCommand
                     Dim strColumnNe As String = objDs.GetStrDataColumns("NEST", "")
                     dbCmdNest.CommandText = "SELECT " + strColumnNe + " FROM NEST"
                     dbCmdNest.Connection = dbCnn
 
-                    Dim dbDaNest As Common.DbDataAdapter = _dbDc.Pf.CreateDataAdapter
+                    Dim dbDaNest As System.Data.Common.DbDataAdapter = _dbDc.Pf.CreateDataAdapter
                     dbDaNest.MissingSchemaAction = MissingSchemaAction.AddWithKey
                     dbDaNest.SelectCommand = dbCmdNest
 
-                    Dim dbCmbNest As Common.DbCommandBuilder = _dbDc.Pf.CreateCommandBuilder
+                    Dim dbCmbNest As System.Data.Common.DbCommandBuilder = _dbDc.Pf.CreateCommandBuilder
                     dbCmbNest.ConflictOption = clsGlobal.CbConflictOption
                     dbCmbNest.DataAdapter = dbDaNest
                     dbDaNest.InsertCommand = dbCmbNest.GetInsertCommand()
 
-                    Dim dbCmdExtra As Common.DbCommand = _dbDc.Pf.CreateCommand
+                    Dim dbCmdExtra As System.Data.Common.DbCommand = _dbDc.Pf.CreateCommand
                     Dim strColumnEx As String = objDs.GetStrDataColumns("EXTRA", "")
                     dbCmdExtra.CommandText = "SELECT " + strColumnEx + " FROM EXTRA"
                     dbCmdExtra.Connection = dbCnn
 
-                    Dim dbDaExtra As Common.DbDataAdapter = _dbDc.Pf.CreateDataAdapter
+                    Dim dbDaExtra As System.Data.Common.DbDataAdapter = _dbDc.Pf.CreateDataAdapter
                     dbDaExtra.MissingSchemaAction = MissingSchemaAction.AddWithKey
                     dbDaExtra.SelectCommand = dbCmdExtra
 
-                    Dim dbCmbExtra As Common.DbCommandBuilder = _dbDc.Pf.CreateCommandBuilder
+                    Dim dbCmbExtra As System.Data.Common.DbCommandBuilder = _dbDc.Pf.CreateCommandBuilder
                     dbCmbExtra.ConflictOption = clsGlobal.CbConflictOption
                     dbCmbExtra.DataAdapter = dbDaExtra
                     dbDaExtra.InsertCommand = dbCmbExtra.GetInsertCommand()
@@ -234,7 +234,7 @@ Partial Public Class frmMdi
                     ' themselves. SqlClient and OleDb reject a command on a connection with a
                     ' pending transaction unless that transaction is set on the command, hence the
                     ' assignments below.
-                    Dim dbTrans As Common.DbTransaction = dbCnn.BeginTransaction()
+                    Dim dbTrans As System.Data.Common.DbTransaction = dbCnn.BeginTransaction()
                     Try
                         dbDaData.InsertCommand.Transaction = dbTrans
                         dbDaElectrode.InsertCommand.Transaction = dbTrans
@@ -273,21 +273,21 @@ Partial Public Class frmMdi
                     dbTrans.Dispose()
                 Else
 
-                    Dim dbCmdData As Common.DbCommand = _dbDc.Pf.CreateCommand
+                    Dim dbCmdData As System.Data.Common.DbCommand = _dbDc.Pf.CreateCommand
                     Dim strColumn As String = objDs.GetStrDataColumns(strTable, "")
                     dbCmdData.CommandText = "SELECT " + strColumn + " FROM " + strTable
                     dbCmdData.Connection = dbCnn
 
-                    Dim dbDaTable As Common.DbDataAdapter = _dbDc.Pf.CreateDataAdapter
+                    Dim dbDaTable As System.Data.Common.DbDataAdapter = _dbDc.Pf.CreateDataAdapter
                     dbDaTable.MissingSchemaAction = MissingSchemaAction.AddWithKey
                     dbDaTable.SelectCommand = dbCmdData
 
-                    Dim dbCbTable As Common.DbCommandBuilder = _dbDc.Pf.CreateCommandBuilder
+                    Dim dbCbTable As System.Data.Common.DbCommandBuilder = _dbDc.Pf.CreateCommandBuilder
                     dbCbTable.ConflictOption = clsGlobal.CbConflictOption
                     dbCbTable.DataAdapter = dbDaTable
                     dbDaTable.InsertCommand = dbCbTable.GetInsertCommand()
 
-                    Dim dbTrans As Common.DbTransaction = dbCnn.BeginTransaction()
+                    Dim dbTrans As System.Data.Common.DbTransaction = dbCnn.BeginTransaction()
                     Try
                         dbDaTable.InsertCommand.Transaction = dbTrans
 
@@ -423,7 +423,7 @@ Partial Public Class frmMdi
 
             ' A save starts only when no task is held. The field is cleared once Run returns.
             If _objTask Is Nothing Then
-                _objTask = New MyTask(Me, MyTask.enumMyTask.OPC_And_Dc, clsGlobal.Rm.GetString("msg_DataSave", "Daten sichern"))
+                _objTask = New MyTask(Me, MyTask.enumMyTask.mtForm, clsGlobal.Rm.GetString("msg_DataSave", "Daten sichern"))
                 ' With bolMsg False, DsSave shows no messages and its errors are swallowed.
                 _objTask.TaskAdd(New Task(Sub() DsSave(_objTask, False)))
                 _objTask.Run(Me, clsGlobal.TaskTimeoutTask)

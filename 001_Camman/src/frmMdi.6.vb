@@ -97,7 +97,7 @@ Partial Public Class frmMdi
         ' The import runs only when no task is active. Otherwise the selection is dropped,
         ' intImported stays 0 and nothing is refreshed.
         If _objTask Is Nothing Then
-          _objTask = New SolmeFen.MyTask(Me, SolmeFen.MyTask.enumMyTask.ProcessFilesImport, clsGlobal.Rm.GetString("msg_DsFromZipDemo", "DsFromZipDemo"))
+          _objTask = New SolmeFen.MyTask(Me, SolmeFen.MyTask.enumMyTask.mtForm, clsGlobal.Rm.GetString("msg_DsFromZipDemo", "DsFromZipDemo"))
           For Each strItem As String In dlg.ListBox1.SelectedItems
 
             ' The full path is taken back out of the bracketed part of the item text built below,

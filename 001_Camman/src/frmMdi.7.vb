@@ -39,7 +39,7 @@ Partial Public Class frmMdi
             ' A non-Nothing _objTask means a save is still running, so overlapping saves are
             ' skipped.
             If _objTask IsNot Nothing Then Exit Sub
-            _objTask = New MyTask(Me, MyTask.enumMyTask.SicherungDatenbank, clsGlobal.Rm.GetString("msg_DataSave", "Daten sichern"))
+            _objTask = New MyTask(Me, MyTask.enumMyTask.mtForm, clsGlobal.Rm.GetString("msg_DataSave", "Daten sichern"))
             _objTask.TaskAdd(New Task(Sub() DsSave(_objTask, False)))
             Await _objTask.RunAsync(clsGlobal.TaskTimeoutDvrr)
             _objTask = Nothing

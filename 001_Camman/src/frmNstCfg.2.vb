@@ -81,7 +81,7 @@ Partial Public Class frmNstCfg
     End Get
   End Property
 
-  Public Sub BlToUg(ByRef ug As UltraGrid) Implements IFrmData.BlToUg
+  Public Sub BlToUg(ByRef ug As UltraGrid)
     ' Assigns only when the source changes, so repeated calls do not rebind the grid. The binding
     ' list takes precedence over the DataView.
     If ug.DataSource Is Nothing OrElse Not ug.DataSource.Equals(_bl) Then
@@ -93,7 +93,7 @@ Partial Public Class frmNstCfg
     End If
   End Sub
 
-  Public Sub BlToCtl(ByRef ctl As Control, ByVal dataMember As String) Implements IFrmData.BlToCtl
+  Public Sub BlToCtl(ByRef ctl As Control, ByVal dataMember As String)
     Dim propName As String = "Text"
 
     If _bl Is Nothing Then
@@ -216,7 +216,7 @@ Partial Public Class frmNstCfg
 
       ' A non-Nothing _objTask means another load is still running; the message reports it, but
       ' this load still starts and replaces the reference.
-      _objTask = New MyTask(Me, MyTask.enumMyTask.Progress, clsGlobal.Rm.GetString("msg_GetCamFiles", "Dateien laden"))
+      _objTask = New MyTask(Me, MyTask.enumMyTask.mtForm, clsGlobal.Rm.GetString("msg_GetCamFiles", "Dateien laden"))
       _objTask.TaskAdd(New Task(Sub() GetCamFilesAction(_objTask)))
       ' Run blocks until the task ends or the timeout passes, so the caller waits for the file
       ' list.
@@ -235,7 +235,7 @@ Partial Public Class frmNstCfg
     If Not objTask Is Nothing Then
       ' Progress arguments are kept per task id, so this task updates only its own progress entry.
       e = objTask(intID)
-      e.ProgressState = MyTask.enumGicProgress.Files
+      e.ProgressState = SolmeFen.LorvotroProgressChangedEventArgs.ProgressStateType.ProgressText
       e.ProgressText = "CamFiles " & clsGlobal.FileSearchMode.ToString
       e.ProgressValue = 0
     End If

@@ -58,13 +58,13 @@ Partial Public Class frmNstCfg
             ElseIf e.Tool.Key = "ToolClose" Then
                 Me.Close()
             ElseIf e.Tool.Key = "ToolPropertyColumns" Then
-                UGrid.ShowPropertyColumns(UltraGrid1, UGrid.enumGridLayoutMode.Normal, _BandIndex)
+                UGrid.ShowPropertyColumns(UltraGrid1, UGrid.enumGridLayoutMode.Table, _BandIndex)
             ElseIf e.Tool.Key = "ToolPropertyGrid" Then
                 ' Band 0 is passed as -1, every other band as its own index.
                 If (_BandIndex = 0) Then
-                    UGrid.ShowPropertyGrid(UltraGrid1, UGrid.enumGridLayoutMode.Normal, False, -1, clsGlobal.StU, clsGlobal.LayoutSave)
+                    UGrid.ShowPropertyGrid(UltraGrid1, UGrid.enumGridLayoutMode.Table, False, -1, clsGlobal.StU, clsGlobal.LayoutSave)
                 Else
-                    UGrid.ShowPropertyGrid(UltraGrid1, UGrid.enumGridLayoutMode.Normal, False, _BandIndex, clsGlobal.StU, clsGlobal.LayoutSave)
+                    UGrid.ShowPropertyGrid(UltraGrid1, UGrid.enumGridLayoutMode.Table, False, _BandIndex, clsGlobal.StU, clsGlobal.LayoutSave)
                 End If
 
             ElseIf e.Tool.Key = "ToolResetLayoutUg" Then

@@ -327,7 +327,7 @@ Partial Public Class frmNstCfg
 
       'Werte in Grossbuchstaben umwandeln
       Dim strColNam As String = clsNst.GetLayColName(e.Cell.Column.Key)
-      Dim drL As DataRow = DsLayCols.Tables("LayCol").Rows.Find(strColNam)
+      Dim drL As DataRow = clsGlobal.DsLayCols.Tables("LayCol").Rows.Find(strColNam)
       If IsNothing(drL) = False Then
         ' The casing is stored as an integer and cast to the CharacterCasing enum.
         Dim iCC As CharacterCasing = CType(CInt(drL("CharacterCasing")), CharacterCasing)
@@ -394,7 +394,7 @@ Partial Public Class frmNstCfg
 
     Dim strColumns As String = _objDs.GetStrDataColumns("NCDATA", "")
     ' The rows are restricted to the current workstation and user.
-    Dim strSqlCommand As String = "SELECT " + DsNcData.GetStrDataColumns("NESTCFGORD", "n") + ", " + strColumns + " FROM (NestCfgOrd AS n INNER JOIN NcData AS d ON n.CfgOrdPrtFilename = d.Filename) INNER JOIN NcData AS o ON n.CfgOrdFilename = o.Filename " +
+    Dim strSqlCommand As String = "SELECT " + clsGlobal.DsNcData.GetStrDataColumns("NESTCFGORD", "n") + ", " + strColumns + " FROM (NestCfgOrd AS n INNER JOIN NcData AS d ON n.CfgOrdPrtFilename = d.Filename) INNER JOIN NcData AS o ON n.CfgOrdFilename = o.Filename " +
       "WHERE (((n.CfgOrdWsId)=@CfgOrdWsId) AND ((n.CfgOrdUserId)=@CfgOrdUserId)) AND o.Filename=@FILENAME"
     dbCmd = dbCnn.CreateCommand
     dbCmd.CommandText = strSqlCommand

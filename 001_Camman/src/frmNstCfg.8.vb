@@ -66,7 +66,7 @@ Partial Public Class frmNstCfg
             drD("Filename") = mNstCfg.Filename
             drD("ProgramNumber") = mNstCfg.Filename
             drD("Machine") = mNstCfg.Machine
-            drD("DataType") = JalleLia.enumCamDataType.NstCfg
+            drD("DataType") = JalleLia.enumCamDataType.Prg
 
             objDs.Tables("NcData").Rows.Add(drD)
             objDs.Tables("NcData").AcceptChanges()
@@ -485,7 +485,7 @@ Partial Public Class frmNstCfg
     ''' The machine row is looked up from the row's Machine value and passed on as found, or as
     ''' Nothing if there is no match.
     ''' </summary>
-    Public Function GetCamDataFromDataRow(ByRef drD As DataRow) As JalleLia.CamData Implements IFrmData.GetCamDataFromDataRow
+    Public Function GetCamDataFromDataRow(ByRef drD As DataRow) As JalleLia.CamData
 
         Dim strMachine As String = drD("Machine")
         Dim drM = _objDs.Tables("Machine").Rows.Find(strMachine)

@@ -375,7 +375,7 @@ NextRow:
                 Or sParameter.IndexOf("$(FullFile", StringComparison.CurrentCultureIgnoreCase) > -1 _
                 Or sParameter.IndexOf("$(Filename)", StringComparison.CurrentCultureIgnoreCase) > -1 Then
                 'Also alles was Dateiinformationen braucht
-                Dim e = _objDataEdit.FileLockGet(_objCamData.Filename, True)
+                Dim e = _objDataEdit.FileLockGet(_objCamData.Filename, True, "")
                 ' The tool is not started if the record's lock failed or is held by another user.
                 If (e = enumFileLock.Fault) Or (e = enumFileLock.OtherUser) Then Return
 
@@ -437,9 +437,9 @@ NextRow:
             End If
 
             Dim win = clsProcess.GetWindowStyle(o.WinStyle)
-            If o.CallMode = enumPluginExeCallMode.ShellNew Then
+            If o.CallMode = clsProcess.StartType.NetShell Then
                 clsGlobal.Pro.ShellNew(sPath, sParameter, win)
-            ElseIf o.CallMode = enumPluginExeCallMode.ShellOpen Then
+            ElseIf o.CallMode = clsProcess.StartType.Open Then
                 clsGlobal.Pro.ShellOpen(sPath, sParameter, win)
             Else
                 ' Only this mode blocks until the tool exits. The other two modes return at once.

@@ -190,7 +190,7 @@ Partial Public Class frmNstCfg
     End Sub
 
     Public Sub DataLoad_Task()
-        _objTask = New MyTask(Me, MyTask.enumMyTask.ReBind, Rm.GetString("msg_DataLoad", "Daten laden"))
+        _objTask = New MyTask(Me, MyTask.enumMyTask.mtForm, Rm.GetString("msg_DataLoad", "Daten laden"))
         _objTask.TaskAdd(New Task(Function() DataLoadAction(_objTask)))
         _objTask.Run(Me, clsGlobal.TaskTimeoutDataLoad)
         _objTask = Nothing
@@ -221,7 +221,7 @@ Partial Public Class frmNstCfg
         Dim intTaskId As Integer = Task.CurrentId.Value
         If objMyTask IsNot Nothing Then
             With objMyTask(intTaskId)
-                .ProgressState = clsEnum.ProgressStateEnum.Load
+                .ProgressState = SolmeFen.LorvotroProgressChangedEventArgs.ProgressStateType.ProgressText Or SolmeFen.LorvotroProgressChangedEventArgs.ProgressStateType.ProgressValue Or SolmeFen.LorvotroProgressChangedEventArgs.ProgressStateType.ProgressMax
                 .ProgressText = "DataLoadAction_" & Name
                 .ProgressValue = 0
                 .ProgressMax = 100

@@ -35,6 +35,9 @@ Public Class clsMain
         ' switch, _Hwnd stays IntPtr.Zero.
         _Hwnd = CType(CLng(myArgs("hwnd")), IntPtr)
       End If
+      If myArgs.ContainsKey("projectnumber") = True Then
+        _ProjectNumber = myArgs("projectnumber")
+      End If
 
       ' Formular Init        
       Dim myfrm As New frmMain With {

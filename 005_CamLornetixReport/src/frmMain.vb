@@ -6,6 +6,8 @@ Imports System.Text
 
 Public Class frmMain
     Private _Hwnd As IntPtr
+    ''' <summary>The command line switches clsMain.Main read (lowercase keys).</summary>
+    Public Property args As Dictionary(Of String, String)
     Sub New()
 
         ' Dieser Aufruf ist erforderlich für den Designer.
@@ -63,6 +65,7 @@ Public Class frmMain
             Dim FileLike As String = clsGlobal.StA.Item("FileLike", "*\Kd_CAD_Zg\*")
 
             Dim _DcCnn As String = _StCmn.Item("DcCnn", "")
+            System.Data.OleDb.Sqlite.AccessFactory.Register()
             _dbDc = New BrariTroCls(_DcCnn) : _dbDc.Init()
             _dbPf = _dbDc.Pf : _CnnStr = _dbDc.CnnStr
 

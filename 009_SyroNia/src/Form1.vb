@@ -29,7 +29,7 @@ Public Class Form1
       _Command = Command()
       ' Without arguments only the help text is shown and the form closes.
       If _Command.Length = 0 Then
-        Dim sb As New Text.StringBuilder
+        Dim sb As New System.Text.StringBuilder
         sb.AppendLine("/fn <Output file>")
         sb.AppendLine("/ti <Waiting period (1 - 10) >")
         sb.AppendLine("/at <Application Title To be activated>")

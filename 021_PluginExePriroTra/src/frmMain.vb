@@ -88,6 +88,7 @@ Public Class frmMain
             clsGlobal.StA = New MelneNorSettings.MelneNorSettings(EvteVik.EvteVik.AllUserSettingsFile())
             clsGlobal.StU = New MelneNorSettings.MelneNorSettings(EvteVik.EvteVik.UserSettingsFile())
             clsGlobal.StACam = New MelneNorSettings.MelneNorSettings(EvteVik.EvteVik.AllUserSettingsFileCam())
+            System.Data.OleDb.Sqlite.AccessFactory.Register()
             clsAllUserSettings.SettingsDefault(clsGlobal.StA)
             Me._Command = Command()
             Dim d = MelneNor.Common.GetCommandLineArgs(Me._Command)
@@ -310,7 +311,7 @@ Public Class frmMain
             Dim dcText As New StringBuilder
             Dim comment As New StringBuilder
 
-            Dim cnnStr As String = CStr(clsGlobal.StA("DcCnn", ""))
+            Dim cnnStr As String = EvteVik.EvteVik.PathReplacePlaceholder(CStr(clsGlobal.StA("DcCnn", "")))
             dc = New BrariTroCls(cnnStr)
             dc.Init()
 

@@ -160,6 +160,7 @@ Public Class frmMain
 
       ' Verbindung herstellen
       Dim CamCnn As DbConnection = Nothing
+      System.Data.OleDb.Sqlite.AccessFactory.Register()
       CamCnn = DbProviderFactories.GetFactory(ProviderName).CreateConnection
       CamCnn.ConnectionString = CamCnnStr
       If CamCnn.State = ConnectionState.Closed Then CamCnn.Open()
@@ -443,42 +444,5 @@ Public Class frmMain
     End If
     '
   End Sub
-
-End Class
-
-''' <summary>
-''' The indexer throws on a missing key. GetItem returns the given default instead.
-''' </summary>
-Public Class myHashtable
-  Inherits Hashtable
-
-  Public Sub New()
-    MyBase.New
-  End Sub
-
-  Public Sub New(IEqualityComparer As StringComparer)
-    MyBase.New(IEqualityComparer)
-  End Sub
-
-  Default Public Overrides Property Item(key As Object) As Object
-    Get
-      If MyBase.ContainsKey(key) Then
-        Return MyBase.Item(key)
-      Else
-        Throw New Exception("Der Schlüssel: " & key.ToString & " fehlt in der Hashtable!")
-      End If
-    End Get
-    Set(value As Object)
-      MyBase.Item(key) = value
-    End Set
-  End Property
-
-  Public Function GetItem(key As Object, DefaultValue As Object) As Object
-    If MyBase.ContainsKey(key) Then
-      Return MyBase.Item(key)
-    Else
-      Return DefaultValue
-    End If
-  End Function
 
 End Class

@@ -168,7 +168,7 @@ Public Class dlgPrint
                 PdfFooterAddPageNumber(outFileName)
 
                 ' either print or show the result
-                If clsMain.pSimulation Then
+                If mdlMain.pSimulation Then
                     'Debug
                     Dim psi As New ProcessStartInfo() With {
                         .WindowStyle = ProcessWindowStyle.Normal,

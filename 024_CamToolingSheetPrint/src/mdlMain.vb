@@ -39,9 +39,9 @@ Module mdlMain
 
     Private Function GetCmdDic() As Dictionary(Of String, String)
         Dim dic As New Dictionary(Of String, String)
-        ' Switches split on "/", so values cannot contain one: /f 'C:\a.xml' /simulation gives f =
-        ' C:\a.xml and simulation with no value.
-        Dim cmdStrList() As String = Command.Trim().Split("/"c)
+        ' Switches split on "/" at a word start, so values may be paths with "/": /f 'C:\a.xml'
+        ' /simulation gives f = C:\a.xml and simulation with no value.
+        Dim cmdStrList() As String = Text.RegularExpressions.Regex.Split(" " & Command.Trim(), "\s/(?=\w+(?:\s|$))")
         For Each cmdStr As String In cmdStrList
             ' Only the first space separates key from value, and the first occurrence of a key
             ' wins.

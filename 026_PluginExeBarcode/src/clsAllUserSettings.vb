@@ -55,7 +55,7 @@ Public Class clsAllUserSettings
     ''' NonSerialized keeps the store out of binary serialization. After deserialization this field
     ''' is Nothing, and the path, load and save members throw on it.
     ''' </summary>
-    <NonSerialized()> Private _MelneNorSettings As MelneNorSettings
+    <NonSerialized()> Private _MelneNorSettings As MelneNorSettings.MelneNorSettings
 
     Private _QRCode As UltraQRCodeBarcode
     Private _Code128 As UltraCode128Barcode
@@ -74,7 +74,7 @@ Public Class clsAllUserSettings
     ''' objects. Reassigning the caller's variables afterwards is not seen here. The constructor
     ''' loads at once, so the store should already hold defaults.
     ''' </summary>
-    Public Sub New(objMelneNorSettings As MelneNorSettings,
+    Public Sub New(objMelneNorSettings As MelneNorSettings.MelneNorSettings,
                    ByRef QRCode As UltraQRCodeBarcode,
                    ByRef Code128 As UltraCode128Barcode,
                    ByRef Code39 As UltraCode39Barcode)
@@ -694,7 +694,7 @@ Public Class clsAllUserSettings
 
     ''' <summary> save standard settings </summary>
     ''' <remarks> for standards always use English !!! </remarks>
-    Public Shared Sub SettingsDefault(ByRef objSt As MelneNorSettings)
+    Public Shared Sub SettingsDefault(ByRef objSt As MelneNorSettings.MelneNorSettings)
         ' Only keys that are missing get a value and existing entries are never overwritten, so
         ' stored user choices survive. Nothing here calls Save, so new defaults persist only when
         ' the store is saved later. An exception skips every key after the failing one.

@@ -24,6 +24,7 @@ Public Interface IFrmData
     Sub DataReadOnlyOn()
     Function DataUpdate() As Integer
     Function DataUpdateToDb() As Integer
+    Sub DataLoad()
     Sub DataRefresh()
     Sub DataRowRefresh(strFilename As String)
     Sub DataRowsRefresh()

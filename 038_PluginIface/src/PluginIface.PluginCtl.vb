@@ -36,6 +36,7 @@ Public Interface IPluginCtl
     Property Key() As String
 End Interface
 Public Interface IPluginCtls
+    Inherits IEnumerable
     Sub Add(ByVal pluginCtl As IPluginCtl)
     Sub GetObjectData(ByVal info As System.Runtime.Serialization.SerializationInfo, ByVal context As System.Runtime.Serialization.StreamingContext)
     Function Count() As Integer

@@ -24,6 +24,7 @@ Public Interface IPluginExeInfos
     Default Property Item(ByVal key As String) As IPluginExeInfo
     Function Count() As Integer
     Function ContainsKey(ByVal key As String) As Boolean
+    Sub Clear()
 End Interface
 
 ''' <summary>

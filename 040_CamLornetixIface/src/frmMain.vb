@@ -164,6 +164,7 @@ Public Class frmMain
         .Value = 0
       End With
 
+      System.Data.OleDb.Sqlite.AccessFactory.Register()
       _dbPf = DbProviderFactories.GetFactory(_CamProviderName)
       _dbCnn = _dbPf.CreateConnection
       _dbCnn.ConnectionString = _CamCnnStr

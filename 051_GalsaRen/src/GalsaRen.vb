@@ -397,13 +397,14 @@ Public Class GalsaRen
 
     Public Property LabelWidth As Integer
         Get
-            ' Reaches the base grid's private gridView by reflection. If that member or
-            ' InternalLabelWidth is absent, this throws.
+            ' Reaches the base grid's private gridView by reflection (Mono's view otherwise).
+            If MonoPropertyGridView.IsMono Then Return MonoPropertyGridView.LabelWidth(Me)
             Dim FieldFlags As BindingFlags = BindingFlags.NonPublic Or BindingFlags.Instance Or BindingFlags.GetField
             Dim gridView As Object = GetType(PropertyGrid).InvokeMember("gridView", FieldFlags, Nothing, Me, Nothing)
             Return gridView.GetType().GetProperty("InternalLabelWidth", FieldFlags).GetValue(gridView, BindingFlags.GetProperty, Nothing, Nothing, Nothing)
         End Get
         Set(ByVal value As Integer)
+            If MonoPropertyGridView.IsMono Then MonoPropertyGridView.SetLabelWidth(Me, value) : Return
             Dim FieldFlags As BindingFlags = BindingFlags.NonPublic Or BindingFlags.Instance Or BindingFlags.GetField
             Dim gridView As Object = GetType(PropertyGrid).InvokeMember("gridView", FieldFlags, Nothing, Me, Nothing)
             ' Moves the splitter through the private MoveSplitterTo method, so the label

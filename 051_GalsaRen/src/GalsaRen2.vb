@@ -360,12 +360,14 @@ Public Class GalsaRen2
         ' https://stackoverflow.com/questions/10260176/prevent-propertygrid-from-increasing-its-width
         Get
             ' gridView, InternalLabelWidth and MoveSplitterTo are non-public members of
-            ' PropertyGrid reached by reflection; if they cannot be found the calls throw.
+            ' PropertyGrid reached by reflection; Mono's grid has its own view instead.
+            If MonoPropertyGridView.IsMono Then Return MonoPropertyGridView.LabelWidth(Me)
             Dim flags As BindingFlags = (BindingFlags.Instance Or BindingFlags.GetField Or BindingFlags.NonPublic)
             Dim obj2 As Object = GetType(PropertyGrid).InvokeMember("gridView", flags, Nothing, Me, Nothing)
             Return CInt(obj2.GetType().GetProperty("InternalLabelWidth", flags).GetValue(obj2, BindingFlags.GetProperty, Nothing, Nothing, Nothing))
         End Get
         Set(ByVal value As Integer)
+            If MonoPropertyGridView.IsMono Then MonoPropertyGridView.SetLabelWidth(Me, value) : Return
             Dim flags As BindingFlags = (BindingFlags.Instance Or BindingFlags.GetField Or BindingFlags.NonPublic)
             Dim obj2 As Object = GetType(PropertyGrid).InvokeMember("gridView", flags, Nothing, Me, Nothing)
             ' Moving the splitter sets the width; the getter reads it back.

@@ -22,7 +22,7 @@ Public Class clsMain
         Try
             _Command = Microsoft.VisualBasic.Command
             Clipboard.Clear()
-            Clipboard.SetText(_Command)
+            If _Command.Length > 0 Then Clipboard.SetText(_Command)
             Dim iFilters As Generic.Dictionary(Of String, String)
             iFilters = MelneNor.Common.GetCommandLineArgs(_Command)
             If iFilters.ContainsKey("hwnd") Then _Hwnd = CLng(CStr(iFilters("hwnd")))
@@ -92,9 +92,9 @@ Public Class clsMain
                     ' In file mode each copy takes the /filename base name and keeps only its own
                     ' extension, e.g. photo.jpg with /filename Part1 becomes Part1.jpg.
                     If iDirType = EnumCamDirType.file Then iTargetFile = IO.Path.Combine(iTarget, iFilename & IO.Path.GetExtension(iFile))
-                    ' With DoNothing, cancelling the copy dialog raises no exception. The target
-                    ' may then be missing, hence the Exists check below.
-                    My.Computer.FileSystem.CopyFile(iFile, iTargetFile, FileIO.UIOption.AllDialogs, FileIO.UICancelOption.DoNothing)
+                    ' Mono's CopyFile with UIOption copies folders only, so the copy runs without the
+                    ' shell's dialog and replaces an existing file.
+                    My.Computer.FileSystem.CopyFile(iFile, iTargetFile, True)
                     Dim iFileInfo As New IO.FileInfo(iTargetFile)
                     If iFileInfo.Exists Then
                         If iFileInfo.IsReadOnly Then iFileInfo.IsReadOnly = False

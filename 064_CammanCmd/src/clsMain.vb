@@ -553,7 +553,7 @@ Public Class clsMain
                 ' template "0000" and 4 digits. Any other name uses the standard mode.
                 filenameDb = filename.Replace(primaryKeyDefaultValue, "0")
                 If filename.Replace(primaryKeyDefaultValue, "").Length = 0 Then
-                    pgData = New clsPGData(True, JalleLia.INcDataPk.enumPrimaryKeyMode.NumberFixedDigit, 0, CInt(filenameDb.LongCount()), 1, System.Windows.Forms.CharacterCasing.Normal)
+                    pgData = New clsPGData(True, JalleLia.INcDataPk.enumPrimaryKeyMode.MaxNum, 0, CInt(filenameDb.LongCount()), 1, System.Windows.Forms.CharacterCasing.Normal)
                 Else
                     pgData = New clsPGData(True, JalleLia.INcDataPk.enumPrimaryKeyMode.Standard, 0, 0, 1, System.Windows.Forms.CharacterCasing.Normal)
                 End If

@@ -2,9 +2,9 @@
 ''' Keeps a form's state, location and size in a settings store under the form's Name, so forms
 ''' that share a Name also share one saved layout.
 ''' </summary>
-Public Module MyForm
+Public NotInheritable Class MyForm
 
-    Public Sub LayoutLoad(ByRef frm As Form, ByVal st As MelneNorSettings.MelneNorSettings)
+    Public Shared Sub LayoutLoad(ByRef frm As Form, ByVal st As MelneNorSettings.MelneNorSettings)
         With st
             frm.SuspendLayout()
 
@@ -36,7 +36,7 @@ Public Module MyForm
     ''' <summary>
     ''' A minimized form stores only its state.
     ''' </summary>
-    Public Sub LayoutSave(ByRef frm As Form, ByVal st As MelneNorSettings.MelneNorSettings, ByVal layoutSave As Boolean)
+    Public Shared Sub LayoutSave(ByRef frm As Form, ByVal st As MelneNorSettings.MelneNorSettings, ByVal layoutSave As Boolean)
         If Not layoutSave Then Exit Sub
         With st
             .Value(frm.Name & ".WindowState") = frm.WindowState
@@ -49,12 +49,12 @@ Public Module MyForm
         End With
     End Sub
 
-    Public Sub LayoutLoadSize(ByRef frm As Form, ByVal st As MelneNorSettings.MelneNorSettings)
+    Public Shared Sub LayoutLoadSize(ByRef frm As Form, ByVal st As MelneNorSettings.MelneNorSettings)
         Dim sz As Size = CType(st.Value(frm.Name & ".Size", New Size(0, 0)), Size)
         If Not sz.IsEmpty AndAlso frm.Size <> sz Then frm.Size = sz
     End Sub
 
-    Public Sub LayoutSaveSize(ByRef frm As Form, ByVal st As MelneNorSettings.MelneNorSettings, ByVal layoutSave As Boolean)
+    Public Shared Sub LayoutSaveSize(ByRef frm As Form, ByVal st As MelneNorSettings.MelneNorSettings, ByVal layoutSave As Boolean)
         If layoutSave Then st.Value(frm.Name & ".Size") = frm.Size
     End Sub
 
@@ -62,7 +62,7 @@ Public Module MyForm
     ''' Places the form so that the cursor lands inside it near its top-left corner, kept within
     ''' the working area of the cursor's screen.
     ''' </summary>
-    Public Sub CursorPosition(ByRef frm As Form)
+    Public Shared Sub CursorPosition(ByRef frm As Form)
         Dim wa As Rectangle = Screen.FromPoint(Cursor.Position).WorkingArea
         Dim pt As Point = Cursor.Position
         pt.X = CInt(pt.X - frm.Width / 5)
@@ -78,14 +78,14 @@ Public Module MyForm
     ''' <summary>
     ''' Any overlap with any screen's working area counts.
     ''' </summary>
-    Public Function IsOnScreen(ByVal windowRect As Rectangle) As Boolean
+    Public Shared Function IsOnScreen(ByVal windowRect As Rectangle) As Boolean
         Return Screen.AllScreens.Any(Function(sc) sc.WorkingArea.IntersectsWith(windowRect))
     End Function
 
     ''' <summary>
     ''' Follows ActiveControl down through nested containers.
     ''' </summary>
-    Public Function FindFocusedControlName(ByVal control As Control) As String
+    Public Shared Function FindFocusedControlName(ByVal control As Control) As String
         If control Is Nothing Then Return ""
         Dim container As ContainerControl = TryCast(control, ContainerControl)
         While container IsNot Nothing AndAlso container.ActiveControl IsNot Nothing
@@ -98,7 +98,7 @@ Public Module MyForm
     ''' <summary>
     ''' The nearest UserControl at or above the given control, or "".
     ''' </summary>
-    Public Function FindFocusedUserControlName(ByVal control As Control) As String
+    Public Shared Function FindFocusedUserControlName(ByVal control As Control) As String
         While control IsNot Nothing
             If TypeOf control Is UserControl Then Return control.Name
             control = control.Parent
@@ -106,4 +106,4 @@ Public Module MyForm
         Return ""
     End Function
 
-End Module
+End Class

@@ -45,7 +45,7 @@ Partial Public Class UGrid
 #Region "ToggleLayout"
 
     Public Shared Sub ToggleLayout(ByRef grid As UltraGrid, YColumnCount As Integer,
-        GridLayoutMode As enumGridLayoutMode)
+        Optional GridLayoutMode As enumGridLayoutMode = enumGridLayoutMode.Detail)
         Try
             With grid
                 ' A grid without bands has nothing to lay out.
@@ -741,7 +741,7 @@ Partial Public Class UGrid
 
     End Sub
 
-    Public Shared Sub ShowPropertyColumns(ByRef ug As Infragistics.Win.UltraWinGrid.UltraGrid, ByVal gridEditMode As UGrid.enumGridLayoutMode, ByVal bandIndex As Integer)
+    Public Shared Sub ShowPropertyColumns(ByRef ug As Infragistics.Win.UltraWinGrid.UltraGrid, Optional ByVal gridEditMode As UGrid.enumGridLayoutMode = enumGridLayoutMode.Table, Optional ByVal bandIndex As Integer = 0)
         Try
 
 
@@ -772,7 +772,7 @@ Partial Public Class UGrid
 
     End Sub
 
-    Public Shared Sub ShowPropertyGrid(ByRef ug As Infragistics.Win.UltraWinGrid.UltraGrid, ByVal gridEditMode As UGrid.enumGridLayoutMode, ByVal showAll As Boolean, ByVal bandIndex As Integer,
+    Public Shared Sub ShowPropertyGrid(ByRef ug As Infragistics.Win.UltraWinGrid.UltraGrid, Optional ByVal gridEditMode As UGrid.enumGridLayoutMode = enumGridLayoutMode.Table, Optional ByVal showAll As Boolean = False, Optional ByVal bandIndex As Integer = -1,
                                         Optional ByVal StU As MelneNorSettings.MelneNorSettings = Nothing, Optional ByVal LayoutSave As Boolean = True)
 
         Try

@@ -24,16 +24,26 @@ Public Class cUT
     Public UExist As Boolean
     Public UTools As List(Of cUTP)
 
-    Public Sub New(vToolType As enumToolType,
-                   vDisplayStyle As Infragistics.Win.UltraWinToolbars.ToolDisplayStyle,
+    ''' <summary>
+    ''' buhide is the initial UExist flag and pli the popup's tool list (callers name them so).
+    ''' </summary>
+    Public Sub New(Optional vToolType As enumToolType = enumToolType.ButtonTool,
+                   Optional vDisplayStyle As Infragistics.Win.UltraWinToolbars.ToolDisplayStyle = Infragistics.Win.UltraWinToolbars.ToolDisplayStyle.DefaultForToolType,
                    Optional vShortcut As Shortcut = Shortcut.None,
-                   Optional vExist As Boolean = False,
-                   Optional vTools As List(Of cUTP) = Nothing)
+                   Optional buhide As Boolean = False,
+                   Optional pli As List(Of cUTP) = Nothing)
         UToolType = vToolType
         UDisplayStyle = vDisplayStyle
         UShortcut = vShortcut
-        UExist = vExist
-        UTools = vTools
+        UExist = buhide
+        UTools = pli
+    End Sub
+
+    ''' <summary>A popup menu tool with its tool list ID.</summary>
+    Public Sub New(vToolType As enumToolType,
+                   vDisplayStyle As Infragistics.Win.UltraWinToolbars.ToolDisplayStyle,
+                   ID As List(Of cUTP))
+        Me.New(vToolType, vDisplayStyle, Shortcut.None, False, ID)
     End Sub
 End Class
 
@@ -51,13 +61,13 @@ Public Class cUB
                    Optional vDockedRow As Integer = 0,
                    Optional vExist As Boolean = False,
                    Optional vIsMainMenuBar As Boolean = False,
-                   Optional vTools As List(Of cUTP) = Nothing)
+                   Optional ID As List(Of cUTP) = Nothing)
         UDockedPosition = vDockedPosition
         UDockedColumn = vDockedColumn
         UDockedRow = vDockedRow
         UExist = vExist
         UIsMainMenuBar = vIsMainMenuBar
-        UTools = vTools
+        UTools = ID
     End Sub
 
 End Class
@@ -71,7 +81,7 @@ Public Class cURT
     ''' </summary>
     Public MergerOrder As Integer = -1
 
-    Public Sub New(vExist As Boolean, vRTGs As Dictionary(Of String, cURTG))
+    Public Sub New(Optional vExist As Boolean = False, Optional vRTGs As Dictionary(Of String, cURTG) = Nothing)
         UExist = vExist
         URTGs = vRTGs
     End Sub
@@ -83,7 +93,7 @@ Public Class cURTG
     Public UTools As List(Of cUTP)
     Public MergerOrder As Integer = -1
 
-    Public Sub New(vExist As Boolean, vTools As List(Of cUTP))
+    Public Sub New(Optional vExist As Boolean = False, Optional vTools As List(Of cUTP) = Nothing)
         UExist = vExist
         UTools = vTools
     End Sub

@@ -312,6 +312,19 @@ Public Module EvteVik
     End Function
 
     ''' <summary>
+    ''' The reverse of PathReplacePlaceholder for the program's own folders: a path below one of
+    ''' them gets the placeholder in its place, so it becomes shorter.
+    ''' </summary>
+    Public Function PathInsertPlaceholder(ByVal strPath As String) As String
+        If String.IsNullOrEmpty(strPath) Then Return strPath
+        For Each kvp In New Dictionary(Of String, String) From {{"$(ComDocsAppUserPath)", ComDocsAppUserDir()}, {"$(ComDocsAppPath)", ComDocsAppDir()}, {"$(AppPath)", AppDir()}, {"$(TmpPath)", TmpDir()}}
+            Dim strDir As String = kvp.Value.TrimEnd("\"c, "/"c)
+            If strDir.Length > 0 AndAlso strPath.StartsWith(strDir, StringComparison.CurrentCultureIgnoreCase) Then Return kvp.Key & strPath.Substring(strDir.Length)
+        Next
+        Return strPath
+    End Function
+
+    ''' <summary>
     ''' Drops trailing backslashes and reduces repeated backslashes to one; the first two characters
     ''' stay, so "\\server" keeps its UNC start. "C:\\A\\\B\" gives "C:\A\B".
     ''' </summary>

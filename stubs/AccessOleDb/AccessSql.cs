@@ -3,6 +3,7 @@
 //   #date#                        ->  'yyyy-MM-dd HH:mm:ss' (the form Mono.Data.Sqlite stores dates in)
 //   "text"                        ->  'text'  (double quotes delimit strings in Access)
 //   a & b                         ->  a || b
+//   DELETE * FROM t               ->  DELETE FROM t
 //   ?                             ->  @__p0, @__p1 ... (positional parameters)
 // Access functions (IsNumeric, Val, CDbl, Mid, Len, UCase, LCase, Nz, Format, Now, LIKE patterns)
 // are SQLite functions of the same names (AccessFunctions); [brackets] and IIf work in SQLite as they are.
@@ -70,6 +71,7 @@ namespace System.Data.OleDb.Sqlite
                 }
                 if (c == '?') { sb.Append(PositionalName(positional++)); i++; continue; }
                 if (c == '&') { sb.Append("||"); i++; continue; }
+                if (c == '*' && prevWord == "DELETE") { i++; continue; }
                 if (c == '(') { depth++; sb.Append(c); i++; prevPrevWord = prevWord; prevWord = "("; continue; }
                 if (c == ')' || c == ';')
                 {

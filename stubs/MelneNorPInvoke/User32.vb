@@ -47,6 +47,12 @@ Public NotInheritable Class User32
     Return True
   End Function
 
+  ''' <summary>A window of another program cannot become a parent here: nothing changes, IntPtr.Zero
+  ''' (failure) as user32 answers.</summary>
+  Public Shared Function SetParent(ByVal hWndChild As IntPtr, ByVal hWndNewParent As IntPtr) As IntPtr
+    Return IntPtr.Zero
+  End Function
+
   ''' <summary>A device context stands for the screen here: GetDeviceCaps answers for it.</summary>
   Public Shared Function GetDC(ByVal hWnd As IntPtr) As IntPtr
     Return IntPtr.Zero

@@ -6,6 +6,8 @@ Namespace My
   Partial Friend Class MyApplication
 
     Protected Overrides Sub OnCreateMainForm()
+      ' The Access engine stand-in answers for the provider System.Data.OleDb (README: stubs).
+      System.Data.OleDb.Sqlite.AccessFactory.Register()
       Me.MainForm = Global.Camman.frmMdi
     End Sub
 

@@ -209,6 +209,7 @@ namespace Infragistics.Win.UltraWinGrid
             set { _appearance = value; OnChanged(); }
         }
         public bool HasAppearance { get { return _appearance != null; } }
+        public Appearance CaptionAppearance { get; set; } = new Appearance();
         public GroupByBox GroupByBox { get; } = new GroupByBox();
         public RowSelectorImageInfo RowSelectorImages { get; } = new RowSelectorImageInfo();
         public ScrollBarLook ScrollBarLook { get; } = new ScrollBarLook();

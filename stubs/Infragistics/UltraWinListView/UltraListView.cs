@@ -72,6 +72,7 @@ namespace Infragistics.Win.UltraWinListView
     {
         private readonly UltraListViewItem item;
         internal UltraListViewSubItemsCollection(UltraListViewItem item) { this.item = item; }
+        public bool Exists(string key) { var lv = item.owner; return lv != null && lv.SubItemColumns.list.Exists(c => c.Key == key); }
         public UltraListViewSubItem this[int index] { get { return item.subItems[index]; } }
 
         /// <summary>The sub item of the column with that key.</summary>
@@ -88,7 +89,7 @@ namespace Infragistics.Win.UltraWinListView
         }
     }
 
-    public class UltraListViewItem
+    public class UltraListViewItem : Infragistics.Shared.SubObjectBase
     {
         internal UltraListView owner;
         internal readonly List<UltraListViewSubItem> subItems;
@@ -107,7 +108,6 @@ namespace Infragistics.Win.UltraWinListView
 
         public string Key { get; set; }
         public object Value { get; set; }
-        public object Tag { get; set; }
         public Appearance Appearance { get; set; }
         public bool Visible { get; set; }
         public UltraListViewSubItemsCollection SubItems { get; private set; }
@@ -139,6 +139,7 @@ namespace Infragistics.Win.UltraWinListView
         public int Count { get { return owner.list.SelectedItems.Count; } }
         public UltraListViewItem this[int index] { get { return Items.ElementAt(index); } }
         public void Clear() { owner.list.SelectedItems.Clear(); }
+        public void Add(UltraListViewItem item) { if (item.lvi != null) item.lvi.Selected = true; }
         public bool Contains(UltraListViewItem item) { return Items.Contains(item); }
         public IEnumerator GetEnumerator() { return Items.ToArray().GetEnumerator(); }
     }
@@ -236,6 +237,7 @@ namespace Infragistics.Win.UltraWinListView
 
         public void BeginUpdate() { updateCount++; }
         public void EndUpdate() { if (updateCount > 0 && --updateCount == 0) Refill(); }
+        public void EndUpdate(bool forceSynchronousPaint) { EndUpdate(); }
         public void BeginInit() { BeginUpdate(); }
         public void EndInit() { EndUpdate(); }
 

@@ -77,7 +77,7 @@ namespace Infragistics.Win.UltraWinTabbedMdi
         public MdiTabSettings TabSettings { get; private set; }
         public MdiTabGroupSettings TabGroupSettings { get; private set; }
         public Color ImageTransparentColor { get; set; }
-        public bool AllowNestedTabGroups { get; set; }
+        public DefaultableBoolean AllowNestedTabGroups { get; set; }
         public MdiTab ActiveTab { get { var f = parent == null ? null : parent.ActiveMdiChild; return f == null ? null : tabs.FirstOrDefault(t => t.Form == f); } }
 
         public Form MdiParent

@@ -132,12 +132,25 @@ namespace Infragistics.Win.UltraWinToolbars
         public int DockedColumn { get; set; }
         public int DockedRow { get; set; }
         public void Reposition() { Changed(); }
+        /// <summary>Docks the toolbar at that side in that row.</summary>
+        public void Reposition(DockedPosition dockedPosition, int dockedRow, bool insertRow) { this.dockedPosition = dockedPosition; DockedRow = dockedRow; Changed(); }
     }
 
     public class ToolbarsCollection : KeyedList<UltraToolbar>
     {
         private readonly UltraToolbarsManager manager;
         internal ToolbarsCollection(UltraToolbarsManager manager) { this.manager = manager; }
+        public new ToolbarEnumerator GetEnumerator() { return new ToolbarEnumerator(list.ToArray().GetEnumerator()); }
+
+        public class ToolbarEnumerator : IEnumerator
+        {
+            private readonly IEnumerator inner;
+            internal ToolbarEnumerator(IEnumerator inner) { this.inner = inner; }
+            public UltraToolbar Current { get { return (UltraToolbar)inner.Current; } }
+            object IEnumerator.Current { get { return inner.Current; } }
+            public bool MoveNext() { return inner.MoveNext(); }
+            public void Reset() { inner.Reset(); }
+        }
         internal override string KeyOf(UltraToolbar item) { return item.Key; }
         internal override void OnChanged() { manager.Changed(); }
 

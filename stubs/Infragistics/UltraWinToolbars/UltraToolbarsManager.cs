@@ -517,6 +517,7 @@ namespace Infragistics.Win.UltraWinToolbars
 
         public void SaveAsXml(string fileName) { LayoutXml().Save(fileName); }
         public void SaveAsXml(Stream stream) { LayoutXml().Save(stream); }
+        public void SaveAsXml(string fileName, bool saveUserCustomizations) { SaveAsXml(fileName); }
         public void SaveAsBinary(Stream stream, bool saveUserCustomizations) { LayoutXml().Save(stream); }
 
         /// <summary>Loads a layout written by SaveAsXml. A file of another format, or an unreadable one, is ignored.</summary>

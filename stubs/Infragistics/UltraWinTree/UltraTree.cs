@@ -152,8 +152,10 @@ namespace Infragistics.Win.UltraWinTree
         public IEnumerator GetEnumerator() { return list.GetEnumerator(); }
     }
 
-    public class UltraTreeNode
+    public class UltraTreeNode : Infragistics.Shared.SubObjectBase
     {
+        internal TreeNodesCollection owner;
+        internal bool hidden;
         internal readonly TreeNode tn;
         private string text;
 
@@ -173,7 +175,6 @@ namespace Infragistics.Win.UltraWinTree
 
         public string Key { get { return tn.Name; } set { tn.Name = value ?? ""; } }
         public string Text { get { return text; } set { text = value; UpdateText(); } }
-        public object Tag { get; set; }
         public TreeNodesCollection Nodes { get; private set; }
         public TreeOverride Override { get; private set; }
         public TreeNodeCellsCollection Cells { get; private set; }
@@ -181,7 +182,12 @@ namespace Infragistics.Win.UltraWinTree
         public UltraTreeNode Parent { get { return Of(tn.Parent); } }
         public int Index { get { return tn.Index; } }
         public int Level { get { return tn.Level; } }
-        public bool Visible { get { return tn.TreeView != null; } }
+        /// <summary>A hidden node leaves the TreeView but stays in its Nodes collection, and comes back at its place.</summary>
+        public bool Visible
+        {
+            get { return owner != null ? !hidden : tn.TreeView != null; }
+            set { if (owner != null && value == hidden) owner.SetHidden(this, !value); }
+        }
         public bool Expanded { get { return tn.IsExpanded; } set { if (value) tn.Expand(); else tn.Collapse(); } }
         public UltraTree Control { get { return tn.TreeView as UltraTree; } }
 
@@ -207,7 +213,7 @@ namespace Infragistics.Win.UltraWinTree
         public void SetCellValue(string columnKey, object value) { Cells[columnKey].Value = value; }
         public void ExpandAll() { tn.ExpandAll(); }
         public void CollapseAll() { tn.Collapse(false); }
-        public void Remove() { tn.Remove(); }
+        public void Remove() { if (owner != null) owner.Remove(this); else tn.Remove(); }
 
         public UltraTreeNode Clone()
         {
@@ -251,7 +257,19 @@ namespace Infragistics.Win.UltraWinTree
         private readonly UltraTree tree;
         internal TreeNodesCollection(TreeNodeCollection nodes, UltraTreeNode parentNode, UltraTree tree = null) { this.nodes = nodes; this.parentNode = parentNode; this.tree = tree; }
 
-        public int Count { get { return nodes.Count; } }
+        private readonly List<UltraTreeNode> hiddenNodes = new List<UltraTreeNode>();
+        public int Count { get { return nodes.Count + hiddenNodes.Count; } }
+        internal void SetHidden(UltraTreeNode node, bool hide)
+        {
+            node.hidden = hide;
+            if (hide) { hiddenNodes.Add(node); nodes.Remove(node.tn); return; }
+            hiddenNodes.Remove(node);
+            // back before the first visible node that followed it when it was hidden
+            int i = 0;
+            while (i < nodes.Count && order.IndexOf(UltraTreeNode.Of(nodes[i])) < order.IndexOf(node)) i++;
+            nodes.Insert(i, node.tn);
+        }
+        private readonly List<UltraTreeNode> order = new List<UltraTreeNode>();
         public UltraTreeNode this[int index] { get { return UltraTreeNode.Of(nodes[index]); } }
         public UltraTreeNode this[string key] { get { var n = nodes[key]; if (n == null) throw new KeyNotFoundException(key); return UltraTreeNode.Of(n); } }
         public bool Exists(string key) { return nodes.ContainsKey(key); }
@@ -271,15 +289,15 @@ namespace Infragistics.Win.UltraWinTree
         public UltraTreeNode Add() { return Add(new UltraTreeNode()); }
         public UltraTreeNode Add(string key) { return Add(new UltraTreeNode(key, key)); }
         public UltraTreeNode Add(string key, string text) { return Add(new UltraTreeNode(key, text)); }
-        public UltraTreeNode Add(UltraTreeNode node) { nodes.Add(node.tn); node.ApplyAppearance(); return node; }
+        public UltraTreeNode Add(UltraTreeNode node) { nodes.Add(node.tn); node.owner = this; order.Add(node); node.ApplyAppearance(); return node; }
         public void AddRange(UltraTreeNode[] items) { foreach (var n in items) Add(n); }
-        public UltraTreeNode Insert(int index, UltraTreeNode node) { nodes.Insert(index, node.tn); return node; }
+        public UltraTreeNode Insert(int index, UltraTreeNode node) { nodes.Insert(index, node.tn); node.owner = this; order.Insert(Math.Min(index, order.Count), node); return node; }
         public UltraTreeNode Insert(int index, string key, string text) { return Insert(index, new UltraTreeNode(key, text)); }
-        public void Remove(UltraTreeNode node) { nodes.Remove(node.tn); }
-        public void RemoveAt(int index) { nodes.RemoveAt(index); }
-        public void Clear() { nodes.Clear(); }
+        public void Remove(UltraTreeNode node) { nodes.Remove(node.tn); hiddenNodes.Remove(node); order.Remove(node); node.owner = null; }
+        public void RemoveAt(int index) { Remove(this[index]); }
+        public void Clear() { nodes.Clear(); hiddenNodes.Clear(); order.Clear(); }
         public int IndexOf(UltraTreeNode node) { return nodes.IndexOf(node.tn); }
-        public NodeEnumerator GetEnumerator() { return new NodeEnumerator(nodes.Cast<TreeNode>().ToArray().GetEnumerator()); }
+        public NodeEnumerator GetEnumerator() { return new NodeEnumerator(nodes.Cast<TreeNode>().Concat(hiddenNodes.Select(n => n.tn)).ToArray().GetEnumerator()); }
         IEnumerator IEnumerable.GetEnumerator() { return GetEnumerator(); }
     }
 
@@ -328,6 +346,8 @@ namespace Infragistics.Win.UltraWinTree
         public bool AllowAutoDragScrolling { get; set; }
         public UltraTreeNode HotTrackingNode { get; set; }
         public ViewStyle ViewStyle { get; set; }
+
+        public void EndUpdate(bool forceSynchronousPaint) { EndUpdate(); }
 
         public UltraTreeNode ActiveNode
         {
