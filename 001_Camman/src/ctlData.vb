@@ -218,6 +218,8 @@ Public Class ctlData
     End Sub
 
     Private Sub ctlData_Resize(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Resize
+        ' Mono scales the control while its designer code runs; there is nothing to size before it is shown.
+        If Not IsHandleCreated Then Exit Sub
         UgRegionSize()
     End Sub
 

@@ -76,10 +76,12 @@ Partial Public Class ctlFiles
         ' Keys are matched ignoring case, so "dir" and "Dir" are the same entry, and Add throws on
         ' a duplicate key.
         _dicBmp = New Dictionary(Of String, Bitmap)(StringComparer.OrdinalIgnoreCase)
-        _dicBmp.Add("RootMissing", GetMissingBitmap(IO.Directory.GetDirectoryRoot(Environment.SystemDirectory)))
+        ' Where the system has no system folder (Mono), the root of the program's drive stands in.
+        Dim strSysDir As String = If(Environment.SystemDirectory.Length > 0, Environment.SystemDirectory, IO.Path.GetPathRoot(AppDir))
+        _dicBmp.Add("RootMissing", GetMissingBitmap(IO.Directory.GetDirectoryRoot(strSysDir)))
         _dicBmp.Add("DriveMissing", GetMissingBitmap("\\" & System.Environment.MachineName))
-        _dicBmp.Add("DirMissing", GetMissingBitmap(System.Environment.SystemDirectory))
-        _dicBmp.Add("Dir", MyIcon.GetSmallIcon(System.Environment.SystemDirectory).ToBitmap)
+        _dicBmp.Add("DirMissing", GetMissingBitmap(strSysDir))
+        _dicBmp.Add("Dir", If(MyIcon.GetSmallIconToBitmap(strSysDir), New Bitmap(16, 16)))
         _dicBmp.Add("DirError", GetBitmapDirError)
         _dicBmp.Add("FileError", GetBitmapFileError)
 

@@ -64,7 +64,7 @@ Partial Public Class dlgData
             Return _objDsDropDown
         End Get
     End Property
-    Public ReadOnly Property colUDropDown As Form.ControlCollection
+    Public ReadOnly Property colUDropDown As Control.ControlCollection
         Get
             Return _colUDropDown
         End Get

@@ -153,7 +153,7 @@ Partial Public Class dlgData
             _objDs = New DsNcData
             _objDs.Localize()
             _objDsDropDown = New DataSet
-            _colUDropDown = New Form.ControlCollection(Me)
+            _colUDropDown = New Control.ControlCollection(Me)
 
             _bm = Me.BindingContext(_objDs, "NCDATA")
             _dv = New DataView(_objDs.Tables("NCDATA"))

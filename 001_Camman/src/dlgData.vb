@@ -327,7 +327,7 @@ Partial Public Class dlgData
 
 #Region "DropDown"
     Public _objDsDropDown As DataSet
-    Public _colUDropDown As Form.ControlCollection
+    Public _colUDropDown As Control.ControlCollection
 #End Region
 
 #Region "Database"

@@ -151,7 +151,7 @@ Partial Public Class frmData
       Me._objDs = New DsNcData
       Me._objDs.Localize()
       Me._objDsDropDown = New DataSet() '11.2.2015 für dropDown 
-      Me._colUDropDown = New Form.ControlCollection(Me)
+      Me._colUDropDown = New Control.ControlCollection(Me)
 
       Me._bm = Me.BindingContext(Me._objDs, "NCDATA")
       Me._dv = New DataView(Me._objDs.Tables("NCDATA"))

@@ -100,7 +100,7 @@ Partial Public Class frmData
     Private _intRecords As Integer = 0
     Private _objDs As DsNcData = Nothing
     Public _objDsDropDown As DataSet = Nothing
-    Public _colUDropDown As ControlCollection = Nothing
+    Public _colUDropDown As Control.ControlCollection = Nothing
     Private _bolIsTable As Boolean = False
     ''' <summary>
     ''' These edit and save modes apply until user settings override them.

@@ -221,7 +221,7 @@ Partial Public Class frmData
     End Get
   End Property
 
-  Public ReadOnly Property colUDropDown() As System.Windows.Forms.Form.ControlCollection
+  Public ReadOnly Property colUDropDown() As System.Windows.Forms.Control.ControlCollection
     Get
       Return _colUDropDown
     End Get

@@ -410,8 +410,9 @@ Public Class frmMain
   Private Function GetCommandLineArgs() As Dictionary(Of String, String)
     Dim Args As New Dictionary(Of String, String)
     ' Example: /hwnd 123 /f "C:\a b.xml" gives hwnd->123 and f->"C:\a b.xml". Keys are lower-cased
-    ' and the first occurrence wins. Values cannot contain "/".
-    Dim CmdArray() As String = _Command.Split("/")
+    ' and the first occurrence wins. A switch is a "/" after a space followed by a word, so a
+    ' value may hold a path such as /tmp/a.xml.
+    Dim CmdArray() As String = System.Text.RegularExpressions.Regex.Split(" " & _Command, "\s/(?=\w+(?:\s|$))")
     For Each Param As String In CmdArray
       If Param.Trim.Length > 0 Then
         '

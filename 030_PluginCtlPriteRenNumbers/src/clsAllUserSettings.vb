@@ -119,7 +119,7 @@ Public Class clsAllUserSettings
     ''' Only when true settings could be saved
     ''' </summary>
     ''' <returns>True, when dialog OK button available</returns>
-    Public Function HasChanges() As Boolean
+    Public Function HasChanges() As Boolean Implements SettingsIface.ISettings.HasChanges
         ' Set only by the property setters. LoadSettings and SaveSettings reset it only when
         ' they succeed.
         Return (_SettingsChanged)
@@ -128,7 +128,7 @@ Public Class clsAllUserSettings
     ''' <summary>
     ''' Load settings
     ''' </summary>
-    Public Sub LoadSettings()
+    Public Sub LoadSettings() Implements SettingsIface.ISettings.LoadSettings
         Try
             With _MelneNorSettings
                 Dim value1 As Object

@@ -177,6 +177,8 @@ namespace JALBETRA.hyperMILL.API
 		[System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.InternalCall)]
 		[System.Runtime.InteropServices.DispId(2)]
 		public virtual extern void DeregisterEvent([System.Runtime.InteropServices.MarshalAs(System.Runtime.InteropServices.UnmanagedType.BStr)] ref string @event);
+
+		public virtual extern event _IHMEventManagerEvents_OnEventEventHandler OnEvent;
 	}
 	/// <summary>
 	/// kHMRemAll is 0x80ff: the low byte 0xff plus kHMUnusedOnly 0x8000. It covers kHMRemTool

@@ -132,6 +132,22 @@ namespace JALBETRA.hyperMILL.API
             m_wkConnectionPointContainer = new System.WeakReference((System.Runtime.InteropServices.ComTypes.IConnectionPointContainer)pContainer);
         }
 
+        /// <summary>
+        /// Detaches every sink still advised and releases the connection point.
+        /// </summary>
+#pragma warning disable CS0465
+        public void Finalize()
+#pragma warning restore CS0465
+        {
+            if (m_ConnectionPoint == null)
+                return;
+            foreach (_IHMEventManagerEvents_SinkHelper eventSink in m_aEventSinkHelpers)
+                m_ConnectionPoint.Unadvise(eventSink.m_dwCookie);
+            System.Runtime.InteropServices.Marshal.ReleaseComObject(m_ConnectionPoint);
+            m_ConnectionPoint = null;
+            m_aEventSinkHelpers = null;
+        }
+
         public void Dispose()
         {
             Finalize();

@@ -27,7 +27,7 @@ Partial Public Class clsAllUserSettings
 
   ''' <summary>Geändert-Flag</summary>
   <Browsable(False)>
-  Public Property SettingsChanged() As Boolean Implements SettingsIface.ISettings.SettingsChanged
+  Public Property SettingsChanged() As Boolean
     Get
       Return _SettingsChanged
     End Get

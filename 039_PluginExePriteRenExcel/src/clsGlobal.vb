@@ -405,6 +405,75 @@ Partial Public Class clsGlobal
 
 
   ''' <summary>
+  ''' Searches the address list (GAL, without one the PAB) by name, or by primary SMTP address when the filter holds
+  ''' an "@"; bolFirst keeps the first hit only. When this process and Outlook differ in bitness, the search runs in
+  ''' RedemptionX86.exe / RedemptionX64.exe through RedemptionCmd.xml and RedemptionRes.xml in TmpDir.
+  ''' Returns Nothing after an error.
+  ''' </summary>
+  Public Shared Function GetDataTableAddressListFind(strFilter As String, OALType As clsAllUserSettings.enumOALType, Optional bolFirst As Boolean = False) As DataTable
+    Try
+      Dim dtReturn As DataTable = GetDataTableSchemaAddressList()
+      If MelneNor.Common.Is64BitApp() <> IsOutlookX64 Then
+        Dim strPathCmd As String = System.IO.Path.Combine(EvteVik.EvteVik.TmpDir, "RedemptionCmd.xml")
+        If System.IO.File.Exists(strPathCmd) Then System.IO.File.Delete(strPathCmd)
+        Dim strPathRes As String = System.IO.Path.Combine(EvteVik.EvteVik.TmpDir, "RedemptionRes.xml")
+        If System.IO.File.Exists(strPathRes) Then System.IO.File.Delete(strPathRes)
+
+        Dim dtRedemption As DataTable = GetDataTableSchemaRedemption()
+        dtRedemption.Rows.Add({"GetDataTableAddressListFind", strFilter, OALType, CInt(bolFirst), DBNull.Value, DBNull.Value, DBNull.Value, DBNull.Value, DBNull.Value, 0, DBNull.Value})
+        dtRedemption.AcceptChanges()
+        dtRedemption.WriteXml(strPathCmd)
+
+        Dim ps As Process = Process.Start(System.IO.Path.Combine(EvteVik.EvteVik.AppDir, If(IsOutlookX64, "RedemptionX64.exe", "RedemptionX86.exe")))
+        ps.WaitForExit()
+        System.Threading.Thread.Sleep(100)
+
+        dtRedemption.Rows.Clear()
+        dtRedemption.ReadXml(strPathCmd)
+        dtRedemption.AcceptChanges()
+        If dtRedemption.Rows.Count = 1 Then
+          If Not CBool(dtRedemption.Rows(0)("Return")) Then Throw New Exception(CStr(dtRedemption.Rows(0)("Error")))
+          dtReturn.ReadXml(strPathRes)
+          dtReturn.AcceptChanges()
+        End If
+      ElseIf strFilter.Length > 0 Then
+        RedemptionLoader.DllLocation64Bit = System.IO.Path.Combine(EvteVik.EvteVik.AppDir, "redemption64.dll")
+        RedemptionLoader.DllLocation32Bit = System.IO.Path.Combine(EvteVik.EvteVik.AppDir, "redemption.dll")
+        Dim rdoSession As Global.Redemption.RDOSession = RedemptionLoader.new_RDOSession()
+        rdoSession.Logon()
+        Dim rdoList As Global.Redemption.RDOAddressList = If(OALType = clsAllUserSettings.enumOALType.GAL, rdoSession.AddressBook.GAL, Nothing)
+        If rdoList Is Nothing Then rdoList = rdoSession.AddressBook.PAB
+
+        Dim rdoEntries As Object
+        If strFilter.IndexOf("@") > -1 Then
+          Dim rdoSearch As Global.Redemption.RDOAddressListSearch = rdoList.Search()
+          rdoSearch.Fields(Global.Redemption.MAPITags.PR_PrimarySMTPAddress) = strFilter
+          rdoEntries = rdoSearch.GetResults
+        Else
+          rdoEntries = rdoList.ResolveNameEx(strFilter)
+        End If
+        For Each rdoAddress As Global.Redemption.RDOAddressEntry In rdoEntries
+          Dim dr As DataRow = dtReturn.NewRow
+          For Each col In {"Address", "Alias", "AssistantName", "BusinessTelephoneNumber", "City", "Comments", "CompanyName", "Department", "DisplayType", "EntryID", "FirstName", "JobTitle", "LastName", "MobileTelephoneNumber", "Name", "NTAccountName", "NTAccountSid", "PostalCode", "SMTPAddress", "StateOrProvince", "StreetAddress", "Type"}
+            dr(col) = CallByName(rdoAddress, col, CallType.Get)
+          Next
+          dr("OfficeLocation") = rdoAddress.Address
+          dr("PR_OFFICE_LOCATION_A") = RdoAddressEntityFieldValue(rdoAddress.Fields(Global.Redemption.MAPITags.PR_OFFICE_LOCATION_A))
+          dr("PR_EMS_AB_DESCRIPTION") = RdoAddressEntityFieldValue(rdoAddress.Fields(Global.Redemption.MAPITags.PR_EMS_AB_DESCRIPTION))
+          dr("PR_PRIMARY_FAX_NUMBER") = RdoAddressEntityFieldValue(rdoAddress.Fields(Global.Redemption.MAPITags.PR_PRIMARY_FAX_NUMBER))
+          dtReturn.Rows.Add(dr)
+          If bolFirst Then Exit For
+        Next
+        rdoSession.Logoff()
+      End If
+      Return dtReturn
+    Catch ex As Exception
+      MsgBox(ex.ToString, MsgBoxStyle.Critical Or MsgBoxStyle.SystemModal, My.Application.Info.AssemblyName)
+      Return Nothing
+    End Try
+  End Function
+
+  ''' <summary>
   ''' Mail mit Redemption Libary verschicken.
   ''' <para>Je nach Version werden bei 64Bit und 32 Bit die Exe Programme RedemptionX86.exe bzw. RedemptionX64.exe aufgerufen.
   ''' Diese Exe benötigt als Übergabe einen temporären Pfad, worin die XML Datei stehen muss.
@@ -1150,7 +1219,7 @@ Partial Public Class clsGlobal
   ''' type with no DbType of that name, such as Byte[], keeps the default type of a new
   ''' SqlParameter, because the failed conversion is swallowed.
   ''' </summary>
-  Private Shared Function GetSqlDbType(ByVal dbType As Type) As SqlClient.SqlDbType
+  Private Shared Function GetSqlDbType(ByVal dbType As Type) As SqlDbType
     ' Use the .NET Type's name to get the SqlDbType.
     ' This works for most SqlDbTypes.
     Dim myParam As New SqlClient.SqlParameter

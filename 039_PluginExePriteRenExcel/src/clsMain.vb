@@ -25,7 +25,7 @@ Public Class clsMain
             StACam = New MelneNorSettings.MelneNorSettings(EvteVik.AllUserSettingsFileCam())
 
             Call InitCulture()
-            LayoutSave = CBool(StACam("LayoutSave", True))
+            clsGlobal.LayoutSave = CBool(StACam("LayoutSave", True))
 
             StA = New MelneNorSettings.MelneNorSettings(EvteVik.AllUserSettingsFile())
             StU = New MelneNorSettings.MelneNorSettings(EvteVik.UserSettingsFile())

@@ -262,7 +262,7 @@ Partial Public Class dlgDataLake
                 oBlobUriBuilder = New BlobUriBuilder(oUri)
                 ' No credential object is passed, so access depends on what the URI itself
                 ' carries.
-                oBlobContainerClient = New BlobServiceClient(oBlobUriBuilder.ToUri(), Nothing).GetBlobContainerClient(oBlobUriBuilder.BlobContainerName)
+                oBlobContainerClient = New BlobServiceClient(oBlobUriBuilder.ToUri(), CType(Nothing, BlobClientOptions)).GetBlobContainerClient(oBlobUriBuilder.BlobContainerName)
             End If
 
             For Each rowDL As DataRow In _DsDataLakeUt.Tables("NcFile").Rows

@@ -56,7 +56,7 @@ Partial Public Class dlgDataLake
                 With UltraGrid1
                     .Text = ""
 
-                    .DisplayLayout.ViewStyle = ViewStyle.SingleBand
+                    .DisplayLayout.ViewStyle = UltraWinGrid.ViewStyle.SingleBand
                     .DisplayLayout.ViewStyleBand = ViewStyleBand.Vertical
 
                     .DisplayLayout.Override.AllowMultiCellOperations = AllowMultiCellOperation.All
@@ -68,7 +68,7 @@ Partial Public Class dlgDataLake
                     .DisplayLayout.Override.RowSelectors = DefaultableBoolean.True
                     .DisplayLayout.Override.RowSelectorHeaderStyle = RowSelectorHeaderStyle.SeparateElement
 
-                    .DisplayLayout.Override.SelectTypeCol = SelectType.SingleAutoDrag
+                    .DisplayLayout.Override.SelectTypeCol = UltraWinGrid.SelectType.SingleAutoDrag
 
                     ' Spalten verschiebbar und in der Groesse veraenderbar
                     .DisplayLayout.Override.AllowColMoving = Infragistics.Win.UltraWinGrid.AllowColMoving.WithinGroup

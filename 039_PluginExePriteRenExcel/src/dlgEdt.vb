@@ -70,7 +70,7 @@ Public Class dlgEdt
         Dim layoutFullName As String
 
         Try
-            LayoutSaveSize(Me, StU, LayoutSave)
+            LayoutSaveSize(Me, StU, clsGlobal.LayoutSave)
 
             layoutFullName = String.Empty
             ' The file name is <AsmName>_<form name>_<grid name>.xml, e.g.

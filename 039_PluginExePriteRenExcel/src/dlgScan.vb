@@ -37,7 +37,7 @@ Public Class dlgScan
     Private Sub dlgScan_FormClosing(sender As Object, e As FormClosingEventArgs) Handles Me.FormClosing
         Try
             ' A failure to save the layout is only reported; closing goes on.
-            LayoutSaveSize(Me, StU, LayoutSave)
+            LayoutSaveSize(Me, StU, clsGlobal.LayoutSave)
         Catch ex As Exception
             MsgBox(ex.ToString, MsgBoxStyle.Critical)
         End Try

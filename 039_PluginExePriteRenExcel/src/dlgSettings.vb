@@ -351,7 +351,7 @@ Public Class dlgSettings
 
   Private Sub btn_PdfExtraction_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btn_PdfExtraction.Click
     Try
-      ElraBex.GicPdfExtraction.PdfSettings(_Settings.DataLakePdfExtractionFile)
+      ElraBex.LorvotroPdfExtraction.PdfSettings(_Settings.DataLakePdfExtractionFile)
     Catch ex As Exception
       MsgBox(ex.ToString, MsgBoxStyle.Critical + MsgBoxStyle.SystemModal, My.Application.Info.AssemblyName)
     End Try

@@ -290,7 +290,7 @@ Public Class dlgUidOutlook
                 Else
                     ' When tool and Outlook have the same bitness, Redemption runs in-process on a
                     ' background task with progress display and the DataLoad timeout.
-                    _objTask = New SolmeFen.MyTask(Me, SolmeFen.MyTask.enumMyTask.DataLoad, clsGlobal.Rm.GetString("msg_DataLoad", "Daten laden"))
+                    _objTask = New SolmeFen.MyTask(Me, SolmeFen.MyTask.enumMyTask.mtForm, clsGlobal.Rm.GetString("msg_DataLoad", "Daten laden"))
                     _objTask.TaskAdd(New System.Threading.Tasks.Task(Sub() DtAddressFill2(_objTask, _dt, strIndex1)))
                     _objTask.Run(Me, clsGlobal.TaskTimeoutDataLoad)
                     If _objTask.ErrMsg.Length > 0 Then
@@ -322,7 +322,7 @@ Public Class dlgUidOutlook
 
         intTaskID = Threading.Tasks.Task.CurrentId
         If Not objMyTask Is Nothing Then
-            objMyTaskActionArgs = objMyTask.TaskActionArgs(intTaskID)
+            objMyTaskActionArgs = objMyTask(intTaskID)
             objMyTaskActionArgs.ProgressState = enumLorvotroProgressState.Marquee
             objMyTaskActionArgs.ProgressText = "DataLoadAction_" & Me.Name
             objMyTaskActionArgs.ProgressValue = 0

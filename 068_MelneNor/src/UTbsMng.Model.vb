@@ -152,7 +152,7 @@ Public Enum enumToolType As Integer
     UtPopupMenuTool = PopupMenuTool
     UltraPopupMenu = PopupMenuTool
     ToolPopup = PopupMenuTool
-    tPopUp = PopupMenuTool
+    tPopUp = StateButtonTool
     tMenuPopup = PopupMenuTool
     MenuPopup = PopupMenuTool
     MenuPropertySet = PopupMenuTool

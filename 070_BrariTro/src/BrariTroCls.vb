@@ -255,6 +255,7 @@ Public Class BrariTroCls
             ' Created on first use and then cached. GetFactory throws if the provider name is not
             ' registered. Clone copies this reference, so clones share one factory.
             If _Pf Is Nothing Then
+                System.Data.OleDb.Sqlite.AccessFactory.Register()
                 _Pf = DbProviderFactories.GetFactory(_DataProvider)
             End If
             Return _Pf

@@ -27,7 +27,7 @@ Partial Class dlgPdfExtractionSettings
         Dim DockableControlPane1 As Infragistics.Win.UltraWinDock.DockableControlPane = New Infragistics.Win.UltraWinDock.DockableControlPane(New System.Guid("f0038d92-7414-45c9-ab57-0074a86c1fe9"), New System.Guid("00000000-0000-0000-0000-000000000000"), -1, New System.Guid("a2c05c17-3f39-4da6-a73e-60af9d9c23b7"), -1)
         Dim DockableControlPane2 As Infragistics.Win.UltraWinDock.DockableControlPane = New Infragistics.Win.UltraWinDock.DockableControlPane(New System.Guid("440bdf7e-5ad5-448c-801b-c0d6901d959c"), New System.Guid("00000000-0000-0000-0000-000000000000"), -1, New System.Guid("a2c05c17-3f39-4da6-a73e-60af9d9c23b7"), -1)
         Dim DockableControlPane3 As Infragistics.Win.UltraWinDock.DockableControlPane = New Infragistics.Win.UltraWinDock.DockableControlPane(New System.Guid("f4bf8302-a3a3-4840-b8b5-b4bcfef56e63"), New System.Guid("00000000-0000-0000-0000-000000000000"), -1, New System.Guid("a2c05c17-3f39-4da6-a73e-60af9d9c23b7"), -1)
-        Me.UctrlPanel1 = New ElraBex.uctrlPanel()
+        Me.UctrlPanel1 = New Global.ElraBex.uctrlPanel()
         Me.UltraGrid2 = New Infragistics.Win.UltraWinGrid.UltraGrid()
         Me.UltraDockManager1 = New Infragistics.Win.UltraWinDock.UltraDockManager(Me.components)
         Me._dlgPdfExtractionSettingsUnpinnedTabAreaLeft = New Infragistics.Win.UltraWinDock.UnpinnedTabArea()

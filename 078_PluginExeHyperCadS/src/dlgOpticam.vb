@@ -901,7 +901,7 @@ Public Class dlgOpticam
                 Return Nothing
             End If
 
-            Dim str As New Text.StringBuilder("", getLength + 1)
+            Dim str As New System.Text.StringBuilder("", getLength + 1)
             NativeMethods.GetWindowText(hWnd, str, str.Capacity)
             Return str.ToString
         End Function
@@ -913,7 +913,7 @@ Public Class dlgOpticam
         ' Get window text
         <Runtime.InteropServices.DllImport("user32.dll", CharSet:=Runtime.InteropServices.CharSet.Ansi, SetLastError:=True)>
         Friend Shared Function GetWindowText(hwnd As IntPtr, <Runtime.InteropServices.MarshalAs(Runtime.InteropServices.UnmanagedType.LPStr)>
-        lpString As Text.StringBuilder, cch As Integer) As Integer
+        lpString As System.Text.StringBuilder, cch As Integer) As Integer
         End Function
 
     End Class

@@ -71,7 +71,7 @@ Public Class dlgRun
   ''' </summary>
   ''' <remarks></remarks>
   Dim _hmMessageMode As Integer = -1
-  Dim _sb As Text.StringBuilder
+  Dim _sb As System.Text.StringBuilder
 
   Dim _DsNcData As DsNcData
 
@@ -462,7 +462,7 @@ Public Class dlgRun
   ''' <remarks></remarks>
   Private Sub HyperCadSDocOpen(ByRef dic As Dictionary(Of String, String), ByVal tplFilename As String, ByVal cadFilename As String)
     Try
-      _sb = New Text.StringBuilder
+      _sb = New System.Text.StringBuilder
 
       'kopieren der Vorlage
       If _File.Length > 0 AndAlso tplFilename.Length > 0 Then
@@ -568,7 +568,7 @@ Public Class dlgRun
 
       '*********************************************************************************
       'Dokumenteigenschaften
-      Dim sb As New Text.StringBuilder
+      Dim sb As New System.Text.StringBuilder
 
       Dim hmDoc As JALBETRA.hyperMILL.API.IDocument = hmApp.ActiveDocument
       Sleep()
@@ -746,7 +746,7 @@ Public Class dlgRun
       End If
 
       ' COM references are released before the database update, which does not need them.
-      If hmDoc IsNot Nothing Then Runtime.InteropServices.Marshal.FinalReleaseComObject(hmDoc) : hmDoc = Nothing
+      If hmDoc IsNot Nothing AndAlso Runtime.InteropServices.Marshal.IsComObject(hmDoc) Then Runtime.InteropServices.Marshal.FinalReleaseComObject(hmDoc) : hmDoc = Nothing
       ReleaseHmAppCOMReference(hmApp)
 
       '########################################################################################
@@ -981,7 +981,7 @@ Public Class dlgRun
   ''' </summary>
   Private Function hmDocJoblistSetProperty(ByVal propName As String, ByRef dic As Dictionary(Of String, String), ByRef hmJoblist As JALBETRA.hyperMILL.API.IJoblist) As Boolean
     Try
-      Dim msg As New Text.StringBuilder
+      Dim msg As New System.Text.StringBuilder
       Dim key As String = "hmJoblist"
       Dim prefix As String = "Joblist "
 
@@ -1006,7 +1006,7 @@ Public Class dlgRun
   ''' </summary>
   Private Function hmDocJoblistSetProperty(ByVal propName As String, ByVal propVal As String, ByRef hmJoblist As JALBETRA.hyperMILL.API.IJoblist) As Boolean
     Try
-      Dim msg As New Text.StringBuilder
+      Dim msg As New System.Text.StringBuilder
       Dim prop As String = hmJoblist.GetProperty(propName)
       Dim prefix As String = "Joblist "
       If prop <> propVal Then
@@ -1021,13 +1021,13 @@ Public Class dlgRun
     End Try
   End Function
   Private Sub ReleaseHmAppCOMReference(ByVal hmApp As JALBETRA.hyperMILL.API.IApplication)
-    If hmApp IsNot Nothing Then
+    If hmApp IsNot Nothing AndAlso Runtime.InteropServices.Marshal.IsComObject(hmApp) Then
       Runtime.InteropServices.Marshal.FinalReleaseComObject(hmApp)
       hmApp = Nothing
     End If
   End Sub
   Private Sub ReleaseHmAcCOMReference(ByVal hmAc As Object)
-    If hmAc IsNot Nothing Then
+    If hmAc IsNot Nothing AndAlso Runtime.InteropServices.Marshal.IsComObject(hmAc) Then
       Runtime.InteropServices.Marshal.FinalReleaseComObject(hmAc)
       hmAc = Nothing
     End If

@@ -226,7 +226,7 @@ Public Class clsDsLayCols
 
             'load tablestructure from xml
             Dim dsTmp As New clsDsLayCols
-            Dim file As String = clsGlobal.GetFileLayCols()
+            Dim file As String = EvteVik.GetFileLayCols()
             ' Without the file, only the defaults and the fixed settings below apply.
             If System.IO.File.Exists(file) Then
                 ' dsTmp already has the same schema, so the XML attributes map onto the same

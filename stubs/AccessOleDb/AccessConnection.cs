@@ -61,7 +61,28 @@ namespace System.Data.OleDb.Sqlite
             csb.FailIfMissing = true;
             _inner = new SqliteConnection(csb.ConnectionString);
             _inner.Open();
+            CreateDateTriggers();
             OnStateChange(new StateChangeEventArgs(ConnectionState.Closed, ConnectionState.Open));
+        }
+
+        /// <summary>
+        /// The Access engine converts text written into a date column to a date; SQLite keeps the text,
+        /// which Mono.Data.Sqlite then cannot read back. Temporary triggers of this connection store
+        /// such text in the date form instead.
+        /// </summary>
+        private void CreateDateTriggers()
+        {
+            var columns = new System.Collections.Generic.List<string[]>();
+            using (var cmd = new SqliteCommand("SELECT m.name, p.name FROM sqlite_master m, pragma_table_info(m.name) p WHERE m.type = 'table' AND upper(p.type) LIKE 'DATE%'", _inner))
+            using (var reader = cmd.ExecuteReader())
+                while (reader.Read()) columns.Add(new[] { reader.GetString(0), reader.GetString(1) });
+            int n = 0;
+            foreach (var tc in columns)
+                foreach (var ev in new[] { "INSERT", "UPDATE OF [" + tc[1] + "]" })
+                    using (var cmd = new SqliteCommand(string.Format(
+                        "CREATE TEMP TRIGGER [accessdate{0}] AFTER {1} ON main.[{2}] WHEN typeof(NEW.[{3}]) = 'text' BEGIN UPDATE [{2}] SET [{3}] = ACCESSDATE(NEW.[{3}]) WHERE rowid = NEW.rowid; END",
+                        n++, ev, tc[0], tc[1]), _inner))
+                        cmd.ExecuteNonQuery();
         }
 
         public override void Close()

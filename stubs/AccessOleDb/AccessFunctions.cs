@@ -24,7 +24,7 @@ namespace System.Data.OleDb.Sqlite
                                       typeof(Mid2Function), typeof(Mid3Function), typeof(LenFunction),
                                       typeof(UCaseFunction), typeof(LCaseFunction), typeof(Nz1Function),
                                       typeof(Nz2Function), typeof(FormatFunction), typeof(NowFunction),
-                                      typeof(LikeFunction) })
+                                      typeof(LikeFunction), typeof(AccessDateFunction) })
                 SqliteFunction.RegisterFunction(t);
         }
 
@@ -147,6 +147,18 @@ namespace System.Data.OleDb.Sqlite
         {
             var now = DateTime.Now;
             return new DateTime(now.Year, now.Month, now.Day, now.Hour, now.Minute, now.Second).ToString(AccessSql.DateFormat, CultureInfo.InvariantCulture);
+        }
+    }
+
+    /// <summary>A date written as text (e.g. "MM/dd/yyyy HH:mm:ss") in the form dates are stored in; other text stays.</summary>
+    [SqliteFunction(Name = "ACCESSDATE", Arguments = 1, FuncType = FunctionType.Scalar)]
+    public sealed class AccessDateFunction : SqliteFunction
+    {
+        public override object Invoke(object[] args)
+        {
+            DateTime date;
+            var text = args[0] as string;
+            return text != null && AccessSql.TryParseDate(text, out date) ? date.ToString(AccessSql.DateFormat, CultureInfo.InvariantCulture) : args[0];
         }
     }
 

@@ -32,7 +32,7 @@ namespace iText.IO.Source
 namespace iText.Kernel.Geom
 {
     /// <summary>A rectangle in points, origin bottom left.</summary>
-    public class Rectangle
+    public partial class Rectangle
     {
         private readonly float _x, _y, _width, _height;
         public Rectangle(float x, float y, float width, float height) { _x = x; _y = y; _width = width; _height = height; }
@@ -51,7 +51,7 @@ namespace iText.Kernel.Pdf
     {
     }
 
-    public class PdfReader
+    public partial class PdfReader
     {
         internal readonly byte[] Bytes;
         public PdfReader(string filename) { Bytes = File.ReadAllBytes(filename); }
@@ -76,7 +76,7 @@ namespace iText.Kernel.Pdf
         public void Close() { }
     }
 
-    public class PdfPage
+    public partial class PdfPage
     {
         internal readonly PdfSharp.Pdf.PdfPage Page;
         internal PdfPage(PdfSharp.Pdf.PdfPage page) { Page = page; }
@@ -89,7 +89,7 @@ namespace iText.Kernel.Pdf
         public void Flush() { }
     }
 
-    public class PdfDocument
+    public partial class PdfDocument
     {
         internal readonly PdfSharp.Pdf.PdfDocument Document;
         private readonly PdfWriter _writer;
@@ -106,19 +106,21 @@ namespace iText.Kernel.Pdf
         public PdfDocument(PdfReader reader)
         {
             Document = PdfSharp.Pdf.IO.PdfReader.Open(new MemoryStream(reader.Bytes), PdfDocumentOpenMode.Import);
+            Source = reader.Bytes;
         }
 
         /// <summary>A document to change (stamping): read, then written by the writer on Close.</summary>
         public PdfDocument(PdfReader reader, PdfWriter writer)
         {
             Document = PdfSharp.Pdf.IO.PdfReader.Open(new MemoryStream(reader.Bytes), PdfDocumentOpenMode.Modify);
+            Source = reader.Bytes;
             _writer = writer;
         }
 
         public int GetNumberOfPages() { return Document.PageCount; }
 
         /// <summary>The page, counted from 1.</summary>
-        public PdfPage GetPage(int pageNumber) { return new PdfPage(Document.Pages[pageNumber - 1]); }
+        public PdfPage GetPage(int pageNumber) { return new PdfPage(Document.Pages[pageNumber - 1]) { Owner = this, Number = pageNumber }; }
 
         internal PdfPage AddNewPage() { return new PdfPage(Document.AddPage()); }
 

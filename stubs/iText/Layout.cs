@@ -11,7 +11,7 @@ using PdfSharp.Fonts;
 
 namespace iText.Kernel.Font
 {
-    public class PdfFont
+    public partial class PdfFont
     {
         internal readonly string FamilyName;
         internal PdfFont(string familyName) { FamilyName = familyName; }

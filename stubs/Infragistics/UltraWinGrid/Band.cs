@@ -159,6 +159,8 @@ namespace Infragistics.Win.UltraWinGrid
         public Size ActualLabelSize { get; set; }
         public Size PreferredCellSize { get; set; }
         public Size PreferredLabelSize { get; set; }
+        public void Initialize(int originX, int originY, int spanX, int spanY) { OriginX = originX; OriginY = originY; SpanX = spanX; SpanY = spanY; }
+        internal Rectangle CachedItemRect { get { return new Rectangle(OriginX, OriginY, ActualCellSize.Width, ActualCellSize.Height); } }
     }
 
     public class RowLayout : SubObjectBase
@@ -166,6 +168,8 @@ namespace Infragistics.Win.UltraWinGrid
         public RowLayout(string key) { Key = key; }
         public string Key { get; }
         public RowLayoutStyle RowLayoutStyle { get; set; }
+        public LabelPosition RowLayoutLabelPosition { get; set; }
+        public RowLayoutLabelStyle RowLayoutLabelStyle { get; set; }
         public RowLayoutColumnInfosCollection ColumnInfos { get; } = new RowLayoutColumnInfosCollection();
         public void Apply() { }
     }

@@ -2,6 +2,7 @@
 // the event-args types of the grid.
 using System;
 using System.ComponentModel;
+using System.Data;
 
 namespace Infragistics.Win.UltraWinGrid
 {
@@ -30,7 +31,7 @@ namespace Infragistics.Win.UltraWinGrid
         public UltraGridRow Row { get; }
         public RowArea RowArea { get; }
     }
-    public enum RowArea { Cell = 0, RowSelectorArea, PreRowArea, Other }
+    public enum RowArea { Cell = 0, RowSelectorArea, PreRowArea, Other, DataArea }
     public class DoubleClickCellEventArgs : EventArgs { public DoubleClickCellEventArgs(UltraGridCell cell) { Cell = cell; } public UltraGridCell Cell { get; } }
     public class DataErrorInfo
     {
@@ -41,6 +42,9 @@ namespace Infragistics.Win.UltraWinGrid
         public UltraGridRow Row { get; }
         public UltraGridCell Cell { get; }
         public string ErrorText { get; set; }
+        /// <summary>Errors of the row's data source row (DataRow.HasErrors / GetColumnError).</summary>
+        public bool HasErrors { get { DataRowView v = Row?.ListObject as DataRowView; return v != null && v.Row.HasErrors; } }
+        public string GetColumnError(string column) { DataRowView v = Row?.ListObject as DataRowView; return v != null ? v.Row.GetColumnError(column) : ""; }
     }
     public class ErrorEventArgs : CancelEventArgs
     {

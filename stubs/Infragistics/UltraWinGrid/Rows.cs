@@ -90,7 +90,7 @@ namespace Infragistics.Win.UltraWinGrid
             set { _rowSelectorAppearance = value; Grid?.ApplyRowAppearance(this); }
         }
         internal Appearance RowSelectorAppearanceIfSet { get { return _rowSelectorAppearance; } }
-        public DataErrorInfo DataErrorInfoResolved { get { return LastError; } }
+        public DataErrorInfo DataErrorInfoResolved { get { return LastError ?? new DataErrorInfo(null, null, this, null, null); } }
 
         public ChildBandsCollection ChildBands { get { return _childBands ?? (_childBands = new ChildBandsCollection(this)); } }
         public bool HasChild() { return HasChild(null); }

@@ -27,7 +27,8 @@ namespace Infragistics.Win.UltraWinGrid
         private UltraGridRow _lastActiveRow;
         private UltraGridUIElement _uiElement;
         private int _updateLevel;
-        private bool _initializing, _building;
+        private bool _initializing;
+        internal bool _building;
         internal bool SortSelectedRows;
 
         protected UltraGridBase()
@@ -311,7 +312,11 @@ namespace Infragistics.Win.UltraWinGrid
             finally { _building = false; }
             ApplyLayout();
             AfterListReset();
+            OnBound();
         }
+
+        // the row activation that binding brings is raised once, for the bound list's row
+        internal virtual void OnBound() { }
 
         private void BuildBands()
         {
@@ -1184,8 +1189,12 @@ namespace Infragistics.Win.UltraWinGrid
             return f?.GetValue(this) as Delegate;
         }
 
+        internal override void OnBound() { Dgv_CurrentCellChanged(Dgv, EventArgs.Empty); }
+
         private void Dgv_CurrentCellChanged(object sender, EventArgs e)
         {
+            // while binding, the grid passes through the data source's own list (a DataSet's tables)
+            if (_building) return;
             UltraGridRow row = ActiveRow;
             if (!ReferenceEquals(row, _activeRowSeen))
             {
@@ -1438,6 +1447,7 @@ namespace Infragistics.Win.UltraWinGrid
         public string ValueMember { get; set; }
         public int DropDownWidth { get; set; }
         public int MaxDropDownItems { get; set; } = 8;
+        public int SelectedItemIndex { get; set; } = -1;
 
         private IList Items { get { return DataSource == null ? null : ListBindingHelper.GetList(DataSource, DataMember) as IList; } }
         private object Field(object item, string member)

@@ -11,6 +11,7 @@ namespace Infragistics.Win
     {
         int ItemCount { get; }
         object GetValue(int index);
+        int SelectedItemIndex { get; set; }
         string GetText(int index);
         string GetText(object dataValue, ref int index);
     }
@@ -55,6 +56,7 @@ namespace Infragistics.Win
         public int DropDownListWidth { get; set; }
         public DropDownListAlignment DropDownListAlignment { get; set; }
         public int SelectedIndex { get; set; } = -1;
+        public int SelectedItemIndex { get { return SelectedIndex; } set { SelectedIndex = value; } }
         public ValueListItem SelectedItem { get { return SelectedIndex >= 0 && SelectedIndex < ValueListItems.Count ? ValueListItems[SelectedIndex] : null; } }
 
         internal void Sort()
