@@ -388,7 +388,10 @@ Public Module EvteVik
         If strExts Is Nothing Then Return String.Empty
         Dim lst As New List(Of String)
         For Each ext As String In strExts.Split({";"c, "|"c, ","c}, StringSplitOptions.RemoveEmptyEntries)
-            ext = ext.Trim.TrimStart("*"c).TrimStart("."c)
+            ext = ext.Trim
+            ' A like-pattern with a folder or wildcards of its own (e.g. *\Kd_CAD_Zg\*) stays as it is.
+            If ext.IndexOfAny({"\"c, "/"c, "?"c}) >= 0 OrElse ext.TrimStart("*"c).Contains("*") Then lst.Add(ext) : Continue For
+            ext = ext.TrimStart("*"c).TrimStart("."c)
             If ext.Length > 0 Then lst.Add("*." & ext)
         Next
         Return String.Join(";", lst.ToArray)
