@@ -40,5 +40,32 @@ Public Class clsGlobal
         Return dt
     End Function
 
+    ''' <summary>
+    ''' The texts of an Infragistics control family in that culture, from
+    ''' "&lt;family&gt;.Resources.&lt;culture&gt;.resources" in the resource folder; without that file the
+    ''' control keeps its own texts.
+    ''' </summary>
+    Public Shared Sub UWinLocalize(ByVal customizer As Infragistics.Shared.ResourceCustomizer, ByVal ci As Globalization.CultureInfo, ByVal family As enumUWinCustomizer)
+        Dim resMgr As Resources.ResourceManager = Resources.ResourceManager.CreateFileBasedResourceManager(family.ToString & ".Resources", EvteVik.EvteVik.ResDir, Nothing)
+        Dim rs As Resources.ResourceSet = Nothing
+        Try
+            rs = resMgr.GetResourceSet(ci, False, False)
+        Catch ex As Resources.MissingManifestResourceException
+        End Try
+        If IsNothing(rs) Then Exit Sub
+        For Each de As DictionaryEntry In rs
+            customizer.SetCustomizedString(CStr(de.Key), de.Value.ToString)
+        Next
+        rs.Close()
+    End Sub
+
 End Class
+
+''' <summary>The Infragistics control families whose texts UWinLocalize sets.</summary>
+Public Enum enumUWinCustomizer
+    UltraWinDock
+    UltraWinGrid
+    UltraWinTabbedMdi
+    UltraWinToolbars
+End Enum
 End Namespace

@@ -26,6 +26,9 @@ Public Enum enumFileSearchMode
     UseExtension = Normal
     Patterns = Normal
     Allways = Normal
+    ' The resource editor's searches ("*.res*" below the folder, satellite folders included).
+    SearchAncestorDirs = Normal
+    WildcardPrefix = Normal
     ' Also passed as the depth: 0 searches the top folder only, -1 all folders below it.
     TopDirectoryOnly = 0
     AllDirectories = -1

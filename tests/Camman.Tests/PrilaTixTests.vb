@@ -3,7 +3,7 @@ Imports Infragistics.Win.UltraWinGrid
 Imports Infragistics.Win.UltraWinToolbars
 
 Public Class PrilaTixTests
-    ''' <summary>Clicks the button of a tool in the control's toolbars, as a user does.</summary>
+    ''' <summary>Clicks the button of a tool in the control's toolbars or menus, as a user does.</summary>
     Friend Shared Sub ClickTool(ctl As Control, key As String)
         Dim items = ctl.Controls.OfType(Of UltraToolbarsDockArea).SelectMany(Function(a) a.Controls.OfType(Of ToolStrip)).SelectMany(Function(s) s.Items.Cast(Of ToolStripItem)).ToList
         For i As Integer = 0 To Integer.MaxValue
@@ -16,8 +16,11 @@ Public Class PrilaTixTests
         Next
     End Sub
 
-    <Fact>
-    Public Sub FilterOnTurnsTheConditionsIntoParameterisedSql()
+    ''' <summary>
+    ''' frmData's grid and a PrilaTix beside it whose saved filter "Drawings" holds the given
+    ''' conditions; the user switches the filter on and the FilterApply arguments come back.
+    ''' </summary>
+    Private Shared Function FilterOn(conditions As XElement()) As PrilaTix.FilterApplyEventArgs
         Dim dir As String = Path.Combine(Path.GetTempPath(), "PrilaTixTests_" & Guid.NewGuid.ToString("N"))
         Directory.CreateDirectory(dir)
         Try
@@ -29,40 +32,43 @@ Public Class PrilaTixTests
                 Dim ug As New UltraGrid With {.Dock = DockStyle.Fill, .DataSource = dt}
                 Dim ctl As New PrilaTix.PrilaTix With {.Name = "PrilaTix1", .Dock = DockStyle.Left}
                 owner.Controls.AddRange({ug, ctl})
-                ' the saved filter "Drawings": FILENAME like A% and INTEGER01 between 2 and 5
+                Dim filterId As String = Guid.NewGuid.ToString
+                For Each c As XElement In conditions
+                    c.AddFirst(<FilterId><%= filterId %></FilterId>, <FilterId1><%= Guid.NewGuid %></FilterId1>)
+                Next
                 File.WriteAllText(Path.Combine(dir, "frmData_PrilaTix1_Data.xml"),
-                    <Filters>
-                        <Filter>
-                            <FilterId>6f9619ff-8b86-d011-b42d-00c04fc964ff</FilterId>
-                            <FilterName>Drawings</FilterName>
-                            <Filter1>
-                                <FilterId>6f9619ff-8b86-d011-b42d-00c04fc964ff</FilterId>
-                                <FilterId1>0f8fad5b-d9cb-469f-a165-70867728950e</FilterId1>
-                                <Field>FILENAME</Field><Compare>like</Compare><Value>A%</Value><Link>and</Link>
-                            </Filter1>
-                            <Filter1>
-                                <FilterId>6f9619ff-8b86-d011-b42d-00c04fc964ff</FilterId>
-                                <FilterId1>7c9e6679-7425-40de-944b-e07fc1f90ae7</FilterId1>
-                                <Field>INTEGER01</Field><Compare>between</Compare><Value>2</Value><Value2>5</Value2><Link>and</Link>
-                            </Filter1>
-                        </Filter>
-                    </Filters>.ToString)
+                    <Filters><Filter><FilterId><%= filterId %></FilterId><FilterName>Drawings</FilterName><%= conditions %></Filter></Filters>.ToString)
                 owner.Show()
                 ctl.Init("frmData", dir, dir, ug, 0, False)
                 ctl.LoadLayout()
                 Dim applied As PrilaTix.FilterApplyEventArgs = Nothing
                 AddHandler ctl.FilterApply, Sub(s, e) applied = e
-
                 ClickTool(ctl, "ToolFilterFilterOn")
-
-                Assert.Equal("Drawings", applied.FilterKey)
-                Assert.Equal("FILENAME LIKE @F1 and INTEGER01 BETWEEN @F2 AND @F3", applied.FilterSql)
-                Assert.Equal({"@F1", "@F2", "@F3"}, applied.dicFilterPar.Keys)
-                Assert.Equal({"A%", 2, 5}, applied.dicFilterPar.Values)
-                Assert.Equal("FILENAME LIKE 'A%' and INTEGER01 BETWEEN 2 AND 5", applied.FilterRow)
+                Return applied
             End Using
         Finally
             Directory.Delete(dir, True)
         End Try
+    End Function
+
+    <Fact>
+    Public Sub FilterOnTurnsTheConditionsIntoParameterisedSql()
+        Dim applied = FilterOn({<Filter1><Field>FILENAME</Field><Compare>like</Compare><Value>A%</Value><Link>and</Link></Filter1>,
+                                <Filter1><Field>INTEGER01</Field><Compare>between</Compare><Value>2</Value><Value2>5</Value2><Link>and</Link></Filter1>})
+
+        Assert.Equal("Drawings", applied.FilterKey)
+        Assert.Equal("FILENAME LIKE @F1 and INTEGER01 BETWEEN @F2 AND @F3", applied.FilterSql)
+        Assert.Equal({"@F1", "@F2", "@F3"}, applied.dicFilterPar.Keys)
+        Assert.Equal({"A%", 2, 5}, applied.dicFilterPar.Values)
+        Assert.Equal("FILENAME LIKE 'A%' and INTEGER01 BETWEEN 2 AND 5", applied.FilterRow)
+    End Sub
+
+    <Fact>
+    Public Sub ConditionsWithoutAValueAreLeftOutButIsNullNeedsNone()
+        Dim applied = FilterOn({<Filter1><Field>FILENAME</Field><Compare>like</Compare><Link>or</Link></Filter1>,
+                                <Filter1><Field>INTEGER01</Field><Compare>isnull</Compare><Link>or</Link></Filter1>})
+
+        Assert.Equal("INTEGER01 IS NULL", applied.FilterSql)
+        Assert.Empty(applied.dicFilterPar)
     End Sub
 End Class
