@@ -263,7 +263,7 @@ Public Class clsMain
 
                 ' Both source and target must be free; a locked file is listed instead of copied,
                 ' and the other files are still copied.
-                If Not FileLocked([oF].Value) And Not FileLocked(dicArgs("Exp") & "\" & [oF].Key) Then
+                If Not FileInUse([oF].Value) And Not FileInUse(dicArgs("Exp") & "\" & [oF].Key) Then
                   FileCopy([oF].Value, dicArgs("Exp") & "\" & [oF].Key)
                 Else
                   ' NC-Datei ist gerade geöffnet und kann daher nicht kopiert weden

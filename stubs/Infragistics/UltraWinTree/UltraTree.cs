@@ -291,6 +291,7 @@ namespace Infragistics.Win.UltraWinTree
         public UltraTreeNode Add(string key, string text) { return Add(new UltraTreeNode(key, text)); }
         public UltraTreeNode Add(UltraTreeNode node) { nodes.Add(node.tn); node.owner = this; order.Add(node); node.ApplyAppearance(); return node; }
         public void AddRange(UltraTreeNode[] items) { foreach (var n in items) Add(n); }
+        public UltraTreeNode Insert(int index) { return Insert(index, new UltraTreeNode()); }
         public UltraTreeNode Insert(int index, UltraTreeNode node) { nodes.Insert(index, node.tn); node.owner = this; order.Insert(Math.Min(index, order.Count), node); return node; }
         public UltraTreeNode Insert(int index, string key, string text) { return Insert(index, new UltraTreeNode(key, text)); }
         public void Remove(UltraTreeNode node) { nodes.Remove(node.tn); hiddenNodes.Remove(node); order.Remove(node); node.owner = null; }
