@@ -33,7 +33,7 @@ Public Class clsTopSolid7
     ''' and TsUserPropertiesSet. Detail from an earlier step in the same run survives only if that
     ''' step threw before the next clear.
     ''' </summary>
-    Private _sbErr As New Text.StringBuilder
+    Private _sbErr As New System.Text.StringBuilder
 
     ''' <summary>
     ''' The kernel host is connected first and the design and drafting hosts after it. Disconnect
@@ -493,7 +493,7 @@ Public Class clsTopSolid7
                     ' Export runs only after check-in. Its result lines appear below the ready
                     ' message in one box.
                     If sTsCheckinExportExts.Length > 0 Then
-                        Dim sb As New Text.StringBuilder
+                        Dim sb As New System.Text.StringBuilder
                         Export(docPdmObjId, docFile, sTsCheckinExportExts, sb)
                         strMsg = clsGlobal.RmI.GetString("msg_TsCheckinReady", "Projekt: {0} eingecheckt!", prjName) & vbCrLf & vbCrLf
                         sb.Insert(0, strMsg)
@@ -689,7 +689,7 @@ Public Class clsTopSolid7
                     If dlg.ShowDialog() = DialogResult.OK Then
                         strExts = dlg._Exts
                         If strExts.Length > 0 Then
-                            Dim sb As New Text.StringBuilder
+                            Dim sb As New System.Text.StringBuilder
                             Export(docPdmObjId, docFile, strExts, sb)
                             strMsg = clsGlobal.RmI.GetString("msg_TsConvertReady", "Dokument: {0} wurde konvertiert!", docName) & vbCrLf & vbCrLf
                             sb.Insert(0, strMsg)
@@ -947,7 +947,7 @@ Public Class clsTopSolid7
     ''' </summary>
     Private Sub ExportViewerPackage(docPdmObjId As PdmObjectId,
                                     docFile As String,
-                                    ByRef sb As Text.StringBuilder)
+                                    ByRef sb As System.Text.StringBuilder)
 
         Dim strExt As String = ".TopPkgViw"
         Dim strOutFile As String
@@ -992,7 +992,7 @@ Public Class clsTopSolid7
     Private Sub Export(ByRef docPdmObjId As PdmObjectId,
                        docFile As String,
                        strExts As String,
-                       ByRef sb As Text.StringBuilder)
+                       ByRef sb As System.Text.StringBuilder)
 
         Dim docDocId As DocumentId = TopSolidHost.Documents.GetDocument(docPdmObjId)
 
@@ -1073,7 +1073,7 @@ Public Class clsTopSolid7
     Private Sub ExportPicture(docDocId As DocumentId,
                              docFile As String,
                              strExt As String,
-                             ByRef sb As Text.StringBuilder)
+                             ByRef sb As System.Text.StringBuilder)
 
         Dim strOutFile As String = ""
 

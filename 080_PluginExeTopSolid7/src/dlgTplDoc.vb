@@ -4,7 +4,6 @@ Imports SettingsIface
 
 Imports EvteVik
 Imports JalleLia
-Imports MelneNorGuiNet
 
 Imports Infragistics.Win
 Imports Infragistics.Win.UltraWinTree

@@ -683,8 +683,8 @@ namespace Infragistics.Win.UltraWinGrid
                 foreach (UltraGridRow r in rows)
                 {
                     _dirtyRows.Remove(r);
-                    if (r.DgvRow != null && r.DgvRow.Index >= 0 && !r.DgvRow.IsNewRow) Dgv.Rows.Remove(r.DgvRow);
-                    else if (r.ListObject is DataRowView v) v.Delete();
+                    if (r.ListObject is DataRowView v) v.Delete();
+                    else if (r.ParentRow == null && _cm != null && r.ListIndex >= 0) _cm.RemoveAt(r.ListIndex);
                     else if (r.ListObject is DataRow dr) dr.Delete();
                 }
             }
@@ -957,7 +957,7 @@ namespace Infragistics.Win.UltraWinGrid
                 n.Name = column.Key;
                 n.Tag = column;
                 if (column.IsBound) n.DataPropertyName = column.Key;
-                if (n is DataGridViewComboBoxColumn combo) FillCombo(combo, column);
+                if (n is DataGridViewComboBoxColumn combo) { combo.CellTemplate = new ValueListComboCell(); FillCombo(combo, column); }
                 if (n is DataGridViewButtonColumn btn) btn.UseColumnTextForButtonValue = false;
                 if (n is DataGridViewImageColumn img) img.ImageLayout = DataGridViewImageCellLayout.Zoom;
                 if (n is DataGridViewTextBoxColumn tb && column.MaxLength > 0) tb.MaxInputLength = column.MaxLength;
@@ -1012,6 +1012,22 @@ namespace Infragistics.Win.UltraWinGrid
         {
             public object DataValue { get; set; }
             public string DisplayText { get; set; }
+        }
+
+        /// <summary>A drop-down cell that turns the chosen text back into the item's value (Mono's cell converts the text itself).</summary>
+        private sealed class ValueListComboCell : DataGridViewComboBoxCell
+        {
+            public override object ParseFormattedValue(object formattedValue, DataGridViewCellStyle cellStyle, TypeConverter formattedValueTypeConverter, TypeConverter valueTypeConverter)
+            {
+                string text = formattedValue as string;
+                if (OwningColumn is DataGridViewComboBoxColumn col && col.DataSource is List<ComboItem> items)
+                    foreach (ComboItem item in items)
+                        if (string.Equals(item.DisplayText, text, StringComparison.CurrentCulture)) return item.DataValue ?? DBNull.Value;
+                if (string.IsNullOrEmpty(text)) return DBNull.Value;
+                try { return base.ParseFormattedValue(formattedValue, cellStyle, formattedValueTypeConverter, valueTypeConverter); }
+                catch (FormatException) { return Value; }
+                catch (ArgumentException) { return Value; }
+            }
         }
 
         private static void FillCombo(DataGridViewComboBoxColumn combo, UltraGridColumn column)
