@@ -145,7 +145,7 @@ Public Class dlgDataExchangeImpZip
           .ErrIterate = True
         End If
       End With
-      Using New WaitCursor
+      Using New MelneNor.WaitCursor
         For Each strZip As String In Directory.GetFiles(_objImpZip.ImpDir, "*.zip", SearchOption.TopDirectoryOnly)
           objDataExchange.ImportFromZip(strZip)
           If objDataExchange.CancelAll Then Exit For
@@ -231,7 +231,7 @@ Public Class dlgDataExchangeImpDb
           dtSrc.Load(cmd.ExecuteReader)
         End Using
       End Using
-      Using New WaitCursor
+      Using New MelneNor.WaitCursor
         For Each dr As DataRow In dtSrc.Rows
           objDataExchange.ExportToDb(CStr(dr(0)), Nothing, Nothing)
           If objDataExchange.CancelAll Then Exit For

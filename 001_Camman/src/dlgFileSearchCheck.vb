@@ -39,7 +39,7 @@ Public Class dlgFileSearchCheck
       clsGlobal.StU(Me.Name & ".Dir", Nothing) = strDir
       Dim intDepth As Integer = CInt(clsGlobal.StA("FileSearchDepth", -1))
       Dim sb As New System.Text.StringBuilder
-      Using New WaitCursor
+      Using New MelneNor.WaitCursor
         For Each mode As EvteVik.enumFileSearchMode In New EvteVik.enumFileSearchMode() {
             EvteVik.enumFileSearchMode.Normal, EvteVik.enumFileSearchMode.Parallel, EvteVik.enumFileSearchMode.Dos,
             EvteVik.enumFileSearchMode.DosParallel, EvteVik.enumFileSearchMode.Api, EvteVik.enumFileSearchMode.ApiParallel,

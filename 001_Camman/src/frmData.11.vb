@@ -8,7 +8,6 @@ Imports JalleLia.ConCam
 Imports JalleLia.NcDataFilter
 Imports JalleLia.NcDataSelect
 Imports JalleLia.NcProc
-Imports PluginMIface.ClsIfacePluginM
 Imports System.Text
 
 

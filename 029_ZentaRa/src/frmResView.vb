@@ -654,7 +654,7 @@ Public Class frmResView
                     ' afterwards. Assemblies can only be unloaded together with their domain.
                     Dim domain As AppDomain = AppDomain.CreateDomain("MyTemp2")
                     Dim handle As System.Runtime.Remoting.ObjectHandle
-                    handle = domain.CreateInstanceFrom("DraveTo.dll", "DraveTo.DraveTo")
+                    handle = domain.CreateInstanceFrom(Path.Combine(My.Application.Info.DirectoryPath, "DraveTo.dll"), "DraveTo.DraveTo")
                     Dim obj As Object = handle.Unwrap
                     CType(obj, DraveTo.IDraveTo).Read(ds, strFile, strColumnName, strFilename)
                     AppDomain.Unload(domain)

@@ -339,10 +339,10 @@ Public Class frmMain
     ' on to the booked-job removal.
     Try
       '------------------------------------------------------------------------------------------
-      _TestCmd = StA("CMD", "")
-      _TestKbf = StA("KBF", "")
+      _TestCmd = StA("Cmd", "")
+      _TestKbf = StA("Kbf", "")
       '------------------------------------------------------------------------------------------
-      _Country = StA("Country", "044")
+      _Country = StA("PepsCountry", "044")
       '------------------------------------------------------------------------------------------
       Dim sDirImport As String = StA("FolderPaths", "")
       sDirImport = EvteVik.PathReplacePlaceholder(sDirImport)
@@ -1503,9 +1503,9 @@ Public Class frmMain
     ' Each provider gets its own SQL to keep only purely numeric Filename values and convert them
     ' to integers. Names with any other character never count as used numbers. Only numbers inside
     ' _iFnMin.._iFnMax are loaded.
-    If _dbDc.DataProviderType = enumDcPfType.Odbc Then
+    If _dbDc.DataProviderType = enumDcPfType.Sql Then
       dbCmd.CommandText = "SELECT V FROM (SELECT DISTINCT CONVERT(int,Filename) as V FROM NCDATA WHERE PATINDEX('%[^0-9]%', Filename) = 0) AS T WHERE T.V>=@FnMin and T.V<=@FnMax"
-    ElseIf _dbDc.DataProviderType = enumDcPfType.Oledb Then
+    ElseIf _dbDc.DataProviderType = enumDcPfType.Oracle Then
       dbCmd.CommandText = "SELECT V FROM (SELECT DISTINCT CAST (Filename AS INT) as V FROM NCDATA WHERE LENGTH(TRIM(TRANSLATE(Filename, ' 0123456789', ' '))) Is Null) T WHERE T.V>=@FnMin and T.V<=@FnMax"
     Else
       dbCmd.CommandText = "SELECT V FROM (SELECT DISTINCT CINT(Filename) as V FROM NCDATA WHERE IsNumeric(Filename)) AS T WHERE T.V>=@FnMin and T.V<=@FnMax"

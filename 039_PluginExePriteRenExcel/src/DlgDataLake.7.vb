@@ -470,7 +470,7 @@ Partial Public Class dlgDataLake
         _dcCmd.CommandText = "SELECT * FROM NCDATA WHERE FILENAME=@FILENAME"
         _dcCmd.Parameters.Add(clsDbPf.CreateParameter(_dcCmd, "@FILENAME", DbType.String, 225, sFilename))
         clsDbPf.CommandFix(_dcCmd)
-        dtD = New DataTable()
+        dtD = New DataTable("NcData")
         dtD.Load(_dcCmd.ExecuteReader)
 
         ' Read Machine

@@ -76,10 +76,10 @@ Partial Public Class dlgDataLake
             ' Keys are compared without case, so "dir" finds the "Dir" image. Add throws on a key
             ' that is already present.
             _dicBmp = New Dictionary(Of String, Drawing.Bitmap)(StringComparer.OrdinalIgnoreCase)
-            _dicBmp.Add("RootMissing", GetMissingBitmap(System.IO.Directory.GetDirectoryRoot(Environment.SystemDirectory)))
+            _dicBmp.Add("RootMissing", GetMissingBitmap(System.IO.Directory.GetDirectoryRoot(EvteVik.EvteVik.AppDir())))
             _dicBmp.Add("DriveMissing", GetMissingBitmap("\\" & System.Environment.MachineName))
             _dicBmp.Add("DirMissing", GetMissingBitmap(Environment.SystemDirectory))
-            _dicBmp.Add("Dir", MelneNor.MyIcon.GetSmallIcon(Environment.SystemDirectory).ToBitmap)
+            _dicBmp.Add("Dir", If(MelneNor.MyIcon.GetSmallIconToBitmap(Environment.SystemDirectory), New Bitmap(16, 16)))
             _dicBmp.Add("DirError", GetBitmapDirError())
             _dicBmp.Add("FileError", GetBitmapFileError())
 

@@ -56,7 +56,7 @@ Partial Public Class dlgDataLake
                 _DirNc = clsCamData.DirNc
                 _DirOpt = clsCamData.DirOpt
 
-                Dim clsCamFiles As JalleLia.CamFiles = New JalleLia.CamFiles(clsCamData, -1)
+                Dim clsCamFiles As JalleLia.CamFiles = New JalleLia.CamFiles(clsCamData, FileSearchDepth, FileSearchMode)
                 Dim DataLakeSearchPatternDirs As String = _DataLakeSearchPatternDirs
                 ' An empty pattern becomes "*" so every file passes; the exclusion pattern below
                 ' gets no such default.
@@ -289,7 +289,7 @@ Partial Public Class dlgDataLake
             ' Icons are cached per extension so each is loaded once; record nodes use the ".txt"
             ' icon.
             If Not _dicBmp.ContainsKey(ExtensionDir) Then
-                _dicBmp.Add(ExtensionDir, MelneNor.MyIcon.GetSmallIcon(ExtensionDir).ToBitmap)
+                _dicBmp.Add(ExtensionDir, If(MelneNor.MyIcon.GetSmallIconToBitmap(ExtensionDir), New Bitmap(16, 16)))
             End If
             ndF.Override.NodeAppearance.Image = _dicBmp.Item(ExtensionDir)
             ndF.Override.NodeAppearance.FontData.Bold = DefaultableBoolean.True
@@ -340,7 +340,7 @@ Partial Public Class dlgDataLake
                         ndFileDs.Tag = 4
                         ndFileDs.Override.ResetNodeAppearance()
                         If Not _dicBmp.ContainsKey(Extension) Then
-                            _dicBmp.Add(Extension, MelneNor.MyIcon.GetSmallIcon(Extension).ToBitmap)
+                            _dicBmp.Add(Extension, If(MelneNor.MyIcon.GetSmallIconToBitmap(Extension), New Bitmap(16, 16)))
                             ' The grayscale copy is cached together with the color icon under
                             ' Extension & ".Gray".
                             _dicBmp.Add(Extension & ".Gray", DirectCast(MelneNorResources.MelneNorResourceManager.MakeGrayScale(_dicBmp.Item(Extension)), Bitmap))

@@ -264,10 +264,12 @@ Public Class clsGlobal
     End Function
 
     Public Shared Function ComDocsDir() As String
-        ' Reads the common documents folder from the registry on every call. If the key is absent,
-        ' OpenSubKey returns Nothing and the call throws. The value is an Object and is converted
-        ' implicitly to String.
-        Return Registry.LocalMachine.OpenSubKey("Software\Microsoft\Windows\CurrentVersion\Explorer\Shell Folders").GetValue("Common Documents")
+        ' Reads the common documents folder from the registry on every call; where the key is
+        ' absent (Mono), EvteVik's folder. The value is an Object and is converted implicitly to
+        ' String.
+        Dim key As RegistryKey = Registry.LocalMachine.OpenSubKey("Software\Microsoft\Windows\CurrentVersion\Explorer\Shell Folders")
+        If key Is Nothing Then Return EvteVik.EvteVik.ComDocsDir()
+        Return key.GetValue("Common Documents")
     End Function
 
     ''' <summary>

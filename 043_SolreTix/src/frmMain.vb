@@ -1643,15 +1643,15 @@ Public Class frmMain
 #Region "Command Line Args"
 
     ''' <summary>
-    ''' Splits the raw command line at every '/', then splits each piece at its first space into key
-    ''' and value. Keys are lower-cased and the first occurrence wins. Example: /ncfile "C:\a\b.nc"
-    ''' /filename B /compare gives ncfile with its quotes still on, filename = B and compare = "". A
-    ''' value containing '/' is cut at that character.
+    ''' Splits the raw command line at every switch, then splits each piece at its first space into
+    ''' key and value. Keys are lower-cased and the first occurrence wins. Example: /ncfile "C:\a\b.nc"
+    ''' /filename B /compare gives ncfile with its quotes still on, filename = B and compare = "".
     ''' </summary>
     Private Function GetCommandLineArgs() As Dictionary(Of String, String)
         Dim dic As New Dictionary(Of String, String)
 
-        Dim strArgs() As String = Me._Command.Split("/"c)
+        ' A switch is a word that starts with "/" and holds no other "/", so paths stay whole.
+        Dim strArgs() As String = System.Text.RegularExpressions.Regex.Split(" " & Me._Command, "\s/(?=[^\s/]*(?:\s|$))")
         For Each strArg As String In strArgs
 
             If strArg.Trim.Length > 0 Then

@@ -130,7 +130,7 @@ Imports System.Xml.Serialization
     ''' The file editor filters for .exe files only. Text typed directly into the grid is not
     ''' checked.
     ''' </summary>
-    <CategoryAttribute("HyperMill"), DisplayNameAttribute("hmPath"), DescriptionAttribute("hmPath"), Browsable(True), [ReadOnly](False), LocalizedDisplayModeAttribute("201"), EditorAttribute(GetType(LocalizedFileNameEditor), GetType(System.Drawing.Design.UITypeEditor)), LocalizedFileNameEditorAttribute("Exe Files (*.exe)|*.exe", LocalizedFileNameEditorAttribute.enumLocalizeMode.Unc, True)> _
+    <CategoryAttribute("HyperMill"), DisplayNameAttribute("hmPath"), DescriptionAttribute("hmPath"), Browsable(True), [ReadOnly](False), LocalizedDisplayModeAttribute("201"), EditorAttribute(GetType(LocalizedFileNameEditor), GetType(System.Drawing.Design.UITypeEditor)), LocalizedFileNameEditorAttribute("Exe Files (*.exe)|*.exe", 1, True)> _
     Public Property hmPath() As String
         Get
             Return _hmPath

@@ -58,7 +58,7 @@ Public Class clsGlobal
   ''' Each user gets the folder User\&lt;user name&gt;, which is created on first use.
   ''' </summary>
   Public  Shared  Function ComDocsAppUserDir() As String
-    ComDocsAppUserDir = IO.Path.Combine(ComDocsAppDir, "User\" & Environment.UserName)
+    ComDocsAppUserDir = IO.Path.Combine(EvteVik.EvteVik.ComDocsAppDir, "User\" & Environment.UserName)
     If Not IO.Directory.Exists(ComDocsAppUserDir) Then IO.Directory.CreateDirectory(ComDocsAppUserDir)
   End Function
 
@@ -96,7 +96,7 @@ Public Class clsGlobal
   End Function
 
   Public  Shared  Function AllUserSettingsFile() As String
-    Return PathCombine(ComDocsAppDir, My.Application.Info.AssemblyName & ".xml")
+    Return PathCombine(EvteVik.EvteVik.ComDocsAppDir, My.Application.Info.AssemblyName & ".xml")
   End Function
 
   Public  Shared  Function UserSettingsFile() As String
@@ -104,7 +104,7 @@ Public Class clsGlobal
   End Function
 
   Public  Shared  Function AllUserSettingsFileCam() As String
-    Return PathCombine(ComDocsAppDir, "camman.xml")
+    Return PathCombine(EvteVik.EvteVik.ComDocsAppDir, "camman.xml")
   End Function
 
   ''' <summary>
@@ -125,7 +125,7 @@ Public Class clsGlobal
   ''' </summary>
   Public  Shared  ReadOnly Property ResSubDir() As String
     Get
-      Dim strAppSettingFile As String = IO.Path.Combine(ComDocsAppDir, "Settings.xml")
+      Dim strAppSettingFile As String = IO.Path.Combine(EvteVik.EvteVik.ComDocsAppDir, "Settings.xml")
       Dim st As New MelneNorSettings.MelneNorSettings(strAppSettingFile)
       Dim ret As String = CStr(st.Item("ResSubDir", "Resources"))
       If ret.EndsWith("24") Then UTbsUseLargeImagesOn = True

@@ -50,7 +50,8 @@ Public Class clsMain
 
       'Process Command Line Arguments. 
       _Command = Command()
-      Dim args As Dictionary(Of String, String) = GetCommandLineArgs()
+      ' MelneNor's reader keeps paths with "/" whole; its keys match in any case.
+      Dim args As Dictionary(Of String, String) = MelneNor.Common.GetCommandLineArgs(_Command)
       ' The value must convert with CLng. Anything else throws into the Catch below, and no dialog
       ' opens.
       If args.ContainsKey("hwnd") Then _Hwnd = CType(CLng(args.Item("hwnd")), IntPtr)

@@ -19,7 +19,7 @@ Partial Public Class PluginMSolidCam
 
       Dim l = New List(Of String)
       Dim dirs As String() = _swApp.GetUserPreferenceStringValue(6).Split(";")
-      For Each dir In dirs
+      For Each dir As String In dirs
         ' A supported (CAM) extension offers assembly, drawing and part templates together.
         If _supportedExtensions.Contains(_fileExtension, System.StringComparer.OrdinalIgnoreCase) Then
           l.AddRange(System.IO.Directory.GetFiles(dir, "*.asmdot", System.IO.SearchOption.AllDirectories))

@@ -20,7 +20,7 @@ namespace System.Data.OleDb.Sqlite
         {
             if (_registered) return;
             _registered = true;
-            foreach (var t in new[] { typeof(IsNumericFunction), typeof(ValFunction), typeof(CDblFunction),
+            foreach (var t in new[] { typeof(IsNumericFunction), typeof(ValFunction), typeof(CDblFunction), typeof(CIntFunction),
                                       typeof(Mid2Function), typeof(Mid3Function), typeof(LenFunction),
                                       typeof(UCaseFunction), typeof(LCaseFunction), typeof(Nz1Function),
                                       typeof(Nz2Function), typeof(FormatFunction), typeof(NowFunction),
@@ -65,6 +65,16 @@ namespace System.Data.OleDb.Sqlite
         {
             if (AccessFunctions.IsNull(args[0])) return DBNull.Value;
             return Conversions.ToDouble(args[0]);
+        }
+    }
+
+    [SqliteFunction(Name = "CINT", Arguments = 1, FuncType = FunctionType.Scalar)]
+    public sealed class CIntFunction : SqliteFunction
+    {
+        public override object Invoke(object[] args)
+        {
+            if (AccessFunctions.IsNull(args[0])) return DBNull.Value;
+            return (int)Conversions.ToShort(args[0]);
         }
     }
 

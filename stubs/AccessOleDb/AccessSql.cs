@@ -5,7 +5,7 @@
 //   a & b                         ->  a || b
 //   DELETE * FROM t               ->  DELETE FROM t
 //   ?                             ->  @__p0, @__p1 ... (positional parameters)
-// Access functions (IsNumeric, Val, CDbl, Mid, Len, UCase, LCase, Nz, Format, Now, LIKE patterns)
+// Access functions (IsNumeric, Val, CDbl, CInt, Mid, Len, UCase, LCase, Nz, Format, Now, LIKE patterns)
 // are SQLite functions of the same names (AccessFunctions); [brackets] and IIf work in SQLite as they are.
 using System.Collections.Generic;
 using System.Globalization;

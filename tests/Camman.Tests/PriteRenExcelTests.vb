@@ -1,6 +1,11 @@
+Imports System.Data.Common
 Imports System.IO
 Imports System.Reflection
+Imports Azure.Storage
+Imports Azure.Storage.Blobs
+Imports Azure.Storage.Sas
 Imports ClosedXML.Excel
+Imports Infragistics.Win.UltraWinTree
 Imports PluginExePriteRenExcel
 
 ''' <summary>
@@ -66,6 +71,62 @@ Public Class PriteRenExcelTests
         Using wb As New XLWorkbook(outFile)
             Assert.Equal("P-100", wb.Worksheet(1).Cell("B2").GetString())
             Assert.Equal("P-200", wb.Worksheet(1).Cell("B3").GetString())
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' dlgDataLake uploads the checked measurement file of a record to the blob container that DataLakeDir names (a container
+    ''' of the emulator that .ci/run starts on 127.0.0.1:10000, reached with a SAS token) with its JSON info file, and keeps the
+    ''' upload in the record's Memo05.
+    ''' </summary>
+    <Fact>
+    Public Sub DataLakeUploadsCheckedMeasurementFileToBlobContainer()
+        Dim key As New StorageSharedKeyCredential("devstoreaccount1", "Eby8vdM02xNOcqFlqUwJPLlmEtlCDXJ1OUzFT50uSRZ6IFsuFq2UVErCz4I6tq/K1SZFPTOtr/KBHBeksoGMGw==")
+        Dim container = New BlobServiceClient(New Uri("https://127.0.0.1:10000/devstoreaccount1"), key).GetBlobContainerClient("dl" & Guid.NewGuid.ToString("N"))
+        container.Create()
+        Dim report = Path.Combine(_Dir, "P-100", "07_Messprotokolle", "P-100_report.pdf")
+        Directory.CreateDirectory(Path.GetDirectoryName(report))
+        File.WriteAllText(report, "measured 1.234")
+        Directory.CreateDirectory(Path.Combine(_Dir, "Datalake"))
+        File.WriteAllText(Path.Combine(_Dir, "Datalake", "Datalake01.html"), "<html>$(ncdata_Filename)</html>")
+        Dim db = Path.Combine(_Dir, "Camman.accdb")
+        File.WriteAllBytes(db, {})
+        System.Data.OleDb.Sqlite.AccessFactory.Register()
+        Using cnn As DbConnection = DbProviderFactories.GetFactory("System.Data.OleDb").CreateConnection(), cmd = cnn.CreateCommand()
+            cnn.ConnectionString = "Provider=Microsoft.ACE.OLEDB.12.0;Data Source=" & db
+            cnn.Open()
+            cmd.CommandText = File.ReadAllText(Path.Combine(_AppDir, "../../001_Camman/Template/NcData10.sql")) &
+                $";INSERT INTO MACHINE (Machine, DirectoryType, PepsDirectory) VALUES ('M1', 2, '{_Dir}');" &
+                "INSERT INTO NCDATA (Filename, Machine, Adresstext, ElecTranslMode, ElecFamily) VALUES ('P-100', 'M1', 'Shop', 'QS', 'Dock')"
+            cmd.ExecuteNonQuery()
+            clsGlobal.StACam = New MelneNorSettings.MelneNorSettings(Path.Combine(_Dir, "camman.xml"))
+            clsGlobal.StACam("DcCnn") = "Camman.accdb|MicrosoftAccess|System.Data.OleDb|" & cnn.ConnectionString
+            clsGlobal.StA = New MelneNorSettings.MelneNorSettings(Path.Combine(_Dir, "StA.xml"))
+            clsGlobal.StA("DataLakeDir") = container.GenerateSasUri(BlobContainerSasPermissions.All, DateTimeOffset.UtcNow.AddHours(1)).ToString
+            clsGlobal.StA("DataLakeSearchPatternDirs") = "$(DirJob)/07_Messprotokolle/*"
+            clsGlobal.StA("DataLakeSearchPatternExtensions") = "*.pdf"
+            clsGlobal.StA("DataLakeSearchPatternExclusions") = ""
+            clsGlobal.StA("DataLakeColChooserFile") = Path.Combine(_Dir, "ColChooser.xml")
+            clsGlobal.StA("DataLakeInfoFileFormat") = 1
+            clsGlobal.StU = New MelneNorSettings.MelneNorSettings(Path.Combine(_Dir, "StU.xml"))
+            clsGlobal.Rm = New MelneNorResources.MelneNorResourceManager("PluginExePriteRenExcel.Resources", _Dir, False)
+            clsGlobal.Settings = New clsAllUserSettings(clsGlobal.StA) With {.DirTpl = _Dir}
+
+            Using dlg As New dlgDataLake("P-100"), confirm As New Timer With {.Interval = 200}
+                dlg.Show()
+                Application.DoEvents()
+                CType(dlg.GetType.GetProperty("UltraTree1", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(dlg), UltraTree).GetNodeByKey(report).CheckedState = CheckState.Checked
+                ' The run asks for confirmation in a modal box: the timer answers OK.
+                AddHandler confirm.Tick, Sub() Application.OpenForms.Cast(Of Form).Where(Function(f) f.Modal).ToList.ForEach(Sub(f) f.DialogResult = DialogResult.OK)
+                confirm.Start()
+                CType(dlg.GetType.GetProperty("OK_Button", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(dlg), Button).PerformClick()
+            End Using
+
+            Dim blobs = container.GetBlobs().Select(Function(b) b.Name).ToList
+            Assert.Equal("measured 1.234", container.GetBlobClient(blobs.Single(Function(n) n.EndsWith(".pdf"))).DownloadContent().Value.Content.ToString())
+            Assert.Single(blobs, Function(n) n.EndsWith(".json"))
+            cmd.CommandText = "SELECT Memo05 FROM NCDATA"
+            Assert.Contains(report, CStr(cmd.ExecuteScalar()))
         End Using
     End Sub
 

@@ -187,7 +187,8 @@ namespace Infragistics.Win.UltraWinGrid
 
         public UltraGridLayout() { Init(); }
         public UltraGridLayout(string key) : this() { Key = key; }
-        internal UltraGridLayout(UltraGridBase grid) { Grid = grid; Init(); }
+        // a grid always has band 0, also before it is bound
+        internal UltraGridLayout(UltraGridBase grid) { Grid = grid; Init(); Bands.List.Add(new UltraGridBand(this, "")); }
 
         private void Init()
         {

@@ -322,7 +322,12 @@ namespace Infragistics.Win.UltraWinGrid
         {
             List<UltraGridBand> old = new List<UltraGridBand>(_layout.Bands.List);
             _layout.Bands.List.Clear();
-            if (_dataSource == null) { _layout.Bands.List.AddRange(old.FindAll(b => !b.IsBound)); return; }
+            if (_dataSource == null)
+            {
+                _layout.Bands.List.AddRange(old.FindAll(b => !b.IsBound));
+                if (_layout.Bands.Count == 0) _layout.Bands.List.Add(new UltraGridBand(_layout, ""));
+                return;
+            }
             object list = ListBindingHelper.GetList(_dataSource, _dataMember);
             string key = BandKeyOf(list);
             AddBand(old, null, key, list as ITypedList, new PropertyDescriptor[0], list);
@@ -339,7 +344,10 @@ namespace Infragistics.Win.UltraWinGrid
         private void AddBand(List<UltraGridBand> old, UltraGridBand parent, string key, ITypedList typed, PropertyDescriptor[] accessors, object list)
         {
             UltraGridBand band = old.Find(b => string.Equals(b.Key, key, StringComparison.OrdinalIgnoreCase) && !_layout.Bands.List.Contains(b));
+            // band 0 as set up before the grid was bound becomes the bound band 0
+            if (band == null && parent == null) band = old.Find(b => !b.IsBound && b.Key == "");
             if (band == null) band = new UltraGridBand(_layout, key);
+            band.Key = key;
             band.IsBound = true;
             band.ParentBand = parent;
             band.RelationDescriptor = accessors.Length > 0 ? accessors[accessors.Length - 1] : null;

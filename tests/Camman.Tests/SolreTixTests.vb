@@ -1,0 +1,69 @@
+Imports System.IO
+Imports System.Text
+
+''' <summary>
+''' SolreTix (043): /ncfile writes an NC program into the machine's done folder with the CAM database
+''' values merged into its header fields. Started from its own command line with a fresh HOME, so its
+''' settings folder (HOME/Documents/app) belongs to the test alone.
+''' </summary>
+Public Class SolreTixTests
+    Implements IDisposable
+
+    Private ReadOnly _Home As String = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), "SolreTixTests_" & Guid.NewGuid.ToString("N"))).FullName
+    Private ReadOnly _AppDir As String = Path.GetFullPath(Path.Combine(AppContext.BaseDirectory, "../../../../../bin/app"))
+    Private ReadOnly _Enc As Encoding = Encoding.GetEncoding(1252)
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Directory.Delete(_Home, True)
+    End Sub
+
+    <Fact>
+    Public Sub NcFileGetsTheDatabaseValuesOfItsProgram()
+        Dim strCfgDir As String = Directory.CreateDirectory(Path.Combine(_Home, "Documents", "app")).FullName
+        Dim strDone As String = Directory.CreateDirectory(Path.Combine(_Home, "done")).FullName
+        Dim strDb As String = Path.Combine(_Home, "NcData10.accdb")
+        File.WriteAllBytes(strDb, New Byte() {})
+        System.Data.OleDb.Sqlite.AccessFactory.Register()
+        Using cnn As New System.Data.OleDb.Sqlite.AccessConnection()
+            cnn.ConnectionString = "Data Source=" & strDb
+            cnn.Open()
+            Using cmd = cnn.CreateCommand()
+                cmd.CommandText = File.ReadAllText(Path.Combine(AppContext.BaseDirectory, "../../../../../001_Camman/Template/NcData10.sql")) &
+                    ";INSERT INTO NCDATA (Filename, Name, DrawingNumber, Material, Version) VALUES ('AB-12345-01', 'Flange', 'D-200', '1.2379', 3)"
+                cmd.ExecuteNonQuery()
+            End Using
+        End Using
+        File.WriteAllText(Path.Combine(strCfgDir, "SolreTix_config.xml"),
+            "<DocumentElement><Config><CamProviderName>System.Data.OleDb</CamProviderName><CamCnnStr>Provider=Microsoft.ACE.OLEDB.12.0;Data Source=" & strDb &
+            "</CamCnnStr></Config></DocumentElement>")
+        File.WriteAllText(Path.Combine(strCfgDir, "SolreTix_config_Ds.xml"),
+            "<CFG><MACHINE><ID>M1</ID><DIRT>" & _Home & "</DIRT><DIRC>" & strDone & "</DIRC><DIRE>" & _Home & "</DIRE><EXTS>*.nc</EXTS></MACHINE></CFG>")
+        Dim strNc As String = Path.Combine(_Home, "AB-12345-01.nc")
+        File.WriteAllText(strNc, String.Join(vbCrLf, {"%", "(#00 12345)", "(#01 OLD NAME)", "(#02 D-100)", "(#03 )", ";#08 1", ";#13 comment", "G0 X0 Y0", "M30"}), _Enc)
+
+        Dim psi As New ProcessStartInfo("mono", """" & Path.Combine(_AppDir, "SolreTix.exe") & """ /ncfile " & strNc & " /filename AB-12345-01") With {.UseShellExecute = False}
+        psi.EnvironmentVariables("HOME") = _Home
+        psi.EnvironmentVariables("MONO_IOMAP") = "all"
+        Using p As Process = Process.Start(psi)
+            Assert.True(p.WaitForExit(60000), "SolreTix did not end")
+        End Using
+
+        Assert.Equal({"%", "(#00 12345)", "(#01 Flange)", "(#02 D-200)", "(#03 1.2379)", ";#08 3", ";#13 comment", "G0 X0 Y0", "M30"},
+                     File.ReadAllLines(Path.Combine(strDone, "AB-12345-01.nc"), _Enc))
+    End Sub
+
+    <Fact>
+    Public Sub CheckFindsAMissingDrawingNumberAndAForeignProjectNumber()
+        Dim nc As New SolreTix.clsNc()
+        nc("Filename").NcValue = "AB-12345-01"
+        nc.GetValsFromTxtFile("(#00 99999)" & vbCrLf & "(#02 )")
+        Dim strErr As String = nc.Check()
+        Assert.Equal(2, strErr.Split({vbCrLf}, StringSplitOptions.None).Length)
+        Assert.Single(nc("#00").Err)
+        Assert.Single(nc("#02").Err)
+        nc("#00").Err.Clear() : nc("#02").Err.Clear()
+        nc.GetValsFromTxtFile("(#00 12345)" & vbCrLf & "(#02 D-1)")
+        Assert.Equal("", nc.Check())
+    End Sub
+
+End Class
