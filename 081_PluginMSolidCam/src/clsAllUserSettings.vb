@@ -6,6 +6,7 @@ Imports System.ComponentModel
 ''' Each property is the store's key of the same name.
 ''' </summary>
 Public Class clsAllUserSettings
+    Inherits GalbeVex.LocalizedObject
     Implements SettingsIface.ISettings
 
     Private ReadOnly _MelneNorSettings As MelneNorSettings.MelneNorSettings
