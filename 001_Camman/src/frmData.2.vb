@@ -56,7 +56,7 @@ Partial Public Class frmData
             clsGlobal.StU(Me.Name & "._PreFilterMode") = _PreFilterMode
             clsGlobal.StU(Me.Name & "._PreFilterXDaysAgo") = _PreFilterXDaysAgo
             clsGlobal.StU(Me.Name & "._PreFilterLastX") = _PreFilterLastX
-            clsGlobal.StU(Me.Name & "._PreFilterFirtsX ") = _PreFilterFirtsX
+            clsGlobal.StU(Me.Name & "._PreFilterFirtsX") = _PreFilterFirtsX
 
             'tab
             clsGlobal.StU(Me.Name & ".UltraDockManager1.Ribbon.SelectedTab") = MelneNor.UTbsMng.GetRibbonSelectedTab(UltraToolbarsManager1)

@@ -624,7 +624,7 @@ Partial Public Class frmData
 #End Region '#Region "Fast-Filter"
 
 
-    Private Sub _pluginCtlServices_OnFeedback(ByVal sender As Object, ByVal e As PluginIface.PluginCtlIface.IPluginEventArgs)
+    Private Sub _pluginCtlServices_OnFeedback(ByVal sender As Object, ByVal e As PluginIface.PluginCtlIface.IPluginEventArgs) Handles _pluginCtlServices.OnFeedback
         Try
             If e.Feedback = "WebFocus" Then
                 Me.Focus()
@@ -710,7 +710,7 @@ Partial Public Class frmData
     ''' <summary>
     ''' DLL plugin feedback is only ever shown as a message.
     ''' </summary>
-    Private Sub _pluginDllServices_OnFeedback(ByVal sender As Object, ByVal e As PluginIface.PluginDllIface.IPluginEventArgs)
+    Private Sub _pluginDllServices_OnFeedback(ByVal sender As Object, ByVal e As PluginIface.PluginDllIface.IPluginEventArgs) Handles _pluginDllServices.OnFeedback
         Try
             MsgBox(e.Feedback, MsgBoxStyle.Information, e.Plugin.Name)
         Catch ex As Exception

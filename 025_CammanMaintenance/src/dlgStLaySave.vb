@@ -196,7 +196,7 @@ Public Class dlgStLaySave
       Dim strProposeDestinationDir As String = ComDocsAppBackUp()
       ' C:\Data\Output.zip ==> C:\Data
       Dim strProposeFileName As String = CStr(StU("ZipFile", String.Empty))
-      If (strProposeFileName.Length > 0) Then strProposeDestinationDir = Path.GetDirectoryName(strProposeFileName)
+      If (strProposeFileName.Length > 0) Then strProposeDestinationDir = IO.Path.GetDirectoryName(strProposeFileName)
       Dim strComputerName As String = Environment.MachineName
       Dim strUser As String = EvteVik.EvteVik.Username
       Me.Text = Me.Text & String.Format(" ({0};{1})", strComputerName, strUser)
@@ -210,7 +210,7 @@ Public Class dlgStLaySave
         TextBox3.Text = String.Format("{0}_{1}", strComputerName, strUser)
       Else
         ' Reuses the last archive name without ".zip", which Label4 shows separately.
-        TextBox3.Text = Path.GetFileNameWithoutExtension(strProposeFileName)
+        TextBox3.Text = IO.Path.GetFileNameWithoutExtension(strProposeFileName)
       End If
       TextBox3.Focus()
     Catch ex As Exception

@@ -89,6 +89,14 @@ Public Class frmMain
       ' Form neu zeichnen
       Me.Refresh()
 
+      ' CAMMAN starts this program with "/cmd <action>" when it closes (frmMdi_Disposed).
+      Dim args() As String = Environment.GetCommandLineArgs()
+      Dim i As Integer = Array.IndexOf(args, "/cmd")
+      If i > 0 AndAlso i + 1 < args.Length AndAlso Me.ListView1.Items.ContainsKey(args(i + 1)) Then
+        Me.ListView1.Items(args(i + 1)).Selected = True
+        Me.Run()
+      End If
+
     Catch ex As Exception
       MsgBox(ex.ToString, MsgBoxStyle.Critical)
     Finally
@@ -188,14 +196,14 @@ Public Class frmMain
             isREady = clsGlobal.SaveSettingsAndLayout(item.Text, Me)
 
           Case "NgenInstall"
-            Me.NgenInstall()
+            vmresult = Me.NgenInstall()
 
           Case "NgenUninstall"
-            Me.NgenUninstall()
+            vmresult = Me.NgenUninstall()
 
         End Select
 
-        ' The ready message appears only when save or restore report success; the other actions
+        ' The ready message appears only when save, restore or ngen report success; the other actions
         ' always reach it.
         If isREady And vmresult Then
           MelneNor.MyMsgBox.Show(clsGlobal.Rm.GetString("Msg_Ready", "Fertig"),
@@ -291,9 +299,14 @@ Public Class frmMain
   ''' Precompiles the main executable, the snapshot tool, the plugin executables and the plugin DLLs
   ''' from the application directory only.
   ''' </summary>
-  Private Sub NgenInstall()
+  Private Function NgenInstall() As Boolean
     Dim netDir As String = GetV4NetDir()
     Dim ngenexe As String = EvteVik.EvteVik.PathCombine(netDir, "ngen.exe")
+    If Not IO.File.Exists(ngenexe) Then
+      MelneNor.MyMsgBox.Show(clsGlobal.Rm.GetString("Msg_NgenIsMissing", "Die Datei: '{0}' fehlt!", ngenexe),
+                             MsgBoxStyle.Information, clsGlobal.Rm.GetString("Msg_Info", "Info"))
+      Return False
+    End If
 
     Dim PluginList As New List(Of String)
     Dim files As List(Of String) = EvteVik.EvteVik.GetFileListSearchPatternLike(EvteVik.EvteVik.AppDir(),
@@ -341,7 +354,8 @@ Public Class frmMain
     Next
 
     Me.ProgressBar1.Value = 0
-  End Sub
+    Return True
+  End Function
 #End Region
 
 #Region "NgenUninstall"
@@ -349,9 +363,14 @@ Public Class frmMain
   ''' Removes native images for the same set of files as NgenInstall, but also leaves Visual Studio
   ''' hosting executables (*.vshost.exe) out of the plugin executables.
   ''' </summary>
-  Private Sub NgenUninstall()
+  Private Function NgenUninstall() As Boolean
     Dim netDir As String = GetV4NetDir()
     Dim ngenexe As String = EvteVik.EvteVik.PathCombine(netDir, "ngen.exe")
+    If Not IO.File.Exists(ngenexe) Then
+      MelneNor.MyMsgBox.Show(clsGlobal.Rm.GetString("Msg_NgenIsMissing", "Die Datei: '{0}' fehlt!", ngenexe),
+                             MsgBoxStyle.Information, clsGlobal.Rm.GetString("Msg_Info", "Info"))
+      Return False
+    End If
 
     Dim PluginList As New List(Of String)
     Dim files As List(Of String) = EvteVik.EvteVik.GetFileListSearchPatternLike(EvteVik.EvteVik.AppDir(),
@@ -397,7 +416,8 @@ Public Class frmMain
     Next
 
     Me.ProgressBar1.Value = 0
-  End Sub
+    Return True
+  End Function
 #End Region
 
 #Region "FormLocalize"

@@ -1015,7 +1015,7 @@ Imports SolmeFen.MyTask
             ' only as the select list. For example lstCol {Filename, Memo01} puts "Filename,
             ' Memo01" in its place.
             dbCmdDTpl.CommandText = dbCmdDTpl.CommandText.Replace("*", strCol)
-            _objTask = New SolmeFen.MyTask(_pluginParent, SolmeFen.MyTask.enumMyTask.DataLoad, clsGlobal.Rm.GetString("msg_DataLoad", "Daten laden"))
+            _objTask = New SolmeFen.MyTask(_pluginParent, SolmeFen.MyTask.enumMyTask.mtForm, clsGlobal.Rm.GetString("msg_DataLoad", "Daten laden"))
             Dim lstDs As New List(Of DataSet)
             For Each dbDc In lstDc
                 If _DataCnnKey1.Length > 0 Then
@@ -1092,7 +1092,7 @@ Imports SolmeFen.MyTask
     ''' </summary>
     Private Sub DataLoadFromDbAction(objMyTask As SolmeFen.MyTask, dbDc As BrariTro.BrariTroCls, dbCmdDTpl As System.Data.IDbCommand, objDs As DataSet)
         Dim taskId As Integer = Task.CurrentId.Value
-        Dim progressData As SolmeFen.GicProgressChangedEventArgs = Nothing
+        Dim progressData As SolmeFen.LorvotroProgressChangedEventArgs = Nothing
         If Not objMyTask Is Nothing Then
             progressData = objMyTask.Item(taskId)
             progressData.ProgressState = 17
@@ -1174,7 +1174,7 @@ Imports SolmeFen.MyTask
                 Dim strText = _Text
                 Dim objDs As clsDsNcDatas = _objDsUpdate.Copy
                 Using WaitCursor As MelneNor.WaitCursor = New MelneNor.WaitCursor()
-                    _objTask = New SolmeFen.MyTask(_pluginParent, SolmeFen.MyTask.enumMyTask.DataLoad, clsGlobal.RmI.GetString("msg_Update", "Datensätze aktualisieren"))
+                    _objTask = New SolmeFen.MyTask(_pluginParent, SolmeFen.MyTask.enumMyTask.mtForm, clsGlobal.RmI.GetString("msg_Update", "Datensätze aktualisieren"))
                     _objTask.TaskAdd(New Task(Sub() DataUpdateToDbAction(_objTask, _objDsUpdate, strText)))
                     _objTask.Run(Me, clsGlobal.TaskTimeoutDataLoad)
                     If _objTask.ErrMsg.Length > 0 Then
@@ -1196,7 +1196,7 @@ Imports SolmeFen.MyTask
     Private Function DataUpdateToDbAction(objMyTask As MyTask, ds As DataSet, strText As String) As Boolean
         Dim taskId As Integer = Task.CurrentId.Value
 
-        Dim progressData As SolmeFen.GicProgressChangedEventArgs = Nothing
+        Dim progressData As SolmeFen.LorvotroProgressChangedEventArgs = Nothing
         If Not objMyTask Is Nothing Then
             progressData = objMyTask.Item(taskId)
             progressData.ProgressState = 19 'Datensätze aktualisieren
@@ -1833,7 +1833,7 @@ Imports SolmeFen.MyTask
 
             dlg.Ds = _objDs.Copy
             Dim ret As System.Windows.Forms.DialogResult = dlg.ShowDialog(Me)
-            If ret Then
+            If ret = DialogResult.OK Then
                 _objDs.Clear()
                 _objDs.Merge(dlg.Ds)
                 NodeExpand()

@@ -882,7 +882,6 @@ Public Class QuadaVo
 
                         .SelStart = intStart
                         .SelLength = _strFind.Length
-                        IO.File.AppendAllText("/tmp/f8q_dbg.txt", $"DBG {GetKeyFromCell(Cell)} start={intStart} act={.IsActiveCell} ed={.IsInEditMode} sel={.SelStart}/{.SelLength} txt={.Text} ac={_UltraGrid.ActiveCell?.Row.Index},{_UltraGrid.ActiveCell?.Column.Index} same={ReferenceEquals(_UltraGrid.ActiveCell, Cell)} {DbgTb()}{vbLf}")
                     End If
                 Else
                     If Not .IsActiveCell Then .Activate()
@@ -893,13 +892,6 @@ Public Class QuadaVo
     End Function
 #End Region
 
-    Private Function DbgTb() As String
-        Dim dgv = CType(_UltraGrid.Controls(0), DataGridView)
-        Dim tb = TryCast(dgv.EditingControl, TextBox)
-        If tb Is Nothing Then Return "notb " & dgv.EditingControl?.GetType.Name
-        tb.SelectionStart = 1 : tb.SelectionLength = 2
-        Return $"tb h={tb.IsHandleCreated} v={tb.Visible} sz={tb.Size} {tb.SelectionStart}/{tb.SelectionLength} dgvsz={dgv.Size} ugsz={_UltraGrid.Size} par={tb.Parent?.GetType.Name}"
-    End Function
 #Region "ReplaceTextInCell"
     Private Sub ReplaceTextInCell(ByRef Cell As Infragistics.Win.UltraWinGrid.UltraGridCell)
         If Not Cell Is Nothing Then

@@ -264,6 +264,7 @@ namespace Infragistics.Win.UltraWinGrid
         public void ResetMaskDataMode() { MaskDataMode = Infragistics.Win.UltraWinMaskedEdit.MaskMode.Raw; }
         public void ResetMaskDisplayMode() { MaskDisplayMode = Infragistics.Win.UltraWinMaskedEdit.MaskMode.Raw; }
         public int MaxLength { get { return _maxLength; } set { _maxLength = value; Sync(); } }
+        public CharacterCasing CharacterCasing { get; set; }
         public FilterOperatorDropDownItems FilterOperatorDropDownItems { get; set; }
         public FilterOperandStyle FilterOperandStyle { get; set; }
         public FilterOperatorDefaultValue FilterOperatorDefaultValue { get; set; }

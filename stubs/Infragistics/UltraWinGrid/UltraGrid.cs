@@ -148,12 +148,35 @@ namespace Infragistics.Win.UltraWinGrid
         public void SuspendRowSynchronization() { }
         public void ResumeRowSynchronization() { }
 
-        /// <summary>Commits the cell being edited and the row's pending changes to the data source.</summary>
+        /// <summary>Commits the cell being edited and the row's pending changes to the data source;
+        /// a changed row raises BeforeRowUpdate and AfterRowUpdate.</summary>
         public void UpdateData()
         {
             if (Dgv.IsCurrentCellInEditMode) Dgv.EndEdit();
-            try { _cm?.EndCurrentEdit(); } catch (Exception ex) { RaiseDataError(ex, ActiveRow, ActiveCell); }
+            UltraGridRow row = _committing ? null : ActiveRow;
+            bool changed = row != null && IsRowDirty(row);
+            _committing = true;
+            try
+            {
+                if (changed)
+                {
+                    CancelableRowEventArgs be = new CancelableRowEventArgs(row);
+                    Raise(BeforeRowUpdate, be, null);
+                    if (be.Cancel) return;
+                }
+                _cm?.EndCurrentEdit();
+            }
+            catch (Exception ex) { RaiseDataError(ex, ActiveRow, ActiveCell); return; }
+            finally { _committing = false; }
+            if (!changed) return;
+            _dirtyRows.Remove(row);
+            RowCommitted(row);
+            Raise(AfterRowUpdate, new RowEventArgs(row), null);
         }
+        private bool _committing;
+
+        // the grid's own record of rows changed through the DataGridView
+        internal virtual void RowCommitted(UltraGridRow row) { }
 
         public void Refresh(RefreshRow action) { RefreshRows(action); }
         public override void Refresh() { base.Refresh(); Dgv.Refresh(); }
@@ -403,11 +426,25 @@ namespace Infragistics.Win.UltraWinGrid
             try { _cm = (Dgv.BindingContext ?? BindingContext)?[_dataSource, _dataMember] as CurrencyManager; } catch (Exception) { _cm = null; }
             _boundList = _cm?.List as IBindingList;
             if (_boundList != null) _boundList.ListChanged += OnListChanged;
+            _boundTable = TableOf(_boundList, new PropertyDescriptor[0]);
+            if (_boundTable != null) _boundTable.TableClearing += OnTableClearing;
         }
         private void UnhookList()
         {
             if (_boundList != null) _boundList.ListChanged -= OnListChanged;
-            _boundList = null; _cm = null;
+            if (_boundTable != null) _boundTable.TableClearing -= OnTableClearing;
+            _boundList = null; _boundTable = null; _cm = null;
+        }
+        private DataTable _boundTable;
+
+        // the rows go away: the cell being edited leaves edit mode without writing into them, and the
+        // DataGridView's add row stays off until the list has its rows again (Mono's grid adds no bound
+        // row while only its add row is left)
+        private void OnTableClearing(object sender, DataTableClearEventArgs e)
+        {
+            if (Dgv.IsCurrentCellInEditMode) { Dgv.CancelEdit(); Dgv.EndEdit(); }
+            Dgv.CurrentCell = null;
+            Dgv.AllowUserToAddRows = false;
         }
 
         private void OnListChanged(object sender, ListChangedEventArgs e)
@@ -430,6 +467,7 @@ namespace Infragistics.Win.UltraWinGrid
         {
             if (IsDisposed) return;
             foreach (UltraGridRow r in TopRows()) if (!_initialized.Contains(r)) FireInitializeRow(r, false);
+            ApplyLayout();
             ApplyFilters();
         }
 
@@ -1248,6 +1286,7 @@ namespace Infragistics.Win.UltraWinGrid
 
         private readonly HashSet<UltraGridRow> _dirty = new HashSet<UltraGridRow>();
         private void MarkDirty(UltraGridRow row) { _dirty.Add(row); }
+        internal override void RowCommitted(UltraGridRow row) { _dirty.Remove(row); }
 
         private void Dgv_CurrentCellDirtyStateChanged(object sender, EventArgs e)
         {
@@ -1275,7 +1314,7 @@ namespace Infragistics.Win.UltraWinGrid
                 tb.TextChanged -= EditingText_Changed;
                 tb.TextChanged += EditingText_Changed;
                 UltraGridCell cell = ActiveCell;
-                if (cell != null) tb.Multiline = cell.Column.CellMultiLine == DefaultableBoolean.True;
+                if (cell != null) { tb.Multiline = cell.Column.CellMultiLine == DefaultableBoolean.True; tb.CharacterCasing = cell.Column.CharacterCasing; }
             }
             RaiseEvent(nameof(AfterEnterEditMode), EventArgs.Empty);
         }
