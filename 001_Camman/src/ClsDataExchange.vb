@@ -579,7 +579,7 @@ Public Class ClsDataExchange
         ' the same pair are ignored.
         _strUserId = EvteVik.EvteVik.Username
         _strWsId = Environment.MachineName
-        _intDirDepth = CInt(clsGlobal.StA("DirDepth", -1))
+        _intDirDepth = CInt(clsGlobal.StA("FileSearchDepth", -1))
         _intPrimaryKeyCharacterCasing = CType(clsGlobal.StA("PrimaryKeyCharacterCasing", CharacterCasing.Normal), CharacterCasing)
         _bolDataReleased = CBool(clsGlobal.StA("DataReleased", False))
         _bolDataArchive = CBool(clsGlobal.StA("DataArchive", False))

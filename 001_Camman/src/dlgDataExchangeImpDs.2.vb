@@ -386,10 +386,11 @@ Partial Public Class dlgDataExchangeImpDs
   Private Sub DataLoadDs(Optional ByVal impTable As enumTable = enumTable.NcData)
     Using objWait As MelneNor.WaitCursor = New MelneNor.WaitCursor
       _objTask = New SolmeFen.MyTask(Me, SolmeFen.MyTask.enumMyTask.mtForm, Text)
-      _objTask.TaskAdd(New Task(Sub() DataLoadDsDst(_objTask)))
+      _objTask.TaskAdd(New Task(Sub() If DataLoadDsDst(_objTask) Then DataLoadDsSrc(_objTask)))
       _objTask.Run(Me, TaskTimeoutTask)
       _objTask = Nothing
     End Using
+    DataCount()
     DataLoad(_objImpDs.ImpTable.ToString)
   End Sub
 
@@ -397,7 +398,10 @@ Partial Public Class dlgDataExchangeImpDs
   ''' Shows one table of _objDsDst in the grid.
   ''' </summary>
   Private Sub DataLoad(ByVal strTable As String)
-    UltraGrid1.DataSource = _objDsDst.Tables(strTable)
+    ' ImpDbRowStatus values are DataViewRowState flags (Added 4, Modified 16); All shows every row.
+    Dim dv As DataView = _objDsDst.Tables(strTable).DefaultView
+    dv.RowStateFilter = If(_objImpDs.ImpDbRowStatus = enumImpDsRowState.All, DataViewRowState.CurrentRows, CType(_objImpDs.ImpDbRowStatus, DataViewRowState))
+    UltraGrid1.DataSource = dv
     StatusStripText()
   End Sub
 
@@ -405,6 +409,12 @@ Partial Public Class dlgDataExchangeImpDs
   ''' Writes the added and changed rows of one table of _objDsDst inside the transaction tr.
   ''' </summary>
   Private Sub ImportFromDsDoIt(ByVal tr As DbTransaction, ByVal strTab As String, ByVal lngAdded As Long, ByVal lngModified As Long)
+    If _objImpDs.ImpDbClear Then
+      Dim cmd As DbCommand = tr.Connection.CreateCommand
+      cmd.Transaction = tr
+      cmd.CommandText = "DELETE FROM " & strTab
+      cmd.ExecuteNonQuery()
+    End If
     If lngAdded + lngModified = 0 Then Exit Sub
     Dim da As DbDataAdapter = _dbDc.Pf.CreateDataAdapter
     Dim cb As DbCommandBuilder = _dbDc.Pf.CreateCommandBuilder
@@ -414,6 +424,20 @@ Partial Public Class dlgDataExchangeImpDs
     cb.DataAdapter = da
     cb.ConflictOption = clsGlobal.CbConflictOption
     da.Update(_objDsDst.Tables(strTab))
+  End Sub
+
+  ''' <summary>
+  ''' Reads the tables of the current database into _objDsSrc (backup and comparison).
+  ''' </summary>
+  Private Sub DataLoadDsSrc(ByVal objMyTask As SolmeFen.MyTask)
+    Dim cnn As DbConnection = _dbDc.Pf.CreateConnection
+    cnn.ConnectionString = _dbDc.CnnStr
+    cnn.Open()
+    _objDsSrc = New DsNcData With {.EnforceConstraints = False}
+    For Each strTab As String In [Enum].GetNames(GetType(enumTable))
+      DataLoadDsDstDt(objMyTask, _dbDc.Pf, cnn, _objDsSrc.Tables(strTab), "SELECT COUNT(*) FROM " & strTab, "SELECT " & _objDsSrc.GetStrDataColumns(strTab, "") & " FROM " & strTab)
+    Next
+    cnn.Close()
   End Sub
 
   ''' <summary>

@@ -325,7 +325,7 @@ Partial Public Class frmMdi
           UltraTbsMngToolsVisible()
         End If
       ElseIf e.Tool.Key = "ToolPlugins" Then
-        PluginsShow()
+        MdiChildShow("frmPlugins")
       ElseIf e.Tool.Key = "ToolAddins" Then
         MdiChildShow("frmAddins")
       ElseIf e.Tool.Key = "ToolMachine" Then
@@ -406,6 +406,8 @@ Partial Public Class frmMdi
       frm = New frmLayCols
     ElseIf strKeyfrm = "frmCtlFileDirSettings" Then
       frm = New frmCtlFileDirSettings
+    ElseIf strKeyfrm = "frmPlugins" Then
+      frm = New frmPlugins
     Else
       frm = New frmCtlFilesLayout
     End If
@@ -525,34 +527,6 @@ Partial Public Class frmMdi
         GetDbDc()
         ToolDbDataLoad()
       End If
-    Catch ex As Exception
-      MsgBox(ex.ToString, MsgBoxStyle.Critical)
-    End Try
-  End Sub
-
-  ''' <summary>
-  ''' Plugins.xml in a grid: Show (1 data windows, 2 preview, 4 nesting) and Caption are saved on OK.
-  ''' </summary>
-  Private Sub PluginsShow()
-    Try
-      Dim ds As New clsDsPlugins
-      ds.DataLoad()
-      ds.Localize()
-      Dim dlg As New dlgInfo
-      dlg.Name = "dlgPlugins"
-      dlg.Text = clsGlobal.Rm.GetString("ToolPlugins", "Plugins")
-      dlg.Icon = clsGlobal.Rm.GetIcon("ToolPlugins")
-      Dim ug As New Infragistics.Win.UltraWinGrid.UltraGrid
-      dlg.Panel1.Controls.Add(ug)
-      ug.Dock = DockStyle.Fill
-      ug.DataSource = ds.Tables("Plugin").DefaultView
-      ug.DisplayLayout.Override.AllowAddNew = Infragistics.Win.UltraWinGrid.AllowAddNew.No
-      ug.DisplayLayout.Override.AllowDelete = DefaultableBoolean.False
-      If dlg.ShowDialog(Me) = DialogResult.OK Then
-        ug.UpdateData()
-        ds.WriteXml(clsGlobal.GetFilePlugins)
-      End If
-      dlg.Dispose()
     Catch ex As Exception
       MsgBox(ex.ToString, MsgBoxStyle.Critical)
     End Try

@@ -308,7 +308,8 @@ Public Module EvteVik
         Next
         strPath = MelneNorPeps.PathReplacePlaceholder(strPath)
         If strPath.IndexOf("%") > -1 Then strPath = Environment.ExpandEnvironmentVariables(strPath)
-        Return strPath
+        ' Folders written as "$(Filename)\Job" take this system's separator, as zip entries and files do.
+        Return strPath.Replace("\"c, Path.DirectorySeparatorChar)
     End Function
 
     ''' <summary>

@@ -92,7 +92,9 @@ Namespace Excel
       Return wb
     End Function
 
-    Public Function Open(Filename As String, Optional UpdateLinks As Object = Nothing, Optional [ReadOnly] As Object = Nothing) As Workbook
+    Public Function Open(Filename As String, Optional UpdateLinks As Object = Nothing, Optional [ReadOnly] As Object = Nothing, Optional Format As Object = Nothing,
+                         Optional Password As Object = Nothing, Optional WriteResPassword As Object = Nothing, Optional IgnoreReadOnlyRecommended As Object = Nothing,
+                         Optional Origin As Object = Nothing, Optional Delimiter As Object = Nothing, Optional Editable As Object = Nothing) As Workbook
       Dim wb As New Workbook(_App, New XLWorkbook(Filename), Filename, Path.GetFileName(Filename), If(Filename.EndsWith("m", StringComparison.OrdinalIgnoreCase), 52, 51))
       List.Add(wb)
       _App.Refresh()

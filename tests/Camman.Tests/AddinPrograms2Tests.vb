@@ -157,17 +157,17 @@ Public Class AddinPrograms2Tests
 
     ''' <summary>Answers Mono's open-file dialog with strFile: its file name box, then its Open button.</summary>
     Private Shared Sub ChooseFile(ByVal strFile As String)
-        For Each frm As Form In Application.OpenForms.OfType(Of Form).Where(Function(f) TypeOf f.AcceptButton Is Button).ToList
-            Dim All As Func(Of Control, IEnumerable(Of Control)) = Function(c) c.Controls.Cast(Of Control).SelectMany(Function(x) {x}.Concat(All(x)))
-            Dim cbo As ComboBox = All(frm).OfType(Of ComboBox).LastOrDefault
-            If cbo Is Nothing Then Continue For
-            cbo.Text = strFile
-            CType(frm.AcceptButton, Button).PerformClick()
+        Dim All As Func(Of Control, IEnumerable(Of Control)) = Function(c) c.Controls.Cast(Of Control).SelectMany(Function(x) {x}.Concat(All(x)))
+        For Each frm As Form In Application.OpenForms.OfType(Of Form).ToList
+            Dim btn As Button = All(frm).OfType(Of Button).FirstOrDefault(Function(b) b.Text = "Open")
+            If btn Is Nothing Then Continue For
+            All(frm).OfType(Of ComboBox).First(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown).Text = strFile
+            btn.PerformClick()
         Next
     End Sub
 
     <Fact>
-    Public Sub PriteRenDataPilotFillsTheNcTemplateAndStartsDataPilot()
+    Public Sub PriteRenDataPilotFillsTheNcTemplateIntoTheMachinesDxfFolder()
         Dim strTpl As String = Path.Combine(_Home, "TEMPLATE.NC"), strDxf As String = Path.Combine(_Home, "cad", "P1.dxf")
         File.WriteAllLines(strTpl, {"O$(ProgramNumber) ($(Filename))", "(MACHINE $(Machine) $(NcDirectory))", "M30"})
         Directory.CreateDirectory(Path.GetDirectoryName(strDxf))

@@ -5,6 +5,8 @@ Imports Azure.Storage
 Imports Azure.Storage.Blobs
 Imports Azure.Storage.Sas
 Imports ClosedXML.Excel
+Imports DocumentFormat.OpenXml.Packaging
+Imports W = DocumentFormat.OpenXml.Wordprocessing
 Imports Infragistics.Win.UltraWinTree
 Imports PluginExePriteRenExcel
 
@@ -22,6 +24,7 @@ Public Class PriteRenExcelTests
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
+        Environment.SetEnvironmentVariable("MAPI_STORE", Nothing)
         Directory.Delete(_Dir, True)
     End Sub
 
@@ -54,12 +57,40 @@ Public Class PriteRenExcelTests
             wb.DefinedNames.Add("ncdata_2_Filename", ws.Range("B3"))
             wb.SaveAs(Path.Combine(tpl, "Delivery.xlsx"))
         End Using
+        FillTemplate("Delivery.xlsx", outFile)
+
+        Using wb As New XLWorkbook(outFile)
+            Assert.Equal("P-100", wb.Worksheet(1).Cell("B2").GetString())
+            Assert.Equal("P-200", wb.Worksheet(1).Cell("B3").GetString())
+        End Using
+    End Sub
+
+    ''' <summary>A Word template: bookmarks of both records and a REF field that shows a bookmark again.</summary>
+    <Fact>
+    Public Sub WordTemplateFillsBookmarksOfBothRecords()
+        Dim tpl = Path.Combine(_Dir, "Tpl"), outFile = Path.Combine(_Dir, "Filled.docx")
+        Directory.CreateDirectory(tpl)
+        Using doc = WordprocessingDocument.Create(Path.Combine(tpl, "Delivery.docx"), DocumentFormat.OpenXml.WordprocessingDocumentType.Document)
+            doc.AddMainDocumentPart().Document = New W.Document(New W.Body(
+                New W.Paragraph(New W.BookmarkStart With {.Id = "1", .Name = "ncdata_1_Filename"}, New W.Run(New W.Text("x")), New W.BookmarkEnd With {.Id = "1"}),
+                New W.Paragraph(New W.BookmarkStart With {.Id = "2", .Name = "ncdata_2_Filename"}, New W.BookmarkEnd With {.Id = "2"}),
+                New W.Paragraph(New W.SimpleField(New W.Run(New W.Text("x"))) With {.Instruction = " REF ncdata_2_Filename "})))
+        End Using
+        FillTemplate("Delivery.docx", outFile)
+
+        Using doc = WordprocessingDocument.Open(outFile, False)
+            Assert.Equal({"P-100", "P-200", "P-200"}, doc.MainDocumentPart.Document.Body.Elements(Of W.Paragraph).Select(Function(p) p.InnerText))
+        End Using
+    End Sub
+
+    ''' <summary>dlgXls fills the template of the template folder and saves it as outFile (ExcelMode Save).</summary>
+    Private Sub FillTemplate(name As String, outFile As String)
         clsGlobal.StA = New MelneNorSettings.MelneNorSettings(Path.Combine(_Dir, "StA.xml"))
         clsGlobal.StU = New MelneNorSettings.MelneNorSettings(Path.Combine(_Dir, "StU.xml"))
         clsGlobal.Rm = New MelneNorResources.MelneNorResourceManager("PluginExePriteRenExcel.Resources", _Dir, False)
-        clsGlobal.Settings = New clsAllUserSettings(clsGlobal.StA) With {.DirTpl = tpl, .FileTpl = Path.Combine(_Dir, "CamExcelTpl.xml"), .FileUid = Path.Combine(_Dir, "Uid.xml")}
+        clsGlobal.Settings = New clsAllUserSettings(clsGlobal.StA) With {.DirTpl = Path.Combine(_Dir, "Tpl"), .FileTpl = Path.Combine(_Dir, "CamExcelTpl.xml"), .FileUid = Path.Combine(_Dir, "Uid.xml")}
         Dim dtTpl = clsGlobal.GetDataTableSchemaTpl()
-        dtTpl.Rows.Add("Delivery.xlsx", 0, DBNull.Value, clsAllUserSettings.enumExcelMode.Save, False, outFile, False)
+        dtTpl.Rows.Add(name, 0, DBNull.Value, clsAllUserSettings.enumExcelMode.Save, False, outFile, False)
         dtTpl.WriteXml(clsGlobal.Settings.FileTpl)
 
         Using dlg As New dlgXls(CamInfo())
@@ -67,11 +98,35 @@ Public Class PriteRenExcelTests
             Application.DoEvents()
             CType(dlg.GetType.GetProperty("OK_Button", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(dlg), Button).PerformClick()
         End Using
+    End Sub
 
-        Using wb As New XLWorkbook(outFile)
-            Assert.Equal("P-100", wb.Worksheet(1).Cell("B2").GetString())
-            Assert.Equal("P-200", wb.Worksheet(1).Cell("B3").GetString())
+    ''' <summary>The SAP call (/t): dlgSmtp mails the first record through the HTML template to the address of its CAM field.</summary>
+    <Fact>
+    Public Sub SmtpMailsFirstRecordIntoOutbox()
+        File.WriteAllText(Path.Combine(_Dir, "Order.htm"), "<html>$(ncdata_Filename) $(dialog_Guid)</html>")
+        clsGlobal.StA = New MelneNorSettings.MelneNorSettings(Path.Combine(_Dir, "StA.xml"))
+        clsGlobal.StU = New MelneNorSettings.MelneNorSettings(Path.Combine(_Dir, "StU.xml"))
+        clsGlobal.Rm = New MelneNorResources.MelneNorResourceManager("PluginExePriteRenExcel.Resources", _Dir, False)
+        clsGlobal.Settings = New clsAllUserSettings(clsGlobal.StA) With {.SmtpDirTpl = _Dir, .SmtpEmailFrom = "cam@example.org", .SmtpEmailToCamFld = "Machine",
+            .SmtpOrderFromCamFld = "Filename", .SmtpOrdernumberFromCamFld = "Ordernumber", .SmtpSendMode = clsSmtp.clsOutlookEmail.enumSendMode.smEmailAddress}
+        clsGlobal.IsOutlookX64 = Environment.Is64BitProcess
+        Environment.SetEnvironmentVariable("MAPI_STORE", Path.Combine(_Dir, "MAPI"))
+        Dim info = CamInfo()
+        Dim ds As New DataSet
+        ds.ReadXml(info)
+        ds.Tables("NcData").Rows(0)("Machine") = "shop@example.org"
+        ds.WriteXml(info)
+
+        Using dlg As New dlgSmtp(info, "Order.htm", "G-1")
+            dlg.Show()
+            Application.DoEvents()
+            CType(dlg.GetType.GetProperty("OK_Button", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(dlg), Button).PerformClick()
         End Using
+
+        Dim eml = File.ReadAllText(Directory.GetFiles(Path.Combine(_Dir, "MAPI", "Outbox"), "*.eml").Single)
+        Assert.Contains("To: shop@example.org", eml)
+        Assert.Contains("Subject: P-100 4711", eml)
+        Assert.Contains("<html>P-100 G-1</html>", eml)
     End Sub
 
     ''' <summary>
@@ -89,6 +144,8 @@ Public Class PriteRenExcelTests
         File.WriteAllText(report, "measured 1.234")
         Directory.CreateDirectory(Path.Combine(_Dir, "Datalake"))
         File.WriteAllText(Path.Combine(_Dir, "Datalake", "Datalake01.html"), "<html>$(ncdata_Filename)</html>")
+        ' The info file keeps the record's Filename as Part.
+        File.WriteAllText(Path.Combine(_Dir, "ColChooser.xml"), "<DataLakeCols><DataLakeCol Key=""Filename"" DataLakeName=""Part""/></DataLakeCols>")
         Dim db = Path.Combine(_Dir, "Camman.accdb")
         File.WriteAllBytes(db, {})
         System.Data.OleDb.Sqlite.AccessFactory.Register()
@@ -110,23 +167,26 @@ Public Class PriteRenExcelTests
             clsGlobal.StA("DataLakeInfoFileFormat") = 1
             clsGlobal.StU = New MelneNorSettings.MelneNorSettings(Path.Combine(_Dir, "StU.xml"))
             clsGlobal.Rm = New MelneNorResources.MelneNorResourceManager("PluginExePriteRenExcel.Resources", _Dir, False)
-            clsGlobal.Settings = New clsAllUserSettings(clsGlobal.StA) With {.DirTpl = _Dir}
+            clsGlobal.Settings = New clsAllUserSettings(clsGlobal.StA) With {.DirTpl = _Dir, .SmtpEmailToCamFld = "ElecProgram"}
+
+            ' Redemption in this process, no bridge program.
+            clsGlobal.IsOutlookX64 = Environment.Is64BitProcess
 
             Using dlg As New dlgDataLake("P-100"), confirm As New Timer With {.Interval = 200}
-                dlg.Show()
-                Application.DoEvents()
-                CType(dlg.GetType.GetProperty("UltraTree1", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(dlg), UltraTree).GetNodeByKey(report).CheckedState = CheckState.Checked
                 ' The run asks for confirmation in a modal box: the timer answers OK.
                 AddHandler confirm.Tick, Sub() Application.OpenForms.Cast(Of Form).Where(Function(f) f.Modal).ToList.ForEach(Sub(f) f.DialogResult = DialogResult.OK)
                 confirm.Start()
+                dlg.Show()
+                Application.DoEvents()
+                CType(dlg.GetType.GetProperty("UltraTree1", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(dlg), UltraTree).GetNodeByKey(report).CheckedState = CheckState.Checked
                 CType(dlg.GetType.GetProperty("OK_Button", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(dlg), Button).PerformClick()
             End Using
 
             Dim blobs = container.GetBlobs().Select(Function(b) b.Name).ToList
             Assert.Equal("measured 1.234", container.GetBlobClient(blobs.Single(Function(n) n.EndsWith(".pdf"))).DownloadContent().Value.Content.ToString())
-            Assert.Single(blobs, Function(n) n.EndsWith(".json"))
+            Assert.Contains("""Part"":""P-100""", container.GetBlobClient(blobs.Single(Function(n) n.EndsWith(".json"))).DownloadContent().Value.Content.ToString())
             cmd.CommandText = "SELECT Memo05 FROM NCDATA"
-            Assert.Contains(report, CStr(cmd.ExecuteScalar()))
+            Assert.Contains("FullFile=""$(DirJob)/07_Messprotokolle/P-100_report.pdf""", CStr(cmd.ExecuteScalar()))
         End Using
     End Sub
 

@@ -292,7 +292,8 @@ namespace Infragistics.Win.UltraWinGrid
         private XDocument ToXml()
         {
             XElement root = new XElement(RootName,
-                new XAttribute("ViewStyle", ViewStyle), new XAttribute("ViewStyleBand", ViewStyleBand), new XAttribute("AutoFitStyle", AutoFitStyle));
+                new XAttribute("ViewStyle", ViewStyle), new XAttribute("ViewStyleBand", ViewStyleBand), new XAttribute("AutoFitStyle", AutoFitStyle),
+                new XAttribute("AllowAddNew", Override.AllowAddNew), new XAttribute("AllowUpdate", Override.AllowUpdate), new XAttribute("AllowDelete", Override.AllowDelete));
             foreach (UltraGridBand band in Bands)
             {
                 XElement b = new XElement("Band", new XAttribute("Key", band.Key ?? ""), new XAttribute("Hidden", band.Hidden));
@@ -327,6 +328,10 @@ namespace Infragistics.Win.UltraWinGrid
                 if (Enum.TryParse((string)root.Attribute("ViewStyle"), out vs)) ViewStyle = vs;
                 if (Enum.TryParse((string)root.Attribute("ViewStyleBand"), out vsb)) ViewStyleBand = vsb;
                 if (Enum.TryParse((string)root.Attribute("AutoFitStyle"), out afs)) _autoFitStyle = afs;
+                AllowAddNew aan; DefaultableBoolean au, ad;
+                if (Enum.TryParse((string)root.Attribute("AllowAddNew"), out aan)) Override.AllowAddNew = aan;
+                if (Enum.TryParse((string)root.Attribute("AllowUpdate"), out au)) Override.AllowUpdate = au;
+                if (Enum.TryParse((string)root.Attribute("AllowDelete"), out ad)) Override.AllowDelete = ad;
                 foreach (XElement b in root.Elements("Band"))
                 {
                     UltraGridBand band = Bands.GetOrAddPending((string)b.Attribute("Key"));

@@ -33,7 +33,7 @@ namespace Infragistics.Win.UltraWinGrid
 
         protected UltraGridBase()
         {
-            Dgv = new DataGridView
+            Dgv = new AddRowDataGridView
             {
                 Dock = DockStyle.Fill,
                 AutoGenerateColumns = false,
@@ -54,6 +54,31 @@ namespace Infragistics.Win.UltraWinGrid
             Dgv.RowsRemoved += (s, e) => InvalidateRows();
             Dgv.Sorted += (s, e) => InvalidateRows();
             Dgv.DataBindingComplete += (s, e) => InvalidateRows();
+        }
+
+        /// <summary>Mono's DataGridView calls AddNew a second time while it adds a bound row from its
+        /// new-row line (that second AddNew ends the first row with its key still empty): the row is
+        /// added once here, and RowAdded stands for UserAddedRow.</summary>
+        internal sealed class AddRowDataGridView : DataGridView
+        {
+            private bool _adding, _byUser;
+            internal event DataGridViewRowEventHandler RowAdded;
+
+            protected override void OnUserAddedRow(DataGridViewRowEventArgs e)
+            {
+                CurrencyManager cm = DataSource == null ? null : BindingContext[DataSource, DataMember] as CurrencyManager;
+                if (cm == null) { base.OnUserAddedRow(e); return; }
+                if (_adding || !_byUser) return;
+                _adding = true;
+                try { AllowUserToAddRows = false; cm.AddNew(); AllowUserToAddRows = true; }
+                finally { _adding = false; }
+                RowAdded?.Invoke(this, e);
+            }
+
+            // Only a click or a key of the user adds a row; the list's own changes (rows read in) move
+            // the current cell too.
+            protected override void OnMouseDown(MouseEventArgs e) { _byUser = true; try { base.OnMouseDown(e); } finally { _byUser = false; } }
+            protected override bool ProcessDataGridViewKey(KeyEventArgs e) { _byUser = true; try { return base.ProcessDataGridViewKey(e); } finally { _byUser = false; } }
         }
 
         /// <summary>UltraGrid shows its rows; a drop-down only lends its list to cells.</summary>
@@ -443,9 +468,10 @@ namespace Infragistics.Win.UltraWinGrid
         private void OnTableClearing(object sender, DataTableClearEventArgs e)
         {
             if (Dgv.IsCurrentCellInEditMode) { Dgv.CancelEdit(); Dgv.EndEdit(); }
-            Dgv.CurrentCell = null;
+            _addRowOff = Dgv.AllowUserToAddRows;
             Dgv.AllowUserToAddRows = false;
         }
+        private bool _addRowOff;
 
         private void OnListChanged(object sender, ListChangedEventArgs e)
         {
@@ -467,7 +493,7 @@ namespace Infragistics.Win.UltraWinGrid
         {
             if (IsDisposed) return;
             foreach (UltraGridRow r in TopRows()) if (!_initialized.Contains(r)) FireInitializeRow(r, false);
-            ApplyLayout();
+            if (_addRowOff && _cm != null && _cm.Count > 0) { _addRowOff = false; ApplyLayout(); }
             ApplyFilters();
         }
 
@@ -1202,7 +1228,7 @@ namespace Infragistics.Win.UltraWinGrid
             Dgv.CellClick += Dgv_CellClick;
             Dgv.CellContentClick += Dgv_CellContentClick;
             Dgv.DataError += Dgv_DataError;
-            Dgv.UserAddedRow += (s, e) => { UltraGridRow r = ActiveRow; if (r != null) RaiseEvent(nameof(AfterRowInsert), new RowEventArgs(r)); };
+            ((AddRowDataGridView)Dgv).RowAdded += (s, e) => { UltraGridRow r = ActiveRow; if (r != null) RaiseEvent(nameof(AfterRowInsert), new RowEventArgs(r)); };
             Dgv.ColumnDisplayIndexChanged += Dgv_ColumnDisplayIndexChanged;
             Dgv.ColumnWidthChanged += Dgv_ColumnWidthChanged;
             Dgv.RowHeightChanged += (s, e) => { UltraGridRow r = RowOfDgvIndex(e.Row.Index); if (r != null) RaiseEvent(nameof(AfterRowResize), new RowEventArgs(r)); };

@@ -1,0 +1,71 @@
+Imports System.IO
+Imports Infragistics.Win.UltraWinGrid
+
+Public Class QuadaVoTests
+    <Fact>
+    Public Sub ReplaceAllReplacesTheTextInTheMatchingCellsOnly()
+        Dim dir As String = Path.Combine(Path.GetTempPath(), "QuadaVoTests_" & Guid.NewGuid.ToString("N"))
+        Directory.CreateDirectory(dir)
+        Try
+            ' big enough that the host grid shows its rows (Mono's DataGridView cannot scroll one that shows none)
+            Using owner As New Form With {.Size = New Size(800, 600)}
+                Dim dt As New DataTable("NCDATA")
+                dt.Columns.Add("FILENAME", GetType(String))
+                dt.Columns.Add("MATERIAL", GetType(String))
+                dt.Rows.Add("Blech 1", "Stahl")
+                dt.Rows.Add("Rohr", "blech")
+                dt.Rows.Add("Welle", "Guss")
+                Dim ug As New UltraGrid With {.Dock = DockStyle.Fill, .DataSource = dt}
+                ug.DisplayLayout.Override.AllowUpdate = Infragistics.Win.DefaultableBoolean.True
+                Dim ctl As New QuadaVo.QuadaVo With {.Name = "QuadaVo1", .Dock = DockStyle.Top}
+                owner.Controls.AddRange({ug, ctl})
+                owner.Show()
+                ctl.Init("frmData", dir, dir, ug, False)
+                ctl.LoadLayout()
+                ' the user's condition: replace "Blech" by "Alu" in the whole table, in any part of a cell
+                Dim condition As UltraGridRow = ctl.Controls.OfType(Of UltraGrid).Single.Rows(0)
+                condition.Cells("Find").Value = "Blech"
+                condition.Cells("Replace").Value = "Alu"
+                condition.Cells("FindIn").Value = "Table"
+                condition.Update()
+
+                PrilaTixTests.ClickTool(ctl, "ToolFindOn")
+                PrilaTixTests.ClickTool(ctl, "ToolReplaceAll")
+
+                Assert.Equal({"Alu 1", "Stahl", "Rohr", "Alu", "Welle", "Guss"},
+                             dt.Rows.Cast(Of DataRow).SelectMany(Function(r) r.ItemArray.Cast(Of String)))
+            End Using
+        Finally
+            Directory.Delete(dir, True)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub TheConditionSavedAtTheEndIsLoadedAtTheNextStart()
+        Dim dir As String = Path.Combine(Path.GetTempPath(), "QuadaVoTests_" & Guid.NewGuid.ToString("N"))
+        Directory.CreateDirectory(dir)
+        Try
+            For session As Integer = 1 To 2
+                Using owner As New Form
+                    Dim ug As New UltraGrid With {.Dock = DockStyle.Fill, .DataSource = New DataTable("NCDATA")}
+                    Dim ctl As New QuadaVo.QuadaVo With {.Name = "QuadaVo1", .Dock = DockStyle.Top}
+                    owner.Controls.AddRange({ug, ctl})
+                    owner.Show()
+                    ctl.Init("frmData", dir, dir, ug, False)
+                    ctl.LoadLayout()
+                    Dim condition As UltraGridRow = ctl.Controls.OfType(Of UltraGrid).Single.Rows(0)
+                    If session = 1 Then
+                        condition.Cells("Find").Value = "Blech"
+                        condition.Cells("Replace").Value = "Alu"
+                        condition.Update()
+                        ctl.SaveLayout()
+                    Else
+                        Assert.Equal({"Blech", "Alu"}, {condition.Cells("Find").Value, condition.Cells("Replace").Value})
+                    End If
+                End Using
+            Next
+        Finally
+            Directory.Delete(dir, True)
+        End Try
+    End Sub
+End Class
