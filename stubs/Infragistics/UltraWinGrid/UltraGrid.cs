@@ -33,7 +33,7 @@ namespace Infragistics.Win.UltraWinGrid
 
         protected UltraGridBase()
         {
-            Dgv = new AddRowDataGridView
+            Dgv = new MonoDataGridView
             {
                 Dock = DockStyle.Fill,
                 AutoGenerateColumns = false,
@@ -56,10 +56,11 @@ namespace Infragistics.Win.UltraWinGrid
             Dgv.DataBindingComplete += (s, e) => InvalidateRows();
         }
 
-        /// <summary>Mono's DataGridView calls AddNew a second time while it adds a bound row from its
-        /// new-row line (that second AddNew ends the first row with its key still empty): the row is
-        /// added once here, and RowAdded stands for UserAddedRow.</summary>
-        internal sealed class AddRowDataGridView : DataGridView
+        /// <summary>What Mono's DataGridView lacks: it calls AddNew a second time while it adds a bound
+        /// row from its new-row line (that second AddNew ends the first row with its key still empty),
+        /// so the row is added once here and RowAdded stands for UserAddedRow; and its image cells
+        /// convert DBNull instead of showing no image.</summary>
+        internal sealed class MonoDataGridView : DataGridView
         {
             private bool _adding, _byUser;
             internal event DataGridViewRowEventHandler RowAdded;
@@ -73,6 +74,12 @@ namespace Infragistics.Win.UltraWinGrid
                 try { AllowUserToAddRows = false; cm.AddNew(); AllowUserToAddRows = true; }
                 finally { _adding = false; }
                 RowAdded?.Invoke(this, e);
+            }
+
+            protected override void OnCellFormatting(DataGridViewCellFormattingEventArgs e)
+            {
+                if (e.Value is DBNull && Columns[e.ColumnIndex] is DataGridViewImageColumn) { e.Value = null; e.FormattingApplied = true; }
+                base.OnCellFormatting(e);
             }
 
             // Only a click or a key of the user adds a row; the list's own changes (rows read in) move
@@ -1228,7 +1235,7 @@ namespace Infragistics.Win.UltraWinGrid
             Dgv.CellClick += Dgv_CellClick;
             Dgv.CellContentClick += Dgv_CellContentClick;
             Dgv.DataError += Dgv_DataError;
-            ((AddRowDataGridView)Dgv).RowAdded += (s, e) => { UltraGridRow r = ActiveRow; if (r != null) RaiseEvent(nameof(AfterRowInsert), new RowEventArgs(r)); };
+            ((MonoDataGridView)Dgv).RowAdded += (s, e) => { UltraGridRow r = ActiveRow; if (r != null) RaiseEvent(nameof(AfterRowInsert), new RowEventArgs(r)); };
             Dgv.ColumnDisplayIndexChanged += Dgv_ColumnDisplayIndexChanged;
             Dgv.ColumnWidthChanged += Dgv_ColumnWidthChanged;
             Dgv.RowHeightChanged += (s, e) => { UltraGridRow r = RowOfDgvIndex(e.Row.Index); if (r != null) RaiseEvent(nameof(AfterRowResize), new RowEventArgs(r)); };
