@@ -394,6 +394,7 @@ Partial Public Class frmNstCfg
       ' ***** DatabaseCtrl ***** '
       ' DbClass and DbConnection
       ProviderFactoryInit()
+      _objDataEdit = New clsDataEdit
 
       ' DataSet
       _objDs = New clsDsNstCfg
@@ -437,6 +438,9 @@ Partial Public Class frmNstCfg
   End Sub
 
   Private Sub frmNstCfg_Shown(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Shown
+    ' Loads the machines and this workstation's NestCfg row (inserted when missing) with the
+    ' adapters that DataUpdate and the selection dialogs need.
+    DataLoad()
   End Sub
 #End Region
 

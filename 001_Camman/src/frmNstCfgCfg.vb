@@ -129,7 +129,7 @@ Partial Public Class frmNstCfg
     End Sub
 
     ''' <summary>
-    ''' Each call builds a new BrariTroCls and replaces _dbDc, _pf and _cnnStr. Exceptions go to the
+    ''' Each call builds a new BrariTroCls and replaces _dbDc, _pf, _cnnStr and _cnn. Exceptions go to the
     ''' caller.
     ''' </summary>
     Public Sub ProviderFactoryInit()
@@ -138,6 +138,8 @@ Partial Public Class frmNstCfg
             _dbDc.Init()
             _pf = _dbDc.Pf
             _cnnStr = _dbDc.CnnStr
+            _cnn = _pf.CreateConnection
+            _cnn.ConnectionString = _cnnStr
         Catch ex As Exception
             Throw
         End Try

@@ -4,7 +4,7 @@ Partial Public Class LorvotroCtlProgressBar
     Inherits ProgressBar
 
 
-    Private _Text As String
+    Private _Text As String = ""
     Private Const WmPaint As Integer = &HF
 
     Public Overrides Property Text As String

@@ -279,11 +279,10 @@ namespace iText.Forms.Fields
 
         public virtual PdfFormField SetValue(string value)
         {
+            // PDFsharp's text field draws with a font of its own, found by the font resolver.
+            iText.Kernel.Font.FileFontResolver.Use();
             if (_form.Fields[_fullName] is Sharp.AcroForms.PdfTextField text)
-            {
-                iText.Kernel.Font.FileFontResolver.Use();
                 text.Text = value;
-            }
             else
                 Field.Elements["/V"] = new PdfString(value).ToSharp();
             return this;

@@ -2,7 +2,8 @@
 // the render infos, the listener interfaces and LocationTextExtractionStrategy), the geometry it
 // hands on (iText.Kernel.Geom: Vector, Matrix, LineSegment), page images (iText.Kernel.Pdf.Xobject,
 // iText.IO.Image) and font names (iText.IO.Font). The letters and images of a page, with their
-// positions, are read with PdfPig and handed to the listener one by one.
+// positions, are read with PdfPig and handed to the listener: the letters of one text-showing
+// operator as one chunk, as iText does.
 using System;
 using System.Collections.Generic;
 using System.Linq;
@@ -162,12 +163,21 @@ namespace iText.Kernel.Pdf.Canvas.Parser
 
     public static class PdfTextExtractor
     {
-        /// <summary>Hands each letter, then each image of the page to the strategy; returns its text.</summary>
+        /// <summary>Hands each text chunk, then each image of the page to the strategy; returns its text.</summary>
         public static string GetTextFromPage(iText.Kernel.Pdf.PdfPage page, ITextExtractionStrategy strategy)
         {
             Page content = page.Owner.Pig.GetPage(page.Number);
+            var chunk = new List<Letter>();
             foreach (Letter letter in content.Letters)
-                strategy.EventOccurred(new TextRenderInfo(letter), EventType.RENDER_TEXT);
+            {
+                if (chunk.Count > 0 && chunk[0].TextSequence != letter.TextSequence)
+                {
+                    strategy.EventOccurred(new TextRenderInfo(chunk), EventType.RENDER_TEXT);
+                    chunk = new List<Letter>();
+                }
+                chunk.Add(letter);
+            }
+            if (chunk.Count > 0) strategy.EventOccurred(new TextRenderInfo(chunk), EventType.RENDER_TEXT);
             foreach (IPdfImage image in content.GetImages())
                 strategy.EventOccurred(new ImageRenderInfo(image), EventType.RENDER_IMAGE);
             return strategy.GetResultantText();
@@ -182,18 +192,20 @@ namespace iText.Kernel.Pdf.Canvas.Parser.Data
 
     public interface IEventData { }
 
-    /// <summary>One letter as shown on the page, in page space.</summary>
+    /// <summary>The letters of one text-showing operator, in page space.</summary>
     public class TextRenderInfo : IEventData
     {
+        private readonly List<Letter> _letters;
         private readonly Letter _letter;
-        internal TextRenderInfo(Letter letter) { _letter = letter; }
+        internal TextRenderInfo(List<Letter> letters) { _letters = letters; _letter = letters[0]; }
 
-        public string GetText() { return _letter.Value; }
+        public string GetText() { return string.Concat(_letters.Select(l => l.Value)); }
 
         public LineSegment GetBaseline()
         {
+            Letter last = _letters[_letters.Count - 1];
             return new LineSegment(new Vector((float)_letter.StartBaseLine.X, (float)_letter.StartBaseLine.Y, 1),
-                                   new Vector((float)_letter.EndBaseLine.X, (float)_letter.EndBaseLine.Y, 1));
+                                   new Vector((float)last.EndBaseLine.X, (float)last.EndBaseLine.Y, 1));
         }
 
         /// <summary>PdfPig's positions already include the rise.</summary>

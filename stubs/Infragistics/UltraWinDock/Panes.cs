@@ -80,11 +80,11 @@ namespace Infragistics.Win.UltraWinDock
         /// <summary>Opens the pane and its parents.</summary>
         public void Show()
         {
-            bool wasVisible = IsVisible;
+            bool wasVisible = IsVisible && IsPlaced;
             for (DockablePaneBase p = this; p != null; p = p.parent) p.Closed = false;
             var m = Manager;
             if (m == null) return;
-            if (!IsPlaced) Dock(DockedSide.Right);
+            if (!IsPlaced) { Dock(DockedSide.Right); return; }
             m.Changed();
             if (!wasVisible) m.OnPaneDisplayed(this);
         }
@@ -163,12 +163,16 @@ namespace Infragistics.Win.UltraWinDock
         /// <summary>Adds the pane, taking it out of the group that held it before.</summary>
         public void Add(DockablePaneBase pane)
         {
+            var cp = pane as DockableControlPane;
+            bool wasShown = cp != null && cp.IsPlaced && cp.IsVisible;
             var old = pane.parent as DockableGroupPane;
             if (old != null) old.Panes.list.Remove(pane);
             pane.parent = owner;
             list.Add(pane);
             var m = owner.Manager;
             if (m != null) { m.Register(pane); m.Changed(); }
+            // A control pane that comes into an open area is displayed.
+            if (m != null && cp != null && !wasShown && cp.IsPlaced && cp.IsVisible) m.OnPaneDisplayed(cp);
         }
 
         public void AddRange(DockablePaneBase[] panes) { foreach (var p in panes) Add(p); }

@@ -1,0 +1,41 @@
+' Stand-in for the CAD/CAM system PEPS (solidcuta.exe, also named pepscut.exe, pepsfab.exe, solidcut.exe), the
+' program a machine's PepsCall starts: solidcuta.exe -d<system dir> -s<env file> -c<country> [-k <macro.kbf>] <job>.
+' It opens the job handed over (a path, or a name in the working folder that Camman sets to the job folder), shows it
+' and the macro lines of -k in a window titled "<job> - PEPS", and on closing saves the job file and ends.
+Imports System.IO
+
+Module Peps
+
+  Sub Main(ByVal args As String())
+    Dim strJob As String = ""
+    Dim strMacro As String = ""
+    For i As Integer = 0 To args.Length - 1
+      If args(i).Equals("-k", StringComparison.OrdinalIgnoreCase) AndAlso i + 1 < args.Length Then
+        i += 1
+        strMacro = args(i)
+      ElseIf Not args(i).StartsWith("-") Then
+        strJob = args(i)
+      End If
+    Next
+    If strJob.Length = 0 Then Return
+    strJob = Path.GetFullPath(strJob)
+    ' A bare job name opens the job file of that name in the working folder.
+    If Not File.Exists(strJob) AndAlso Directory.Exists(Path.GetDirectoryName(strJob)) Then
+      Dim arrFiles As String() = Directory.GetFiles(Path.GetDirectoryName(strJob), Path.GetFileName(strJob) & ".*")
+      If arrFiles.Length > 0 Then strJob = arrFiles(0)
+    End If
+
+    Dim txt As New TextBox With {.Multiline = True, .ReadOnly = True, .Dock = DockStyle.Fill, .ScrollBars = ScrollBars.Both}
+    txt.Text = "job: " & strJob & Environment.NewLine & "args: " & String.Join(" ", args) & Environment.NewLine
+    If File.Exists(strJob) Then txt.AppendText(File.ReadAllText(strJob))
+    If File.Exists(strMacro) Then txt.AppendText(Environment.NewLine & "macro:" & Environment.NewLine & File.ReadAllText(strMacro))
+    Dim frm As New Form With {.Text = Path.GetFileNameWithoutExtension(strJob) & " - PEPS", .Width = 500, .Height = 300}
+    frm.Controls.Add(txt)
+    Application.Run(frm)
+
+    ' Saving the job on exit, as PEPS does when the user leaves it.
+    Directory.CreateDirectory(Path.GetDirectoryName(strJob))
+    File.AppendAllText(strJob, "; saved " & DateTime.Now.ToString("yyyy-MM-dd HH:mm:ss") & Environment.NewLine)
+  End Sub
+
+End Module
