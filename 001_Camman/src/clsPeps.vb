@@ -26,7 +26,7 @@ Public Class clsPeps
     ''' </summary>
     Public Shared Function GetCamPepsIni() As String
         Dim strFilename As String = "CamPeps.ini"
-        Dim strFile As String = Path.Combine(Environment.GetEnvironmentVariable("WinDir"), strFilename)
+        Dim strFile As String = Path.Combine(If(Environment.GetEnvironmentVariable("WinDir"), ""), strFilename)
         If File.Exists(strFile) Then
             Return strFile
         Else

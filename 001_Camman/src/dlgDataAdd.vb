@@ -55,6 +55,10 @@ Public Class dlgDataAdd
         TextBoxFilename.Text = CStr(clsGlobal.NZ(_drSrc("Filename"), ""))
         TextBoxProgramNumber.Text = CStr(clsGlobal.NZ(_drSrc("ProgramNumber"), ""))
       End If
+      ' The new key follows the primary-key settings of clsPGData, counted on from the copied one.
+      Dim cnn As System.Data.Common.DbConnection = _frmData.dbDc.Pf.CreateConnection
+      cnn.ConnectionString = _frmData.dbDc.CnnStr
+      TextBoxFilename.Text = NcDataPk.GetNewPrimaryKey(TextBoxFilename.Text, True, cnn, New clsPGData(clsGlobal.StA, clsGlobal.StU), clsNst.NcDataIsTable)
       If _drSrc IsNot Nothing Then ComboBoxMachine.SelectedItem = CStr(clsGlobal.NZ(_drSrc("Machine"), ""))
       If ComboBoxMachine.SelectedIndex < 0 AndAlso ComboBoxMachine.Items.Count > 0 Then ComboBoxMachine.SelectedIndex = 0
     Catch ex As Exception

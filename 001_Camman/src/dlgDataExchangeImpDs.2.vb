@@ -386,12 +386,7 @@ Partial Public Class dlgDataExchangeImpDs
   Private Sub DataLoadDs(Optional ByVal impTable As enumTable = enumTable.NcData)
     Using objWait As MelneNor.WaitCursor = New MelneNor.WaitCursor
       _objTask = New SolmeFen.MyTask(Me, SolmeFen.MyTask.enumMyTask.mtForm, Text)
-      _objTask.TaskAdd(New Task(Sub()
-      Dim b = DataLoadDsDst(_objTask)
-      IO.File.AppendAllText("/tmp/c3/dbg.txt", "dst " & b & " " & _objDsDst.Tables("NcData").Rows.Count & vbLf)
-      If b Then DataLoadDsSrc(_objTask)
-      IO.File.AppendAllText("/tmp/c3/dbg.txt", "src " & _objDsSrc.Tables("NcData").Rows.Count & " " & _objDsDst.Tables("NcData").Rows.Count & vbLf)
-      End Sub))
+      _objTask.TaskAdd(New Task(Sub() If DataLoadDsDst(_objTask) Then DataLoadDsSrc(_objTask)))
       _objTask.Run(Me, TaskTimeoutTask)
       If _objTask.ErrMsg.Length > 0 Then MsgBox(_objTask.ErrMsg)
       _objTask = Nothing

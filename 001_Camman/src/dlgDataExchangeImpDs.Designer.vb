@@ -82,8 +82,8 @@ Partial Public Class dlgDataExchangeImpDs
 
   ''' <summary>
   ''' Compares the read rows with the current database (_objDsSrc): without ImpDbClear a row whose key
-  ''' is there already changes it, or with ImpDbMergePreserveChanges is left out; the counts per
-  ''' table go to _dicDtAdded and _dicDtModified.
+  ''' is there already changes it, or with ImpDbMergePreserveChanges stays unchanged and is not
+  ''' written; the counts per table go to _dicDtAdded and _dicDtModified.
   ''' </summary>
   Private Sub DataCount()
     _dicDtAdded = New Dictionary(Of String, Long)
@@ -93,12 +93,8 @@ Partial Public Class dlgDataExchangeImpDs
       For Each dr As DataRow In _objDsDst.Tables(strTab).Select()
         If _objImpDs.ImpDbClear OrElse dtSrc.PrimaryKey.Length = 0 Then Continue For
         If dtSrc.Rows.Find(dtSrc.PrimaryKey.Select(Function(c) dr(c.ColumnName)).ToArray) Is Nothing Then Continue For
-        If _objImpDs.ImpDbMergePreserveChanges Then
-          dr.Delete()
-        Else
-          dr.AcceptChanges()
-          dr.SetModified()
-        End If
+        dr.AcceptChanges()
+        If Not _objImpDs.ImpDbMergePreserveChanges Then dr.SetModified()
       Next
       _dicDtAdded(strTab) = _objDsDst.Tables(strTab).Select("", "", DataViewRowState.Added).Length
       _dicDtModified(strTab) = _objDsDst.Tables(strTab).Select("", "", DataViewRowState.ModifiedCurrent).Length

@@ -414,6 +414,8 @@ Partial Public Class frmMdi
     frm.Name = strKeyfrm
     frm.MdiParent = Me
     frm.Show()
+    ' A data window loads its records once it is open (ToolDbDataLoad reloads those already open).
+    If _dbDcCheckCnnTables AndAlso TypeOf frm Is frmData Then CType(frm, frmData).DataLoad()
     UltraTabbedMdiMngTabStyle()
   End Sub
 

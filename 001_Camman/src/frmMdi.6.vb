@@ -767,10 +767,17 @@ Partial Public Class frmMdi
   End Sub
 
   ''' <summary>
-  ''' The import folder of the demo data: DsFromZipDemo offers the *_Demo10.zip files in it.
+  ''' The import folder of the demo data: DsFromZipDemo offers the *_Demo10.zip files in it; the
+  ''' ones shipped in AppDir\DEMO are copied there once.
   ''' </summary>
   Private Sub SettingsDefaultDemo()
-    Directory.CreateDirectory(EvteVik.EvteVik.PathCombine(EvteVik.EvteVik.ComDocsAppDir, "DEMO"))
+    Dim strDir As String = EvteVik.EvteVik.PathCombine(EvteVik.EvteVik.ComDocsAppDir, "DEMO")
+    Directory.CreateDirectory(strDir)
+    Dim strAppDemo As String = EvteVik.EvteVik.PathCombine(EvteVik.EvteVik.AppDir, "DEMO")
+    If Not Directory.Exists(strAppDemo) Then Return
+    For Each strFile As String In Directory.GetFiles(strAppDemo, "*_Demo10.zip")
+      If Not File.Exists(Path.Combine(strDir, Path.GetFileName(strFile))) Then File.Copy(strFile, Path.Combine(strDir, Path.GetFileName(strFile)))
+    Next
   End Sub
 
   ''' <summary>

@@ -203,7 +203,7 @@ Public Module EvteVik
     ''' Camman's settings, which its plug-ins and programs read too.
     ''' </summary>
     Public Function AllUserSettingsFileCam() As String
-        Return PathCombine(ComDocsAppDir(), "camman.xml")
+        Return PathCombine(ComDocsAppDir(), "Camman.xml")
     End Function
 
     Public Function AllSettingsFileLayoutCam() As String

@@ -58,7 +58,7 @@ Public Class clsMachine
         ' Placeholders are replaced ignoring case; $(machine) and $(file) both insert the full
         ' path. For "C:\Nc\Mill.mpf" the default "$(filename)" gives "Mill". An empty setting
         ' falls back to the full path.
-        Wert = CStr(clsGlobal.StA("MachineDefault_Machine", "$(filename)"))
+        Wert = CStr(clsGlobal.StA("MachineDefaultMachine", "$(filename)"))
         If Wert <> vbNullString Then
           Wert = Replace(Wert, "$(machine)", File, 1, -1, CompareMethod.Text)
           Wert = Replace(Wert, "$(filename)", FileName, 1, -1, CompareMethod.Text)

@@ -85,7 +85,7 @@ Public Class clsMain
         ElseIf _Cmd.ToLower = "p1" Then    'Print
           Dim frm As New dlgPrint()
           frm._PrintMode = 0
-          If DicArgs.ContainsKey("p1") Then
+          If DicArgs.ContainsKey("filename") Then
             frm._PrintFile = DicArgs("filename")
           End If
           frm.Owner = Control.FromHandle(_Hwnd)
@@ -93,7 +93,7 @@ Public Class clsMain
         ElseIf _Cmd.ToLower = "p2" Then    'Print
           Dim frm As New dlgPrint()
           frm._PrintMode = 1
-          If DicArgs.ContainsKey("p2") Then
+          If DicArgs.ContainsKey("filename") Then
             frm._PrintFile = DicArgs("filename")
           End If
           frm.Owner = Control.FromHandle(_Hwnd)

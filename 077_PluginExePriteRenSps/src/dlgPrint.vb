@@ -44,10 +44,10 @@ Public Class dlgPrint
             clsWord.pReferenceFilename = clsGlobal.Settings.WordReferenceFilename
             clsWord.pDocTemplate = clsGlobal.Settings.WordTemplate
             clsWord.pTempFolder = clsGlobal.Settings.WordTempFolder
-            clsWord.pDocReadOnly = Val(clsGlobal.Settings.WordReadOnly)
+            clsWord.pDocReadOnly = If(clsGlobal.Settings.WordReadOnly, 1, 0)
             clsWord.pCreateDateMode = clsGlobal.Settings.WordCreateDateMode
-            ' Stored as -1 or 0, the numeric form of a VB Boolean.
-            clsWord.pDelete = If(clsGlobal.Settings.WordDelete, -1, 0)
+            ' clsWord acts on 1 only.
+            clsWord.pDelete = If(clsGlobal.Settings.WordDelete, 1, 0)
 
 
             Dim sSearchDir As String

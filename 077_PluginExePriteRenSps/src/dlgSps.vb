@@ -56,9 +56,9 @@ Public Class dlgSps
             clsWord.pReferenceFilename = clsGlobal.Settings.WordReferenceFilename
             clsWord.pDocTemplate = clsGlobal.Settings.WordTemplate
             clsWord.pTempFolder = clsGlobal.Settings.WordTempFolder
-            clsWord.pDocReadOnly = Val(clsGlobal.Settings.WordReadOnly)
+            clsWord.pDocReadOnly = If(clsGlobal.Settings.WordReadOnly, 1, 0)
             clsWord.pCreateDateMode = clsGlobal.Settings.WordCreateDateMode
-            clsWord.pDelete = clsGlobal.Settings.WordDelete
+            clsWord.pDelete = If(clsGlobal.Settings.WordDelete, 1, 0)
 
             ' Filenamen finden
             KeySearch = clsCamman.CCapFld("Filename")

@@ -19,6 +19,20 @@ Namespace Excel
     Public Property WindowState As Integer = -4143
     Public Property DisplayAlerts As Boolean = True
 
+    ''' <summary>The handle of the application's window (0 while it is hidden).</summary>
+    Public ReadOnly Property Hwnd As Long
+      Get
+        Return If(_Window Is Nothing, 0L, _Window.Handle.ToInt64)
+      End Get
+    End Property
+
+    ''' <summary>The user's template folder (as Excel's, under the application data; made when asked for).</summary>
+    Public ReadOnly Property TemplatesPath As String
+      Get
+        Return Directory.CreateDirectory(Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData), "Microsoft", "Templates")).FullName
+      End Get
+    End Property
+
     Public Property Visible As Boolean
       Get
         Return _Window IsNot Nothing AndAlso _Window.Visible
@@ -148,7 +162,8 @@ Namespace Excel
     End Property
 
     ''' <summary>Writes the workbook (xlsx/xlsm; other formats are written as Open XML under the name given).</summary>
-    Public Sub SaveAs(Filename As Object, Optional FileFormat As Object = Nothing)
+    Public Sub SaveAs(Filename As Object, Optional FileFormat As Object = Nothing, Optional Password As Object = Nothing, Optional WriteResPassword As Object = Nothing,
+                      Optional ReadOnlyRecommended As Object = Nothing, Optional CreateBackup As Object = Nothing, Optional AccessMode As Object = Nothing)
       XL.SaveAs(CStr(Filename))
       FullName = CStr(Filename)
       Name = Path.GetFileName(FullName)
@@ -192,6 +207,12 @@ Namespace Excel
       End Get
     End Property
 
+    Public ReadOnly Property Comment As String
+      Get
+        Return _Xl.Comment
+      End Get
+    End Property
+
     Public ReadOnly Property RefersToRange As Range
       Get
         Dim r = _Xl.Ranges.First
@@ -220,6 +241,13 @@ Namespace Excel
     End Property
 
     Public ReadOnly Property Pictures As New Pictures(Me)
+
+    ''' <summary>The sheet's shapes: here its pictures.</summary>
+    Public ReadOnly Property Shapes As Pictures
+      Get
+        Return Pictures
+      End Get
+    End Property
   End Class
 
   Public Class Range
@@ -299,6 +327,11 @@ Namespace Excel
     Public Function Insert(Filename As String) As Picture
       Return New Picture(_Ws, _Ws.Sheet.AddPicture(Filename).MoveTo(_Ws.Sheet.Cell(1, 1)))
     End Function
+
+    ''' <summary>Shapes.AddPicture: the picture at the top left cell in its own size (position and size are set afterwards).</summary>
+    Public Function AddPicture(Filename As String, LinkToFile As Object, SaveWithDocument As Object, Left As Object, Top As Object, Width As Object, Height As Object) As Picture
+      Return Insert(Filename)
+    End Function
   End Class
 
   Public Class Picture
@@ -362,6 +395,8 @@ Namespace Excel
         _Pic.Height = CInt(value / 0.75)
       End Set
     End Property
+
+    Public Property LockAspectRatio As Integer = -1
 
     Public Sub Delete()
       _Pic.Delete()

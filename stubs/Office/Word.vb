@@ -25,6 +25,14 @@ Namespace Word
     Public Sub Activate()
     End Sub
 
+    Public Function CentimetersToPoints(Centimeters As Single) As Single
+      Return Centimeters * 72 / 2.54F
+    End Function
+
+    ''' <summary>The folder of file dialogs: there are none here.</summary>
+    Public Sub ChangeFileOpenDirectory(Path As String)
+    End Sub
+
     Public Sub Quit()
       For Each d In Documents.List.ToArray
         d.Close(False)
@@ -49,7 +57,7 @@ Namespace Word
 
     ''' <summary>A new document from the template (the template file stays as it is); it is named DocumentN until saved.</summary>
     Public Function Add(Optional Template As Object = Nothing) As Document
-      Return Load(CStr(Template), Nothing, $"Document{List.Count + 1}")
+      Return Load(If(String.IsNullOrEmpty(CStr(Template)), Nothing, CStr(Template)), Nothing, $"Document{List.Count + 1}")
     End Function
 
     Public Function Open(FileName As Object) As Document
@@ -59,8 +67,7 @@ Namespace Word
     Private Function Load(file As String, fullName As String, name As String) As Document
       Dim ms As New MemoryStream
       If file Is Nothing Then
-        WordprocessingDocument.Create(ms, WordprocessingDocumentType.Document).Dispose()
-        Using w = WordprocessingDocument.Open(ms, True)
+        Using w = WordprocessingDocument.Create(ms, WordprocessingDocumentType.Document)
           w.AddMainDocumentPart().Document = New W.Document(New W.Body(New W.Paragraph))
         End Using
       Else
@@ -114,6 +121,35 @@ Namespace Word
 
     Public ReadOnly Property Bookmarks As New Bookmarks(Me)
     Public ReadOnly Property InlineShapes As New InlineShapes(Me, Nothing)
+    Public Property DefaultTabStop As Single = 36
+    Private _ActiveWindow As Window
+
+    Public ReadOnly Property ActiveWindow As Window
+      Get
+        If _ActiveWindow Is Nothing Then _ActiveWindow = New Window(Me)
+        Return _ActiveWindow
+      End Get
+    End Property
+
+    ''' <summary>17 (wdExportFormatPDF): the paragraphs' text as a PDF, one line each (no layout, no pictures).</summary>
+    Public Sub ExportAsFixedFormat(OutputFileName As String, ExportFormat As Integer, Optional OpenAfterExport As Object = Nothing, Optional OptimizeFor As Object = Nothing,
+                                   Optional Range As Object = Nothing, Optional From As Object = Nothing, Optional [To] As Object = Nothing, Optional Item As Object = Nothing,
+                                   Optional IncludeDocProps As Object = Nothing, Optional KeepIRM As Object = Nothing, Optional CreateBookmarks As Object = Nothing,
+                                   Optional DocStructureTags As Object = Nothing, Optional BitmapMissingFonts As Object = Nothing, Optional UseISO19005_1 As Object = Nothing)
+      ' The PDF library asks for the region of the culture, which Mono has not for a neutral one ("en"): a specific one meanwhile.
+      Dim ci = Threading.Thread.CurrentThread.CurrentCulture
+      If ci.IsNeutralCulture Then Threading.Thread.CurrentThread.CurrentCulture = Globalization.CultureInfo.CreateSpecificCulture(ci.Name)
+      Try
+        Dim pdf As New iText.Layout.Document(New iText.Kernel.Pdf.PdfDocument(New iText.Kernel.Pdf.PdfWriter(OutputFileName)))
+        For Each p In Body.Elements(Of W.Paragraph)
+          Dim text = String.Concat(p.Descendants.Select(Function(e) If(TypeOf e Is W.Text, e.InnerText, If(TypeOf e Is W.TabChar, vbTab, If(TypeOf e Is W.Break, vbLf, "")))))
+          pdf.Add(New iText.Layout.Element.Paragraph(text))
+        Next
+        pdf.Close()
+      Finally
+        Threading.Thread.CurrentThread.CurrentCulture = ci
+      End Try
+    End Sub
 
     ''' <summary>The main text story; headers and footers are not searched.</summary>
     Public ReadOnly Property StoryRanges As Range()
@@ -140,10 +176,6 @@ Namespace Word
       _App.Documents.List.Remove(Me)
       X.Dispose()
     End Sub
-  End Class
-
-  Public Class Window
-    Public Property WindowState As Integer
   End Class
 
   Public Class Bookmarks

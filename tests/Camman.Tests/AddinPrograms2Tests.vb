@@ -70,7 +70,7 @@ Public Class AddinPrograms2Tests
 
     <Fact>
     Public Sub PriteRenEmb5WritesTheRecordIntoTheCsvTemplate()
-        Using cnn As DbConnection = NewDb("Camman.accdb", Schema("001_Camman/Template/NcData10.sql"), "camman.xml", "DcCnn")
+        Using cnn As DbConnection = NewDb("Camman.accdb", Schema("001_Camman/Template/NcData10.sql"), "Camman.xml", "DcCnn")
             Exec(cnn, "INSERT INTO NCDATA (Filename, Machine, DrawingNumber, DataComment, MaterialThickness) VALUES ('P1', 'Laser', 'Z-1/A', 'a;b', 2.5), ('P2', 'Punch', 'Z-2', '', 1)")
             File.WriteAllText(Path.Combine(ComDocsAppDir, "Emb5.csv"), "Nr;M;Z;K;S" & vbCrLf & "$(Filename);$(Machine);$(DrawingNumber(1,'/'));$(DataComment);$(MaterialThickness)")
             Dim st As New MelneNorSettings.MelneNorSettings(Path.Combine(ComDocsAppDir, "PluginExePriteRenEmb5.xml"))
@@ -85,7 +85,7 @@ Public Class AddinPrograms2Tests
 
     <Fact>
     Public Sub TrumpfCamNcSendsTheNcFilesToTheMachineAndSetsTheStatus()
-        Using cnn As DbConnection = NewDb("Camman.accdb", "CREATE TABLE Extra (Filename VARCHAR(225) PRIMARY KEY, Integer01 SMALLINT); CREATE TABLE Electrode (Filename VARCHAR(225) PRIMARY KEY, ElecId VARCHAR(50))", "camman.xml", "DcCnn"),
+        Using cnn As DbConnection = NewDb("Camman.accdb", "CREATE TABLE Extra (Filename VARCHAR(225) PRIMARY KEY, Integer01 SMALLINT); CREATE TABLE Electrode (Filename VARCHAR(225) PRIMARY KEY, ElecId VARCHAR(50))", "Camman.xml", "DcCnn"),
               cnnStatus As DbConnection = NewDb("Status.accdb", Schema("055_PluginExeTrumpfCamNc/Template/Status.sql"), "PluginExeTrumpfCamNc.xml", "DcCnnStatus")
             Exec(cnn, "INSERT INTO Extra VALUES ('P1', 5), ('P2', 5)")
             Dim strDir As String = Path.Combine(_Home, "nc"), strExp As String = Path.Combine(_Home, "exp")

@@ -98,7 +98,7 @@ Public Class AddinProgramsTests
         For Each strRow As String In rows
             Exec(cnn, "INSERT INTO NCDATA (Filename, Machine, DrawingNumber, DataComment) VALUES (" & strRow & ")")
         Next
-        Dim st As New MelneNorSettings.MelneNorSettings(Path.Combine(ComDocsAppDir, "camman.xml"))
+        Dim st As New MelneNorSettings.MelneNorSettings(Path.Combine(ComDocsAppDir, "Camman.xml"))
         st("DcCnn") = "Camman.accdb|MicrosoftAccess|System.Data.OleDb|Provider=Microsoft.ACE.OLEDB.12.0;Data Source=" & strDb
         st.Save()
         Return cnn

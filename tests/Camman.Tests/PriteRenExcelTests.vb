@@ -156,7 +156,7 @@ Public Class PriteRenExcelTests
                 $";INSERT INTO MACHINE (Machine, DirectoryType, PepsDirectory) VALUES ('M1', 2, '{_Dir}');" &
                 "INSERT INTO NCDATA (Filename, Machine, Adresstext, ElecTranslMode, ElecFamily) VALUES ('P-100', 'M1', 'Shop', 'QS', 'Dock')"
             cmd.ExecuteNonQuery()
-            clsGlobal.StACam = New MelneNorSettings.MelneNorSettings(Path.Combine(_Dir, "camman.xml"))
+            clsGlobal.StACam = New MelneNorSettings.MelneNorSettings(Path.Combine(_Dir, "Camman.xml"))
             clsGlobal.StACam("DcCnn") = "Camman.accdb|MicrosoftAccess|System.Data.OleDb|" & cnn.ConnectionString
             clsGlobal.StA = New MelneNorSettings.MelneNorSettings(Path.Combine(_Dir, "StA.xml"))
             clsGlobal.StA("DataLakeDir") = container.GenerateSasUri(BlobContainerSasPermissions.All, DateTimeOffset.UtcNow.AddHours(1)).ToString

@@ -25,7 +25,7 @@ Public Class TrumpfCamSapTests
                    "('TruLaser', '" & strCall & "', '" & _Home & "/Jobs/Laser', '" & _Home & "/Nc/Laser', 1), " &
                    "('TruPunch', '" & strCall & "', '" & _Home & "/Jobs/Punch', '" & _Home & "/Nc/Punch', 2)")
         Exec(_Cnn, "INSERT INTO DATA (Filename) VALUES ('2000'), ('2001'), ('P-9')")
-        Dim stCam As New MelneNorSettings.MelneNorSettings(Path.Combine(ComDocsAppDir, "camman.xml"))
+        Dim stCam As New MelneNorSettings.MelneNorSettings(Path.Combine(ComDocsAppDir, "Camman.xml"))
         stCam("DcCnn") = "Camman.accdb|MicrosoftAccess|System.Data.OleDb|" & _Cnn.ConnectionString
         stCam.Save()
         Dim st As New MelneNorSettings.MelneNorSettings(Path.Combine(ComDocsAppDir, "PluginExeTrumpfCamSap.xml"))

@@ -1,0 +1,124 @@
+Imports System.Data.Common
+Imports System.IO
+Imports ClosedXML.Excel
+
+''' <summary>
+''' The add-in programs 075 (AppLink: a record's values into an application's document) and 077 (test-bench
+''' documents), started as Camman starts them, with a fresh HOME.
+''' </summary>
+Public Class AddinPrograms3Tests
+    Implements IDisposable
+
+    Private ReadOnly _Home As String = Path.Combine(Path.GetTempPath(), "AddinPrograms3Tests_" & Guid.NewGuid.ToString("N"))
+    Private ReadOnly _AppDir As String = Path.GetFullPath(Path.Combine(AppContext.BaseDirectory, "../../../../../bin/app"))
+
+    Public Sub New()
+        System.Data.OleDb.Sqlite.AccessFactory.Register()
+        Directory.CreateDirectory(ComDocsAppDir)
+    End Sub
+
+    Private ReadOnly Property ComDocsAppDir As String
+        Get
+            Return Path.Combine(_Home, "Documents", "CAMMAN")
+        End Get
+    End Property
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Directory.Delete(_Home, True)
+    End Sub
+
+    Private Sub RunProgram(ByVal strExe As String, ByVal strArgs As String)
+        Dim psi As New ProcessStartInfo("mono", """" & Path.Combine(_AppDir, strExe) & """ " & strArgs) With {.UseShellExecute = False}
+        psi.EnvironmentVariables("HOME") = _Home
+        psi.EnvironmentVariables("LANG") = "en_US.UTF-8"
+        psi.EnvironmentVariables("MONO_IOMAP") = "all"
+        Using p As Process = Process.Start(psi)
+            Assert.True(p.WaitForExit(60000), strExe & " did not end")
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub AppLinkWritesTheRecordIntoTheNamedCellsOfTheWorkbook()
+        Dim strCamInfo As String = Path.Combine(_Home, "CamInfo.xml")
+        Call New XElement("DocumentElement", New XElement("NcData", New XElement("Filename", "P1"), New XElement("DrawingNumber", "Z-1"), New XElement("MaterialThickness", "2,5")),
+                          New XElement("NcMachine", New XElement("Machine", "Laser"))).Save(strCamInfo)
+        ' A sheet with cells named after columns of NCDATA and one name that is no column.
+        Dim strFile As String = Path.Combine(_Home, "P1.xlsx")
+        Using wb As New XLWorkbook
+            Dim ws = wb.AddWorksheet("Sheet1")
+            ws.Cell("A1").Value = "old"
+            wb.DefinedNames.Add("Filename", ws.Range("A1"))
+            wb.DefinedNames.Add("DrawingNumber", ws.Range("B1"))
+            wb.DefinedNames.Add("MaterialThickness", ws.Range("C1"))
+            wb.DefinedNames.Add("Other", ws.Range("D1"))
+            ws.Cell("D1").Value = "kept"
+            wb.SaveAs(strFile)
+        End Using
+        RunProgram("PluginExeAppLink.exe", "/hwnd 0 /cmd excel /xml """ & strCamInfo & """ /file """ & strFile & """ /Close")
+        Using wb As New XLWorkbook(strFile)
+            Dim ws = wb.Worksheet(1)
+            ' The thickness, written with a comma, becomes a number.
+            Assert.Equal({"P1", "Z-1", "2.5", "kept"}, {"A1", "B1", "C1", "D1"}.Select(Function(c) ws.Cell(c).Value.ToString(Globalization.CultureInfo.InvariantCulture)))
+            Assert.True(ws.Cell("C1").Value.IsNumber)
+        End Using
+    End Sub
+
+    Private Shared Function Exec(ByVal cnn As DbConnection, ByVal strSql As String) As String()
+        Using cmd As DbCommand = cnn.CreateCommand()
+            cmd.CommandText = strSql
+            Dim dt As New DataTable
+            Using r As DbDataReader = cmd.ExecuteReader()
+                dt.Load(r)
+            End Using
+            Return dt.AsEnumerable.Select(Function(dr) String.Join("|", dr.ItemArray)).ToArray
+        End Using
+    End Function
+
+    Private Sub SaveSettings(ByVal strFile As String, ByVal ParamArray keyValues As String())
+        Dim st As New MelneNorSettings.MelneNorSettings(Path.Combine(ComDocsAppDir, strFile))
+        For i As Integer = 0 To keyValues.Length - 1 Step 2
+            st(keyValues(i)) = keyValues(i + 1)
+        Next
+        st.Save()
+    End Sub
+
+    <Fact>
+    Public Sub PriteRenSpsCopiesTheReferenceRecordForEachEntryOfTheExport()
+        Dim strDb As String = Path.Combine(ComDocsAppDir, "Camman.accdb")
+        File.WriteAllBytes(strDb, New Byte() {})
+        Using cnn As DbConnection = DbProviderFactories.GetFactory("System.Data.OleDb").CreateConnection()
+            cnn.ConnectionString = "Provider=Microsoft.ACE.OLEDB.12.0;Data Source=" & strDb
+            cnn.Open()
+            Dim strNc As String = Path.Combine(_Home, "nc"), strPeps As String = Path.Combine(_Home, "peps"), strTmp As String = Path.Combine(_Home, "tmp")
+            Exec(cnn, "CREATE TABLE NCDATA (Filename VARCHAR(225) PRIMARY KEY, Machine VARCHAR(100), MachineSet VARCHAR(10), DrawingNumber VARCHAR(100));" &
+                      "CREATE TABLE MACHINE (Machine VARCHAR(100) PRIMARY KEY, DncCall VARCHAR(255), NcDirectory VARCHAR(255), PepsDirectory VARCHAR(255), NcFileExtension VARCHAR(10));" &
+                      "CREATE TABLE DATA (Filename VARCHAR(225) PRIMARY KEY, ProgramNumber VARCHAR(225), DataComment VARCHAR(255), Thickness DOUBLE);" &
+                      "CREATE TABLE ELECTRODE (Filename VARCHAR(225) PRIMARY KEY, ElecId VARCHAR(50));" &
+                      "CREATE TABLE NEST (Filename VARCHAR(225) PRIMARY KEY, NestId VARCHAR(50));" &
+                      "CREATE TABLE EXTRA (Filename VARCHAR(225) PRIMARY KEY, Integer01 SMALLINT);" &
+                      "INSERT INTO NCDATA VALUES ('REF', 'Bench', '0', 'Z-1');" &
+                      "INSERT INTO MACHINE VALUES ('Bench', '', '" & strNc & "', '" & strPeps & "', 'NC');" &
+                      "INSERT INTO DATA VALUES ('REF', 'REF', 'reference', 1.5);" &
+                      "INSERT INTO ELECTRODE VALUES ('REF', 'E-REF'); INSERT INTO NEST VALUES ('REF', 'N-REF'); INSERT INTO EXTRA VALUES ('REF', 7)")
+            For Each strDir As String In {strNc, strPeps, strTmp}
+                Directory.CreateDirectory(strDir)
+            Next
+            ' The test bench's results of the two new records.
+            File.WriteAllText(Path.Combine(strNc, "S1.txt"), "XX")
+            File.WriteAllText(Path.Combine(strNc, "S2.txt"), "XX")
+            ' The export: a new name, its reference record and a value of its own per entry.
+            Dim strSps As String = Path.Combine(_Home, "SPS.txt")
+            File.WriteAllLines(strSps, {"[1]", "Filename=S1", "Referenzdatensatz=REF", "DataComment=first", "[2]", "Filename=S2", "Referenzdatensatz=REF"})
+            Call New XElement("LayCols", New XElement("LayCol", New XElement("Key", "Filename"), New XElement("Caption", "Filename"))).Save(Path.Combine(ComDocsAppDir, "LayCols.xml"))
+            SaveSettings("Camman.xml", "DcCnn", "Camman.accdb|MicrosoftAccess|System.Data.OleDb|" & cnn.ConnectionString)
+            SaveSettings("PluginExePriteRenSps.xml", "WordSpsFile", strSps, "WordTemplate", "", "WordTempFolder", strTmp)
+            RunProgram("PluginExePriteRenSps.exe", "/hwnd 0")
+            Assert.Equal({"REF|REF|reference|1.5", "S1|S1|first|1.5", "S2|S2|reference|1.5"}, Exec(cnn, "SELECT * FROM DATA ORDER BY Filename"))
+            Assert.Equal({"REF|7", "S1|7", "S2|7"}, Exec(cnn, "SELECT * FROM EXTRA ORDER BY Filename"))
+            ' Each new record has its document and its PDF; the results and the export have gone to the temp folder.
+            Assert.Equal({"S1.doc", "S1.pdf", "S2.doc", "S2.pdf"}, Directory.GetFiles(strPeps).Select(Function(f) Path.GetFileName(f)).OrderBy(Function(f) f))
+            Assert.Equal({"S1.txt", "S2.txt", "SPS.txt"}, Directory.GetFiles(strTmp).Select(Function(f) Path.GetFileName(f)).OrderBy(Function(f) f))
+        End Using
+    End Sub
+
+End Class

@@ -1,0 +1,69 @@
+Imports System.IO
+Imports System.Reflection
+
+''' <summary>
+''' CAMMAN's configuration: the all-users settings of the settings dialog (Camman.exe, loaded from the
+''' app folder as in CammanStartTests) and CammanMaintenance's backup of the settings and layouts.
+''' </summary>
+Public Class CammanConfigTests
+
+    <Fact>
+    Public Sub AllUsersSettingsSaveThenLoadKeepsChangedValueAndDcXml()
+        Dim asm As Assembly = Assembly.LoadFrom(Path.Combine(AppContext.BaseDirectory, "../../../../../bin/app/Camman.exe"))
+        Dim strFile As String = Path.Combine(Path.GetTempPath(), Guid.NewGuid.ToString & ".xml")
+        Try
+            Dim st As New MelneNorSettings.MelneNorSettings(strFile)
+            st("DcXml") = "Dc.xml"
+            Dim objSettings As Object = Activator.CreateInstance(asm.GetType("Camman.clsPGAllUsersSettings"), st)
+            objSettings.DataFileInfoEn = 1250
+            Assert.True(objSettings.HasChanges())
+            objSettings.SaveSettings()
+
+            Dim objLoaded As Object = Activator.CreateInstance(asm.GetType("Camman.clsPGAllUsersSettings"), New MelneNorSettings.MelneNorSettings(strFile))
+            Assert.Equal(1250, CInt(objLoaded.DataFileInfoEn))
+            Assert.Equal("Dc.xml", CStr(objLoaded.DcXml))
+        Finally
+            File.Delete(strFile)
+        End Try
+    End Sub
+
+    ''' <summary>Lets the message loop run until cond holds or the time is up.</summary>
+    Private Shared Function PumpUntil(ByVal cond As Func(Of Boolean), ByVal ms As Integer) As Boolean
+        Dim sw As Stopwatch = Stopwatch.StartNew
+        While Not cond() AndAlso sw.ElapsedMilliseconds < ms
+            Application.DoEvents()
+            Threading.Thread.Sleep(20)
+        End While
+        Return cond()
+    End Function
+
+    <Fact>
+    Public Sub MaintenanceSaveThenRestoreBringsBackSettingsFile()
+        ' dlgStLaySave refuses when the CAMMAN program is not beside it.
+        Dim strCammanFile As String = Path.Combine(EvteVik.EvteVik.AppDir(), "Camman.exe")
+        Dim bolCammanFile As Boolean = Not File.Exists(strCammanFile)
+        Dim strFile As String = Path.Combine(EvteVik.EvteVik.ComDocsAppDir(), "CammanConfigTests.xml")
+        Dim strDir As String = Path.Combine(Path.GetTempPath(), Guid.NewGuid.ToString)
+        Try
+            If bolCammanFile Then File.WriteAllText(strCammanFile, "")
+            File.WriteAllText(strFile, "<Settings />")
+            Using dlg As New CammanMaintenance.dlgStLaySave
+                dlg.Show()
+                Dim tbSource As Control = dlg.Controls.Find("TextBox1", True)(0)
+                Assert.True(PumpUntil(Function() tbSource.Text.Length > 0, 10000))
+                dlg.Controls.Find("TextBox2", True)(0).Text = strDir
+                dlg.Controls.Find("TextBox3", True)(0).Text = "save"
+                CType(dlg.Controls.Find("OK_Button", True)(0), Button).PerformClick()
+                Assert.Equal(DialogResult.OK, dlg.DialogResult)
+            End Using
+            File.Delete(strFile)
+
+            CammanMaintenance.clsGlobal.RestoreZip(Path.Combine(strDir, "save.zip"))
+            Assert.Equal("<Settings />", File.ReadAllText(strFile))
+        Finally
+            If bolCammanFile Then File.Delete(strCammanFile)
+            File.Delete(strFile)
+            If Directory.Exists(strDir) Then Directory.Delete(strDir, True)
+        End Try
+    End Sub
+End Class

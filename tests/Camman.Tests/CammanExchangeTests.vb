@@ -1,0 +1,199 @@
+Imports System.Data.Common
+Imports System.IO
+Imports System.Reflection
+Imports BrariTro
+Imports Infragistics.Win.UltraWinToolbars
+Imports JalleLia
+Imports SolmeFen
+
+''' <summary>
+''' Data exchange and upkeep of CAMMAN as the running program joins them: the main window from
+''' Camman.exe (loaded from the app folder as in CammanStartTests), its Extras tools and the
+''' ClsDataExchange the import dialogs drive. Each test works on its own copies of the standard
+''' database template.
+''' </summary>
+Public Class CammanExchangeTests
+    Implements IDisposable
+
+    Private Shared ReadOnly _AppDir As String = Path.Combine(AppContext.BaseDirectory, "../../../../../bin/app")
+    Private ReadOnly _Dir As String = Path.Combine(Path.GetTempPath(), "CammanExchangeTests_" & Guid.NewGuid.ToString("N"))
+    Private ReadOnly _Asm As Assembly = Assembly.LoadFrom(Path.Combine(_AppDir, "Camman.exe"))
+    Private ReadOnly _Frm As Form
+    ' Record names of this run: DsFromZip unpacks into the machines' $(Temp)\Job and $(Temp)\Nc.
+    Private ReadOnly _Id As String = "T" & Guid.NewGuid.ToString("N").Substring(0, 8)
+
+    Public Sub New()
+        Directory.CreateDirectory(_Dir)
+        System.Data.OleDb.Sqlite.AccessFactory.Register()
+        _Frm = CType(Activator.CreateInstance(_Asm.GetType("Camman.frmMdi")), Form)
+        _Frm.Show()
+        Assert.True(PumpUntil(Function() _Frm.Text.Contains(EvteVik.EvteVik.DbStd()), 60000), _Frm.Text)
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        _Frm.Close()
+        _Frm.Dispose()
+        Directory.Delete(_Dir, True)
+        For Each strDir As String In {"Job", "Nc"}
+            strDir = Path.Combine(Path.GetTempPath(), strDir)
+            If Directory.Exists(strDir) Then Array.ForEach(Directory.GetFiles(strDir, _Id & "*"), AddressOf File.Delete)
+        Next
+    End Sub
+
+    Private Shared Function PumpUntil(ByVal cond As Func(Of Boolean), ByVal ms As Integer) As Boolean
+        Dim sw As Stopwatch = Stopwatch.StartNew
+        While Not cond() AndAlso sw.ElapsedMilliseconds < ms
+            Application.DoEvents()
+            Threading.Thread.Sleep(20)
+        End While
+        Return cond()
+    End Function
+
+    ''' <summary>A new standard database: a copy of the template the program creates its databases from.</summary>
+    Private Function NewDb(ByVal strName As String) As BrariTroCls
+        Dim strDb As String = Path.Combine(_Dir, strName)
+        File.Copy(Path.Combine(_AppDir, "Template/NcData10.accdb"), strDb)
+        Return DcOf(strDb)
+    End Function
+
+    Private Shared Function DcOf(ByVal strDb As String) As BrariTroCls
+        Dim strProvider As String = Nothing, strSource As String = Nothing, strCnnStr As String = Nothing
+        BrariTroGlobal.GetDcProperties(strDb, strProvider, strSource, strCnnStr)
+        Return New BrariTroCls(strSource, strProvider, strCnnStr)
+    End Function
+
+    Private Shared Function Sql(ByVal dc As BrariTroCls, ByVal strSql As String, ParamArray values() As Object) As Object
+        Using cnn As DbConnection = dc.Pf.CreateConnection()
+            cnn.ConnectionString = dc.CnnStr
+            cnn.Open()
+            Using cmd As DbCommand = cnn.CreateCommand()
+                cmd.CommandText = strSql
+                For i As Integer = 0 To values.Length - 1
+                    Dim p As DbParameter = cmd.CreateParameter()
+                    p.ParameterName = "@p" & i
+                    p.Value = values(i)
+                    cmd.Parameters.Add(p)
+                Next
+                Return cmd.ExecuteScalar()
+            End Using
+        End Using
+    End Function
+
+    ''' <summary>A machine whose job and NC files lie in two folders, and records on it.</summary>
+    Private Sub AddMachineAndRecords(ByVal dc As BrariTroCls, ByVal intDirType As Integer, ByVal strJob As String, ByVal strNc As String, ParamArray strFilenames() As String)
+        Sql(dc, "INSERT INTO MACHINE (Machine, DirectoryType, PepsDirectory, NcDirectory, PepsFileExtension, NcFileExtension) VALUES ('Laser', @p0, @p1, @p2, 'dat', 'nc')", intDirType, strJob, strNc)
+        For Each strFilename As String In strFilenames
+            Sql(dc, "INSERT INTO NCDATA (Filename, Programnumber, Machine, DataType) VALUES (@p0, @p0, 'Laser', 0)", strFilename)
+        Next
+    End Sub
+
+    ''' <summary>Runs one of frmMdi's task methods the way its menu tools run them.</summary>
+    Private Sub RunTask(ByVal strMethod As String, ParamArray args() As Object)
+        Dim mi As MethodInfo = _Frm.GetType.GetMethod(strMethod, BindingFlags.NonPublic Or BindingFlags.Public Or BindingFlags.Instance)
+        Dim t As New MyTask(_Frm, MyTask.enumMyTask.mtForm, strMethod)
+        t.TaskAdd(New Task(Sub() mi.Invoke(_Frm, New Object() {t}.Concat(args).ToArray)))
+        t.Run(_Frm, 120000)
+        Assert.Equal("", t.ErrMsg)
+    End Sub
+
+    Private Function CamFilesOf(ByVal dc As BrariTroCls, ByVal strFilename As String) As List(Of String)
+        _Frm.GetType.GetField("_dbDc", BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(_Frm, dc)
+        Dim mi As MethodInfo = _Frm.GetType.GetMethod("GetDsFromDb", BindingFlags.NonPublic Or BindingFlags.Instance)
+        Dim ds As DsNcData = Task.Run(Function() CType(mi.Invoke(_Frm, {Nothing}), DsNcData)).Result
+        Dim cf As New CamFiles(New CamData("049", ds.Tables("NcData").Rows.Find(strFilename)), -1, 0)
+        Return cf.dicFile.Keys.Select(Function(f) Path.GetFileName(f)).OrderBy(Function(f) f).ToList
+    End Function
+
+    <Fact>
+    Public Sub DsToZipThenDsFromZipIntoEmptyDbBringsBackRecordsAndFiles()
+        Dim strP1 As String = _Id & "P1", strP2 As String = _Id & "P2"
+        Dim strJob As String = Directory.CreateDirectory(Path.Combine(_Dir, "Job")).FullName
+        Dim strNc As String = Directory.CreateDirectory(Path.Combine(_Dir, "Nc")).FullName
+        File.WriteAllText(Path.Combine(strJob, strP1 & ".dat"), "job P1")
+        File.WriteAllText(Path.Combine(strNc, strP1 & ".nc"), "N10 G0 X0")
+        File.WriteAllText(Path.Combine(strJob, strP2 & ".dat"), "job P2")
+        Dim dcA As BrariTroCls = NewDb("A.accdb")
+        AddMachineAndRecords(dcA, 0, strJob, strNc, strP1, strP2)
+        Dim fld As FieldInfo = _Frm.GetType.GetField("_dbDc", BindingFlags.NonPublic Or BindingFlags.Instance)
+        Dim strZip As String = Path.Combine(_Dir, "A.zip")
+
+        fld.SetValue(_Frm, dcA)
+        RunTask("DsToZip", strZip, False)
+        Dim dcB As BrariTroCls = NewDb("B.accdb")
+        fld.SetValue(_Frm, dcB)
+        RunTask("DsFromZip", strZip, False)
+
+        Assert.Equal(2L, CLng(Sql(dcB, "SELECT COUNT(*) FROM NCDATA WHERE Machine='Laser'")))
+        Assert.Equal(1L, CLng(Sql(dcB, "SELECT COUNT(*) FROM MACHINE")))
+        Assert.Equal({strP1 & ".dat", strP1 & ".nc"}, CamFilesOf(dcB, strP1))
+        Assert.Equal({strP2 & ".dat"}, CamFilesOf(dcB, strP2))
+    End Sub
+
+    ''' <summary>
+    ''' Two files of one program imported as dlgDataExchangeImpFiles drives ClsDataExchange: the record
+    ''' is added and its job and NC files land in the record's folders of its machine.
+    ''' </summary>
+    <Fact>
+    Public Sub ImportFilesCopiesTwoFilesIntoTheRecordsFolders()
+        Dim strImp As String = Directory.CreateDirectory(Path.Combine(_Dir, "Imp")).FullName
+        File.WriteAllText(Path.Combine(strImp, "P7.dat"), "job P7")
+        File.WriteAllText(Path.Combine(strImp, "P7.nc"), "N10 G0 X0")
+        Dim dc As BrariTroCls = NewDb("C.accdb")
+        AddMachineAndRecords(dc, 1, Path.Combine(_Dir, "Job"), Path.Combine(_Dir, "Nc"))
+        ' The dialog's record template, its name set to the file's.
+        Dim dt As DataTable = New DsNcData().Tables("NcData").Clone()
+        Dim dr As DataRow = dt.NewRow()
+        dr("Filename") = "P7"
+        dr("ProgramNumber") = "P7"
+        dr("Machine") = "Laser"
+        dr("DataType") = 0
+        dt.Rows.Add(dr)
+        dt.AcceptChanges()
+
+        Dim li As IClsDataExchange = CType(Activator.CreateInstance(_Asm.GetType("Camman.ClsDataExchange")), IClsDataExchange)
+        li.bolNstRelDel = True
+        li.DbDcSrc = dc
+        li.DbDcSrcInit()
+        li.DbDcDst = dc
+        li.DbDcDstInit()
+        li.strDstDir = "$(Temp)"
+        li.intExpRowModeD = IClsDataExchange.enumExpRowModeD.Add
+        li.intExpRowModeM = IClsDataExchange.enumExpRowModeD.Add
+        Assert.True(li.ImportFiles("P7", dt, strImp, strImp, "", EnumCamDirType.dirJob, Nothing, Nothing), li.LogToKey("P7"))
+        li.Dispose()
+
+        Assert.Equal(1L, CLng(Sql(dc, "SELECT COUNT(*) FROM NCDATA WHERE Filename='P7'")))
+        Assert.Equal("job P7", File.ReadAllText(Path.Combine(_Dir, "Job", "P7", "P7.dat")))
+        Assert.Equal("N10 G0 X0", File.ReadAllText(Path.Combine(_Dir, "Nc", "P7", "P7.nc")))
+    End Sub
+
+    ''' <summary>
+    ''' Extras - LockClearAll on the standard database: after its question is answered with Yes, the
+    ''' record and file locks of every user are gone.
+    ''' </summary>
+    <Fact>
+    Public Sub ToolLockClearAllRemovesTheLockRows()
+        Dim dc As BrariTroCls = DcOf(EvteVik.EvteVik.DbStd())
+        Sql(dc, "INSERT INTO FILELOCK (Filename, WsId, UserId) VALUES ('P1', 'OTHERPC', 'OTHER')")
+        Sql(dc, "INSERT INTO FILELOCKTASKID (Path, TaskId, WsId, UserId) VALUES ('/x/P1.dat', 1, 'OTHERPC', 'OTHER')")
+        ' Answers the question and the closing message as a user would.
+        Dim tmr As New Timer With {.Interval = 200}
+        AddHandler tmr.Tick, Sub()
+                                 For Each f As Form In Application.OpenForms.Cast(Of Form).ToList
+                                     For Each b As Button In f.Controls.OfType(Of Button).ToList
+                                         If b.Text.Replace("&", "") = "Yes" OrElse b.Text = "OK" Then
+                                             b.PerformClick()
+                                             Exit For
+                                         End If
+                                     Next
+                                 Next
+                             End Sub
+        tmr.Start()
+        Dim toolClick As MethodInfo = _Frm.GetType.GetMethod("UltraToolbarsManager1_ToolClick", BindingFlags.NonPublic Or BindingFlags.Instance)
+        toolClick.Invoke(_Frm, New Object() {Nothing, New ToolClickEventArgs(New ButtonTool("ToolLockClearAll"), Nothing)})
+        tmr.Dispose()
+
+        Assert.Equal(0L, CLng(Sql(dc, "SELECT COUNT(*) FROM FILELOCK")))
+        Assert.Equal(0L, CLng(Sql(dc, "SELECT COUNT(*) FROM FILELOCKTASKID")))
+    End Sub
+End Class
