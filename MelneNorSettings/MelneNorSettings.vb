@@ -96,15 +96,6 @@ Public Class MelneNorSettings
     End Set
   End Property
 
-  Public Property _SetValue(ByVal key As String, Optional ByVal defaultValue As Object = Nothing) As Object
-    Get
-      Return Item(key, defaultValue)
-    End Get
-    Set(ByVal value As Object)
-      Item(key) = value
-    End Set
-  End Property
-
   Public Function ContainsKey(ByVal key As String) As Boolean
     Return _Values.ContainsKey(key)
   End Function

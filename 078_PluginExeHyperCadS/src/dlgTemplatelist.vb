@@ -77,7 +77,7 @@ Public Class dlgTemplatelist
             With clsGlobal.StU
                 If clsGlobal.LayoutSave = True Then
                     ' Grid - GridRow Height in Settings 
-                    ._SetValue(Me.Name & ".UltraGrid1.RowHeight") = UltraGrid1.DisplayLayout.Rows.FilterRow.Height
+                    .Item(Me.Name & ".UltraGrid1.RowHeight") = UltraGrid1.DisplayLayout.Rows.FilterRow.Height
                 End If
             End With
 
