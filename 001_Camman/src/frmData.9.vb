@@ -214,7 +214,7 @@ Partial Public Class frmData
         '   demo mode:
         If Not clsGlobal.LicenseCam Then
             Select Case clsDbPf.GetPfType(objSqlCommand.GetType().ToString)
-                Case EnumPfType.OleDb, EnumPfType.SqlClient
+                Case EnumPfType.Oracle, EnumPfType.OracleManaged
                     If _bolFilterOnD Then
                         sql &= " AND ROWNUM <= " & _DemoCount.ToString
                     Else
@@ -238,7 +238,7 @@ Partial Public Class frmData
                     ' CreateDate.
                     Dim dtpdaysago As DateTime = DateTime.Now.Date.AddDays(-_PreFilterXDaysAgo)
                     Select Case clsDbPf.GetPfType(objSqlCommand.GetType().ToString)
-                        Case EnumPfType.OleDb, EnumPfType.SqlClient
+                        Case EnumPfType.Oracle, EnumPfType.OracleManaged
                             If _bolFilterOnD Then
                                 sql &= " AND (CASE WHEN LastEditDate > CreateDate THEN LastEditDate ELSE CreateDate END) >= @LastEditDate"
                             Else
@@ -274,7 +274,7 @@ Partial Public Class frmData
                     objSqlCommand.CommandText = sql
                 ElseIf _PreFilterMode = clsPGAllUsersSettings.enumPreFilter.LastX Then
                     Select Case clsDbPf.GetPfType(objSqlCommand.GetType().ToString)
-                        Case EnumPfType.OleDb, EnumPfType.SqlClient
+                        Case EnumPfType.Oracle, EnumPfType.OracleManaged
                             ' The inner query orders by the later of LastEditDate and CreateDate,
                             ' newest first, then the outer limit keeps the newest N records.
                             sql = $"SELECT * FROM ({sql} ORDER BY (CASE WHEN LastEditDate > CreateDate THEN LastEditDate ELSE CreateDate END) DESC) WHERE ROWNUM <= {_PreFilterLastX.ToString()}"
@@ -293,7 +293,7 @@ Partial Public Class frmData
                 ElseIf _PreFilterMode = clsPGAllUsersSettings.enumPreFilter.FirtsX Then
 
                     Select Case clsDbPf.GetPfType(objSqlCommand.GetType().ToString)
-                        Case EnumPfType.OleDb, EnumPfType.SqlClient
+                        Case EnumPfType.Oracle, EnumPfType.OracleManaged
                             If _bolFilterOnD Then
                                 ' No ORDER BY is added, so the database decides which rows count
                                 ' as the first N.
