@@ -19,17 +19,17 @@ Public Class clsCamman
         Select Case camDataType
             Case enumCamDataType.All
                 Return strucUgKey.All
-            Case enumCamDataType.DbPart
+            Case enumCamDataType.Prt
                 Return strucUgKey.Prt
-            Case enumCamDataType.DbOrder
+            Case enumCamDataType.Ord
                 Return strucUgKey.Ord
-            Case enumCamDataType.CamAssembly
+            Case enumCamDataType.Asm
                 Return strucUgKey.Asm
-            Case enumCamDataType.CamProgram
+            Case enumCamDataType.Prg
                 Return strucUgKey.Prg
-            Case enumCamDataType.CamSheet
+            Case enumCamDataType.Sht
                 Return strucUgKey.Sht
-            Case enumCamDataType.CamElectrode
+            Case enumCamDataType.Elc
                 Return strucUgKey.Elc
             ' Any type without a field yields "".
             Case Else
@@ -44,17 +44,17 @@ Public Class clsCamman
         Select Case camDataType
             Case enumCamDataType.All
                 strucUgKey.All = strUgKey
-            Case enumCamDataType.DbPart
+            Case enumCamDataType.Prt
                 strucUgKey.Prt = strUgKey
-            Case enumCamDataType.DbOrder
+            Case enumCamDataType.Ord
                 strucUgKey.Ord = strUgKey
-            Case enumCamDataType.CamAssembly
+            Case enumCamDataType.Asm
                 strucUgKey.Asm = strUgKey
-            Case enumCamDataType.CamProgram
+            Case enumCamDataType.Prg
                 strucUgKey.Prg = strUgKey
-            Case enumCamDataType.CamSheet
+            Case enumCamDataType.Sht
                 strucUgKey.Sht = strUgKey
-            Case enumCamDataType.CamElectrode
+            Case enumCamDataType.Elc
                 strucUgKey.Elc = strUgKey
         End Select
     End Sub

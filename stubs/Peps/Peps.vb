@@ -1,7 +1,7 @@
 ' Stand-in for the CAD/CAM system PEPS (solidcuta.exe, also named pepscut.exe, pepsfab.exe, solidcut.exe), the
 ' program a machine's PepsCall starts: solidcuta.exe -d<system dir> -s<env file> -c<country> [-k <macro.kbf>] <job>.
 ' It opens the job handed over (a path, or a name in the working folder that Camman sets to the job folder), shows it
-' and the macro lines of -k in a window titled "<job> - PEPS", and on closing saves the job file and ends.
+' and the macro lines of -k in a window titled "<job> - PEPS", and on closing ("Save and exit") saves the job file and ends.
 Imports System.IO
 
 Module Peps
@@ -30,7 +30,10 @@ Module Peps
     If File.Exists(strJob) Then txt.AppendText(File.ReadAllText(strJob))
     If File.Exists(strMacro) Then txt.AppendText(Environment.NewLine & "macro:" & Environment.NewLine & File.ReadAllText(strMacro))
     Dim frm As New Form With {.Text = Path.GetFileNameWithoutExtension(strJob) & " - PEPS", .Width = 500, .Height = 300}
+    Dim btn As New Button With {.Text = "Save and exit", .Dock = DockStyle.Bottom}
+    AddHandler btn.Click, Sub() frm.Close()
     frm.Controls.Add(txt)
+    frm.Controls.Add(btn)
     Application.Run(frm)
 
     ' Saving the job on exit, as PEPS does when the user leaves it.
