@@ -143,7 +143,10 @@ Public Class clsProcess
     ''' </summary>
     Public Function GetProcessId(processId As Integer) As Integer
         Try
-            Return Process.GetProcessById(processId).Id
+            Dim proc As Process = Process.GetProcessById(processId)
+            ' Mono still finds a process it started after that process has ended.
+            If proc.HasExited Then Return 0
+            Return proc.Id
         Catch ex As Exception
             Return 0
         End Try

@@ -77,7 +77,11 @@ Public Class PluginCtlImageView
                     _fileQueue = _Filename
                     Return
                 End If
-                _Img = System.Drawing.Icon.FromHandle(System.Windows.Forms.Cursors.WaitCursor.CopyHandle).ToBitmap
+                ' The cursor is drawn, not its handle taken as an icon handle: under Mono that handle is no icon.
+                _Img = New Bitmap(32, 32)
+                Using g As Graphics = Graphics.FromImage(_Img)
+                    System.Windows.Forms.Cursors.WaitCursor.Draw(g, New Rectangle(0, 0, 32, 32))
+                End Using
                 ImageZoomNormal()
                 _fileQueue = _Filename
                 ' DoWork reads _fileQueue, not this argument.

@@ -148,7 +148,7 @@ Public Class Plugin
     ''' <summary>
     ''' Forwards the host's Dispose call to the IDisposable implementation.
     ''' </summary>
-    Sub IDispose() Implements PluginIface.PluginDllIface.IPlugin.Dispose
+    Sub IDispose() Implements PluginIface.PluginDllIface.IPlugin.IDispose
         Dispose()
     End Sub
 

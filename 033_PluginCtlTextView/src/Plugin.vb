@@ -78,7 +78,7 @@ Public Class Plugin
   ''' <summary>
   ''' The interface's Dispose runs the same cleanup as IDisposable.Dispose.
   ''' </summary>
-  Public Sub IDispose() Implements PluginIface.PluginCtlIface.IPlugin.Dispose
+  Public Sub IDispose() Implements PluginIface.PluginCtlIface.IPlugin.IDispose
     Dispose()
   End Sub
 

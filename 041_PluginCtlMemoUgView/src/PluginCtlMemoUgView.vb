@@ -259,6 +259,25 @@ Imports System.Reflection
 
     End Sub
 
+    ''' <summary>
+    ''' Called by the host after Init: finds the host form, binds the pane to the memo column of its
+    ''' view and sets up toolbars and grid.
+    ''' </summary>
+    Public Sub LoadLayout()
+        Try
+            _pluginParent = GetParentForm()
+            ' _objDs has to exist before SetDataBinding: adding the binding sets Text, whose setter
+            ' reads the XML into _objDs.
+            _objDs = New clsDs(_XmlDsSchema)
+            SetDataBinding()
+            UltraTbsMngInit()
+            UltraGrid1Init()
+            SettingUpdate()
+        Catch ex As Exception
+            MsgBox(ex.ToString, MsgBoxStyle.Critical)
+        End Try
+    End Sub
+
     Public Sub SaveLayout()
 
         Try
@@ -543,11 +562,11 @@ Imports System.Reflection
                     ' The layout tools need bound data, so they do nothing when the DataSet has no
                     ' table.
                     If Not ug Is Nothing AndAlso Not _objDs Is Nothing AndAlso _objDs.Tables.Count > 0 Then
-                        MelneNor.UGrid.ShowPropertyColumns(ug, MelneNor.UGrid.enumGridLayoutMode.Custom, _BandIndex)
+                        MelneNor.UGrid.ShowPropertyColumns(ug, MelneNor.UGrid.enumGridLayoutMode.Table, _BandIndex)
                     End If
                 ElseIf e.Tool.Key = "ToolPropertyGrid" Then
                     If Not ug Is Nothing AndAlso Not _objDs Is Nothing AndAlso _objDs.Tables.Count > 0 Then
-                        MelneNor.UGrid.ShowPropertyGrid(ug, MelneNor.UGrid.enumGridLayoutMode.Custom, False, -1, clsGlobal.StU, clsGlobal.LayoutSave)
+                        MelneNor.UGrid.ShowPropertyGrid(ug, MelneNor.UGrid.enumGridLayoutMode.Table, False, -1, clsGlobal.StU, clsGlobal.LayoutSave)
                     End If
                 ElseIf e.Tool.Key = "ToolDataSetWriteXmlSchema" Then
                     If Not ug Is Nothing AndAlso Not _objDs Is Nothing AndAlso _objDs.Tables.Count > 0 Then

@@ -1,0 +1,23 @@
+''' <summary>
+''' The settings dialog: MelneNor's property grid over the plug-in's all-user settings; changes are
+''' saved when it closes and the pane reads them from then on.
+''' </summary>
+Public Class dlgSettings
+  Inherits MelneNor.dlgPropertyGrid
+
+  Private _St As New MelneNorSettings.MelneNorSettings(EvteVik.EvteVik.AllUserSettingsFile)
+  Private _Settings As New clsAllUserSettings(_St)
+
+  Public Sub New()
+    LayoutSave = clsGlobal.LayoutSave
+    Controls.OfType(Of GalsaRen.GalsaRen2).First.SelectedObject = _Settings
+  End Sub
+
+  Private Sub dlgSettings_FormClosed(sender As Object, e As FormClosedEventArgs) Handles Me.FormClosed
+    If _Settings.HasChanges Then
+      _Settings.SaveSettings()
+      StA = _St
+    End If
+  End Sub
+
+End Class
