@@ -6,6 +6,41 @@ Imports System.IO
 ''' </summary>
 Partial Public Class AddinProgramsTests
 
+    ''' <summary>The hyperCAD-S stand-in running with the document open, as a user has it.</summary>
+    Private Function StartHyperCadS(ByVal strDocument As String) As Process
+        Dim psi As New ProcessStartInfo("mono", """" & Path.Combine(_AppDir, "hmc.exe") & """ -o """ & strDocument & """") With {.UseShellExecute = False}
+        psi.EnvironmentVariables("HOME") = _Home
+        Dim p As Process = Process.Start(psi)
+        Dim strRunning As String = Path.Combine(Path.GetTempPath(), "hyperCAD-S", p.Id & ".xml")
+        For i As Integer = 1 To 300
+            If File.Exists(strRunning) Then Return p
+            Threading.Thread.Sleep(100)
+        Next
+        p.Kill()
+        Throw New TimeoutException("hmc.exe did not start")
+    End Function
+
+    <Fact>
+    Public Sub HyperCadSWritesTheRecordsCammanTagsIntoTheDocument()
+        Using cnn As DbConnection = NewCammanDb("'P1', 'Mill5', 'Z-100', 'erste'", "'P2', 'Mill5', 'Z-200', 'zweite'")
+            Exec(cnn, "INSERT INTO MACHINE (Machine) VALUES ('Mill5')")
+            Dim strDocument As String = Path.Combine(_Home, "P1.hmc")
+            Call New XElement("Document", New XElement("Object",
+                                  From k In {"CAMMAN_FILENAME", "CAMMAN_DRAWINGNUMBER", "CAMMAN_MACHINE", "OTHER"} Select New XElement("Tag", New XAttribute("Key", k), New XAttribute("Type", 2), "alt"))).Save(strDocument)
+            Using host As Process = StartHyperCadS(strDocument)
+                Try
+                    RunProgram("PluginExeHyperCadS.exe", "/hwnd 0 /info " & NewCamInfo("P1") & " /file " & strDocument)
+                Finally
+                    host.Kill()
+                End Try
+            End Using
+            ' Each CAMMAN_<COLUMN> tag takes the record's value (MACHINE from the machine row); other tags stay.
+            Assert.Equal({"P1", "Z-100", "Mill5", "alt"}, XElement.Load(strDocument).Element("Object").Elements("Tag").Select(Function(t) t.Value))
+            Assert.Equal(New Object() {DBNull.Value}, Exec(cnn, "SELECT Programmer FROM NCDATA WHERE Filename = 'P2'").Rows(0).ItemArray)
+            Assert.False(IsDBNull(Exec(cnn, "SELECT LastEditDate FROM NCDATA WHERE Filename = 'P1'").Rows(0)(0)))
+        End Using
+    End Sub
+
     <Fact>
     Public Sub TopSolid7OpenCreatesProjectAndDocumentAndWritesThePdmIdsBack()
         Using cnn As DbConnection = NewCammanDb("'P1', 'Mill5', 'Z-100', 'erste'", "'P2', 'Mill5', 'Z-200', 'zweite'")
