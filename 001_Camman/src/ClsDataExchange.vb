@@ -1545,14 +1545,6 @@ Public Class ClsDataExchange
         End Try
     End Function
     ''' <summary>
-    ''' Runs ExportToRecycleBin for every row selected in ug (the delete tool of frmData).
-    ''' </summary>
-    Public Sub DeleteFromDb(ByVal ug As Infragistics.Win.UltraWinGrid.UltraGrid)
-        For Each ugRow As Infragistics.Win.UltraWinGrid.UltraGridRow In ug.Selected.Rows
-            ExportToRecycleBin(CStr(ugRow.Cells("Filename").Value))
-        Next
-    End Sub
-    ''' <summary>
     ''' Deletes the record's files (not zip entries) in every mode, without copying them first. Only
     ''' DataMoveFilesMove also removes the record. Nesting references stop DataCopyFilesMove and DataMoveFilesMove as in the other
     ''' exports.

@@ -748,9 +748,8 @@ Partial Public Class frmData
 				End If
 
 				_objTask = New MyTask(Me, MyTask.enumMyTask.mtForm, "DeleteFromDb")
-				' DeleteFromDb receives the grid itself and reads the selected rows from inside
-				' the task.
-				_objTask.TaskAdd(New Task(Sub() Call objDataExchange.DeleteFromDb(UltraGrid1)))
+				' DeleteFromDbAction reads the selected rows of the grid from inside the task.
+				_objTask.TaskAdd(New Task(Sub() Call DeleteFromDbAction(_objTask, objDataExchange)))
 				Call _objTask.Run(Me, clsGlobal.TaskTimeoutTask)
 				If _objTask.ErrMsg.Length > 0 Then
 					MsgBox(_objTask.ErrMsg)
