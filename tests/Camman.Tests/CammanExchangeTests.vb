@@ -194,6 +194,7 @@ Public Class CammanExchangeTests
         tmr.Dispose()
 
         Assert.Equal(0L, CLng(Sql(dc, "SELECT COUNT(*) FROM FILELOCK")))
-        Assert.Equal(0L, CLng(Sql(dc, "SELECT COUNT(*) FROM FILELOCKTASKID")))
+        ' The process locks go; the licence counters ("LIC_...") of running programs stay, as the code keeps them.
+        Assert.Equal(0L, CLng(Sql(dc, "SELECT COUNT(*) FROM FILELOCKTASKID WHERE NOT(Path LIKE 'LIC_%')")))
     End Sub
 End Class

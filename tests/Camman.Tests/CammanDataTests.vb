@@ -1,0 +1,195 @@
+Imports System.Data.Common
+Imports System.IO
+Imports System.Reflection
+Imports Infragistics.Win.UltraWinGrid
+Imports Infragistics.Win.UltraWinToolbars
+
+''' <summary>
+''' frmData_Prt as the View menu opens it on the standard database (demo mode): records are added,
+''' copied and deleted with its tools, the grid's row filter reloads the records, and plug-in
+''' feedback reaches the form. Camman.exe is loaded from the app folder as in CammanStartTests.
+''' </summary>
+Public Class CammanDataTests
+
+    Private Shared ReadOnly AppExe As String = Path.Combine(AppContext.BaseDirectory, "../../../../../bin/app/Camman.exe")
+
+    Private Shared Function PumpUntil(ByVal cond As Func(Of Boolean), ByVal ms As Integer) As Boolean
+        Dim sw As Stopwatch = Stopwatch.StartNew
+        While Not cond() AndAlso sw.ElapsedMilliseconds < ms
+            Application.DoEvents()
+            Threading.Thread.Sleep(20)
+        End While
+        Return cond()
+    End Function
+
+    ''' <summary>Starts CAMMAN, gives the standard database a machine and opens frmData_Prt.</summary>
+    Private Shared Function OpenPartWindow(ByVal frm As Form, ByVal asm As Assembly) As Form
+        frm.Show()
+        Assert.True(PumpUntil(Function() frm.Text.Contains(EvteVik.EvteVik.DbStd()), 60000), frm.Text)
+        Using cnn As DbConnection = DbProviderFactories.GetFactory("System.Data.OleDb").CreateConnection
+            cnn.ConnectionString = CnnStr(asm)
+            cnn.Open()
+            Dim cmd As DbCommand = cnn.CreateCommand
+            cmd.CommandText = "DELETE FROM NCDATA WHERE Filename LIKE 'CT%'"
+            cmd.ExecuteNonQuery()
+            cmd.CommandText = "DELETE FROM MACHINE WHERE Machine = 'CT_M'"
+            cmd.ExecuteNonQuery()
+            cmd.CommandText = "INSERT INTO MACHINE (Machine, DirectoryType) VALUES ('CT_M', 0)"
+            cmd.ExecuteNonQuery()
+        End Using
+        asm.GetType("Camman.clsGlobal").GetProperty("DsNcDataMachine").SetValue(Nothing, Nothing)
+        ToolClick(frm, "ToolfrmDataPrt")
+        Dim child As Form = Nothing
+        Assert.True(PumpUntil(Function()
+                                  child = frm.MdiChildren.FirstOrDefault(Function(f) f.Name = "frmData_Prt")
+                                  Return child IsNot Nothing AndAlso child.Visible
+                              End Function, 60000))
+        Return child
+    End Function
+
+    ''' <summary>A Friend member (control, property) of a form of Camman.exe.</summary>
+    Private Shared Function Member(ByVal obj As Object, ByVal name As String) As Object
+        Return obj.GetType.GetProperty(name, BindingFlags.NonPublic Or BindingFlags.Public Or BindingFlags.Instance).GetValue(obj)
+    End Function
+
+    Private Shared Sub ToolClick(ByVal frm As Form, ByVal key As String)
+        frm.GetType.GetMethod("UltraToolbarsManager1_ToolClick", BindingFlags.NonPublic Or BindingFlags.Instance).
+            Invoke(frm, New Object() {Nothing, New ToolClickEventArgs(New ButtonTool(key), Nothing)})
+    End Sub
+
+    ''' <summary>Runs answer on the first open form that match finds while a modal dialog is up.</summary>
+    Private Shared Function OnDialog(ByVal match As Func(Of Form, Boolean), ByVal answer As Action(Of Form)) As Timer
+        Dim t As New Timer With {.Interval = 200}
+        AddHandler t.Tick, Sub()
+                               Dim dlg As Form = Application.OpenForms.Cast(Of Form).FirstOrDefault(match)
+                               If dlg Is Nothing Then Return
+                               t.Stop()
+                               answer(dlg)
+                           End Sub
+        t.Start()
+        Return t
+    End Function
+
+    ''' <summary>The connection string of the database CAMMAN works on (setting DcCnn).</summary>
+    Private Shared Function CnnStr(ByVal asm As Assembly) As String
+        Dim stA As Object = asm.GetType("Camman.clsGlobal").GetField("StA").GetValue(Nothing)
+        Return New BrariTro.BrariTroCls(CStr(stA.Item("DcCnn"))).CnnStr
+    End Function
+
+    Private Shared Function NcDataCount(ByVal child As Form, ByVal where As String) As Integer
+        Using cnn As DbConnection = DbProviderFactories.GetFactory("System.Data.OleDb").CreateConnection
+            cnn.ConnectionString = CStr(CObj(child).dbDc.CnnStr)
+            cnn.Open()
+            Dim cmd As DbCommand = cnn.CreateCommand
+            cmd.CommandText = "SELECT COUNT(*) FROM NCDATA WHERE " & where
+            Return CInt(cmd.ExecuteScalar)
+        End Using
+    End Function
+
+    ''' <summary>Adds a record with dlgDataAdd, adds its copy under the next key and deletes the copy.</summary>
+    Private Shared Function AddRow(ByVal child As Form, ByVal key As String, ByVal filename As String) As String
+        Dim proposed As String = Nothing
+        Using OnDialog(Function(f) f.Name = "dlgDataAdd",
+                       Sub(dlg)
+                           Dim tb As TextBox = CType(Member(dlg, "TextBoxFilename"), TextBox)
+                           proposed = tb.Text
+                           If filename IsNot Nothing Then tb.Text = filename
+                           CType(Member(dlg, "ComboBoxMachine"), ComboBox).SelectedItem = "CT_M"
+                           CType(Member(dlg, "OK_Button"), Button).PerformClick()
+                       End Sub)
+            ToolClick(child, key)
+        End Using
+        Return proposed
+    End Function
+
+    <Fact>
+    Public Sub RowAddCopyAndDeleteFromDbChangeTheStandardDb()
+        Dim asm As Assembly = Assembly.LoadFrom(AppExe)
+        System.Data.OleDb.Sqlite.AccessFactory.Register()
+        Using frm As Form = CType(Activator.CreateInstance(asm.GetType("Camman.frmMdi")), Form)
+            Dim child As Form = OpenPartWindow(frm, asm)
+            Dim grid As UltraGrid = CType(Member(child, "UltraGrid1"), UltraGrid)
+
+            AddRow(child, "ToolRowAdd", "CT100")
+            Assert.Equal(1, NcDataCount(child, "Filename = 'CT100' AND DataType = 0 AND Machine = 'CT_M'"))
+
+            grid.ActiveRow = grid.Rows.Cast(Of UltraGridRow).First(Function(r) CStr(r.Cells("Filename").Value) = "CT100")
+            Dim copyKey As String = AddRow(child, "ToolRowCopy", Nothing)
+            Assert.Equal("CT101", copyKey)
+            Assert.Equal(1, NcDataCount(child, "Filename = 'CT101' AND DataType = 0 AND Machine = 'CT_M'"))
+
+            ' A key that is already there keeps the dialog open: Cancel closes it without a record.
+            Using OnDialog(Function(f) f.Name = "dlgDataAdd",
+                           Sub(dlg)
+                               CType(Member(dlg, "TextBoxFilename"), TextBox).Text = "CT100"
+                               OnDialog(Function(f) f.GetType.Name.Contains("MessageBox"), Sub(m) m.DialogResult = DialogResult.OK)
+                               CType(Member(dlg, "OK_Button"), Button).PerformClick()
+                               PumpUntil(Function() False, 1500)
+                               Assert.True(dlg.Visible)
+                               CType(Member(dlg, "Cancel_Button"), Button).PerformClick()
+                           End Sub)
+                ToolClick(child, "ToolRowAdd")
+            End Using
+            Assert.Equal(2, NcDataCount(child, "Filename LIKE 'CT%'"))
+
+            grid.Selected.Rows.Clear()
+            grid.ActiveRow = grid.Rows.Cast(Of UltraGridRow).First(Function(r) CStr(r.Cells("Filename").Value) = "CT101")
+            grid.ActiveRow.Selected = True
+            Using OnDialog(Function(f) f.GetType.Name.Contains("MessageBox"),
+                           Sub(m) m.DialogResult = DialogResult.Yes)
+                ToolClick(child, "ToolDeleteFromDb")
+            End Using
+            Assert.Equal(0, NcDataCount(child, "Filename = 'CT101'"))
+            Assert.Equal(1, NcDataCount(child, "Filename = 'CT100'"))
+            frm.Close()
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub RowFilterOnFilenameReloadsOnlyTheMatchingRecord()
+        Dim asm As Assembly = Assembly.LoadFrom(AppExe)
+        System.Data.OleDb.Sqlite.AccessFactory.Register()
+        Using frm As Form = CType(Activator.CreateInstance(asm.GetType("Camman.frmMdi")), Form)
+            Dim child As Form = OpenPartWindow(frm, asm)
+            Dim grid As UltraGrid = CType(Member(child, "UltraGrid1"), UltraGrid)
+            AddRow(child, "ToolRowAdd", "CT100")
+            AddRow(child, "ToolRowAdd", "CT200")
+            Dim ncData As DataTable = CType(CObj(child).objDs, DataSet).Tables("NcData")
+            Assert.Equal(2, ncData.Select("Filename LIKE 'CT%'").Length)
+
+            Dim filters As ColumnFilter = grid.DisplayLayout.Bands(0).ColumnFilters("Filename")
+            filters.FilterConditions.Add(FilterComparisionOperator.Equals, "CT200")
+            CObj(child).FilterRowApply(True)
+            Assert.Equal({"CT200"}, ncData.Rows.Cast(Of DataRow).Select(Function(r) CStr(r("Filename"))).ToArray)
+
+            filters.FilterConditions.Clear()
+            CObj(child).FilterRowApply(True)
+            Assert.Equal(2, ncData.Select("Filename LIKE 'CT%'").Length)
+            frm.Close()
+        End Using
+    End Sub
+
+    ''' <summary>Feedback as a plug-in sends it (plug-ins' PluginEventArgs are EventArgs).</summary>
+    Private Class FeedbackArgs
+        Inherits EventArgs
+        Implements PluginIface.PluginCtlIface.IPluginEventArgs
+        Public Property Feedback As String Implements PluginIface.PluginCtlIface.IPluginEventArgs.Feedback
+        Public Property Plugin As PluginIface.PluginCtlIface.IPlugin Implements PluginIface.PluginCtlIface.IPluginEventArgs.Plugin
+    End Class
+
+    <Fact>
+    Public Sub PluginCtlFeedbackWebFocusStartsTheWebBrowserTimerOfFrmData()
+        Dim asm As Assembly = Assembly.LoadFrom(AppExe)
+        System.Data.OleDb.Sqlite.AccessFactory.Register()
+        Using frm As Form = CType(Activator.CreateInstance(asm.GetType("Camman.frmMdi")), Form)
+            Dim child As Form = OpenPartWindow(frm, asm)
+            Dim timer As Timer = CType(Member(child, "TimerWebBrowser"), Timer)
+            timer.Stop()
+            Dim services As Object = Member(child, "_pluginCtlServices")
+            CType(services, PluginIface.PluginCtlIface.IPluginHost).Feedback(Nothing, New FeedbackArgs With {.Feedback = "WebFocus"})
+            Assert.True(timer.Enabled)
+            timer.Stop()
+            frm.Close()
+        End Using
+    End Sub
+End Class
