@@ -44,6 +44,8 @@ Public Class CammanDataTests
                                   child = frm.MdiChildren.FirstOrDefault(Function(f) f.Name = "frmData_Prt")
                                   Return child IsNot Nothing AndAlso child.Visible
                               End Function, 60000))
+        ' A window the start reopened was loaded before the machine was there.
+        CObj(child).DataLoad()
         Return child
     End Function
 
