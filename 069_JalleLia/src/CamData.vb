@@ -78,6 +78,8 @@ Public Class CamData
       End If
       _drD = drD
       _drM = _drD.GetParentRow(GetTableRelParent(_drD.Table, "Machine"))
+      ' A record whose machine is not (yet) in MACHINE has no folders either: it stays unset like one without a record.
+      If _drM Is Nothing Then Exit Sub
       ' Only the first MachineLocal child row is used. With none, _drML stays Nothing and all
       ' lookups skip it.
       Dim dr_r() = _drM.GetChildRows(GetTableRelChild(_drM.Table, "MachineLocal"))
