@@ -58,8 +58,10 @@ Public Class CammanProgramCallTests
                               End Function, 60000))
         _Ug = CType(Member(_Frm, "UltraGrid1"), UltraGrid)
         ' A part window reopened from the last session has not loaded yet: it loads as the menu's reload does.
-        If Not PumpUntil(Function() _Ug.Rows.Count = 2, 5000) Then CObj(_Frm).DataLoad()
-        Assert.True(PumpUntil(Function() _Ug.Rows.Count = 2, 20000))
+        ' Other tests may have left part records of their own in the standard database.
+        Dim bothShown = Function() _Ug.Rows.Cast(Of UltraGridRow).Count(Function(r) {"P100", "P200"}.Contains(CStr(r.Cells("Filename").Value))) = 2
+        If Not PumpUntil(bothShown, 5000) Then CObj(_Frm).DataLoad()
+        Assert.True(PumpUntil(bothShown, 20000))
         _Ug.ActiveRow = _Ug.Rows.Cast(Of UltraGridRow).First(Function(r) CStr(r.Cells("Filename").Value) = "P100")
         _Ug.Selected.Rows.Add(_Ug.ActiveRow)
         Application.DoEvents()
