@@ -1,14 +1,14 @@
 ''' <summary>
-''' Shows the entries of this run that clsGlobal.LogDs collected.
+''' Shows the entries of this run that clsGlobal.LogDs collected: dlgCfg's grid in its look-only mode.
 ''' </summary>
 Public Class dlgLog
+    Inherits dlgCfg
 
     Private Sub dlgLog_Load(sender As Object, e As EventArgs) Handles Me.Load
-        Me.Icon = My.Resources.SolreTix
+        Me.Name = "dlgLog"
         Me.Text = clsGlobal.GetString(Me.Name & "_Text")
         clsGlobal.DsLocalize(clsGlobal.LogDs)
-        UltraGrid1.DataSource = clsGlobal.LogDs.Tables("ITEM")
-        UltraGrid1.DisplayLayout.Override.AllowUpdate = Infragistics.Win.DefaultableBoolean.False
+        UltraGridInit(clsGlobal.LogDs.Tables("ITEM"), 0)
     End Sub
 
 End Class
