@@ -69,6 +69,9 @@ Public Class MyIcon
 
             Return icon
 
+        Catch ex As DllNotFoundException
+            ' No shell on this platform: the plain application icon stands for every path.
+            Return SystemIcons.Application
         Catch ex As Exception
             Return Nothing
         End Try
@@ -91,6 +94,9 @@ Public Class MyIcon
 
             Return icon
 
+        Catch ex As DllNotFoundException
+            ' No shell on this platform: the plain application icon stands for every path.
+            Return SystemIcons.Application
         Catch ex As Exception
             Return Nothing
         End Try
