@@ -74,7 +74,7 @@ namespace Infragistics.Win.UltraWinGrid
     public enum GroupByBoxStyle { Full = 0, Compact }
     public enum GridRowType { DataRow = 0, GroupByRow }
     public enum FixedRowIndicator { Default = 0, None, Button }
-    public enum LabelPosition { Default = 0, None, Top, Bottom, Left, Right, LabelOnly, TopOfCell, BottomOfCell, LeftOfCell, RightOfCell }
+    public enum LabelPosition { Default = 0, None, Top, Bottom, Left, Right, LabelOnly, TopOfCell = Top, BottomOfCell = Bottom, LeftOfCell = Left, RightOfCell = Right }
 }
 
 namespace Infragistics.Win.Layout
