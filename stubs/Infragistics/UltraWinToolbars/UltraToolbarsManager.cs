@@ -115,7 +115,13 @@ namespace Infragistics.Win.UltraWinToolbars
 
         private void ContainerLoad(object sender, EventArgs e) { Rebuild(); }
 
-        private void MdiChildActivate(object sender, EventArgs e) { activeChildSet = false; }
+        private void MdiChildActivate(object sender, EventArgs e) { activeChildSet = false; Changed(); }
+
+        /// <summary>An MDI child's hidden ribbon is merged into its parent's ribbon: the parent's menu shows its tabs.</summary>
+        private bool MergesIntoParent
+        {
+            get { var p = MdiParentManager; return !Ribbon.Visible && MdiMergeable && p != null && p.Ribbon.Visible; }
+        }
 
         private static UltraToolbarsManager ManagerOf(Control c)
         {
@@ -304,6 +310,11 @@ namespace Infragistics.Win.UltraWinToolbars
                 foreach (ToolBase t in Tools) t.items.Clear();
                 foreach (var tc in AllToolsCollections())
                     foreach (ToolBase t in tc) t.items.Clear();
+                var child = ActiveMdiChildManager;
+                if (child != null)
+                    foreach (var tc in child.AllToolsCollections())
+                        foreach (ToolBase t in tc) t.items.RemoveAll(i => i.IsDisposed);
+                if (child != null && !child.MergesIntoParent) child = null;
 
                 var strips = new List<KeyValuePair<DockedPosition, ToolStrip>>();
                 MenuStrip menu = null;
@@ -322,11 +333,14 @@ namespace Infragistics.Win.UltraWinToolbars
                         }
                         menu.Items.Add(app);
                     }
-                    foreach (RibbonTab tab in Ribbon.Tabs.list.OrderBy(t => t.MergeOrder).ToList())
+                    var childTabs = child == null ? new List<RibbonTab>() : child.Ribbon.Tabs.list.Where(t => t.Visible).ToList();
+                    foreach (RibbonTab tab in Ribbon.Tabs.list.Concat(childTabs.Where(t => !Ribbon.Tabs.Exists(t.Key))).OrderBy(t => t.MergeOrder).ToList())
                     {
                         if (!tab.Visible) continue;
                         var ti = new ToolStripMenuItem(string.IsNullOrEmpty(tab.Caption) ? tab.Key : tab.Caption) { Name = tab.Key, MergeIndex = tab.MergeOrder };
-                        foreach (RibbonGroup g in tab.Groups.list.OrderBy(x => x.MergeOrder).ToList())
+                        var groups = tab.Groups.list.ToList();
+                        if (tab.Manager == this) groups.AddRange(childTabs.Where(t => t.Key == tab.Key).SelectMany(t => t.Groups.list));
+                        foreach (RibbonGroup g in groups.OrderBy(x => x.MergeOrder).ToList())
                         {
                             if (!g.Visible || g.Tools.Count == 0) continue;
                             if (ti.DropDownItems.Count > 0) ti.DropDownItems.Add(new ToolStripSeparator());
@@ -392,6 +406,7 @@ namespace Infragistics.Win.UltraWinToolbars
                 HookKeys();
                 dirty = false;
                 built = true;
+                if (MergesIntoParent) MdiParentManager.Changed();
             }
             finally
             {
