@@ -117,6 +117,13 @@ Public Class MelneNorSettings
     Return t Is GetType(String) OrElse (tc.CanConvertFrom(GetType(String)) AndAlso tc.CanConvertTo(GetType(String)) AndAlso Not GetType(IEnumerable).IsAssignableFrom(t))
   End Function
 
+  ''' <summary>The item type of a list of text-convertible objects that have no settable property; else Nothing.</summary>
+  Private Shared Function TextItemType(ByVal t As Type) As Type
+    Dim it As Type = t.GetInterfaces.Where(Function(i) i.IsGenericType AndAlso i.GetGenericTypeDefinition Is GetType(IList(Of ))).Select(Function(i) i.GetGenericArguments(0)).FirstOrDefault
+    If it Is Nothing OrElse it Is GetType(String) OrElse Not IsText(it) OrElse it.GetProperties.Any(Function(pi) pi.CanWrite) Then Return Nothing
+    Return it
+  End Function
+
   ''' <summary>The value as a Setting element; Nothing when it can't be written.</summary>
   Private Shared Function ToElement(ByVal key As String, ByVal value As Object) As XElement
     Dim el As New XElement("Setting", New XAttribute("Key", key))
@@ -128,6 +135,11 @@ Public Class MelneNorSettings
         el.Value = Convert.ToInt64(value, CultureInfo.InvariantCulture).ToString(CultureInfo.InvariantCulture)
       ElseIf IsText(t) Then
         el.Value = TypeDescriptor.GetConverter(t).ConvertToInvariantString(value)
+      ElseIf TextItemType(t) IsNot Nothing Then
+        ' A list of objects that XmlSerializer can't write (read-only properties) is kept as their text.
+        For Each item As Object In CType(value, IList)
+          el.Add(New XElement("Item", TypeDescriptor.GetConverter(TextItemType(t)).ConvertToInvariantString(item)))
+        Next
       Else
         Dim doc As New XDocument
         Using w As Xml.XmlWriter = doc.CreateWriter()
@@ -148,6 +160,13 @@ Public Class MelneNorSettings
     If t Is Nothing AndAlso defaultValue IsNot Nothing Then t = defaultValue.GetType
     If t Is Nothing Then Return el.Value
     If t.IsEnum Then Return [Enum].ToObject(t, Long.Parse(el.Value, CultureInfo.InvariantCulture))
+    If el.Elements("Item").Any AndAlso TextItemType(t) IsNot Nothing Then
+      Dim lst As IList = CType(Activator.CreateInstance(t), IList)
+      For Each item As XElement In el.Elements("Item")
+        lst.Add(TypeDescriptor.GetConverter(TextItemType(t)).ConvertFromInvariantString(item.Value))
+      Next
+      Return lst
+    End If
     ' Parsed again without the file's whitespace, which the serializers don't expect.
     If el.HasElements Then Return New XmlSerializer(t).Deserialize(XElement.Parse(el.Elements.First.ToString).CreateReader)
     Return TypeDescriptor.GetConverter(t).ConvertFromInvariantString(el.Value)

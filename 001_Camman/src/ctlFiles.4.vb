@@ -192,7 +192,7 @@ Partial Public Class ctlFiles
 
       lstStr.Add(strRoot)
 
-      lstStr.AddRange(strDir.Substring(strRoot.Length).Split({"\"c}, StringSplitOptions.RemoveEmptyEntries))
+      lstStr.AddRange(strDir.Substring(strRoot.Length).Split({IO.Path.DirectorySeparatorChar}, StringSplitOptions.RemoveEmptyEntries))
 
       Dim strKeyOld As String = String.Empty
       Dim strKeyCurrent As String = String.Empty
@@ -254,7 +254,7 @@ Partial Public Class ctlFiles
 
         Else
 
-          strKeyOld &= "\" & strKeyCurrent
+          strKeyOld = strKeyOld.TrimEnd(IO.Path.DirectorySeparatorChar) & IO.Path.DirectorySeparatorChar & strKeyCurrent
           If n1.Nodes.Exists(strKeyOld) Then
             n1 = n1.Nodes(strKeyOld)
           Else
@@ -411,7 +411,7 @@ Partial Public Class ctlFiles
       Dim strExtension As String = System.IO.Path.GetExtension(objCamFile.FullName)
       Dim lstStr As New List(Of String)
       lstStr.Add(strRoot)
-      lstStr.AddRange(objCamFile.FullName.Substring(strRoot.Length).Split({"\"c}, StringSplitOptions.RemoveEmptyEntries))
+      lstStr.AddRange(objCamFile.FullName.Substring(strRoot.Length).Split({IO.Path.DirectorySeparatorChar}, StringSplitOptions.RemoveEmptyEntries))
 
       ' Entries inside an archive are not real directories, so the existence check uses the folder
       ' holding the archive. For "C:\Jobs\a.zip\sub\p.nc" with ZipFullName "C:\Jobs\a.zip" this is
@@ -476,7 +476,7 @@ Partial Public Class ctlFiles
           End If
 
         Else
-          strKeyOld &= "\" & strKeyCurrent
+          strKeyOld = strKeyOld.TrimEnd(IO.Path.DirectorySeparatorChar) & IO.Path.DirectorySeparatorChar & strKeyCurrent
           If n1.Nodes.Exists(strKeyOld) Then
             n1 = n1.Nodes(strKeyOld)
           Else

@@ -571,10 +571,8 @@ Public Class PluginCtlPepsView
             End If
 
             'Create Instance from ProgId
-            Dim pepsType As Type = Type.GetTypeFromProgID(Me._ProgId)
-            ' GetTypeFromProgID returns Nothing for an unregistered ProgId, and CreateInstance
-            ' then throws. Both end in the Catch below.
-            Me._PepsApp = Activator.CreateInstance(pepsType, False)
+            ' An unregistered ProgId throws, which ends in the Catch below.
+            Me._PepsApp = CreateObject(Me._ProgId)
             If Me._SleepAfterCreateInstance > 0 Then
                Thread.Sleep(Me._SleepAfterCreateInstance)
             End If

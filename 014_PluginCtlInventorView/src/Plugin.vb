@@ -81,7 +81,7 @@ Public Class Plugin
   ''' <summary>
   ''' The host-facing Dispose forwards to IDisposable.Dispose, so both paths share the same guard.
   ''' </summary>
-  Public Sub IDispose() Implements PluginIface.PluginCtlIface.IPlugin.Dispose
+  Public Sub IDispose() Implements PluginIface.PluginCtlIface.IPlugin.IDispose
     Dispose()
   End Sub
 

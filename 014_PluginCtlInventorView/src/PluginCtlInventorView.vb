@@ -43,7 +43,7 @@ Partial Public Class PluginCtlInventorView
     End Get
     Set(ByVal value As String)
       _Filename = value
-      If DateiExists(_Filename) Then
+      If FileExists(_Filename) Then
         ' Clearing first means the control sees a change even when the same file is set again.
         AxControlProperty("Filename") = ""
         AxControlProperty("Filename") = _Filename
@@ -200,7 +200,7 @@ Partial Public Class PluginCtlInventorView
   Private Sub SetEnvironmentVariableInvPath()
     Try
       'Pfadermittlung.
-      Dim InvApprenticeServer As Object = Activator.CreateInstance(System.Type.GetTypeFromProgID("Inventor.ApprenticeServer", True))
+      Dim InvApprenticeServer As Object = CreateObject("Inventor.ApprenticeServer")
       ' InstallPath is bound late on the COM object. PathPurge drops trailing and doubled
       ' backslashes so the later comparisons match PATH entries.
       Dim InvBasePath As String = PathPurge(InvApprenticeServer.InstallPath)
@@ -229,7 +229,7 @@ Partial Public Class PluginCtlInventorView
 
       'PATH-Pfade scannen. Wenn InvBasePath nicht enthalten ist, dann zufügen.
       Dim CurrentPATH As String = Environment.GetEnvironmentVariable("PATH")
-      Dim PATHList As List(Of String) = CurrentPATH.Split(";"c).ToList
+      Dim PATHList As List(Of String) = CurrentPATH.Split(IO.Path.PathSeparator).ToList
       Dim foundListEq As New List(Of String)
       Dim foundListExt As New List(Of String)
       For Each Item As String In PATHList
@@ -251,17 +251,17 @@ Partial Public Class PluginCtlInventorView
       ' appended. If both are present, the others are removed and the exact entry keeps its place.
       If foundListEq.Count > 0 And foundListExt.Count = 0 Then Exit Sub
       If foundListEq.Count = 0 And foundListExt.Count = 0 Then
-        newPATH = CurrentPATH & ";" & InvBasePath
+        newPATH = CurrentPATH & IO.Path.PathSeparator & InvBasePath
       ElseIf foundListEq.Count = 0 And foundListExt.Count > 0 Then
         For Each item As String In foundListExt
           PATHList.Remove(item)
         Next
-        newPATH = String.Join(";", PATHList) & ";" & InvBasePath
+        newPATH = String.Join(IO.Path.PathSeparator, PATHList) & IO.Path.PathSeparator & InvBasePath
       ElseIf foundListEq.Count > 0 And foundListExt.Count > 0 Then
         For Each item As String In foundListExt
           PATHList.Remove(item)
         Next
-        newPATH = String.Join(";", PATHList)
+        newPATH = String.Join(IO.Path.PathSeparator, PATHList)
       End If
       ' This changes only the current process's PATH, which is why Load calls this before
       ' LoadAxControl.

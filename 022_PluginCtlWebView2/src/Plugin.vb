@@ -185,7 +185,7 @@ Public Class Plugin
     End Sub
 
     ' Dieser Code wird von Visual Basic hinzugefügt, um das Dispose-Muster richtig zu implementieren.
-    Public Sub Dispose() Implements IDisposable.Dispose, PluginCtlIface.IPlugin.Dispose
+    Public Sub Dispose() Implements IDisposable.Dispose
         ' Ändern Sie diesen Code nicht. Fügen Sie Bereinigungscode in der Methode "Dispose(disposing As Boolean)".
         Dispose(disposing:=True)
         GC.SuppressFinalize(Me)

@@ -670,7 +670,8 @@ Imports SolmeFen.MyTask
 
     Public Overrides Property Text() As String
         Get
-            Return _Text
+            ' Nothing until a memo is bound; a window text must not be Nothing.
+            Return If(_Text, "")
         End Get
         Set(ByVal value As String)
             ' This equality check lets DataUpdate set _Text first and push it through the binding

@@ -385,7 +385,7 @@ Public Class Plugin : Implements IPlugin, IDisposable
     ''' Disposes of any resources being used by this object
     ''' </summary>
     ''' <remarks></remarks>
-    Public Sub Dispose() Implements PluginIface.PluginDllIface.IPlugin.Dispose
+    Public Sub Dispose() Implements IDisposable.Dispose
 
         ' Do not change this code.  Put cleanup code in Dispose(disposing As Boolean) above.
         Dispose(True)

@@ -121,7 +121,7 @@ Public Class frmImport
     ''' While the worker is busy every close is refused, so counters and log cannot be torn down
     ''' mid-run. The user must cancel and wait for completion.
     ''' </summary>
-    Private Sub frmImport_Closing(sender As Object, e As FormClosingEventArgs) Handles Me.Closing
+    Private Sub frmImport_Closing(sender As Object, e As FormClosingEventArgs) Handles Me.FormClosing
         If e.CloseReason = CloseReason.None Then
             e.Cancel = True
         Else

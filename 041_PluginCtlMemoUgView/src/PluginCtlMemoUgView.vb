@@ -673,7 +673,8 @@ Imports System.Reflection
     Dim _Text As String = Nothing
     Public Overrides Property Text As String
         Get
-            Return _Text
+            ' Never Nothing: Mono's window creation takes Text as the window caption.
+            Return If(_Text, String.Empty)
         End Get
         Set(value As String)
             ' DataUpdate sets _Text before WriteValue, so when the binding pushes the same string

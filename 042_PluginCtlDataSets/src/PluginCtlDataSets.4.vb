@@ -58,7 +58,7 @@ Partial Public Class PluginCtlDataSets
         With objCol
           .Dock = DockStyle.Fill  ' DockStyle.Fill, DockStyle.None
           .Text = ""
-          .DisplayLayout.ViewStyle = ViewStyle.SingleBand
+          .DisplayLayout.ViewStyle = Infragistics.Win.UltraWinGrid.ViewStyle.SingleBand
           .DisplayLayout.ViewStyleBand = ViewStyleBand.Vertical
           .DisplayLayout.Override.AllowAddNew = AllowAddNew.No
           .DisplayLayout.Override.AllowDelete = Infragistics.Win.DefaultableBoolean.False
@@ -66,7 +66,7 @@ Partial Public Class PluginCtlDataSets
           .DisplayLayout.Override.AllowMultiCellOperations = AllowMultiCellOperation.All
           .DisplayLayout.Override.RowSelectors = Infragistics.Win.DefaultableBoolean.True
           .DisplayLayout.Override.RowSelectorHeaderStyle = RowSelectorHeaderStyle.SeparateElement
-          .DisplayLayout.Override.SelectTypeCol = SelectType.ExtendedAutoDrag
+          .DisplayLayout.Override.SelectTypeCol = Infragistics.Win.UltraWinGrid.SelectType.ExtendedAutoDrag
           .DisplayLayout.Override.AllowColMoving = AllowColMoving.WithinGroup
           .DisplayLayout.Override.AllowColSizing = AllowColSizing.Free
           .DisplayLayout.Override.AllowColSwapping = AllowColSwapping.NotAllowed
@@ -181,7 +181,7 @@ Partial Public Class PluginCtlDataSets
             objCol.Style = ColumnStyle.DropDownList Or
             objCol.Style = ColumnStyle.DropDownValidate Then
             ' -1 is passed as the form type. The partnumber, elecreffilename and elecfamily
-            ' branches only apply when it equals enumCamDataType.NcData.
+            ' branches only apply when it equals enumCamDataType.Elc.
             UltraGridColInit2(objCol, drx, _
                               CType(-1, enumCamDataType))
           Else
@@ -236,7 +236,7 @@ Partial Public Class PluginCtlDataSets
           dtDDown = clsGlobal.GetDtCamDataType(ugCol.Key)
           _objDsDropDown.Tables.Add(dtDDown)
         End If
-      ElseIf ugCol.Key.ToLower = "partnumber" And objNcDataFormType = enumCamDataType.NcData Then
+      ElseIf ugCol.Key.ToLower = "partnumber" And objNcDataFormType = enumCamDataType.Elc Then
         ' DataForm: NcData
         valueMemberName = ugCol.Key : displayMemberName = ugCol.Key : allowDbNulls = False
         If _objDsDropDown.Tables.Contains(ugCol.Key) Then
@@ -252,7 +252,7 @@ Partial Public Class PluginCtlDataSets
           End With
           _objDsDropDown.Tables.Add(dtDDown)
         End If
-      ElseIf ugCol.Key.ToLower = "elecreffilename" And objNcDataFormType = enumCamDataType.NcData Then
+      ElseIf ugCol.Key.ToLower = "elecreffilename" And objNcDataFormType = enumCamDataType.Elc Then
         ' DataForm: NcData
         valueMemberName = ugCol.Key : displayMemberName = ugCol.Key : allowDbNulls = True
         If _objDsDropDown.Tables.Contains(ugCol.Key) Then
@@ -268,7 +268,7 @@ Partial Public Class PluginCtlDataSets
           End With
           _objDsDropDown.Tables.Add(dtDDown)
         End If
-      ElseIf ugCol.Key.ToLower = "elecfamily" And objNcDataFormType = enumCamDataType.NcData Then
+      ElseIf ugCol.Key.ToLower = "elecfamily" And objNcDataFormType = enumCamDataType.Elc Then
         ' DataForm: NcData
         valueMemberName = ugCol.Key : displayMemberName = ugCol.Key : allowDbNulls = True
         If _objDsDropDown.Tables.Contains(ugCol.Key) Then

@@ -227,12 +227,12 @@ Partial Public Class PluginCtlDataSets
 
                 ElseIf e.Tool.Key = "ToolPropertyColumns" Then
                     If sug IsNot Nothing Then
-                        MelneNor.UGrid.ShowPropertyColumns(sug, UGrid.enumGridLayoutMode.RowSelector, intBand)
+                        MelneNor.UGrid.ShowPropertyColumns(sug, UGrid.enumGridLayoutMode.Table, intBand)
                     End If
 
                 ElseIf e.Tool.Key = "ToolPropertyGrid" Then
                     If sug IsNot Nothing Then
-                        MelneNor.UGrid.ShowPropertyGrid(sug, UGrid.enumGridLayoutMode.RowSelector, False, -1, clsGlobal.UserSettings, clsGlobal.LayoutSave)
+                        MelneNor.UGrid.ShowPropertyGrid(sug, UGrid.enumGridLayoutMode.Table, False, -1, clsGlobal.UserSettings, clsGlobal.LayoutSave)
                     End If
 
                 ElseIf e.Tool.Key = "ToolDeleteFromDb" Then
@@ -356,20 +356,20 @@ Partial Public Class PluginCtlDataSets
                 strOrdBy = Join(lstOrdBy.ToArray, ", ")
             End If
 
-            Dim strCommand As String = NcDataFilter.GetFilterCommand(_pluginParent.dbDc, _Filename, strFltr, strOrdBy, objLstDcs)
+            Dim strCommand As IDbCommand = NcDataFilter.GetFilterCommand(_pluginParent.dbDc, _Filename, strFltr, strOrdBy, objLstDcs)
 
             Dim objCommand As IDbCommand = sqlCnn.CreateCommand()
             objCommand.CommandText = "SELECT * FROM MACHINE"
 
-            Me._objTask = New MyTask(_pluginParent, MyTask.enumMyTask.DataLoadMulti, clsGlobal.AppResourceManager.GetString("msg_DataLoad", "Daten laden"))
+            Me._objTask = New MyTask(_pluginParent, MyTask.enumMyTask.mtForm, clsGlobal.AppResourceManager.GetString("msg_DataLoad", "Daten laden"))
             Dim objLstDs As List(Of DataSet) = New List(Of DataSet)()
 
             For Each dcLoop As BrariTroCls In objLstDcs
-                ' Only the first connection in the list sets _DataCnnKey1. For file-based
-                ' providers the initial catalog is used instead of the connection key.
+                ' Only the first connection in the list sets _DataCnnKey1. For Oracle the initial
+                ' catalog is used instead of the connection key, as in DataLoadAction.
                 If Me._DataCnnKey1.Length = 0 Then
                     Dim s As String = dcLoop.DataCnnKey
-                    If dcLoop.DataProviderType = enumDcPfType.File Then
+                    If dcLoop.DataProviderType = enumDcPfType.Oracle Then
                         s = dcLoop.InitialCatalog
                     End If
                     Me._DataCnnKey1 = s
@@ -382,7 +382,7 @@ Partial Public Class PluginCtlDataSets
                 ' Each iteration gets its own dcLoop and ds, so every task fills a separate clone
                 ' and no two tasks write to the same DataSet. The Task is created unstarted and
                 ' only runs once _objTask runs it.
-                _objTask.TaskAdd(New System.Threading.Tasks.Task(Sub() FillDs(dcLoop, objCommand, strCommand, ds)))
+                _objTask.TaskAdd(New System.Threading.Tasks.Task(Sub() DataLoadAction(_objTask, dcLoop, strCommand, objCommand, ds, bolLoadFiles)))
             Next
             _objTask.Run(New WindowWrapper(_pluginParent.FrmHandle), clsGlobal.TaskTimeoutDataLoad)
             If _objTask.ErrMsg.Length > 0 Then

@@ -29,7 +29,7 @@ Partial Public Class PluginCtlDataSets
     ''' </summary>
     Private Sub DataLoadAction(objMyTask As SolmeFen.MyTask, dbDc As BrariTroCls, dbCmdDTpl As IDbCommand, dbCmdMTpl As IDbCommand, _
                                objDs As DataSet, bolLoadFiles As Boolean)
-        Dim e As SolmeFen.GicProgressChangedEventArgs = Nothing
+        Dim e As SolmeFen.LorvotroProgressChangedEventArgs = Nothing
         If objMyTask IsNot Nothing Then
             e = objMyTask(Task.CurrentId)
             e.ProgressState = 25
@@ -444,10 +444,10 @@ Partial Public Class PluginCtlDataSets
                     ' throws.
                     .BeginUpdate()
                     Dim strMsg As String = clsGlobal.AssemblyResourceManager.GetString("msg_Delete", "Datensätze löschen")
-                    _objTask = New SolmeFen.MyTask(_pluginParent, SolmeFen.MyTask.enumMyTask.Delete, strMsg)
+                    _objTask = New SolmeFen.MyTask(_pluginParent, SolmeFen.MyTask.enumMyTask.mtForm, strMsg)
 
                     ' DeleteAction does the actual work as a task run by _objTask.
-                    Dim t2 As New Task(AddressOf DeleteAction)
+                    Dim t2 As New Task(Sub() DeleteFromDbAction(_objTask, lst, _objDs))
                     _objTask.TaskAdd(t2)
 
                     'Task bearbeiten und GUI aktualisieren

@@ -42,10 +42,10 @@ Partial Public Class PluginCtlDataSets
         ' must run inside a Task, and the id selects this task's progress entry.
         Dim i_threadId As Integer = Task.CurrentId.Value
 
-        Dim progressChangedEventArgs As SolmeFen.GicProgressChangedEventArgs = Nothing
+        Dim progressChangedEventArgs As SolmeFen.LorvotroProgressChangedEventArgs = Nothing
         If objMyTask IsNot Nothing Then
             progressChangedEventArgs = objMyTask(i_threadId)
-            progressChangedEventArgs.ProgressState = SolmeFen.MyTask.ProgressStateType.Delete
+            progressChangedEventArgs.ProgressState = SolmeFen.LorvotroProgressChangedEventArgs.ProgressStateType.ProgressText
             progressChangedEventArgs.ProgressText = clsGlobal.AssemblyResourceManager.GetString("msg_Delete", "Datensätze löschen")
             progressChangedEventArgs.ProgressValue = 0
             progressChangedEventArgs.ProgressMax = lKey.Count
@@ -69,7 +69,7 @@ Partial Public Class PluginCtlDataSets
                 strFilenamePath = drD("Filename").ToString 'Path der zu löschenden Datei
                 drF = drD.GetParentRow("FK_NcData_Item")
 
-                drD.GetParentRow("FK_Machine_NcData")
+                drD.GetParentRow("FK_NcData_Machine")
                 dataSource = drF("DataSource").ToString
                 dataProvider = drF("DataProvider").ToString
                 conString = drF("ConnectionString").ToString
@@ -88,12 +88,12 @@ Partial Public Class PluginCtlDataSets
                         .DbDcSrcInit()
                         If RecycleDir.Length = 0 Then .strDstDir = IO.Path.GetTempPath Else .strDstDir = RecycleDir
 
-                        .intExpMode = JalleLia.IClsDataExchange.enumExpMode.Data2File
-                        .intExpRowModeD = JalleLia.IClsDataExchange.enumExpRowModeD.Exported
-                        .intExpRowModeM = JalleLia.IClsDataExchange.enumExpRowModeD.Exported
-                        .intFileRenameMode = JalleLia.enumCamFileRenameMode.UseSourceName
-                        .intFileRenameModeDat = JalleLia.enumCamFileRenameMode.UseSourceName
-                        .intDatStructurMode = JalleLia.enumCamDatStructurMode.NC_directoryFromData
+                        .intExpMode = JalleLia.IClsDataExchange.enumExpMode.DataMoveFilesMove
+                        .intExpRowModeD = JalleLia.IClsDataExchange.enumExpRowModeD.AddUpdate
+                        .intExpRowModeM = JalleLia.IClsDataExchange.enumExpRowModeD.AddUpdate
+                        .intFileRenameMode = JalleLia.enumCamFileRenameMode.RenameIgnore
+                        .intFileRenameModeDat = JalleLia.enumCamFileRenameMode.RenameIgnore
+                        .intDatStructurMode = JalleLia.enumCamDatStructurMode.DirDatNc
                         .strSrcDataComment = ""
 
                         ' Each new source gets a fresh 17-digit name from year down to
@@ -459,9 +459,9 @@ Partial Public Class PluginCtlDataSets
             dlg = New dlgRowsEdit(Me.UltraGrid1, _objDs)
             If dlg.ShowDialog(Me) = Windows.Forms.DialogResult.OK Then
                 Dim s1 As String = _pluginParent.dbDc.DataCnnKey
-                ' File-based providers are matched by InitialCatalog instead of the connection
-                ' key.
-                If _pluginParent.dbDc.DataProviderType = BrariTro.enumDcPfType.FileAccess Then
+                ' Oracle is matched by InitialCatalog instead of the connection key, as in
+                ' DataLoadAction.
+                If _pluginParent.dbDc.DataProviderType = BrariTro.enumDcPfType.Oracle Then
                     s1 = _pluginParent.dbDc.InitialCatalog
                 End If
 

@@ -304,9 +304,9 @@ Public Class dlgRowsEdit
                         col.MaskInput = c.MaskInput
                     End If
 
-                    If ((c.Style = ColumnStyle.DropDownList) Or (c.Style = ColumnStyle.DropDownValidate)) Then
+                    If ((c.Style = UltraWinGrid.ColumnStyle.DropDownList) Or (c.Style = UltraWinGrid.ColumnStyle.DropDownValidate)) Then
                         col.ValueList = c.ValueList
-                    ElseIf (c.Style = ColumnStyle.DropDown) Then
+                    ElseIf (c.Style = UltraWinGrid.ColumnStyle.DropDown) Then
                         col.ValueList = c.ValueList
                     End If
                 Catch ex As Exception
@@ -487,9 +487,9 @@ Public Class dlgRowsEdit
                ' The dialog mode follows the current layout style. Key columns are hidden again
                ' afterwards, because the dialog can show them.
                If UltraGrid1.DisplayLayout.Bands(0).RowLayoutStyle = RowLayoutStyle.ColumnLayout Then
-                  UGrid.ShowPropertyColumns(UltraGrid1, UGrid.enumGridLayoutMode.PropertyGrid, 0)
+                  UGrid.ShowPropertyColumns(UltraGrid1, UGrid.enumGridLayoutMode.Detail, 0)
                Else
-                  UGrid.ShowPropertyColumns(UltraGrid1, UGrid.enumGridLayoutMode.Standard, 0)
+                  UGrid.ShowPropertyColumns(UltraGrid1, UGrid.enumGridLayoutMode.Table, 0)
                End If
 
                UltraGridColHidden()
@@ -498,9 +498,9 @@ Public Class dlgRowsEdit
 
             If e.Tool.Key = "ToolPropertyGrid" Then
                If UltraGrid1.DisplayLayout.Bands(0).RowLayoutStyle = RowLayoutStyle.ColumnLayout Then
-                  UGrid.ShowPropertyGrid(UltraGrid1, UGrid.enumGridLayoutMode.PropertyGrid, False, -1, clsGlobal.UserSettings, clsGlobal.LayoutSave)
+                  UGrid.ShowPropertyGrid(UltraGrid1, UGrid.enumGridLayoutMode.Detail, False, -1, clsGlobal.UserSettings, clsGlobal.LayoutSave)
                Else
-                  UGrid.ShowPropertyGrid(UltraGrid1, UGrid.enumGridLayoutMode.Standard, False, -1, clsGlobal.UserSettings, clsGlobal.LayoutSave)
+                  UGrid.ShowPropertyGrid(UltraGrid1, UGrid.enumGridLayoutMode.Table, False, -1, clsGlobal.UserSettings, clsGlobal.LayoutSave)
                End If
 
                UltraGridColHidden()
@@ -621,7 +621,7 @@ Public Class dlgRowsEdit
 
       'siehe Form_Load
       If Not bolRet AndAlso UltraGrid1.DisplayLayout.Bands(0).RowLayoutStyle = RowLayoutStyle.ColumnLayout Then
-         UGrid.ToggleLayout(UltraGrid1, 10, UGrid.enumGridLayoutMode.PropertyGrid)
+         UGrid.ToggleLayout(UltraGrid1, 10, UGrid.enumGridLayoutMode.Detail)
       End If
 
       ' The title shows the layout key whatever the result.
@@ -679,7 +679,7 @@ Public Class dlgRowsEdit
 
             Dim ret As Integer = 0
             Using New WaitCursor()
-               _objTask = New MyTask(Me, MyTask.enumMyTask.Database, clsGlobal.AssemblyResourceManager.GetString("msg_Update", "Datensätze aktualisieren"))
+               _objTask = New MyTask(Me, MyTask.enumMyTask.mtForm, clsGlobal.AssemblyResourceManager.GetString("msg_Update", "Datensätze aktualisieren"))
                _objTask.TaskAdd(New Task(Sub() DataUpdateToDbAction(_objTask, ColumnKeys)))
 
                _objTask.Run(Me, clsGlobal.TaskTimeoutDataLoad)
@@ -709,10 +709,10 @@ Public Class dlgRowsEdit
       ' Must run inside a Task, because Task.CurrentId is Nothing elsewhere and .Value would
       ' throw. The id selects this task's progress entry.
       Dim nTaskIndex As Integer = Task.CurrentId.Value
-      Dim objMyTaskIfc As GicProgressChangedEventArgs = Nothing
+      Dim objMyTaskIfc As LorvotroProgressChangedEventArgs = Nothing
       If objMyTask IsNot Nothing Then
          objMyTaskIfc = objMyTask(nTaskIndex)
-         objMyTaskIfc.ProgressState = enumMyTaskIfc.Database
+         objMyTaskIfc.ProgressState = LorvotroProgressChangedEventArgs.ProgressStateType.ProgressText
          objMyTaskIfc.ProgressText = clsGlobal.AssemblyResourceManager.GetString("msg_Update", "Datensätze aktualisieren")
          objMyTaskIfc.ProgressValue = 0
          ' Progress counts records across all sources, one step per child row.

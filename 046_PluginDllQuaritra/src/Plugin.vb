@@ -115,14 +115,14 @@ Public Class Plugin
     ''' <summary>
     ''' Stored globally and passed to LayoutSaveSize when frmReady closes.
     ''' </summary>
-    Public Sub Initialize(LayoutSave As Boolean)
+    Public Sub Initialize(LayoutSave As Boolean) Implements PluginIface.PluginDllIface.IPlugin.Initialize
         clsGlobal.LayoutSave = LayoutSave
     End Sub
 
     ''' <summary>
     ''' Routes the interface Dispose to the IDisposable implementation below.
     ''' </summary>
-    Public Sub IDispose() Implements PluginIface.PluginDllIface.IPlugin.Dispose
+    Public Sub IDispose() Implements PluginIface.PluginDllIface.IPlugin.IDispose
         Dispose()
     End Sub
 

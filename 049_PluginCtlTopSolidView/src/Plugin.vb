@@ -71,10 +71,10 @@ Public Class Plugin
         clsGlobal.LayoutSave = LayoutSave
     End Sub
     ''' <summary>
-    ''' IPlugin.Dispose routes to IDisposable.Dispose, so both paths share the same single-run
+    ''' IPlugin.IDispose routes to IDisposable.Dispose, so both paths share the same single-run
     ''' guard.
     ''' </summary>
-    Public Sub IDispose() Implements PluginIface.PluginCtlIface.IPlugin.Dispose
+    Public Sub IDispose() Implements PluginIface.PluginCtlIface.IPlugin.IDispose
         Me.Dispose()
     End Sub
     Public Property Filename As String Implements PluginIface.PluginCtlIface.IPlugin.Filename

@@ -1113,7 +1113,7 @@ Public Class frmMain
             Dim dC0 As DbCommand = Nothing
             Dim dT0 As DataTable = Nothing
             Dim dR0 As DataRow = Nothing
-            Dim dR1 As DataRow = Nothing
+            Dim dRM As DataRow = Nothing
 
             dC0 = CType(dbCnn.CreateCommand, System.Data.Common.DbCommand)
             dC0.CommandType = CommandType.Text
@@ -1124,7 +1124,7 @@ Public Class frmMain
             dT0.Load(dC0.ExecuteReader)
 
             Dim intCount As Integer = 0
-            For Each dr0 As DataRow In dT0.Rows
+            For Each dR0 In dT0.Rows
                 intCount = dr0(0)
                 Exit For
             Next
@@ -1310,9 +1310,9 @@ Public Class frmMain
                 ' This throws if NCDATA has no row for the Filename just written, and the Catch
                 ' below turns that into a RowError.
                 dR0 = dT0.Rows(0)
-                dR1 = _objDtM.Rows.Find(Machine)
+                dRM = _objDtM.Rows.Find(Machine)
 
-                Dim objCamData As New JalleLia.CamData(_Country, dR0, dR1)
+                Dim objCamData As New JalleLia.CamData(_Country, dR0, dRM)
                 Dim DirJob As String = objCamData.DirJob
 
 

@@ -49,12 +49,12 @@ Public Class clsDtXlsx
     Private Sub ExcelToDataTable()
         Try
             Dim intTaskId As Integer = CInt(Task.CurrentId)
-            Dim objGicProgressChangedEventArgs As GicProgressChangedEventArgs = Nothing
+            Dim objGicProgressChangedEventArgs As LorvotroProgressChangedEventArgs = Nothing
 
             If _objTask IsNot Nothing Then
                 objGicProgressChangedEventArgs = _objTask.Item(intTaskId)
 
-                objGicProgressChangedEventArgs.ProgressState = GicProgressChangedEventArgs.StateType.XlsxLoad
+                objGicProgressChangedEventArgs.ProgressState = LorvotroProgressChangedEventArgs.ProgressStateType.ProgressText Or LorvotroProgressChangedEventArgs.ProgressStateType.ProgressValue
                 objGicProgressChangedEventArgs.ProgressText = clsGlobal.RmI.GetString("msg_XlsxLoad", "XLSX laden")
                 objGicProgressChangedEventArgs.ProgressValue = 0
             End If

@@ -332,9 +332,9 @@ Public Class frmDelete
                     .DisplayLayout.Override.AllowColMoving = AllowColMoving.WithinGroup
                     .DisplayLayout.Override.AllowColSizing = AllowColSizing.Free
                     .DisplayLayout.Override.AllowColSwapping = AllowColSwapping.WithinGroup
-                    .DisplayLayout.Override.AllowRowLayoutCellSpanSizing = Layout.GridBagLayoutAllowSpanSizing.Free
+                    .DisplayLayout.Override.AllowRowLayoutCellSpanSizing = Infragistics.Win.Layout.GridBagLayoutAllowSpanSizing.Free
                     .DisplayLayout.Override.AllowRowLayoutColMoving = Infragistics.Win.Layout.GridBagLayoutAllowMoving.AllowMoveWithinGroup
-                    .DisplayLayout.Override.AllowRowLayoutLabelSpanSizing = Layout.GridBagLayoutAllowSpanSizing.Free
+                    .DisplayLayout.Override.AllowRowLayoutLabelSpanSizing = Infragistics.Win.Layout.GridBagLayoutAllowSpanSizing.Free
                     .DisplayLayout.Override.HeaderClickAction = Infragistics.Win.UltraWinGrid.HeaderClickAction.SortMulti
 
                     .DisplayLayout.Override.HeaderStyle = Infragistics.Win.HeaderStyle.Standard
@@ -667,7 +667,7 @@ Public Class frmDelete
 
                 Dim strMsg As String = RmI.GetString("msg_XlsxLoad", "XLSX laden")
 
-                _objTask = New MyTask(Me, MyTask.enumMyTask.Modal, strMsg)
+                _objTask = New MyTask(Me, MyTask.enumMyTask.mtForm, strMsg)
 
                 _objTask.TaskAdd(New Task(Sub() XlsxLoadAction(_objTask, _objDs)))
 
@@ -700,12 +700,12 @@ Public Class frmDelete
     Private Function XlsxLoadAction(ByVal objMyTask As MyTask, ByVal ds As DataSet) As Boolean
         Dim intMyThreadId As Integer = Task.CurrentId
 
-        Dim gpcea As GicProgressChangedEventArgs = Nothing
+        Dim gpcea As LorvotroProgressChangedEventArgs = Nothing
         If objMyTask IsNot Nothing Then
             gpcea = objMyTask(intMyThreadId)
 
-            gpcea.ProgressState = GicProgressChangedEventArgs.enumProgressState.ProgressText Or
-                                  GicProgressChangedEventArgs.enumProgressState.ProgressValue
+            gpcea.ProgressState = LorvotroProgressChangedEventArgs.ProgressStateType.ProgressText Or
+                                  LorvotroProgressChangedEventArgs.ProgressStateType.ProgressValue
 
             gpcea.ProgressText = clsGlobal.RmI.GetString("msg_XlsxLoad", "XLSX laden")
             gpcea.ProgressValue = 0
@@ -727,7 +727,7 @@ Public Class frmDelete
             gpcea.ProgressMax = dtXlsx.Rows.Count
         End If
 
-        Dim dbDCCamDb As DbPfIface = myPlugin.Parent.DbPf
+        Dim dbDCCamDb As DbProviderFactory = myPlugin.Parent.DbPf
         Dim dbCnnCamDb As DbConnection = dbDCCamDb.CreateConnection
         dbCnnCamDb.ConnectionString = myPlugin.Parent.dbDc.CnnStr
 
@@ -855,7 +855,7 @@ Public Class frmDelete
 
                 Dim strMsg As String = RmI.GetString("msg_Filter", "Datensätze filtern")
 
-                _objTask = New MyTask(Me, MyTask.enumMyTask.Modal, strMsg)
+                _objTask = New MyTask(Me, MyTask.enumMyTask.mtForm, strMsg)
 
                 _objTask.TaskAdd(New Task(Sub() FilterAction(_objTask, arrRows, myPlugin.Parent, _objDs)))
 
@@ -885,12 +885,12 @@ Public Class frmDelete
     Private Function FilterAction(ByVal objMyTask As MyTask, ByVal arrRows As UltraGridRow(), ByVal pluginParent As PluginIface.IFrmData, ByVal ds As DataSet) As Boolean
         Dim intMyThreadId As Integer = Task.CurrentId
 
-        Dim gpcea As GicProgressChangedEventArgs = Nothing
+        Dim gpcea As LorvotroProgressChangedEventArgs = Nothing
         If objMyTask IsNot Nothing Then
             gpcea = objMyTask(intMyThreadId)
 
-            gpcea.ProgressState = GicProgressChangedEventArgs.enumProgressState.ProgressText Or
-                                  GicProgressChangedEventArgs.enumProgressState.ProgressValue
+            gpcea.ProgressState = LorvotroProgressChangedEventArgs.ProgressStateType.ProgressText Or
+                                  LorvotroProgressChangedEventArgs.ProgressStateType.ProgressValue
 
             gpcea.ProgressText = clsGlobal.RmI.GetString("msg_Filter", "Datensätze filtern")
             gpcea.ProgressValue = 0
@@ -900,7 +900,7 @@ Public Class frmDelete
         '-- Clear NcData
         pluginParent.objUltraGrid.DataSource.Tables("NCDATA").Clear()
 
-        Dim dbDCCamDb As DbPfIface = myPlugin.Parent.DbPf
+        Dim dbDCCamDb As DbProviderFactory = myPlugin.Parent.DbPf
         Dim dbCnnCamDb As DbConnection = dbDCCamDb.CreateConnection
         dbCnnCamDb.ConnectionString = myPlugin.Parent.dbDc.CnnStr
 
@@ -1170,7 +1170,7 @@ Public Class frmDelete
 
                 strMsg = RmI.GetString("msg_Delete", "Datensätze löschen")
 
-                _objTask = New MyTask(Me, MyTask.enumMyTask.Modal, strMsg)
+                _objTask = New MyTask(Me, MyTask.enumMyTask.mtForm, strMsg)
 
                 _objTask.TaskAdd(New Task(Sub() DeleteFromDbAction(_objTask, arrRows, myPlugin.Parent, _objDs)))
 
@@ -1200,12 +1200,12 @@ Public Class frmDelete
     Private Function DeleteFromDbAction(ByVal objMyTask As MyTask, ByVal arrRows As UltraGridRow(), ByVal pluginParent As PluginIface.IFrmData, ByVal ds As DataSet) As Boolean
         Dim intMyThreadId As Integer = Task.CurrentId
 
-        Dim gpcea As GicProgressChangedEventArgs = Nothing
+        Dim gpcea As LorvotroProgressChangedEventArgs = Nothing
         If objMyTask IsNot Nothing Then
             gpcea = objMyTask(intMyThreadId)
 
-            gpcea.ProgressState = GicProgressChangedEventArgs.enumProgressState.ProgressText Or
-                                  GicProgressChangedEventArgs.enumProgressState.ProgressValue
+            gpcea.ProgressState = LorvotroProgressChangedEventArgs.ProgressStateType.ProgressText Or
+                                  LorvotroProgressChangedEventArgs.ProgressStateType.ProgressValue
 
             gpcea.ProgressText = clsGlobal.RmI.GetString("msg_Delete", "Datensätze löschen")
             gpcea.ProgressValue = 0
@@ -1235,20 +1235,20 @@ Public Class frmDelete
                 .strDstDir = strRecycleBinDir
             End If
 
-            .intExpMode = IClsDataExchange.enumExpMode.Zip
+            .intExpMode = IClsDataExchange.enumExpMode.DataMoveFilesMove
 
-            .intExpRowModeD = IClsDataExchange.enumExpRowModeD.DrSelectedRows
+            .intExpRowModeD = IClsDataExchange.enumExpRowModeD.AddUpdate
 
-            .intExpRowModeM = IClsDataExchange.enumExpRowModeD.DrSelectedRows
+            .intExpRowModeM = IClsDataExchange.enumExpRowModeD.Add
 
-            .intFileRenameMode = enumCamFileRenameMode.NotRename
-            .intFileRenameModeDat = enumCamFileRenameMode.NotRename
-            .intDatStructurMode = enumCamDatStructurMode.Header
+            .intFileRenameMode = enumCamFileRenameMode.RenameIgnore
+            .intFileRenameModeDat = enumCamFileRenameMode.RenameIgnore
+            .intDatStructurMode = enumCamDatStructurMode.Nc
 
             .strSrcDataComment = ""
         End With
 
-        Dim dbDCCamDb As DbPfIface = myPlugin.Parent.DbPf
+        Dim dbDCCamDb As DbProviderFactory = myPlugin.Parent.DbPf
         Dim dbCnnCamDb As DbConnection = dbDCCamDb.CreateConnection
         dbCnnCamDb.ConnectionString = myPlugin.Parent.dbDc.CnnStr
 

@@ -17,5 +17,7 @@ Public Class clsGlobal
 
     Public Shared Size16 As Size = New Size(16, 16)
     Public Shared LayoutSave As Boolean = True
+    ' ResourceManager of the program (captions of the order book)
+    Public Shared RmI As New MelneNorResources.MelneNorResourceManager(AsmName() & ".Resources", ResDir(), False)
 
 End Class

@@ -857,10 +857,17 @@ Public Module EvteVik
     End Function
 
     ''' <summary>
-    ''' Packs files by their file names.
+    ''' Packs files (path, entry name) under their entry names; an empty entry name is the file name.
     ''' </summary>
-    Public Function ZipCompress4(ByVal files As List(Of String), ByVal strZipFile As String) As Boolean
-        Return ZipCompressBelow(files, strZipFile, {})
+    Public Function ZipCompress4(ByVal files As Dictionary(Of String, String), ByVal strZipFile As String) As Boolean
+        If File.Exists(strZipFile) Then File.Delete(strZipFile)
+        FileDirectoryCreate(strZipFile)
+        Using za As ZipArchive = ZipFile.Open(strZipFile, ZipArchiveMode.Create)
+            For Each kv As KeyValuePair(Of String, String) In files
+                ZipAdd(za, kv.Key, If(String.IsNullOrEmpty(kv.Value), Path.GetFileName(kv.Key), kv.Value))
+            Next
+        End Using
+        Return True
     End Function
 #End Region
 

@@ -2,7 +2,7 @@
 ' (Mono's CreateObject finds this class by its ProgId in the assemblies beside the program; its GetObject makes a new
 ' one too). No Excel runs: a visible application is a small window titled with its caption that lists the open
 ' workbooks; a workbook is opened from its file and written by ClosedXML; names, ranges and pictures are ClosedXML's.
-' Printing has no printer here: PrintOut does nothing.
+' Printing has no printer here: PrintOut does nothing. A workbook of another name (.xls) is Open XML content under that name.
 Imports System.IO
 Imports System.Runtime.InteropServices
 Imports ClosedXML.Excel
@@ -109,7 +109,15 @@ Namespace Excel
     Public Function Open(Filename As String, Optional UpdateLinks As Object = Nothing, Optional [ReadOnly] As Object = Nothing, Optional Format As Object = Nothing,
                          Optional Password As Object = Nothing, Optional WriteResPassword As Object = Nothing, Optional IgnoreReadOnlyRecommended As Object = Nothing,
                          Optional Origin As Object = Nothing, Optional Delimiter As Object = Nothing, Optional Editable As Object = Nothing) As Workbook
-      Dim wb As New Workbook(_App, New XLWorkbook(Filename), Filename, Path.GetFileName(Filename), If(Filename.EndsWith("m", StringComparison.OrdinalIgnoreCase), 52, 51))
+      Dim xl As XLWorkbook
+      If Workbook.IsOpenXmlName(Filename) Then
+        xl = New XLWorkbook(Filename)
+      Else
+        ' ClosedXML keeps the stream it loaded from for a later save: a copy in memory.
+        xl = New XLWorkbook(New MemoryStream(File.ReadAllBytes(Filename)))
+      End If
+      Dim fileFormat As Integer = If(Filename.EndsWith(".xls", StringComparison.OrdinalIgnoreCase), 56, If(Filename.EndsWith("m", StringComparison.OrdinalIgnoreCase), 52, 51))
+      Dim wb As New Workbook(_App, xl, Filename, Path.GetFileName(Filename), fileFormat)
       List.Add(wb)
       _App.Refresh()
       Return wb
@@ -155,16 +163,33 @@ Namespace Excel
       End Get
     End Property
 
-    Public ReadOnly Property Worksheets(index As Object) As Worksheet
+    Public ReadOnly Property Worksheets As Sheets
       Get
-        Return New Worksheet(If(TypeOf index Is String, XL.Worksheet(CStr(index)), XL.Worksheet(CInt(index))))
+        Return New Sheets(Me)
       End Get
     End Property
+
+    Public ReadOnly Property Worksheets(index As Object) As Worksheet
+      Get
+        Return New Sheets(Me).Item(index)
+      End Get
+    End Property
+
+    ''' <summary>True for the names ClosedXML writes and reads by path (.xlsx, .xlsm, .xltx, .xltm).</summary>
+    Friend Shared Function IsOpenXmlName(file As String) As Boolean
+      Return {".xlsx", ".xlsm", ".xltx", ".xltm"}.Contains(Path.GetExtension(file).ToLowerInvariant)
+    End Function
 
     ''' <summary>Writes the workbook (xlsx/xlsm; other formats are written as Open XML under the name given).</summary>
     Public Sub SaveAs(Filename As Object, Optional FileFormat As Object = Nothing, Optional Password As Object = Nothing, Optional WriteResPassword As Object = Nothing,
                       Optional ReadOnlyRecommended As Object = Nothing, Optional CreateBackup As Object = Nothing, Optional AccessMode As Object = Nothing)
-      XL.SaveAs(CStr(Filename))
+      If IsOpenXmlName(CStr(Filename)) Then
+        XL.SaveAs(CStr(Filename))
+      Else
+        Using fs As New FileStream(CStr(Filename), FileMode.Create)
+          XL.SaveAs(fs)
+        End Using
+      End If
       FullName = CStr(Filename)
       Name = Path.GetFileName(FullName)
       Parent.Refresh()
@@ -186,6 +211,40 @@ Namespace Excel
       Parent.Refresh()
       XL.Dispose()
     End Sub
+  End Class
+
+  ''' <summary>The sheets of a workbook: by number (from 1) or name; Add puts a new sheet first, as Excel does.</summary>
+  Public Class Sheets
+    Implements IEnumerable
+    Private ReadOnly _Wb As Workbook
+
+    Friend Sub New(wb As Workbook)
+      _Wb = wb
+    End Sub
+
+    Default Public ReadOnly Property Item(index As Object) As Worksheet
+      Get
+        Return New Worksheet(If(TypeOf index Is String, _Wb.XL.Worksheet(CStr(index)), _Wb.XL.Worksheet(CInt(index))))
+      End Get
+    End Property
+
+    Public ReadOnly Property Count As Integer
+      Get
+        Return _Wb.XL.Worksheets.Count
+      End Get
+    End Property
+
+    Public Function Add() As Worksheet
+      Dim n As Integer = Count + 1
+      While _Wb.XL.Worksheets.Contains("Sheet" & n)
+        n += 1
+      End While
+      Return New Worksheet(_Wb.XL.Worksheets.Add("Sheet" & n, 1))
+    End Function
+
+    Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
+      Return _Wb.XL.Worksheets.Select(Function(ws) New Worksheet(ws)).ToList.GetEnumerator
+    End Function
   End Class
 
   Public Class Window
@@ -228,9 +287,19 @@ Namespace Excel
       Sheet = ws
     End Sub
 
-    Public ReadOnly Property Name As String
+    Public Property Name As String
       Get
         Return Sheet.Name
+      End Get
+      Set(value As String)
+        Sheet.Name = value
+      End Set
+    End Property
+
+    ''' <summary>The used cells (cell A1 on an empty sheet).</summary>
+    Public ReadOnly Property UsedRange As Range
+      Get
+        Return New Range(Me, If(Sheet.RangeUsed, Sheet.Range("A1")))
       End Get
     End Property
 
@@ -257,6 +326,11 @@ Namespace Excel
     Friend Sub New(ws As Worksheet, r As IXLRange)
       Worksheet = ws
       XL = r
+    End Sub
+
+    ''' <summary>Empties the cells, values and formats.</summary>
+    Public Sub Clear()
+      XL.Clear()
     End Sub
 
     ''' <summary>The first cell's value; setting writes every cell of the range (numbers stay numbers).</summary>
@@ -403,4 +477,15 @@ Namespace Excel
     End Sub
   End Class
 
+End Namespace
+
+' The XlFileFormat constants of Excel's interop assembly that the programs pass to SaveAs.
+Namespace Microsoft.Office.Interop.Excel
+  Public Enum XlFileFormat
+    xlWorkbookNormal = -4143
+    xlExcel12 = 50
+    xlOpenXMLWorkbook = 51
+    xlOpenXMLWorkbookMacroEnabled = 52
+    xlExcel8 = 56
+  End Enum
 End Namespace

@@ -2,11 +2,16 @@
 ' program a machine's PepsCall starts: solidcuta.exe -d<system dir> -s<env file> -c<country> [-k <macro.kbf>] <job>.
 ' It opens the job handed over (a path, or a name in the working folder that Camman sets to the job folder), shows it
 ' and the macro lines of -k in a window titled "<job> - PEPS", and on closing ("Save and exit") saves the job file and ends.
+' With /regserver it registers itself as the server of the PEPS 3D View (SolidCutApplication.vb).
 Imports System.IO
 
 Module Peps
 
   Sub Main(ByVal args As String())
+    If args.Length = 1 AndAlso args(0).Equals("/regserver", StringComparison.OrdinalIgnoreCase) Then
+      SolidCutApplication.Register()
+      Return
+    End If
     Dim strJob As String = ""
     Dim strMacro As String = ""
     For i As Integer = 0 To args.Length - 1

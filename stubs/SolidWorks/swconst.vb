@@ -9,6 +9,15 @@ Namespace SldWorks
     swDocDRAWING = 3
   End Enum
 
+  Public Enum swOpenDocOptions_e
+    swOpenDocOptions_Silent = 1
+  End Enum
+
+  Public Enum swSaveAsOptions_e
+    swSaveAsOptions_Silent = 1
+    swSaveAsOptions_SaveReferenced = 4
+  End Enum
+
   ''' <summary>The parts set a frame state of 2 (minimized) back to 1.</summary>
   Public Enum swWindowState_e
     swWindowRestored = 1

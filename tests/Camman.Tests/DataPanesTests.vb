@@ -1,3 +1,4 @@
+Imports System.Data.Common
 Imports System.IO
 Imports System.Reflection
 
@@ -29,6 +30,70 @@ Public Class DataPanesTests
         Return plugin
     End Function
 
+    Private Shared Function PumpUntil(ByVal cond As Func(Of Boolean), ByVal ms As Integer) As Boolean
+        Dim sw As Stopwatch = Stopwatch.StartNew
+        While Not cond() AndAlso sw.ElapsedMilliseconds < ms
+            Application.DoEvents()
+            Threading.Thread.Sleep(20)
+        End While
+        Return cond()
+    End Function
+
+    Private Shared Function Sql(ByVal cnnStr As String, ByVal strSql As String, ParamArray values() As Object) As Object
+        Using cnn As DbConnection = DbProviderFactories.GetFactory("System.Data.OleDb").CreateConnection
+            cnn.ConnectionString = cnnStr
+            cnn.Open()
+            Dim cmd As DbCommand = cnn.CreateCommand()
+            cmd.CommandText = strSql
+            For i As Integer = 0 To values.Length - 1
+                Dim p As DbParameter = cmd.CreateParameter()
+                p.ParameterName = "@p" & i
+                p.Value = values(i)
+                cmd.Parameters.Add(p)
+            Next
+            Return cmd.ExecuteScalar()
+        End Using
+    End Function
+
+    Private Shared Sub ToolClick(ByVal frm As Object, ByVal key As String)
+        frm.GetType.GetMethod("UltraToolbarsManager1_ToolClick", BindingFlags.NonPublic Or BindingFlags.Instance).
+            Invoke(frm, New Object() {Nothing, New Infragistics.Win.UltraWinToolbars.ToolClickEventArgs(New Infragistics.Win.UltraWinToolbars.ButtonTool(key), Nothing)})
+    End Sub
+
+    ''' <summary>
+    ''' CAMMAN started with the pane of key shown in its part windows (Plugins.xml), records of machine DP_M in the
+    ''' standard database, frmData_Prt open on the first one and the pane opened by its tool as frmData opens it.
+    ''' </summary>
+    Private Shared Function OpenPaneInPartWindow(ByVal frm As Form, ByVal key As String, ByVal memo01 As String, ParamArray filenames() As String) As Form
+        Dim asm As Assembly = Assembly.LoadFrom(Path.Combine(AppDir, "Camman.exe"))
+        System.Data.OleDb.Sqlite.AccessFactory.Register()
+        frm.Show()
+        Assert.True(PumpUntil(Function() frm.Text.Contains(EvteVik.EvteVik.DbStd()), 60000), frm.Text)
+        Dim cnnStr As String = New BrariTro.BrariTroCls(CStr(CObj(asm.GetType("Camman.clsGlobal").GetField("StA").GetValue(Nothing)).Item("DcCnn"))).CnnStr
+        Sql(cnnStr, "DELETE FROM NCDATA WHERE Machine='DP_M'")
+        Sql(cnnStr, "DELETE FROM MACHINE WHERE Machine='DP_M'")
+        Sql(cnnStr, "INSERT INTO MACHINE (Machine, DirectoryType) VALUES ('DP_M', 0)")
+        For Each strFilename As String In filenames
+            Sql(cnnStr, "INSERT INTO NCDATA (Filename, Machine, DataType, Memo01) VALUES (@p0, 'DP_M', 0, @p1)", strFilename, memo01)
+        Next
+        asm.GetType("Camman.clsGlobal").GetProperty("DsNcDataMachine").SetValue(Nothing, Nothing)
+        Dim ds As DataSet = CType(Activator.CreateInstance(asm.GetType("Camman.clsDsPlugins")), DataSet)
+        CObj(ds).DataLoad()
+        ds.Tables("Plugin").Rows.Find(key)("Show") = 1
+        ds.WriteXml(CStr(asm.GetType("Camman.clsGlobal").GetMethod("GetFilePlugins").Invoke(Nothing, Nothing)))
+        ToolClick(frm, "ToolfrmDataPrt")
+        Dim child As Form = Nothing
+        Assert.True(PumpUntil(Function()
+                                  child = frm.MdiChildren.FirstOrDefault(Function(f) f.Name = "frmData_Prt")
+                                  Return child IsNot Nothing AndAlso child.Visible
+                              End Function, 60000))
+        CObj(child).DataLoad()
+        CObj(child).FilenameSet(filenames(0))
+        ToolClick(child, key)
+        Assert.True(PumpUntil(Function() child.Controls.Find(key, True).Length = 1, 10000))
+        Return child
+    End Function
+
     <Fact>
     Public Sub TextViewShowsTheLinesOfTheRecordsFile()
         Dim file As String = Path.Combine(Path.GetTempPath, "DataPanesTests.nc")
@@ -43,6 +108,64 @@ Public Class DataPanesTests
             plugin.Filename = Path.Combine(Path.GetTempPath, "DataPanesTests.missing.nc")
             Assert.Equal("", box.Text)
             plugin.IDispose()
+        End Using
+    End Sub
+    <Fact>
+    Public Sub DataSetsLoadsTheRecordOfTheStandardDbIntoItsGrid()
+        Using frm As Form = CType(Activator.CreateInstance(Assembly.LoadFrom(Path.Combine(AppDir, "Camman.exe")).GetType("Camman.frmMdi")), Form)
+            Dim child As Object = OpenPaneInPartWindow(frm, "PluginCtlDataSets", Nothing, "DP100", "DP200")
+            Dim plugin As Object = child.pluginCtlServices.PluginCtlGet("PluginCtlDataSets").Instance
+            ' The databases to read (setting lstDcs): the one of the part window.
+            Dim settings As Object = plugin.MainInterface.GetType.Assembly.GetType("PluginCtlDataSets.clsGlobal").GetField("AppSettings").GetValue(Nothing)
+            settings.Item("lstDcs") = New ObjectModel.ObservableCollection(Of BrariTro.BrariTroCls) From {child.dbDc}
+            plugin.Filename = ""
+            Dim grid As Infragistics.Win.UltraWinGrid.UltraGrid = CType(plugin.MainInterface, Control).Controls.Find("UltraGrid1", True).Single
+            Assert.Equal({"DP100"}, grid.Rows.Cast(Of Infragistics.Win.UltraWinGrid.UltraGridRow).Select(Function(r) CStr(r.Cells("Filename").Value)).ToArray)
+            Assert.Equal(CStr(child.dbDc.DataCnnKey), CStr(grid.Rows(0).Cells("Key").Value))
+            Assert.Equal("DP_M", CStr(grid.Rows(0).Cells("Machine").Value))
+            frm.Close()
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub PriteRenNumbersShowsTheRecordsNumbersSortedAndSavesThemInItsMemo()
+        Using frm As Form = CType(Activator.CreateInstance(Assembly.LoadFrom(Path.Combine(AppDir, "Camman.exe")).GetType("Camman.frmMdi")), Form)
+            Dim child As Object = OpenPaneInPartWindow(frm, "PluginCtlPriteRenNumbers", "<DS><T1 U1=""H000002"" /><T1 U1=""H000001"" /></DS>", "DP300")
+            Dim ctl As Control = CType(child, Form).Controls.Find("PluginCtlPriteRenNumbers", True).Single
+            Dim grid As Infragistics.Win.UltraWinGrid.UltraGrid = ctl.Controls.Find("UltraGrid1", True).Single
+            Dim numbers = Function() grid.Rows.Cast(Of Infragistics.Win.UltraWinGrid.UltraGridRow).Select(Function(r) CStr(r.Cells("U1").Value)).ToArray
+            Assert.Equal({"H000002", "H000001"}, numbers())
+            child.pluginCtlServices.PluginCtlsDataReadOnly = False
+            ToolClick(ctl, "ToolSort")
+            Assert.Equal({"H000001", "H000002"}, numbers())
+            child.pluginCtlServices.PluginCtlsDataUpdate()
+            Dim memo As String = CStr(CType(child.DV, DataView)(0)("Memo01"))
+            Assert.True(memo.IndexOf("H000001") < memo.IndexOf("H000002"), memo)
+            frm.Close()
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' The memo pane shows the record's memo (DataComment) as rows; a row edited in the part window's edit mode
+    ''' goes back into the memo, which the window writes to the database.
+    ''' </summary>
+    <Fact>
+    Public Sub MemoUgViewSavesAnEditedMemoRow()
+        Using frm As Form = CType(Activator.CreateInstance(Assembly.LoadFrom(Path.Combine(AppDir, "Camman.exe")).GetType("Camman.frmMdi")), Form)
+            Dim child As Object = OpenPaneInPartWindow(frm, "PluginCtlMemoUgView", Nothing, "DP410")
+            Dim cnnStr As String = CStr(child.dbDc.CnnStr)
+            Sql(cnnStr, "UPDATE NCDATA SET DataComment=@p0, ProgramNumber='410' WHERE Filename='DP410'", "<NewDataSet><Memo><Pos>1</Pos><Note>first</Note></Memo><Memo><Pos>2</Pos><Note>second</Note></Memo></NewDataSet>")
+            child.DataReadOnlyOff()
+            Dim grid As Infragistics.Win.UltraWinGrid.UltraGrid = CType(child, Form).Controls.Find("PluginCtlMemoUgView", True).Single.Controls.Find("UltraGrid1", True).Single
+            Dim notes = Function() grid.Rows.Cast(Of Infragistics.Win.UltraWinGrid.UltraGridRow).Select(Function(r) CStr(r.Cells("Pos").Value) & " " & CStr(r.Cells("Note").Value)).ToArray
+            Assert.Equal({"1 first", "2 second"}, notes())
+            grid.Rows(0).Cells("Note").Value = "edited"
+            grid.UpdateData()
+            child.DataUpdateToDb()
+            Dim saved As New DataSet
+            saved.ReadXml(New StringReader(CStr(Sql(cnnStr, "SELECT DataComment FROM NCDATA WHERE Filename='DP410'"))))
+            Assert.Equal({"1 edited", "2 second"}, saved.Tables("Memo").Rows.Cast(Of DataRow).Select(Function(r) r("Pos") & " " & r("Note")).ToArray)
+            frm.Close()
         End Using
     End Sub
 End Class

@@ -66,6 +66,65 @@ Public Class ViewerPanesTests
     End Sub
 
     ''' <summary>
+    ''' The PEPS pane starts the PEPS 3D View registered on this machine (the stand-in, as solidcuta.exe /regserver
+    ''' registers it), writes its PEPS environment file and opens the record's file: the status bar names the file.
+    ''' </summary>
+    <Fact>
+    Public Sub PepsViewOpensTheFileInThePepsView()
+        Dim key As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.ClassesRoot.CreateSubKey("CLSID\{EA326F2C-ADE6-4C11-95BE-12CAC331BC4D}\LocalServer32")
+        Dim registered As Object = key.GetValue("")
+        key.SetValue("", Path.Combine(AppContext.BaseDirectory, "solidcuta.exe"))
+        Dim dir As String = Directory.CreateDirectory(Path.Combine(EvteVik.EvteVik.ComDocsAppDir, "PluginCtlPepsView")).FullName
+        Dim env As String = Path.Combine(dir, "pepsv7.env")
+        File.Delete(env)
+        Try
+            Using frm As New Form With {.Name = "frmData"}
+                Dim plugin As IPlugin = PaneOpen("PluginCtlPepsView", frm)
+                plugin.Filename = Path.Combine(Path.GetTempPath, "ViewerPanesTests.vdm")
+                Dim status As ToolStripItem = CType(plugin.MainInterface.Controls("StatusStrip1"), StatusStrip).Items(0)
+                Assert.True(PumpUntil(Function() File.Exists(env), 10000))
+                PumpUntil(Function() False, 1000)
+                Assert.Contains("pepspublic=" & dir, File.ReadAllText(env))
+                Assert.Equal(plugin.Filename, status.Text)
+                Assert.Equal(SystemColors.ControlText, status.ForeColor)
+                plugin.IDispose()
+            End Using
+        Finally
+            If registered Is Nothing Then key.DeleteValue("") Else key.SetValue("", registered)
+            key.Close()
+        End Try
+    End Sub
+
+    ''' <summary>The Inventor pane puts the Bin folder of the Inventor that the Apprentice Server names on the PATH.</summary>
+    <Fact>
+    Public Sub InventorViewPutsInventorBinOnThePath()
+        Using frm As New Form With {.Name = "frmData"}
+            Dim plugin As IPlugin = PaneOpen("PluginCtlInventorView", frm)
+            Assert.EndsWith(Path.PathSeparator & Path.Combine(AppContext.BaseDirectory, "Inventor", "Bin"), Environment.GetEnvironmentVariable("PATH"))
+            plugin.Filename = Path.Combine(Path.GetTempPath, "ViewerPanesTests.ipt")
+            Assert.Equal(plugin.Filename, CObj(plugin.MainInterface).Filename)
+            plugin.IDispose()
+        End Using
+    End Sub
+
+    ''' <summary>The TopSolid pane sets TOPHOME from its settings before its viewer loads.</summary>
+    <Fact>
+    Public Sub TopSolidViewSetsTopHome()
+        Using frm As New Form With {.Name = "frmData"}
+            Dim plugin As IPlugin = PaneOpen("PluginCtlTopSolidView", frm, Sub(p)
+                                                                                 CObj(p.AllUserSettings).TopHome = Path.GetTempPath
+                                                                                 p.AllUserSettings.SaveSettings()
+                                                                             End Sub)
+            Assert.Equal(Path.GetTempPath, Environment.GetEnvironmentVariable("TOPHOME"))
+            plugin.Filename = Path.Combine(Path.GetTempPath, "ViewerPanesTests.top")
+            Assert.Equal(plugin.Filename, CObj(plugin.MainInterface).Filename)
+            CObj(plugin.AllUserSettings).TopHome = ""
+            plugin.AllUserSettings.SaveSettings()
+            plugin.IDispose()
+        End Using
+    End Sub
+
+    ''' <summary>
     ''' A file above the size limit of the e-model view (its settings, MaxFileLength) and without
     ''' "/open" in the parameter gets the placeholder drawing in its place.
     ''' </summary>
@@ -85,6 +144,39 @@ Public Class ViewerPanesTests
             Assert.Contains("Dateigroesse", File.ReadAllText(dxf))
             CObj(plugin.AllUserSettings).MaxFileLength = 0
             plugin.AllUserSettings.SaveSettings()
+            plugin.IDispose()
+        End Using
+    End Sub
+
+    ''' <summary>The documents pane hands the record's file to its viewer; an empty file closes it.</summary>
+    <Fact>
+    Public Sub GnosticeFreeDocumentsLoadsTheFileOfTheRecord()
+        Dim pdf As String = Path.Combine(Path.GetTempPath, "ViewerPanesTests.pdf")
+        File.WriteAllText(pdf, "%PDF-1.4")
+        Using frm As New Form With {.Name = "frmData"}
+            Dim plugin As IPlugin = PaneOpen("PluginCtlGnosticeFreeDocuments", frm)
+            plugin.Filename = pdf
+            Dim viewer As Object = plugin.MainInterface.Controls("DocumentViewer1")
+            Assert.Equal(pdf, viewer.DocumentFile)
+            plugin.Filename = ""
+            Assert.False(viewer.IsDocumentLoaded)
+            plugin.IDispose()
+        End Using
+    End Sub
+
+    ''' <summary>The browser pane shows a copy of the record's file, and an HTML string as it is.</summary>
+    <Fact>
+    Public Sub WebView2ShowsACopyOfTheRecordsFile()
+        Dim htm As String = Path.Combine(Path.GetTempPath, "ViewerPanesTests.htm")
+        File.WriteAllText(htm, "<p>1</p>")
+        Using frm As New Form With {.Name = "frmData"}
+            Dim plugin As IPlugin = PaneOpen("PluginCtlWebView2", frm)
+            plugin.Filename = htm
+            Dim web As Object = plugin.MainInterface.Controls("WebView21")
+            Assert.NotEqual(htm, web.Source.LocalPath)
+            Assert.Equal("<p>1</p>", File.ReadAllText(web.Source.LocalPath))
+            plugin.Filename = "<!DOCTYPE html><html></html>"
+            Assert.Equal("<!DOCTYPE html><html></html>", web.HtmlContent)
             plugin.IDispose()
         End Using
     End Sub

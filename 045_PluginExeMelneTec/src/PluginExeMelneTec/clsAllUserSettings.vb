@@ -51,7 +51,7 @@ Public Class clsAllUserSettings
     ''' can clear or raise the flag without changing any value.
     ''' </summary>
     <Browsable(False)>
-    Public Property SettingsChanged() As Boolean Implements ISettings.SettingsChanged
+    Public Property SettingsChanged() As Boolean
         Get
             Return _SettingsChanged
         End Get
@@ -875,7 +875,7 @@ Public Class clsAllUserSettings
     ''' <summary>
     ''' Returns the same flag as the SettingsChanged property.
     ''' </summary>
-    Public Function HasChanges() As Boolean
+    Public Function HasChanges() As Boolean Implements ISettings.HasChanges
         Return _SettingsChanged
     End Function
 

@@ -61,9 +61,8 @@ Public Class clsGlobal
         Return DtReturn
     End Function
     ''' <summary>
-    ''' Lists Excel templates in tplDir, keyed by file name with extension. Three-letter patterns
-    ''' also match longer extensions, so "*.xls" picks up .xlsx and .xlsm, and "*.xlt" picks up
-    ''' .xltx.
+    ''' Lists Excel templates in tplDir, keyed by file name with extension: "*.xls*" picks up .xls,
+    ''' .xlsx and .xlsm, and "*.xlt*" picks up .xlt and .xltx.
     ''' </summary>
     Public Shared Function GetDataTableFile(tplDir As String) As DataTable
         Dim Dt As New DataTable("Item")
@@ -75,8 +74,8 @@ Public Class clsGlobal
 
         Dim lst As New List(Of String)
         If IO.Directory.Exists(tplDir) Then
-            lst.AddRange(IO.Directory.GetFiles(tplDir, "*.xls"))
-            lst.AddRange(IO.Directory.GetFiles(tplDir, "*.xlt"))
+            lst.AddRange(IO.Directory.GetFiles(tplDir, "*.xls*"))
+            lst.AddRange(IO.Directory.GetFiles(tplDir, "*.xlt*"))
         End If
 
         For Each fn As String In lst
@@ -498,7 +497,7 @@ Public Class clsGlobal
                 Redemption.RedemptionLoader.DllLocation64Bit = IO.Path.Combine(EvteVik.EvteVik.AppDir, "redemption64.dll")
                 Redemption.RedemptionLoader.DllLocation32Bit = IO.Path.Combine(EvteVik.EvteVik.AppDir, "redemption.dll")
 
-                Dim rdoSession As Global.Redemption.IRDOSession = Redemption.RedemptionLoader.new_RDOSession
+                Dim rdoSession As Global.Redemption.RDOSession = Redemption.RedemptionLoader.new_RDOSession
                 rdoSession.Logon()
                 Dim rdoMail As Global.Redemption.RDOMail = rdoSession.GetDefaultFolder(Global.Redemption.rdoDefaultFolders.olFolderOutbox).Items.Add()
                 rdoMail.SenderEmailAddress = strFrom

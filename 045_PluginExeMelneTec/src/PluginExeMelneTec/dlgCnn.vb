@@ -59,7 +59,7 @@ Public Class dlgCnn
     ''' </summary>
     Private Sub dlgCnn_FormClosing(sender As Object, e As FormClosingEventArgs) Handles Me.FormClosing
         Try
-            Call LayoutSaveSize(Me, clsGlobal.StU, clsGlobal.LayoutSave)
+            Call MyForm.LayoutSaveSize(Me, clsGlobal.StU, clsGlobal.LayoutSave)
 
         Catch ex As Exception
             MsgBox(ex.ToString, MsgBoxStyle.Critical)
@@ -89,9 +89,9 @@ Public Class dlgCnn
             Cancel_Button.Image = clsGlobal.Rm.GetImage("Button_Cancel", clsGlobal.Size16)
 
             ' *** Restore Pos and Size ***
-            Call LayoutLoadSize(Me, clsGlobal.StU)
+            Call MyForm.LayoutLoadSize(Me, clsGlobal.StU)
 
-            Call CursorPosition(Me)
+            Call MyForm.CursorPosition(Me)
 
         Catch ex As Exception
             MsgBox(ex.ToString, MsgBoxStyle.Critical + MsgBoxStyle.SystemModal, EvteVik.EvteVik.AsmName())
@@ -107,12 +107,12 @@ Public Class dlgCnn
     Private Sub dlgCnn_Shown(sender As Object, e As EventArgs) Handles Me.Shown
         Try
             If _CnnDataSourceMode = enumDataSource.extern Then
-                _dt = clsGlobal.GetDataTableCnn(clsGlobal.Settings.DcCnnExtern)
+                _dt = clsGlobal.GetDataTableCnn(clsGlobal.Settings.DcCnnExtern, Nothing, Nothing)
 
             ElseIf _CnnDataSourceMode = enumDataSource.caq Then
 
 
-                _dt = clsGlobal.GetDataTableCaq(clsGlobal.Settings.DcCnn, _CnnColumnsAppend)
+                _dt = clsGlobal.GetDataTableCaq(clsGlobal.Settings.DcCnn, _CnnColumnsAppend, Nothing)
 
             ElseIf _CnnDataSourceMode = enumDataSource.ord Then
                 _dt = clsGlobal.GetDataTableOrd(clsGlobal.Settings.DcCnn)

@@ -48,7 +48,7 @@ Public Class dlgEdt
         Try
             ' Runs on every close, including Cancel and the window's close box, so the size is
             ' always saved.
-            Me.LayoutSaveSize(clsGlobal.StU, clsGlobal.LayoutSave)
+            MyForm.LayoutSaveSize(Me, clsGlobal.StU, clsGlobal.LayoutSave)
         Catch ex As Exception
             MsgBox(ex.ToString(), vbCritical)
         End Try
@@ -63,8 +63,8 @@ Public Class dlgEdt
             Cancel_Button.Text = ""
             OK_Button.Image = clsGlobal.Rm.GetImage("Button_Accept", clsGlobal.Size16)
             Cancel_Button.Image = clsGlobal.Rm.GetImage("Button_Cancel", clsGlobal.Size16)
-            Me.LayoutLoadSize(clsGlobal.StU)
-            Me.CursorPosition()
+            MyForm.LayoutLoadSize(Me, clsGlobal.StU)
+            MyForm.CursorPosition(Me)
         Catch ex As Exception
             MsgBox(ex.ToString(), vbCritical + vbSystemModal, EvteVik.AsmName())
         End Try

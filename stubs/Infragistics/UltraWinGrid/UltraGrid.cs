@@ -345,12 +345,16 @@ namespace Infragistics.Win.UltraWinGrid
         private void Bind()
         {
             _building = true;
+            // Binding opens no cell edit: Mono's grid writes an open edit into the rows of the next binding.
+            var editMode = Dgv.EditMode;
             try
             {
                 UnhookList();
                 InvalidateRows();
                 _rowCache.Clear(); _dirtyRows.Clear(); _originalValues.Clear();
                 _childActiveRow = null;
+                Dgv.CancelEdit();
+                Dgv.EditMode = DataGridViewEditMode.EditProgrammatically;
                 Dgv.DataSource = null;
                 Dgv.Columns.Clear();
                 BuildBands();
@@ -364,7 +368,7 @@ namespace Infragistics.Win.UltraWinGrid
                     HookList();
                 }
             }
-            finally { _building = false; }
+            finally { _building = false; Dgv.EditMode = editMode; }
             ApplyLayout();
             AfterListReset();
             OnBound();

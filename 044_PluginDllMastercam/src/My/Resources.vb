@@ -1,0 +1,10 @@
+' The first commit ships no .resx for this plug-in: its icon is the system's application icon.
+Namespace My.Resources
+    Friend Module Resources
+        Friend ReadOnly Property icPlugin As Icon
+            Get
+                Return SystemIcons.Application
+            End Get
+        End Property
+    End Module
+End Namespace

@@ -1,0 +1,166 @@
+' Stand-in for SOLIDWORKS, the CAD host program that the programs reach by CreateObject("SldWorks.Application")
+' (found by its ProgId like the Excel stand-in). No CAD runs: a document is its file, opened, created from a template
+' or saved as a copy; like the one running SOLIDWORKS that CreateObject attaches to, every application object of a program
+' shares its open documents. It has no window and no add-ins, and no command is ever running.
+Imports System.IO
+Imports System.Runtime.InteropServices
+
+Namespace SldWorks
+
+  <ProgId("SldWorks.Application")>
+  Public Class SldWorks
+    Private Shared ReadOnly _Docs As New List(Of ModelDoc2)
+    Private Shared _ActiveDoc As ModelDoc2
+    Public Property Visible As Boolean
+    Public Property FrameState As Integer = swWindowState_e.swWindowRestored
+    Public ReadOnly Property Frame As New Frame
+
+    Public ReadOnly Property ActiveDoc As ModelDoc2
+      Get
+        Return _ActiveDoc
+      End Get
+    End Property
+
+    Public Function GetProcessID() As Integer
+      Return Process.GetCurrentProcess.Id
+    End Function
+
+    Public Sub GetRunningCommandInfo(ByRef CommandID As Integer, ByRef Title As String, ByRef IsUiActive As Boolean)
+      CommandID = -1
+      Title = ""
+      IsUiActive = False
+    End Sub
+
+    Public Function GetCurrSolidWorksRegSubKey() As String
+      Return "SolidWorks\SOLIDWORKS 2024"
+    End Function
+
+    ''' <summary>No add-in is loaded in the stand-in.</summary>
+    Public Function GetAddInObject(ClsId As String) As Object
+      Return Nothing
+    End Function
+
+    ''' <summary>The template folders: none are set.</summary>
+    Public Function GetUserPreferenceStringValue(UserPreference As Integer) As String
+      Return ""
+    End Function
+
+    ''' <summary>No dialog is shown: the message is answered with its first button's result (4 swMbHitOk).</summary>
+    Public Function SendMsgToUser2(Message As String, Icon As Integer, Buttons As Integer) As Integer
+      Return 4
+    End Function
+
+    Public Function GetDocumentCount() As Integer
+      Return _Docs.Count
+    End Function
+
+    Public Function GetDocuments() As Object()
+      Return _Docs.ToArray
+    End Function
+
+    Public Function GetFirstDocument() As ModelDoc2
+      Return _Docs.FirstOrDefault
+    End Function
+
+    Friend Function GetNext(doc As ModelDoc2) As ModelDoc2
+      Return _Docs.ElementAtOrDefault(_Docs.IndexOf(doc) + 1)
+    End Function
+
+    ''' <summary>Opens a document from its file (Errors 2 swFileNotFoundError when it is missing).</summary>
+    Public Function OpenDoc6(FileName As String, Type As Integer, Options As Integer, Configuration As String, ByRef Errors As Integer, ByRef Warnings As Integer) As ModelDoc2
+      Errors = 0
+      Warnings = 0
+      Dim doc = _Docs.FirstOrDefault(Function(d) String.Equals(d.GetPathName, FileName, StringComparison.OrdinalIgnoreCase))
+      If doc Is Nothing Then
+        If Not File.Exists(FileName) Then
+          Errors = 2
+          Return Nothing
+        End If
+        doc = New ModelDoc2(Me, FileName, Path.GetFileName(FileName))
+        _Docs.Add(doc)
+      End If
+      _ActiveDoc = doc
+      Return doc
+    End Function
+
+    ''' <summary>A new document from a template: unsaved, titled after the template.</summary>
+    Public Function NewDocument(TemplateName As String, PaperSize As Integer, Width As Double, Height As Double) As ModelDoc2
+      Dim doc As New ModelDoc2(Me, "", Path.GetFileNameWithoutExtension(TemplateName) & _Docs.Count + 1) With {.Template = TemplateName}
+      _Docs.Add(doc)
+      _ActiveDoc = doc
+      Return doc
+    End Function
+
+    Public Function ActivateDoc2(Name As String, Silent As Boolean, ByRef Errors As Integer) As ModelDoc2
+      Dim doc = _Docs.FirstOrDefault(Function(d) String.Equals(d.GetTitle, Name, StringComparison.OrdinalIgnoreCase))
+      Errors = If(doc Is Nothing, 1, 0)
+      If doc IsNot Nothing Then _ActiveDoc = doc
+      Return doc
+    End Function
+  End Class
+
+  ''' <summary>The main frame: the stand-in has no window, its handle is 0.</summary>
+  Public Class Frame
+    Public Function GetHWnd() As Integer
+      Return 0
+    End Function
+
+    Public Function GetHWndx64() As Long
+      Return 0
+    End Function
+  End Class
+
+  Public Class ModelDoc2
+    Private ReadOnly _App As SldWorks
+    Private _PathName As String
+    Private _Title As String
+    Friend Property Template As String
+
+    Friend Sub New(app As SldWorks, strPathName As String, strTitle As String)
+      _App = app
+      _PathName = strPathName
+      _Title = strTitle
+    End Sub
+
+    Public Function GetPathName() As String
+      Return _PathName
+    End Function
+
+    Public Function GetTitle() As String
+      Return _Title
+    End Function
+
+    Public Function GetNext() As ModelDoc2
+      Return _App.GetNext(Me)
+    End Function
+
+    ''' <summary>True while a new document has no file yet.</summary>
+    Public Function GetSaveFlag() As Boolean
+      Return Template IsNot Nothing
+    End Function
+
+    Public Function Save3(Options As Integer, ByRef Errors As Integer, ByRef Warnings As Integer) As Boolean
+      Warnings = 0
+      Errors = If(GetSaveFlag(), 1, 0)
+      Return Errors = 0
+    End Function
+
+    ''' <summary>Writes the document under a new name: a copy of its file or template.</summary>
+    Public Function SaveAs4(Name As String, Version As Integer, Options As Integer, ByRef Errors As Integer, ByRef Warnings As Integer) As Boolean
+      File.Copy(If(Template, _PathName), Name, True)
+      Template = Nothing
+      _PathName = Name
+      _Title = Path.GetFileName(Name)
+      Errors = 0
+      Warnings = 0
+      Return True
+    End Function
+
+    Public Sub ViewZoomtofit2()
+    End Sub
+
+    Public Sub WindowRedraw()
+    End Sub
+  End Class
+
+End Namespace

@@ -1,0 +1,224 @@
+Imports System.Data.Common
+Imports System.IO
+Imports System.Reflection
+Imports Infragistics.Win.UltraWinToolbars
+
+''' <summary>
+''' The dialog plug-ins (PluginDll) as frmData runs them on its selected record: the host's own instance of the
+''' plug-in, Main, Parent = the part window, CalledBy, then its form. The form is shown modeless and runs to its
+''' end; the dialogs and message boxes it opens are answered from a timer, so none stays open.
+''' </summary>
+Public Class DialogPluginsTests
+
+    Private Shared ReadOnly AppDir As String = Path.Combine(AppContext.BaseDirectory, "../../../../../bin/app")
+
+    Private Shared Function PumpUntil(ByVal cond As Func(Of Boolean), ByVal ms As Integer) As Boolean
+        Dim sw As Stopwatch = Stopwatch.StartNew
+        While Not cond() AndAlso sw.ElapsedMilliseconds < ms
+            Application.DoEvents()
+            Threading.Thread.Sleep(20)
+        End While
+        Return cond()
+    End Function
+
+    Private Shared Sub Sql(ByVal cnnStr As String, ByVal strSql As String, ParamArray values() As Object)
+        Using cnn As DbConnection = DbProviderFactories.GetFactory("System.Data.OleDb").CreateConnection
+            cnn.ConnectionString = cnnStr
+            cnn.Open()
+            Using cmd As DbCommand = cnn.CreateCommand()
+                cmd.CommandText = strSql
+                For i As Integer = 0 To values.Length - 1
+                    Dim p As DbParameter = cmd.CreateParameter()
+                    p.ParameterName = "@p" & i
+                    p.Value = values(i)
+                    cmd.Parameters.Add(p)
+                Next
+                cmd.ExecuteNonQuery()
+            End Using
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' Starts CAMMAN with the plug-in entry key shown in the part windows (the plug-in list, Plugins.xml) and opens
+    ''' frmData_Prt on the standard database with the records of one machine (job folders in the temp folder), the first
+    ''' one selected.
+    ''' </summary>
+    Private Shared Function OpenPartWindow(ByVal frm As Form, ByVal key As String, ByVal strMachine As String, ParamArray filenames() As String) As Object
+        Dim asm As Assembly = Assembly.LoadFrom(Path.Combine(AppDir, "Camman.exe"))
+        frm.Show()
+        Assert.True(PumpUntil(Function() frm.Text.Contains(EvteVik.EvteVik.DbStd()), 60000), frm.Text)
+        Dim stA As Object = asm.GetType("Camman.clsGlobal").GetField("StA").GetValue(Nothing)
+        Dim cnnStr As String = New BrariTro.BrariTroCls(CStr(stA.Item("DcCnn"))).CnnStr
+        Sql(cnnStr, "DELETE FROM NCDATA WHERE Machine=@p0", strMachine)
+        Sql(cnnStr, "DELETE FROM MACHINE WHERE Machine=@p0", strMachine)
+        Sql(cnnStr, "INSERT INTO MACHINE (Machine, DirectoryType, PepsDirectory) VALUES (@p0, 1, @p1)", strMachine, Path.Combine(Path.GetTempPath, "DialogPluginsTests"))
+        For Each strFilename As String In filenames
+            Sql(cnnStr, "INSERT INTO NCDATA (Filename, Programnumber, Machine, DataType) VALUES (@p0, @p0, @p1, 0)", strFilename, strMachine)
+        Next
+        asm.GetType("Camman.clsGlobal").GetProperty("DsNcDataMachine").SetValue(Nothing, Nothing)
+        Dim ds As DataSet = CType(Activator.CreateInstance(asm.GetType("Camman.clsDsPlugins")), DataSet)
+        CObj(ds).DataLoad()
+        ds.Tables("Plugin").Rows.Find(key)("Show") = 1
+        ds.WriteXml(CStr(asm.GetType("Camman.clsGlobal").GetMethod("GetFilePlugins").Invoke(Nothing, Nothing)))
+        frm.GetType.GetMethod("UltraToolbarsManager1_ToolClick", BindingFlags.NonPublic Or BindingFlags.Instance).
+            Invoke(frm, New Object() {Nothing, New ToolClickEventArgs(New ButtonTool("ToolfrmDataPrt"), Nothing)})
+        Dim child As Form = Nothing
+        Assert.True(PumpUntil(Function()
+                                  child = frm.MdiChildren.FirstOrDefault(Function(f) f.Name = "frmData_Prt")
+                                  Return child IsNot Nothing AndAlso child.Visible
+                              End Function, 60000))
+        CObj(child).DataLoad()
+        CObj(child).FilenameSet(filenames(0))
+        Assert.Equal(filenames(0), CStr(CObj(child).FilenameGet()))
+        Return child
+    End Function
+
+    ''' <summary>
+    ''' As frmData.PluginDllRun with the host's plug-in of key: Main, Parent, CalledBy, then its form, shown modeless
+    ''' while answer handles each dialog or message box it opens; work is what the user does in the form. Returns once
+    ''' the form is closed and the host has closed the plug-in.
+    ''' </summary>
+    Private Shared Sub RunPlugin(ByVal child As Object, ByVal key As String, ByVal answer As Action(Of Form), Optional ByVal work As Action(Of Form) = Nothing)
+        Dim plugin As Object = child.pluginDllServices.PluginDllGet(key).Instance
+        plugin.Main(New Object() {plugin.Parameters(key)("par")})
+        plugin.Parent = child
+        plugin.CalledBy = CStr(child.Name)
+        Dim frmPlugin As Form = plugin.MainInterface
+        Using t As New Timer With {.Interval = 200}
+            AddHandler t.Tick, Sub()
+                                   For Each f As Form In Application.OpenForms.Cast(Of Form).Where(Function(o) o.Modal).ToList
+                                       answer(f)
+                                   Next
+                               End Sub
+            t.Start()
+            frmPlugin.Show()
+            If work IsNot Nothing Then
+                Assert.True(PumpUntil(Function() frmPlugin.Visible, 10000))
+                work(frmPlugin)
+            End If
+            Assert.True(PumpUntil(Function() frmPlugin.IsDisposed OrElse Not frmPlugin.Visible, 120000))
+        End Using
+        child.pluginDllServices.PluginDllClose(key)
+    End Sub
+
+    <Fact>
+    Public Sub PriteRenXReportReplacesAColumnOfTheSelectedRecords()
+        System.Data.OleDb.Sqlite.AccessFactory.Register()
+        Dim asm As Assembly = Assembly.LoadFrom(Path.Combine(AppDir, "Camman.exe"))
+        Using frm As Form = CType(Activator.CreateInstance(asm.GetType("Camman.frmMdi")), Form)
+            Dim key As String = "PluginDllPriteRenXReport_replace"
+            Dim child As Object = OpenPartWindow(frm, key, "RPT", "RPT1", "RPT2", "RPT3")
+            Dim grid As Infragistics.Win.UltraWinGrid.UltraGrid = child.objUltraGrid
+            grid.Selected.Rows.Clear()
+            For Each row As Infragistics.Win.UltraWinGrid.UltraGridRow In grid.Rows
+                row.Selected = CStr(row.Cells("Filename").Value) <> "RPT3"
+            Next
+
+            ' In dlgReplace the user picks the column and types the new value.
+            RunPlugin(child, key, Sub(f)
+                                      If f.Name <> "dlgReplace" Then Return
+                                      Dim cb As ComboBox = f.GetType.GetProperty("ComboBox1", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(f)
+                                      cb.SelectedItem = cb.Items.Cast(Of Object).First(Function(i) CStr(i.Text) = "DataComment")
+                                      CType(f.GetType.GetProperty("TextBox2", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(f), TextBox).Text = "replaced"
+                                      CType(f.GetType.GetProperty("OK_Button", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(f), Button).PerformClick()
+                                  End Sub)
+
+            Dim dt As New DataTable
+            Using cnn As DbConnection = DbProviderFactories.GetFactory("System.Data.OleDb").CreateConnection
+                cnn.ConnectionString = CStr(child.dbDc.CnnStr)
+                cnn.Open()
+                Dim cmd As DbCommand = cnn.CreateCommand
+                cmd.CommandText = "SELECT Filename, DataComment FROM NCDATA WHERE Machine='RPT' ORDER BY Filename"
+                dt.Load(cmd.ExecuteReader)
+            End Using
+            Assert.Equal({"replaced", "replaced", ""}, dt.Rows.Cast(Of DataRow).Select(Function(r) If(IsDBNull(r("DataComment")), "", CStr(r("DataComment")))).ToArray)
+            frm.Close()
+        End Using
+    End Sub
+    <Fact>
+    Public Sub CadConverterWritesTheFormatsCheckedForTheRecordsFileThroughTheCadSystem()
+        System.Data.OleDb.Sqlite.AccessFactory.Register()
+        Dim asm As Assembly = Assembly.LoadFrom(Path.Combine(AppDir, "Camman.exe"))
+        Using frm As Form = CType(Activator.CreateInstance(asm.GetType("Camman.frmMdi")), Form)
+            Dim key As String = "PluginDllCadConverter_Solidworks"
+            Dim child As Object = OpenPartWindow(frm, key, "CAD", "CAD1")
+            ' The record's model file, selected in the part window's file pane.
+            Dim strDir As String = CStr(child.objCamData.DirJob)
+            Directory.CreateDirectory(strDir)
+            Dim strSrc As String = Path.Combine(strDir, "CAD1.stp")
+            File.WriteAllText(strSrc, "ISO-10303-21;")
+            Dim strDst As String = Path.ChangeExtension(strSrc, ".stl")
+            If File.Exists(strDst) Then File.Delete(strDst)
+            ' The pane in its list view (the tree's keys don't name the files here), the file's item active.
+            child.GetType.GetMethod("UltraToolbarsManager1_ToolClick", BindingFlags.NonPublic Or BindingFlags.Instance).
+                Invoke(child, New Object() {Nothing, New ToolClickEventArgs(New ButtonTool("ToolFiles"), Nothing)})
+            Dim ctlFiles As Object = Nothing
+            Assert.True(PumpUntil(Function()
+                                      ctlFiles = child.GetType.GetProperty("_CtlFiles", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(child)
+                                      Return ctlFiles IsNot Nothing
+                                  End Function, 10000))
+            ctlFiles.ViewMode = 1
+            child.FilenameSet("CAD1")
+            Dim lv As Infragistics.Win.UltraWinListView.UltraListView = ctlFiles.GetType.GetProperty("UltraListView1", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(ctlFiles)
+            Dim item As Infragistics.Win.UltraWinListView.UltraListViewItem = Nothing
+            Assert.True(PumpUntil(Function()
+                                      item = lv.Items.Cast(Of Infragistics.Win.UltraWinListView.UltraListViewItem).FirstOrDefault(Function(i) i.SubItems.Exists("Path") AndAlso CStr(i.SubItems("Path").Value) = strSrc)
+                                      Return item IsNot Nothing
+                                  End Function, 10000))
+            lv.ActiveItem = item
+            Assert.Equal(strSrc, CStr(child.ctlFilesActiveFile()))
+
+            RunPlugin(child, key, Sub(f) Return,
+                      Sub(f)
+                          Dim lst As CheckedListBox = f.Controls.OfType(Of CheckedListBox).First
+                          lst.SetItemChecked(lst.Items.IndexOf("stl"), True)
+                          f.AcceptButton.PerformClick()
+                      End Sub)
+
+            Assert.Equal("ISO-10303-21;", File.ReadAllText(strDst))
+            frm.Close()
+        End Using
+    End Sub
+    <Fact>
+    Public Sub MastercamStopsAtItsLicenceCheckWithoutALicence()
+        ' A Mastercam install as its setup writes it: program and shared folder in the registry, the shared
+        ' folder with its report folders.
+        Dim strShared As String = Path.Combine(Path.GetTempPath, "DialogPluginsTests", "Mastercam")
+        Directory.CreateDirectory(Path.Combine(strShared, "common", "reports", "XML"))
+        Directory.CreateDirectory(Path.Combine(strShared, "common", "reports", "SST"))
+        Dim regBase As Microsoft.Win32.RegistryKey = Microsoft.Win32.RegistryKey.OpenBaseKey(Microsoft.Win32.RegistryHive.LocalMachine, Microsoft.Win32.RegistryView.Registry64)
+        Using reg As Microsoft.Win32.RegistryKey = regBase.CreateSubKey("Software\CNC Software, Inc.\Mastercam 2024")
+            reg.SetValue("Directory", strShared)
+            reg.SetValue("SharedDir", strShared)
+        End Using
+        Try
+            System.Data.OleDb.Sqlite.AccessFactory.Register()
+            Dim asm As Assembly = Assembly.LoadFrom(Path.Combine(AppDir, "Camman.exe"))
+            Using frm As Form = CType(Activator.CreateInstance(asm.GetType("Camman.frmMdi")), Form)
+                Dim key As String = "PluginDllMastercam_main"
+                Dim child As Object = OpenPartWindow(frm, key, "MC", "MC1")
+                ' The operator self-check choices, as a layout gives column Integer02 its value list.
+                Dim vl As New Infragistics.Win.ValueList
+                vl.ValueListItems.Add(1, "1 - i.O.")
+                vl.ValueListItems.Add(2, "2 - n.i.O.")
+                CType(child.objUltraGrid, Infragistics.Win.UltraWinGrid.UltraGrid).DisplayLayout.Bands(0).Columns("Integer02").ValueList = vl
+                Dim strStatus As String = Nothing
+                Dim bolOk As Boolean = True
+                ' No licence: the licence check's message is closed, and the form keeps OK off.
+                RunPlugin(child, key, Sub(f) If f.GetType.Name.Contains("MessageBox") Then f.Close(),
+                          Sub(f)
+                              Dim ok As Button = f.GetType.GetProperty("OK_Button", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(f)
+                              PumpUntil(Function() Not ok.Enabled, 20000)
+                              bolOk = ok.Enabled
+                              strStatus = CType(f.GetType.GetProperty("ToolStripStatusLabel1", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(f), ToolStripStatusLabel).Text
+                              CType(f.GetType.GetProperty("Cancel_Button", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(f), Button).PerformClick()
+                          End Sub)
+                Assert.False(bolOk)
+                Assert.Equal("Lizenz ist abgelaufen!", strStatus)
+                frm.Close()
+            End Using
+        Finally
+            regBase.DeleteSubKeyTree("Software\CNC Software, Inc.")
+        End Try
+    End Sub
+End Class
