@@ -218,8 +218,9 @@ Public Class ctlData
     End Sub
 
     Private Sub ctlData_Resize(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Resize
-        ' Mono scales the control while its designer code runs; there is nothing to size before it is shown.
-        If Not IsHandleCreated Then Exit Sub
+        ' Mono scales the control while its designer code runs, and the dock panes re-parent it before
+        ' its grid is bound; there is nothing to size before it is shown and bound.
+        If Not IsHandleCreated OrElse UltraGrid1.DataSource Is Nothing Then Exit Sub
         UgRegionSize()
     End Sub
 

@@ -76,7 +76,7 @@ Public Class clsOutlook
             End If
             ' The dialog opens only if the folder holds .oft files. Cancelling or finding no files
             ' leaves the template empty, so a plain mail is created.
-            If strInitialDirectory.Length > 0 AndAlso Directory.GetFiles(strInitialDirectory, "*." & strFilter).Length > 0 Then
+            If Directory.Exists(strInitialDirectory) AndAlso Directory.GetFiles(strInitialDirectory, "*." & strFilter).Length > 0 Then
                 Dim dlg As New OpenFileDialog
                 dlg.CheckFileExists = True
                 dlg.Multiselect = False

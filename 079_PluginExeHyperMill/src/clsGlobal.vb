@@ -104,7 +104,7 @@ Public Class clsGlobal
   End Function
 
   Public  Shared  Function AllUserSettingsFileCam() As String
-    Return PathCombine(EvteVik.EvteVik.ComDocsAppDir, "camman.xml")
+    Return PathCombine(EvteVik.EvteVik.ComDocsAppDir, "Camman.xml")
   End Function
 
   ''' <summary>

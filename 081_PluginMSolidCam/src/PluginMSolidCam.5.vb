@@ -180,15 +180,23 @@ Imports LSW = GalbeVex.LocalizedProperty.PropItem.ClassSolidWorks
 
     Private Shared Function GetSwApp() As Boolean
       Dim pgId As String = _ProgId
-      Dim ty As Type = Type.GetTypeFromProgID(pgId)
+      Dim ty As Type
 
       Try
+        ty = Type.GetTypeFromProgID(pgId)
         _swApp = Marshal.GetActiveObject(pgId)
         _swApp.Visible = True
         Return True
 
       Catch ex As Exception
         Try
+          ' Where the configured program is not there, the application registered for the ProgID is
+          ' created.
+          If Not File.Exists(_programPath) Then
+            _swApp = CreateObject(pgId)
+            _swApp.Visible = True
+            Return True
+          End If
 
           Dim sw As New Stopwatch
           Dim timeoutMilliSeconds As Long = _timeoutMs
@@ -249,7 +257,7 @@ Imports LSW = GalbeVex.LocalizedProperty.PropItem.ClassSolidWorks
       If Not _swApp Is Nothing Then
         ' Releases every reference the wrapper holds, and the two collections free any leftover
         ' COM wrappers.
-        Marshal.FinalReleaseComObject(_swApp)
+        If Marshal.IsComObject(_swApp) Then Marshal.FinalReleaseComObject(_swApp)
 
         _swApp = Nothing
 

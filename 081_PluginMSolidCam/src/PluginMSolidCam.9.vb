@@ -239,10 +239,10 @@ Partial Public Class PluginMSolidCam
         Dim stw As Stopwatch
         Dim tos As Long
 
-        ' get application type by ProgID please note 
-        ' class type (CLSID) of the process may differ if several distributions were ever installed
-        swAppType = Type.GetTypeFromProgID(_ProgId)
         Try
+            ' get application type by ProgID please note 
+            ' class type (CLSID) of the process may differ if several distributions were ever installed
+            swAppType = Type.GetTypeFromProgID(_ProgId)
             ' get active application instance 
             ' by its ProgID registered in Windows registry
             _sdApp = Runtime.InteropServices.Marshal.GetActiveObject(_ProgId)
@@ -253,6 +253,13 @@ Partial Public Class PluginMSolidCam
             ' Reached when no registered instance is running or setting Visible failed; a new
             ' session is then started from _programPath.
             Try
+                ' Where the configured program is not there, the application registered for the
+                ' ProgID is created.
+                If Not IO.File.Exists(_programPath) Then
+                    _sdApp = CreateObject(_ProgId)
+                    _sdApp.Visible = True
+                    Return True
+                End If
                 stw = New Stopwatch
                 tos = _timeoutMs
 
@@ -323,7 +330,7 @@ Partial Public Class PluginMSolidCam
         If Not _sdApp Is Nothing Then
             ' Releases every runtime-callable-wrapper reference at once; the double collect around
             ' WaitForPendingFinalizers also frees COM objects released by finalizers.
-            Runtime.InteropServices.Marshal.FinalReleaseComObject(_sdApp)
+            If Runtime.InteropServices.Marshal.IsComObject(_sdApp) Then Runtime.InteropServices.Marshal.FinalReleaseComObject(_sdApp)
             ' Clearing the field lets GetSdApp attach afresh on its next call.
             _sdApp = Nothing
             GC.Collect()

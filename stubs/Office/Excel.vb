@@ -26,6 +26,10 @@ Namespace Excel
       End Get
     End Property
 
+    Public Function FileDialog(FileDialogType As Integer) As Office.FileDialog
+      Return New Office.FileDialog
+    End Function
+
     ''' <summary>The user's template folder (as Excel's, under the application data; made when asked for).</summary>
     Public ReadOnly Property TemplatesPath As String
       Get

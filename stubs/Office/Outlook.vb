@@ -20,12 +20,26 @@ Namespace Outlook
     Public Property Subject As String = ""
     Public Property Body As String = ""
     Public Property HTMLBody As String = ""
+    Public Property [To] As String = ""
+    Public Property CC As String = ""
+    Public Property BCC As String = ""
+    Public Property ReadReceiptRequested As Boolean
     Public ReadOnly Property Recipients As New Redemption.RDORecipients
 
-    ''' <summary>Shows the mail: it is written into the outbox.</summary>
+    Private _Mail As Redemption.RDOMail
+
+    ''' <summary>Shows the mail: it is written into the outbox (shown again, its file is written anew).</summary>
     Public Sub Display(Optional Modal As Object = Nothing)
-      Dim mail As New Redemption.RDOMail(Path.Combine(Redemption.RDOSession.StoreDir, "Outbox")) With {.Subject = Subject, .Body = Body, .HTMLBody = HTMLBody}
+      If _Mail Is Nothing Then _Mail = New Redemption.RDOMail(Path.Combine(Redemption.RDOSession.StoreDir, "Outbox"))
+      Dim mail As Redemption.RDOMail = _Mail
+      mail.Subject = Subject
+      mail.Body = Body
+      mail.HTMLBody = HTMLBody
+      mail.Recipients.Clear()
       mail.Recipients.AddRange(Recipients)
+      For Each r In {[To], CC, BCC}.SelectMany(Function(s, i) s.Split(";"c).Where(Function(n) n.Trim.Length > 0).Select(Function(n) New Redemption.RDORecipient With {.Name = n.Trim, .Type = i + 1}))
+        mail.Recipients.Add(r)
+      Next
       mail.Save()
     End Sub
   End Class

@@ -16,11 +16,29 @@ Namespace Word
   <ProgId("Word.Application")>
   Public Class Application
     Public ReadOnly Property Documents As New Documents(Me)
+    Private _Visible As Boolean
+
+    ''' <summary>A visible Word stays open for the user with the documents, who saves them. No Word runs on here after the
+    ''' program: the documents still open that have a file are written back to it when the program ends.</summary>
     Public Property Visible As Boolean
+      Get
+        Return _Visible
+      End Get
+      Set(value As Boolean)
+        If value AndAlso Not _Visible Then AddHandler AppDomain.CurrentDomain.ProcessExit, Sub() Array.ForEach(Documents.List.Where(Function(d) d.FullName IsNot Nothing).ToArray, Sub(d) d.SaveAs(d.FullName))
+        _Visible = value
+      End Set
+    End Property
     Public Property WindowState As Integer
     Public Property ActivePrinter As String = ""
     Public ReadOnly Property Version As String = "16.0"
     Public ReadOnly Property Caption As String = "Microsoft Word"
+    Public Function FileDialog(FileDialogType As Integer) As Office.FileDialog
+      Return New Office.FileDialog
+    End Function
+
+    ''' <summary>The global templates: Normal's, in the user's template folder.</summary>
+    Public ReadOnly Property Templates As New List(Of Template) From {Nothing, New Template}
 
     Public Sub Activate()
     End Sub
@@ -38,6 +56,14 @@ Namespace Word
         d.Close(False)
       Next
     End Sub
+  End Class
+
+  Public Class Template
+    Public ReadOnly Property Path As String
+      Get
+        Return Directory.CreateDirectory(IO.Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData), "Microsoft", "Templates")).FullName
+      End Get
+    End Property
   End Class
 
   Public Class Documents
@@ -163,6 +189,11 @@ Namespace Word
       IO.File.WriteAllBytes(CStr(FileName), _Stream.ToArray)
       FullName = CStr(FileName)
       Name = Path.GetFileName(FullName)
+    End Sub
+
+    ''' <summary>17 (wdFormatPDF) exports the text as a PDF; other formats save the document.</summary>
+    Public Sub SaveAs2(FileName As Object, Optional FileFormat As Object = Nothing)
+      If FileFormat IsNot Nothing AndAlso CInt(FileFormat) = 17 Then ExportAsFixedFormat(CStr(FileName), 17) Else SaveAs(FileName)
     End Sub
 
     Public Sub PrintOut()

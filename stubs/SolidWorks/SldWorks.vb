@@ -1,7 +1,8 @@
 ' Stand-in for SOLIDWORKS, the CAD host program that the programs reach by CreateObject("SldWorks.Application")
 ' (found by its ProgId like the Excel stand-in). No CAD runs: a document is its file, opened, created from a template
 ' or saved as a copy; like the one running SOLIDWORKS that CreateObject attaches to, every application object of a program
-' shares its open documents. It has no window and no add-ins, and no command is ever running.
+' shares its open documents. It has no window and no add-ins, and no command is ever running. A document's custom
+' properties are kept while the program runs; those AppLink (075) writes also in a side file "<file>.props.xml".
 Imports System.IO
 Imports System.Runtime.InteropServices
 
@@ -20,6 +21,17 @@ Namespace SldWorks
         Return _ActiveDoc
       End Get
     End Property
+
+    Private Shared _WorkingDirectory As String = ""
+
+    Public Function GetCurrentWorkingDirectory() As String
+      Return _WorkingDirectory
+    End Function
+
+    Public Function SetCurrentWorkingDirectory(CurrentWorkingDirectory As String) As Boolean
+      _WorkingDirectory = CurrentWorkingDirectory
+      Return True
+    End Function
 
     Public Function GetProcessID() As Integer
       Return Process.GetCurrentProcess.Id
@@ -99,6 +111,12 @@ Namespace SldWorks
     End Function
   End Class
 
+  Public Class ModelView
+    Public Property FrameState As Integer = swWindowState_e.swWindowRestored
+    Public Property FrameLeft As Integer
+    Public Property FrameTop As Integer
+  End Class
+
   ''' <summary>The main frame: the stand-in has no window, its handle is 0.</summary>
   Public Class Frame
     Public Function GetHWnd() As Integer
@@ -120,6 +138,11 @@ Namespace SldWorks
       _App = app
       _PathName = strPathName
       _Title = strTitle
+      If File.Exists(strPathName & ".props.xml") Then
+        For Each x In XElement.Load(strPathName & ".props.xml").Elements
+          _CustomInfo(x.@Name) = New KeyValuePair(Of Integer, String)(CInt(x.@Type), x.Value)
+        Next
+      End If
     End Sub
 
     Public Function GetPathName() As String
@@ -155,6 +178,80 @@ Namespace SldWorks
       Warnings = 0
       Return True
     End Function
+
+    ''' <summary>The custom properties (configuration "" the document's own): name to type (swCustomInfoType_e) and text.</summary>
+    Private ReadOnly _CustomInfo As New Dictionary(Of String, KeyValuePair(Of Integer, String))(StringComparer.OrdinalIgnoreCase)
+
+    Public Function GetCustomInfoValue(Configuration As String, FieldName As String) As String
+      Return If(_CustomInfo.ContainsKey(FieldName), _CustomInfo(FieldName).Value, "")
+    End Function
+
+    Public Function GetCustomInfoType3(Configuration As String, FieldName As String) As Integer
+      Return If(_CustomInfo.ContainsKey(FieldName), _CustomInfo(FieldName).Key, 0)
+    End Function
+
+    Public Property CustomInfo2(Configuration As String, FieldName As String) As String
+      Get
+        Return GetCustomInfoValue(Configuration, FieldName)
+      End Get
+      Set(value As String)
+        If _CustomInfo.ContainsKey(FieldName) Then _CustomInfo(FieldName) = New KeyValuePair(Of Integer, String)(_CustomInfo(FieldName).Key, value)
+      End Set
+    End Property
+
+    Public Function AddCustomInfo3(Configuration As String, FieldName As String, FieldType As Integer, FieldValue As String) As Boolean
+      If _CustomInfo.ContainsKey(FieldName) Then Return False
+      _CustomInfo.Add(FieldName, New KeyValuePair(Of Integer, String)(FieldType, FieldValue))
+      Return True
+    End Function
+
+    Public Function DeleteCustomInfo2(Configuration As String, FieldName As String) As Boolean
+      Return _CustomInfo.Remove(FieldName)
+    End Function
+
+    ''' <summary>The custom properties as AppLink (075) reaches them; each change is kept in the side file "&lt;file&gt;.props.xml".</summary>
+    Public Function GetCustomInfoNames() As String()
+      Return _CustomInfo.Keys.ToArray
+    End Function
+
+    Public Function GetCustomInfoType2(FieldName As String) As Integer
+      Return GetCustomInfoType3("", FieldName)
+    End Function
+
+    Public Function AddCustomInfo2(FieldName As String, FieldType As Integer, FieldValue As Object) As Boolean
+      AddCustomInfo3("", FieldName, FieldType, CStr(FieldValue))
+      Return SaveCustomInfo()
+    End Function
+
+    Public Property CustomInfo(FieldName As String) As String
+      Get
+        Return GetCustomInfoValue("", FieldName)
+      End Get
+      Set(value As String)
+        CustomInfo2("", FieldName) = value
+        SaveCustomInfo()
+      End Set
+    End Property
+
+    Private Function SaveCustomInfo() As Boolean
+      If _PathName.Length > 0 Then
+        Call New XElement("Properties", _CustomInfo.Select(Function(p) New XElement("Property", New XAttribute("Name", p.Key), New XAttribute("Type", p.Value.Key), p.Value.Value))).Save(_PathName & ".props.xml")
+      End If
+      Return True
+    End Function
+
+    ''' <summary>Writes the document under the name: a copy of its file or template (an empty file when it has none), with its properties.</summary>
+    Public Function SaveAs(NewName As String) As Integer
+      If File.Exists(If(Template, _PathName)) Then File.Copy(If(Template, _PathName), NewName, True) Else File.WriteAllBytes(NewName, New Byte() {})
+      Template = Nothing
+      _PathName = NewName
+      _Title = Path.GetFileName(NewName)
+      SaveCustomInfo()
+      Return 0
+    End Function
+
+    ''' <summary>The document's one view, a window of no size.</summary>
+    Public ReadOnly Property ActiveView As New ModelView
 
     Public Sub ViewZoomtofit2()
     End Sub

@@ -1,6 +1,7 @@
 ' Stand-in for the file import/export calls of SOLIDWORKS (interop types SolidWorks.Interop.sldworks ModelDoc2, PartDoc,
 ' ImportStepData) that the CAD converter (018) makes on the late-bound application, and for the two SOLIDWORKS-based
-' systems it reaches the same way: SolidCAM CAD (ProgId "SolidCAMCAD2012.Application") and DCAM ("EDMCAD_8.5.Application").
+' systems it reaches the same way: SolidCAM CAD (ProgIds "SolidCAMCAD2012.Application", "SolidCAMCAD2015.Application") and
+' DCAM ("EDMCAD_8.5.Application").
 ' No CAD runs and nothing is converted: a loaded file is a document, and each export writes a copy of its file under the
 ' name asked for.
 Imports System.IO
@@ -61,6 +62,11 @@ Namespace SldWorks
 
   <ProgId("SolidCAMCAD2012.Application")>
   Public Class SolidCamCad
+    Inherits SldWorks
+  End Class
+
+  <ProgId("SolidCAMCAD2015.Application")>
+  Public Class SolidCamCad2015
     Inherits SldWorks
   End Class
 

@@ -63,6 +63,39 @@ Public Class AddinPrograms3Tests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub AppLinkWritesTheRecordIntoTheBookmarksOfTheDocument()
+        Dim strCamInfo As String = Path.Combine(_Home, "CamInfo.xml")
+        Call New XElement("DocumentElement", New XElement("NcData", New XElement("Filename", "P1"), New XElement("Material", "St37"))).Save(strCamInfo)
+        ' Bookmarks named after columns (in another case) and one that is no column.
+        Dim strFile As String = Path.Combine(_Home, "P1.docx")
+        Using doc = DocumentFormat.OpenXml.Packaging.WordprocessingDocument.Create(strFile, DocumentFormat.OpenXml.WordprocessingDocumentType.Document)
+            Dim body As New DocumentFormat.OpenXml.Wordprocessing.Body
+            For Each bm In {"FILENAME", "Material", "Other"}.Select(Function(n, i) (n, i))
+                body.AppendChild(New DocumentFormat.OpenXml.Wordprocessing.Paragraph(New DocumentFormat.OpenXml.Wordprocessing.BookmarkStart With {.Name = bm.n, .Id = bm.i.ToString},
+                    New DocumentFormat.OpenXml.Wordprocessing.Run(New DocumentFormat.OpenXml.Wordprocessing.Text("old")), New DocumentFormat.OpenXml.Wordprocessing.BookmarkEnd With {.Id = bm.i.ToString}))
+            Next
+            doc.AddMainDocumentPart().Document = New DocumentFormat.OpenXml.Wordprocessing.Document(body)
+        End Using
+        RunProgram("PluginExeAppLink.exe", "/hwnd 0 /cmd word /xml """ & strCamInfo & """ /file """ & strFile & """")
+        Using doc = DocumentFormat.OpenXml.Packaging.WordprocessingDocument.Open(strFile, False)
+            Assert.Equal({"P1", "St37", "old"}, doc.MainDocumentPart.Document.Body.Elements(Of DocumentFormat.OpenXml.Wordprocessing.Paragraph).Select(Function(p) p.InnerText))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub AppLinkCreatesTheInventorDocumentWithTheNamedPropertiesFilledFromTheRecord()
+        Dim strCamInfo As String = Path.Combine(_Home, "CamInfo.xml")
+        Call New XElement("DocumentElement", New XElement("NcData", New XElement("Filename", "P1"), New XElement("Material", "St37"))).Save(strCamInfo)
+        SaveSettings("PluginExeAppLink.xml", "InventorProps", "Material;Remark")
+        Dim strFile As String = Path.Combine(_Home, "parts", "P1.ipt")
+        RunProgram("PluginExeAppLink.exe", "/hwnd 0 /cmd inventor /xml """ & strCamInfo & """ /file """ & strFile & """")
+        ' The document is saved under its name; its user properties (the Inventor stand-in's side file) are the ones named,
+        ' the column's filled, the other blank.
+        Assert.True(File.Exists(strFile))
+        Assert.Equal({"Material=St37", "Remark="}, XElement.Load(strFile & ".props.xml").Elements.Select(Function(x) x.@Name & "=" & x.Value))
+    End Sub
+
     Private Shared Function Exec(ByVal cnn As DbConnection, ByVal strSql As String) As String()
         Using cmd As DbCommand = cnn.CreateCommand()
             cmd.CommandText = strSql

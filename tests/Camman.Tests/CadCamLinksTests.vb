@@ -42,6 +42,56 @@ Partial Public Class AddinProgramsTests
     End Sub
 
     <Fact>
+    Public Sub HyperMillWritesTheRecordsCammanJoblistPropertiesIntoTheDocument()
+        Using cnn As DbConnection = NewCammanDb("'P1', 'Mill5', 'Z-100', 'erste'")
+            Exec(cnn, "INSERT INTO MACHINE (Machine) VALUES ('Mill5')")
+            ' The job list already lies in the document's project folder: nothing to rename, so no question is asked.
+            Dim strDocument As String = Path.Combine(_Home, "P1.hmc")
+            Call New XElement("Document", New XElement("Property", New XAttribute("Name", "ProjectDir"), _Home),
+                              New XElement("Joblist", New XAttribute("UUID", "J1"), New XAttribute("Name", "OP10"),
+                                           New XElement("Property", New XAttribute("Name", "JLPof"), _Home & "\OP10\OP10.pof"),
+                                           New XElement("Property", New XAttribute("Name", "NcDir"), _Home & "\OP10\NC"))).Save(strDocument)
+            Using host As Process = StartHyperCadS(strDocument)
+                Try
+                    RunProgram("PluginExeHyperMill.exe", "/hwnd 0 /info " & NewCamInfo("P1") & " /file " & strDocument)
+                Finally
+                    host.Kill()
+                End Try
+            End Using
+            ' The default comments of the settings take the record's values ($(FileName), $(Name) empty, $(DataComment)).
+            Dim jl As XElement = XElement.Load(strDocument).Element("Joblist")
+            Dim Prop = Function(n As String) jl.Elements("Property").Single(Function(p) p.@Name = n).Value
+            Assert.Equal({"OP10", "Dateiname = P1", "Bezeichnung =", "Zeichnungsnummer = Z-100", "erste"},
+                         {jl.@Name, Prop("JLComment1"), Prop("JLComment2"), Prop("JLComment3"), Prop("JLComment10")})
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub MSolidCamOpenWritesTheRecordsCamPropertiesIntoTheDocument()
+        ' CamCadPropsSet.xml (Camman's data folder) names the properties to write: those with Update = 1.
+        Dim strProps As String = Path.Combine(EvteVik.EvteVik.ComDocsAppDir(), "CamCadPropsSet.xml")
+        Dim oldProps As Byte() = If(File.Exists(strProps), File.ReadAllBytes(strProps), Nothing)
+        Dim strPart As String = Path.Combine(_Home, "P1.sldprt")
+        File.WriteAllText(strPart, "")
+        ' The record and its machine, as Camman's program call hands them.
+        Dim ds As New DataSet
+        ds.Tables.Add("NCDATA").Columns.AddRange({New DataColumn("Filename"), New DataColumn("DrawingNumber"), New DataColumn("DataComment")})
+        ds.Tables("NCDATA").Rows.Add("P1", "Z-100", "erste")
+        ds.Tables.Add("MACHINE").Columns.AddRange({New DataColumn("Machine"), New DataColumn("NcExportFileExtensions")})
+        ds.Tables("MACHINE").Rows.Add("Mill5", DBNull.Value)
+        Dim names As String() = {"CAM_D_FILENAME", "CAM_D_DRAWINGNUMBER", "CAM_M_MACHINE", "CAM_D_DATACOMMENT"}
+        Try
+            Call New XElement("DocumentElement", From n In names Select New XElement("PropsSet", New XElement("Name", n), New XElement("Update", If(n = "CAM_D_DATACOMMENT", 0, 1)))).Save(strProps)
+            Assert.Equal(1, New PluginMSolidCam.Plugin().Open("", strPart, "", ds))
+        Finally
+            If oldProps Is Nothing Then File.Delete(strProps) Else File.WriteAllBytes(strProps, oldProps)
+        End Try
+        ' SolidCAM CAD (the default mode) has the record's document open with its properties.
+        Dim doc As Object = New SldWorks.SldWorks().OpenDoc6(strPart, 1, 0, "", 0, 0)
+        Assert.Equal({"P1", "Z-100", "Mill5", ""}, names.Select(Function(n) CStr(doc.GetCustomInfoValue("", n))))
+    End Sub
+
+    <Fact>
     Public Sub TopSolid7OpenCreatesProjectAndDocumentAndWritesThePdmIdsBack()
         Using cnn As DbConnection = NewCammanDb("'P1', 'Mill5', 'Z-100', 'erste'", "'P2', 'Mill5', 'Z-200', 'zweite'")
             Exec(cnn, "INSERT INTO MACHINE (Machine) VALUES ('Mill5')")

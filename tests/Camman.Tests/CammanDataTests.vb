@@ -72,10 +72,9 @@ Public Class CammanDataTests
         Return t
     End Function
 
-    ''' <summary>The connection string of the database CAMMAN works on (setting DcCnn).</summary>
+    ''' <summary>The connection string of the database CAMMAN works on (the standard database).</summary>
     Private Shared Function CnnStr(ByVal asm As Assembly) As String
-        Dim stA As Object = asm.GetType("Camman.clsGlobal").GetField("StA").GetValue(Nothing)
-        Return New BrariTro.BrariTroCls(CStr(stA.Item("DcCnn"))).CnnStr
+        Return "Provider=Microsoft.ACE.OLEDB.12.0;Data Source=" & EvteVik.EvteVik.DbStd()
     End Function
 
     Private Shared Function NcDataCount(ByVal child As Form, ByVal where As String) As Integer
@@ -191,6 +190,26 @@ Public Class CammanDataTests
             CType(services, PluginIface.PluginCtlIface.IPluginHost).Feedback(Nothing, New FeedbackArgs With {.Feedback = "WebFocus"})
             Assert.True(timer.Enabled)
             timer.Stop()
+            frm.Close()
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub PropertyGridToolShowsTheGridLayoutDialog()
+        Dim asm As Assembly = Assembly.LoadFrom(AppExe)
+        System.Data.OleDb.Sqlite.AccessFactory.Register()
+        Using frm As Form = CType(Activator.CreateInstance(asm.GetType("Camman.frmMdi")), Form)
+            Dim child As Form = OpenPartWindow(frm, asm)
+            Dim shown As String = Nothing
+            ' An error would come as a message box: it is closed too, so the test ends either way.
+            Using OnDialog(Function(f) f.GetType.Name = "dlgPropertyGrid" OrElse f.GetType.Name.Contains("MessageBox"),
+                           Sub(dlg)
+                               shown = dlg.GetType.Name
+                               dlg.Close()
+                           End Sub)
+                ToolClick(child, "ToolPropertyGrid")
+            End Using
+            Assert.Equal("dlgPropertyGrid", shown)
             frm.Close()
         End Using
     End Sub

@@ -197,4 +197,28 @@ Public Class CammanExchangeTests
         ' The process locks go; the licence counters ("LIC_...") of running programs stay, as the code keeps them.
         Assert.Equal(0L, CLng(Sql(dc, "SELECT COUNT(*) FROM FILELOCKTASKID WHERE NOT(Path LIKE 'LIC_%')")))
     End Sub
+
+    ''' <summary>
+    ''' The import dialogs' record grid (ctlData) is sized by its dock pane before the dialog binds
+    ''' it: that resize shows no error box.
+    ''' </summary>
+    <Fact>
+    Public Sub RecordGridResizedBeforeItIsBoundShowsNoErrorBox()
+        Dim ctl As Control = CType(Activator.CreateInstance(_Asm.GetType("Camman.ctlData")), Control)
+        Dim lstBoxes As New List(Of String)
+        Using host As New Form, tmr As New Timer With {.Interval = 100}
+            AddHandler tmr.Tick, Sub()
+                                     For Each f As Form In Application.OpenForms.Cast(Of Form).Where(Function(x) x.GetType.Name = "MessageBoxForm").ToList
+                                         lstBoxes.Add(f.Controls.Cast(Of Control).Select(Function(c) c.Text).FirstOrDefault)
+                                         f.Close()
+                                     Next
+                                 End Sub
+            tmr.Start()
+            host.Controls.Add(ctl)
+            host.Show()
+            ctl.Size = New Size(400, 300)
+            PumpUntil(Function() False, 300)
+        End Using
+        Assert.Empty(lstBoxes)
+    End Sub
 End Class

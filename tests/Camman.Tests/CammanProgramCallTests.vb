@@ -57,6 +57,9 @@ Public Class CammanProgramCallTests
                                   Return _Frm IsNot Nothing AndAlso _Frm.Visible
                               End Function, 60000))
         _Ug = CType(Member(_Frm, "UltraGrid1"), UltraGrid)
+        ' A row filter that an earlier run left on the part window is taken off.
+        _Ug.DisplayLayout.Bands(0).ColumnFilters.ClearAllFilters()
+        CObj(_Frm).FilterRowApply(True)
         ' A part window reopened from the last session has not loaded yet: it loads as the menu's reload does.
         ' Other tests may have left part records of their own in the standard database.
         Dim bothShown = Function() _Ug.Rows.Cast(Of UltraGridRow).Count(Function(r) {"P100", "P200"}.Contains(CStr(r.Cells("Filename").Value))) = 2

@@ -69,7 +69,7 @@ Public Class DataPanesTests
         System.Data.OleDb.Sqlite.AccessFactory.Register()
         frm.Show()
         Assert.True(PumpUntil(Function() frm.Text.Contains(EvteVik.EvteVik.DbStd()), 60000), frm.Text)
-        Dim cnnStr As String = New BrariTro.BrariTroCls(CStr(CObj(asm.GetType("Camman.clsGlobal").GetField("StA").GetValue(Nothing)).Item("DcCnn"))).CnnStr
+        Dim cnnStr As String = "Provider=Microsoft.ACE.OLEDB.12.0;Data Source=" & EvteVik.EvteVik.DbStd()
         Sql(cnnStr, "DELETE FROM NCDATA WHERE Machine='DP_M'")
         Sql(cnnStr, "DELETE FROM MACHINE WHERE Machine='DP_M'")
         Sql(cnnStr, "INSERT INTO MACHINE (Machine, DirectoryType) VALUES ('DP_M', 0)")
@@ -87,7 +87,9 @@ Public Class DataPanesTests
                                   child = frm.MdiChildren.FirstOrDefault(Function(f) f.Name = "frmData_Prt")
                                   Return child IsNot Nothing AndAlso child.Visible
                               End Function, 60000))
-        CObj(child).DataLoad()
+        ' A row filter that an earlier run left on the part window is taken off.
+        CType(CObj(child).objUltraGrid, Infragistics.Win.UltraWinGrid.UltraGrid).DisplayLayout.Bands(0).ColumnFilters.ClearAllFilters()
+        CObj(child).FilterRowApply(True)
         CObj(child).FilenameSet(filenames(0))
         ToolClick(child, key)
         Assert.True(PumpUntil(Function() child.Controls.Find(key, True).Length = 1, 10000))

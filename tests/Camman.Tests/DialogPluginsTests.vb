@@ -47,8 +47,7 @@ Public Class DialogPluginsTests
         Dim asm As Assembly = Assembly.LoadFrom(Path.Combine(AppDir, "Camman.exe"))
         frm.Show()
         Assert.True(PumpUntil(Function() frm.Text.Contains(EvteVik.EvteVik.DbStd()), 60000), frm.Text)
-        Dim stA As Object = asm.GetType("Camman.clsGlobal").GetField("StA").GetValue(Nothing)
-        Dim cnnStr As String = New BrariTro.BrariTroCls(CStr(stA.Item("DcCnn"))).CnnStr
+        Dim cnnStr As String = "Provider=Microsoft.ACE.OLEDB.12.0;Data Source=" & EvteVik.EvteVik.DbStd()
         Sql(cnnStr, "DELETE FROM NCDATA WHERE Machine=@p0", strMachine)
         Sql(cnnStr, "DELETE FROM MACHINE WHERE Machine=@p0", strMachine)
         Sql(cnnStr, "INSERT INTO MACHINE (Machine, DirectoryType, PepsDirectory) VALUES (@p0, 1, @p1)", strMachine, Path.Combine(Path.GetTempPath, "DialogPluginsTests"))

@@ -66,4 +66,19 @@ Public Class SolreTixTests
         Assert.Equal("", nc.Check())
     End Sub
 
+    ''' <summary>/machine: the list editor saves its one machine unchanged on OK.</summary>
+    <Fact>
+    Public Sub MachineListKeepsItsOnlyMachineOnOk()
+        Dim ds As New SolreTix.clsDsCfg()
+        ds.Tables("MACHINE").Rows.Add("M1", "/t", "/c", "/e", "*.nc")
+        ds.AcceptChanges()
+        Using dlg As New SolreTix.dlgCfg()
+            dlg.UltraGridInit(ds.Tables("MACHINE"), 2)
+            dlg.Show()
+            Application.DoEvents()
+            dlg.AcceptButton.PerformClick()
+        End Using
+        Assert.Equal({"M1", "/t"}, {ds.Tables("MACHINE").Rows(0)("ID"), ds.Tables("MACHINE").Rows(0)("DIRT")})
+    End Sub
+
 End Class

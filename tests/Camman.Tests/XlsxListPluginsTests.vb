@@ -14,7 +14,7 @@ Public Class XlsxListPluginsTests
     Private Shared ReadOnly AppDir As String = Path.GetFullPath(Path.Combine(AppContext.BaseDirectory, "../../../../../bin/app"))
     Private Shared ReadOnly Root As String = Path.GetFullPath(Path.Combine(AppDir, "../.."))
 
-    Private Shared Function PumpUntil(ByVal cond As Func(Of Boolean), ByVal ms As Integer) As Boolean
+    Friend Shared Function PumpUntil(ByVal cond As Func(Of Boolean), ByVal ms As Integer) As Boolean
         Dim sw As Stopwatch = Stopwatch.StartNew
         While Not cond() AndAlso sw.ElapsedMilliseconds < ms
             Application.DoEvents()
@@ -23,7 +23,7 @@ Public Class XlsxListPluginsTests
         Return cond()
     End Function
 
-    Private Shared Function Sql(ByVal dc As BrariTro.BrariTroCls, ByVal strSql As String, ParamArray values() As Object) As String()
+    Friend Shared Function Sql(ByVal dc As BrariTro.BrariTroCls, ByVal strSql As String, ParamArray values() As Object) As String()
         Using cnn As DbConnection = dc.Pf.CreateConnection()
             cnn.ConnectionString = dc.CnnStr
             cnn.Open()
@@ -62,9 +62,9 @@ Public Class XlsxListPluginsTests
     ''' <summary>
     ''' Starts CAMMAN, lets prepare set up its database (Camman's settings, or Nothing), opens the part
     ''' window, creates the plug-in, lets settings set its own settings, shows its form with Parent set,
-    ''' runs act on the form and closes everything.
+    ''' runs act on the form and closes everything. strPar is the plug-in command's parameter.
     ''' </summary>
-    Private Shared Sub RunOnPartWindow(ByVal strName As String, ByVal prepare As Action(Of Object), ByVal settings As Action(Of Object), ByVal act As Action(Of Form, Object))
+    Friend Shared Sub RunOnPartWindow(ByVal strName As String, ByVal prepare As Action(Of Object), ByVal settings As Action(Of Object), ByVal act As Action(Of Form, Object), Optional ByVal strPar As String = "main")
         Dim asm As Assembly = Assembly.LoadFrom(Path.Combine(AppDir, "Camman.exe"))
         System.Data.OleDb.Sqlite.AccessFactory.Register()
         Dim tGlobal As Type = asm.GetType("Camman.clsGlobal")
@@ -94,7 +94,7 @@ Public Class XlsxListPluginsTests
                 plugin.Initialize(False)
                 settings(plugin.AllUserSettings)
                 plugin.AllUserSettings.SaveSettings()
-                plugin.Main(New Object() {"main"})
+                plugin.Main(New Object() {strPar})
                 plugin.Parent = child
                 plugin.CalledBy = "frmData_Prt"
                 ' A message box left open by a fault is closed after a minute.
@@ -124,7 +124,7 @@ Public Class XlsxListPluginsTests
     End Sub
 
     ''' <summary>Answers the next message box with the given result.</summary>
-    Private Shared Function AnswerMessageBox(ByVal result As DialogResult) As Timer
+    Friend Shared Function AnswerMessageBox(ByVal result As DialogResult) As Timer
         Dim t As New Timer With {.Interval = 200}
         AddHandler t.Tick, Sub()
                                For Each f As Form In Application.OpenForms.Cast(Of Form).ToList
@@ -136,16 +136,23 @@ Public Class XlsxListPluginsTests
     End Function
 
     ''' <summary>
-    ''' 059 writes its orders into DATA, ELECTRODE, EXTRA and NEST: the standard database in its split form, with the
-    ''' machine 'Lp' whose folders are strJobs.
+    ''' 035, 046 and 059 write their records into DATA, ELECTRODE, EXTRA and NEST: a new database strName in the temp
+    ''' folder, the standard one in its split form, with the schemas given (paths from the repository's root) applied after.
     ''' </summary>
-    Private Shared Function NewLpDb(ByVal strJobs As String) As BrariTro.BrariTroCls
-        Dim strDb As String = Path.Combine(Path.GetTempPath, "PriteRenLp.accdb")
+    Friend Shared Function NewSplitDb(ByVal strName As String, ParamArray schemas() As String) As BrariTro.BrariTroCls
+        Dim strDb As String = Path.Combine(Path.GetTempPath, strName)
         File.WriteAllBytes(strDb, New Byte() {})
-        Dim dc As New BrariTro.BrariTroCls("PriteRenLp.accdb|MicrosoftAccess|System.Data.OleDb|Provider=Microsoft.ACE.OLEDB.12.0;Data Source=" & strDb)
+        Dim dc As New BrariTro.BrariTroCls(strName & "|MicrosoftAccess|System.Data.OleDb|Provider=Microsoft.ACE.OLEDB.12.0;Data Source=" & strDb)
         dc.Init()
-        Sql(dc, File.ReadAllText(Path.Combine(Root, "001_Camman/Template/NcData10.sql")))
-        Sql(dc, File.ReadAllText(Path.Combine(Root, "036_PluginExeTrumpfCamSap/Template/NcData43.sql")))
+        For Each strSchema As String In {"001_Camman/Template/NcData10.sql", "036_PluginExeTrumpfCamSap/Template/NcData43.sql"}.Concat(schemas)
+            Sql(dc, File.ReadAllText(Path.Combine(Root, strSchema)))
+        Next
+        Return dc
+    End Function
+
+    ''' <summary>059's database: the split one with the machine 'Lp' whose folders are strJobs.</summary>
+    Private Shared Function NewLpDb(ByVal strJobs As String) As BrariTro.BrariTroCls
+        Dim dc As BrariTro.BrariTroCls = NewSplitDb("PriteRenLp.accdb")
         If Directory.Exists(strJobs) Then Directory.Delete(strJobs, True)
         Sql(dc, "INSERT INTO MACHINE (Machine, PepsDirectory, NcDirectory) VALUES ('Lp', @p0, @p0)", strJobs)
         Return dc

@@ -105,7 +105,7 @@ namespace Infragistics.Win.UltraWinGrid
         }
         public bool Exists(string key) { return _items.Exists(x => string.Equals(x.Key, key, StringComparison.OrdinalIgnoreCase)); }
         public int IndexOf(UltraGridBand band) { return _items.IndexOf(band); }
-        public IEnumerator GetEnumerator() { return _items.GetEnumerator(); }
+        public IEnumerator GetEnumerator() { return new BandEnumerator(_items); }
         internal List<UltraGridBand> List { get { return _items; } }
         internal UltraGridBand GetOrAddPending(string key)
         {

@@ -76,6 +76,16 @@ namespace Infragistics.Win.UltraWinGrid
                 RowAdded?.Invoke(this, e);
             }
 
+            // Mono rebinds when the handle is made and may open the first cell's edit on its add row
+            // before the bound rows are read in; the edit then stands on the first row with an empty
+            // text, which leaving the cell would write into it. It gets the row's own value.
+            protected override void OnHandleCreated(EventArgs e)
+            {
+                base.OnHandleCreated(e);
+                if (IsCurrentCellInEditMode && !CurrentCell.OwningRow.IsNewRow && EditingControl != null && EditingControl.Text != CurrentCell.FormattedValue as string)
+                    EditingControl.Text = CurrentCell.FormattedValue as string;
+            }
+
             protected override void OnCellFormatting(DataGridViewCellFormattingEventArgs e)
             {
                 if (e.Value is DBNull && Columns[e.ColumnIndex] is DataGridViewImageColumn) { e.Value = null; e.FormattingApplied = true; }
