@@ -207,9 +207,6 @@ namespace Infragistics.Win.UltraWinDock
                     host.Controls.SetChildIndex(splitter, 0);
                     foreach (var f in fills) host.Controls.SetChildIndex(f, 0);
                 }
-                // Undocked controls (anchored buttons) stay in front of the docked areas.
-                var free = host.Controls.Cast<Control>().Where(c => c.Dock == DockStyle.None).ToList();
-                for (int i = free.Count - 1; i >= 0; i--) host.Controls.SetChildIndex(free[i], 0);
             }
             finally
             {
@@ -249,15 +246,6 @@ namespace Infragistics.Win.UltraWinDock
                 order.Add(new Splitter { Dock = c.Dock });
             }
             for (int i = order.Count - 1; i >= 0; i--) parent.Controls.Add(order[i]);
-            // Split panes share the parent in the ratio of their sizes, so the last one keeps its part.
-            int total = panes.Sum(p => sideBySide ? p.Size.Width : p.Size.Height);
-            if (total > 0 && panes.All(p => (sideBySide ? p.Size.Width : p.Size.Height) > 0))
-                parent.Resize += (s, e) =>
-                {
-                    for (int i = 0; i < panes.Count - 1; i++)
-                        if (sideBySide) order[2 * i].Width = parent.Width * panes[i].Size.Width / total;
-                        else order[2 * i].Height = parent.Height * panes[i].Size.Height / total;
-                };
         }
 
         private Control PaneControl(DockablePaneBase pane)

@@ -604,7 +604,7 @@ namespace Infragistics.Win.UltraWinGrid
             return Dgv.Columns[index].Tag as UltraGridColumn;
         }
 
-        private DataGridViewColumn DgvColumnOf(UltraGridColumn column)
+        internal DataGridViewColumn DgvColumnOf(UltraGridColumn column)
         {
             if (!ShowsData || column.Band != Band0) return null;
             foreach (DataGridViewColumn c in Dgv.Columns) if (ReferenceEquals(c.Tag, column)) return c;
@@ -1101,7 +1101,7 @@ namespace Infragistics.Win.UltraWinGrid
             }
         }
 
-        private sealed class ComboItem
+        internal sealed class ComboItem
         {
             public object DataValue { get; set; }
             public string DisplayText { get; set; }
@@ -1123,7 +1123,7 @@ namespace Infragistics.Win.UltraWinGrid
             }
         }
 
-        private static void FillCombo(DataGridViewComboBoxColumn combo, UltraGridColumn column)
+        internal static void FillCombo(DataGridViewComboBoxColumn combo, UltraGridColumn column)
         {
             IValueList vl = column.ValueList as IValueList;
             List<ComboItem> items = new List<ComboItem>();
@@ -1351,7 +1351,14 @@ namespace Infragistics.Win.UltraWinGrid
             CancelEventArgs ce = new CancelEventArgs();
             RaiseEvent(nameof(BeforeEnterEditMode), ce);
             if (ce.Cancel) { e.Cancel = true; return; }
-            if (Dgv.CurrentCell is DataGridViewComboBoxCell && cell != null) RaiseEvent(nameof(BeforeCellListDropDown), new CancelableCellEventArgs(cell));
+            if (Dgv.CurrentCell is DataGridViewComboBoxCell && cell != null)
+            {
+                RaiseEvent(nameof(BeforeCellListDropDown), new CancelableCellEventArgs(cell));
+                // A list the handler has just loaded is offered in the drop-down.
+                IValueList vl = cell.Column.ValueList as IValueList;
+                if (vl != null && DgvColumnOf(cell.Column) is DataGridViewComboBoxColumn combo && combo.DataSource is List<ComboItem> items && items.Count != vl.ItemCount)
+                    FillCombo(combo, cell.Column);
+            }
         }
 
         private void Dgv_EditingControlShowing(object sender, DataGridViewEditingControlShowingEventArgs e)
