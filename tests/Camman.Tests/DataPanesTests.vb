@@ -79,10 +79,6 @@ Public Class DataPanesTests
         asm.GetType("Camman.clsGlobal").GetProperty("DsNcDataMachine").SetValue(Nothing, Nothing)
         Dim ds As DataSet = CType(Activator.CreateInstance(asm.GetType("Camman.clsDsPlugins")), DataSet)
         CObj(ds).DataLoad()
-        ' Only the pane under test is shown in the part windows.
-        For Each r As DataRow In ds.Tables("Plugin").Select("Key LIKE 'PluginCtl%'")
-            r("Show") = 0
-        Next
         ds.Tables("Plugin").Rows.Find(key)("Show") = 1
         ds.WriteXml(CStr(asm.GetType("Camman.clsGlobal").GetMethod("GetFilePlugins").Invoke(Nothing, Nothing)))
         ToolClick(frm, "ToolfrmDataPrt")
