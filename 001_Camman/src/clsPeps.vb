@@ -914,7 +914,7 @@ Public Class clsPeps
             f.ListBox1.SelectionMode = SelectionMode.One
             f.ListBox1.Items.Clear()
             For Each proc As Process In listProc
-                f.ListBox1.Items.Add(proc.MainWindowTitle)
+                f.ListBox1.Items.Add(clsProcess.MainWindowTitle(proc))
             Next
             If f.ListBox1.Items.Count > 0 Then
                 f.ListBox1.SelectedIndex = f.ListBox1.Items.Count - 1
@@ -940,8 +940,8 @@ Public Class clsPeps
             ' Matches a window title starting with "<name> - " or containing "\<name> - ", in any
             ' case. Example: "D:\Jobs\A100.peps" matches "A100 - ..." and "D:\Jobs\A100 - ...".
             ' The first match wins and no version check is made.
-            If proc.MainWindowTitle.StartsWith(CamFileTitle & " - ", StringComparison.CurrentCultureIgnoreCase) OrElse
-               proc.MainWindowTitle.IndexOf("\" & CamFileTitle & " - ", StringComparison.CurrentCultureIgnoreCase) > -1 Then
+            If clsProcess.MainWindowTitle(proc).StartsWith(CamFileTitle & " - ", StringComparison.CurrentCultureIgnoreCase) OrElse
+               clsProcess.MainWindowTitle(proc).IndexOf("\" & CamFileTitle & " - ", StringComparison.CurrentCultureIgnoreCase) > -1 Then
                 intProId = proc.Id
                 Return intProId
             End If

@@ -9,6 +9,48 @@ Public Class clsProcess
     Private Shared Function GetModuleFileNameEx(hProcess As IntPtr, hModule As IntPtr, lpFilename As StringBuilder, nSize As Integer) As Integer
     End Function
 
+    ' Under X11 (Mono) Process knows no window of another program: a program names its process on its
+    ' top-level window (_NET_WM_PID), whose title is _NET_WM_NAME.
+    <DllImport("libX11.so.6")>
+    Private Shared Function XOpenDisplay(name As IntPtr) As IntPtr
+    End Function
+    <DllImport("libX11.so.6")>
+    Private Shared Function XCloseDisplay(display As IntPtr) As Integer
+    End Function
+    <DllImport("libX11.so.6")>
+    Private Shared Function XDefaultRootWindow(display As IntPtr) As IntPtr
+    End Function
+    <DllImport("libX11.so.6")>
+    Private Shared Function XInternAtom(display As IntPtr, name As String, onlyIfExists As Boolean) As IntPtr
+    End Function
+    <DllImport("libX11.so.6")>
+    Private Shared Function XQueryTree(display As IntPtr, w As IntPtr, ByRef root As IntPtr, ByRef parent As IntPtr, ByRef children As IntPtr, ByRef n As Integer) As Integer
+    End Function
+    <DllImport("libX11.so.6")>
+    Private Shared Function XGetWindowProperty(display As IntPtr, w As IntPtr, prop As IntPtr, offset As IntPtr, length As IntPtr, delete As Boolean, reqType As IntPtr,
+                                               ByRef actualType As IntPtr, ByRef actualFormat As Integer, ByRef nItems As IntPtr, ByRef bytesAfter As IntPtr, ByRef data As IntPtr) As Integer
+    End Function
+    <DllImport("libX11.so.6")>
+    Private Shared Function XFree(data As IntPtr) As Integer
+    End Function
+    <DllImport("libX11.so.6")>
+    Private Shared Function XGetWindowAttributes(display As IntPtr, w As IntPtr, ByRef attributes As XWindowAttributes) As Integer
+    End Function
+    <StructLayout(LayoutKind.Sequential)>
+    Private Structure XWindowAttributes
+        Public x, y, width, height, border_width, depth As Integer
+        Public visual, root As IntPtr
+        Public [class], bit_gravity, win_gravity, backing_store As Integer
+        Public backing_planes, backing_pixel As IntPtr
+        Public save_under As Integer
+        Public colormap As IntPtr
+        Public map_installed, map_state As Integer
+        Public all_event_masks, your_event_mask, do_not_propagate_mask As IntPtr
+        Public override_redirect As Integer
+        Public screen As IntPtr
+    End Structure
+    Private Const IsViewable As Integer = 2
+
     Public Sub New()
         Try
             ' Case-insensitive keys, so "C:\A.exe" and "c:\a.exe" share one entry.
@@ -153,7 +195,7 @@ Public Class clsProcess
     End Function
     Public Function GetProcessIdHwnd(processId As Integer) As IntPtr
         Try
-            Return Process.GetProcessById(processId).MainWindowHandle
+            Return MainWindowHandle(Process.GetProcessById(processId))
         Catch ex As Exception
             Return 0
         End Try
@@ -164,8 +206,10 @@ Public Class clsProcess
     Public Function GetProcessesByName(name As String) As Integer
         Try
             Dim procList = Process.GetProcessesByName(name)
+            ' Under Mono a program's process bears the runtime's name: it is found by its program file.
+            If procList.Length = 0 Then procList = Process.GetProcesses().Where(Function(p) String.Compare(ProcessName(p), name, True) = 0).ToArray()
             For Each proc As Process In procList
-                If proc.MainWindowHandle <> 0 Then
+                If MainWindowHandle(proc) <> 0 Then
                     Return proc.Id
                 End If
             Next
@@ -198,8 +242,8 @@ Public Class clsProcess
             Dim list = Process.GetProcesses()
             For Each proc In list
                 Try
-                    If proc.MainWindowHandle <> 0 Then
-                        If names.IndexOf(proc.ProcessName, StringComparison.CurrentCultureIgnoreCase) > -1 Then
+                    If names.IndexOf(ProcessName(proc), StringComparison.CurrentCultureIgnoreCase) > -1 Then
+                        If MainWindowHandle(proc) <> 0 Then
                             Dim s = clsProcess.ProcessExecutablePath(proc)
                             s = WinApi.GetLongPath(s)
                             For Each str As String In listFileNames
@@ -225,6 +269,8 @@ Public Class clsProcess
     ''' </summary>
     Public Shared Function ProcessExecutablePath(p As Process) As String
         Try
+            Dim strMonoProgram As String = MonoProgramFile(p)
+            If strMonoProgram.Length > 0 Then Return strMonoProgram
             Return p.MainModule.FileName
         Catch
 
@@ -244,6 +290,88 @@ Public Class clsProcess
         End Try
         Return ""
     End Function
+    ''' <summary>
+    ''' Under Mono a program runs inside the runtime, so its process bears the runtime's name and
+    ''' file; the program is then the first .exe on the process's command line. "" otherwise.
+    ''' </summary>
+    Private Shared Function MonoProgramFile(p As Process) As String
+        Try
+            If Environment.OSVersion.Platform <> PlatformID.Unix Then Return ""
+            Dim args = IO.File.ReadAllText("/proc/" & p.Id & "/cmdline").Split(ChrW(0))
+            If Not IO.Path.GetFileName(args(0)).StartsWith("mono") Then Return ""
+            Return If(args.Skip(1).FirstOrDefault(Function(a) a.EndsWith(".exe", StringComparison.OrdinalIgnoreCase)), "")
+        Catch ex As Exception
+            Return ""
+        End Try
+    End Function
+
+    Public Shared Function ProcessName(p As Process) As String
+        Dim strMonoProgram As String = MonoProgramFile(p)
+        If strMonoProgram.Length > 0 Then Return IO.Path.GetFileNameWithoutExtension(strMonoProgram)
+        Return p.ProcessName
+    End Function
+
+    Public Shared Function MainWindowHandle(p As Process) As IntPtr
+        If p.MainWindowHandle <> IntPtr.Zero Then Return p.MainWindowHandle
+        Return X11MainWindow(p.Id, Nothing)
+    End Function
+
+    Public Shared Function MainWindowTitle(p As Process) As String
+        If p.MainWindowHandle <> IntPtr.Zero Then Return p.MainWindowTitle
+        Dim strTitle As String = ""
+        X11MainWindow(p.Id, strTitle)
+        Return strTitle
+    End Function
+
+    ''' <summary>
+    ''' The shown top-level X11 window of the process and its title; Zero off X11 or where it has none.
+    ''' </summary>
+    Private Shared Function X11MainWindow(processId As Integer, ByRef title As String) As IntPtr
+        If Environment.OSVersion.Platform <> PlatformID.Unix OrElse String.IsNullOrEmpty(Environment.GetEnvironmentVariable("DISPLAY")) Then Return IntPtr.Zero
+        Dim display As IntPtr = XOpenDisplay(IntPtr.Zero)
+        If display = IntPtr.Zero Then Return IntPtr.Zero
+        Try
+            Dim atomPid As IntPtr = XInternAtom(display, "_NET_WM_PID", True)
+            If atomPid = IntPtr.Zero Then Return IntPtr.Zero
+            ' Top-level windows are the root's children, or their children where a window manager frames them.
+            For Each w As IntPtr In X11Children(display, XDefaultRootWindow(display)).SelectMany(Function(t) {t}.Concat(X11Children(display, t)))
+                Dim arrPid As Byte() = X11Property(display, w, atomPid)
+                Dim attr As New XWindowAttributes
+                If arrPid.Length >= 4 AndAlso BitConverter.ToInt32(arrPid, 0) = processId AndAlso
+                   XGetWindowAttributes(display, w, attr) <> 0 AndAlso attr.map_state = IsViewable Then
+                    title = Encoding.UTF8.GetString(X11Property(display, w, XInternAtom(display, "_NET_WM_NAME", False)))
+                    Return w
+                End If
+            Next
+            Return IntPtr.Zero
+        Finally
+            XCloseDisplay(display)
+        End Try
+    End Function
+
+    Private Shared Function X11Children(display As IntPtr, w As IntPtr) As IntPtr()
+        Dim root, parent, children As IntPtr
+        Dim n As Integer
+        If XQueryTree(display, w, root, parent, children, n) = 0 OrElse children = IntPtr.Zero Then Return New IntPtr() {}
+        Dim arr(n - 1) As IntPtr
+        Marshal.Copy(children, arr, 0, n)
+        XFree(children)
+        Return arr
+    End Function
+
+    ''' <summary>
+    ''' The bytes of a window property; 32-bit items come as C longs.
+    ''' </summary>
+    Private Shared Function X11Property(display As IntPtr, w As IntPtr, prop As IntPtr) As Byte()
+        Dim actualType, nItems, bytesAfter, data As IntPtr
+        Dim actualFormat As Integer
+        If XGetWindowProperty(display, w, prop, IntPtr.Zero, New IntPtr(1024), False, IntPtr.Zero, actualType, actualFormat, nItems, bytesAfter, data) <> 0 OrElse data = IntPtr.Zero Then Return New Byte() {}
+        Dim arr(CInt(nItems) * If(actualFormat = 32, IntPtr.Size, actualFormat \ 8) - 1) As Byte
+        Marshal.Copy(data, arr, 0, arr.Length)
+        XFree(data)
+        Return arr
+    End Function
+
     Dim _ht As Hashtable
     Dim _htEnv As Hashtable
 

@@ -545,6 +545,12 @@ Public Class ctlFilterOverColumns
 
             Return preferredSize
         End Function
+
+        ' Mono's host leaves the text box at its default width in the middle of the item: it takes the item's width.
+        Protected Overrides Sub OnBoundsChanged()
+            Control.Width = Width
+            MyBase.OnBoundsChanged()
+        End Sub
     End Class
 
 #End Region

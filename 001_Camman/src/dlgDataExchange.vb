@@ -136,6 +136,7 @@ Public Class dlgDataExchangeImpZip
         .intExpRowModeM = _objImpZip.ImpRowModeM
         .intDatStructurMode = _objImpZip.DatStructurMode
         .intDirDefaultMode = _objImpZip.ImpDirDefaultMode
+        .strDstDir = "$(Temp)"
         If _objImpZip.ImpFileOverwrite Then
           .OverWrite = True
           .OverWriteIterate = True

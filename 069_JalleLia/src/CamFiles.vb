@@ -1215,9 +1215,11 @@ Public Class CamFiles
             dicFile = New Dictionary(Of String, CamFile)(StringComparer.OrdinalIgnoreCase)
             For Each strEntry As String In lstEntries
                 ' die Bedingung ist nicht immer erfüllt, auch unnötiger Filter
-                If (_DirJob.Length > 0 And strEntry.StartsWith(_DirJob, StringComparison.CurrentCultureIgnoreCase)) _
-                OrElse (_DirNc.Length > 0 And strEntry.StartsWith(_DirNc, StringComparison.CurrentCultureIgnoreCase)) _
-                OrElse (_DirOpt.Length > 0 And strEntry.StartsWith(_DirOpt, StringComparison.CurrentCultureIgnoreCase)) Then
+                ' An entry counts when it lies inside a folder, so "NcData.xml" is no file of folder "Nc".
+                Dim strEntryDir As String = IO.Path.GetDirectoryName(strEntry) & IO.Path.DirectorySeparatorChar
+                If (_DirJob.Length > 0 And strEntryDir.StartsWith(_DirJob.TrimEnd("\"c, "/"c) & IO.Path.DirectorySeparatorChar, StringComparison.CurrentCultureIgnoreCase)) _
+                OrElse (_DirNc.Length > 0 And strEntryDir.StartsWith(_DirNc.TrimEnd("\"c, "/"c) & IO.Path.DirectorySeparatorChar, StringComparison.CurrentCultureIgnoreCase)) _
+                OrElse (_DirOpt.Length > 0 And strEntryDir.StartsWith(_DirOpt.TrimEnd("\"c, "/"c) & IO.Path.DirectorySeparatorChar, StringComparison.CurrentCultureIgnoreCase)) Then
                     AddFileFromZip(strEntry)
                 End If
             Next

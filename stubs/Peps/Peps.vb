@@ -2,10 +2,34 @@
 ' program a machine's PepsCall starts: solidcuta.exe -d<system dir> -s<env file> -c<country> [-k <macro.kbf>] <job>.
 ' It opens the job handed over (a path, or a name in the working folder that Camman sets to the job folder), shows it
 ' and the macro lines of -k in a window titled "<job> - PEPS", and on closing ("Save and exit") saves the job file and ends.
+' Under X11 the window names its process (_NET_WM_PID), as X11 programs do, so that Camman finds it as it finds PEPS.
 ' With /regserver it registers itself as the server of the PEPS 3D View (SolidCutApplication.vb).
 Imports System.IO
 
 Module Peps
+
+  Private Declare Function XOpenDisplay Lib "libX11.so.6" (ByVal name As IntPtr) As IntPtr
+  Private Declare Function XCloseDisplay Lib "libX11.so.6" (ByVal display As IntPtr) As Integer
+  Private Declare Function XInternAtom Lib "libX11.so.6" (ByVal display As IntPtr, ByVal name As String, ByVal onlyIfExists As Boolean) As IntPtr
+  Private Declare Function XQueryTree Lib "libX11.so.6" (ByVal display As IntPtr, ByVal w As IntPtr, ByRef root As IntPtr, ByRef parent As IntPtr, ByRef children As IntPtr, ByRef n As Integer) As Integer
+  Private Declare Function XChangeProperty Lib "libX11.so.6" (ByVal display As IntPtr, ByVal w As IntPtr, ByVal prop As IntPtr, ByVal type As IntPtr, ByVal format As Integer, ByVal mode As Integer, ByRef data As IntPtr, ByVal n As Integer) As Integer
+  Private Declare Function XFree Lib "libX11.so.6" (ByVal data As IntPtr) As Integer
+
+  ''' <summary>Sets _NET_WM_PID (a CARDINAL) on the top-level window that holds the form's window.</summary>
+  Private Sub SetWindowPid(ByVal frm As Form)
+    If Environment.OSVersion.Platform <> PlatformID.Unix Then Return
+    Try
+      Dim display As IntPtr = XOpenDisplay(IntPtr.Zero)
+      If display = IntPtr.Zero Then Return
+      Dim root, parent, children As IntPtr
+      Dim n As Integer
+      XQueryTree(display, frm.Handle, root, parent, children, n)
+      If children <> IntPtr.Zero Then XFree(children)
+      XChangeProperty(display, parent, XInternAtom(display, "_NET_WM_PID", False), New IntPtr(6), 32, 0, New IntPtr(Process.GetCurrentProcess().Id), 1)
+      XCloseDisplay(display)
+    Catch ex As DllNotFoundException
+    End Try
+  End Sub
 
   Sub Main(ByVal args As String())
     If args.Length = 1 AndAlso args(0).Equals("/regserver", StringComparison.OrdinalIgnoreCase) Then
@@ -37,6 +61,7 @@ Module Peps
     Dim frm As New Form With {.Text = Path.GetFileNameWithoutExtension(strJob) & " - PEPS", .Width = 500, .Height = 300}
     Dim btn As New Button With {.Text = "Save and exit", .Dock = DockStyle.Bottom}
     AddHandler btn.Click, Sub() frm.Close()
+    AddHandler frm.Shown, Sub() SetWindowPid(frm)
     frm.Controls.Add(txt)
     frm.Controls.Add(btn)
     Application.Run(frm)

@@ -170,6 +170,35 @@ Public Class CammanDataTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub FilterOverColumnsTextBoxTakesTheStripWidthAndReloadsOnlyTheMatchingRecord()
+        Dim asm As Assembly = Assembly.LoadFrom(AppExe)
+        System.Data.OleDb.Sqlite.AccessFactory.Register()
+        Using frm As Form = CType(Activator.CreateInstance(asm.GetType("Camman.frmMdi")), Form)
+            Dim child As Form = OpenPartWindow(frm, asm)
+            AddRow(child, "ToolRowAdd", "CT100")
+            AddRow(child, "ToolRowAdd", "CT200")
+            Dim ncData As DataTable = CType(CObj(child).objDs, DataSet).Tables("NcData")
+
+            ToolClick(child, "ToolFilterOverColumns")
+            Dim strip As ToolStrip = CType(Member(child, "_CtlFilterOverColumns"), ToolStrip)
+            strip.PerformLayout()
+            Dim box As ToolStripTextBox = strip.Items.OfType(Of ToolStripTextBox).Single
+            ' a click anywhere on the box reaches its text box
+            Assert.True(box.Width > 100)
+            Assert.Equal(box.Width, box.TextBox.Width)
+
+            box.TextBox.Text = "CT2%"
+            strip.GetType.GetMethod("FilterApplyToGrid", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(strip, Nothing)
+            Assert.Equal({"CT200"}, ncData.Rows.Cast(Of DataRow).Select(Function(r) CStr(r("Filename"))).ToArray)
+
+            box.TextBox.Text = ""
+            strip.GetType.GetMethod("FilterApplyToGrid", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(strip, Nothing)
+            Assert.Equal(2, ncData.Select("Filename LIKE 'CT%'").Length)
+            frm.Close()
+        End Using
+    End Sub
+
     ''' <summary>Feedback as a plug-in sends it (plug-ins' PluginEventArgs are EventArgs).</summary>
     Private Class FeedbackArgs
         Inherits EventArgs

@@ -150,21 +150,51 @@ Public Class CammanExchangeTests
         dt.Rows.Add(dr)
         dt.AcceptChanges()
 
-        Dim li As IClsDataExchange = CType(Activator.CreateInstance(_Asm.GetType("Camman.ClsDataExchange")), IClsDataExchange)
-        li.bolNstRelDel = True
-        li.DbDcSrc = dc
-        li.DbDcSrcInit()
-        li.DbDcDst = dc
-        li.DbDcDstInit()
-        li.strDstDir = "$(Temp)"
-        li.intExpRowModeD = IClsDataExchange.enumExpRowModeD.Add
-        li.intExpRowModeM = IClsDataExchange.enumExpRowModeD.Add
+        Dim li As IClsDataExchange = NewDataExchange(dc, "$(Temp)")
         Assert.True(li.ImportFiles("P7", dt, strImp, strImp, "", EnumCamDirType.dirJob, Nothing, Nothing), li.LogToKey("P7"))
         li.Dispose()
 
         Assert.Equal(1L, CLng(Sql(dc, "SELECT COUNT(*) FROM NCDATA WHERE Filename='P7'")))
         Assert.Equal("job P7", File.ReadAllText(Path.Combine(_Dir, "Job", "P7", "P7.dat")))
         Assert.Equal("N10 G0 X0", File.ReadAllText(Path.Combine(_Dir, "Nc", "P7", "P7.nc")))
+    End Sub
+
+    ''' <summary>The exchange object of the import and export dialogs, from and to one database.</summary>
+    Private Function NewDataExchange(ByVal dc As BrariTroCls, ByVal strDstDir As String) As IClsDataExchange
+        Dim li As IClsDataExchange = CType(Activator.CreateInstance(_Asm.GetType("Camman.ClsDataExchange")), IClsDataExchange)
+        li.bolNstRelDel = True
+        li.DbDcSrc = dc
+        li.DbDcSrcInit()
+        li.DbDcDst = dc
+        li.DbDcDstInit()
+        li.strDstDir = strDstDir
+        li.intExpRowModeD = IClsDataExchange.enumExpRowModeD.Add
+        li.intExpRowModeM = IClsDataExchange.enumExpRowModeD.Add
+        Return li
+    End Function
+
+    ''' <summary>
+    ''' frmData's ExportToZip and ImportFromZip into an empty database: the record comes back with its
+    ''' files, and the archive's NcData.xml stays out of the record's folders.
+    ''' </summary>
+    <Fact>
+    Public Sub ExportToZipThenImportFromZipBringsBackOnlyTheRecordsFiles()
+        Dim strJob As String = Directory.CreateDirectory(Path.Combine(_Dir, "Job")).FullName
+        Dim strNc As String = Directory.CreateDirectory(Path.Combine(_Dir, "Nc")).FullName
+        File.WriteAllText(Path.Combine(strJob, "P8.dat"), "job P8")
+        File.WriteAllText(Path.Combine(strNc, "P8.nc"), "N10 G0 X0")
+        Dim dcA As BrariTroCls = NewDb("A.accdb")
+        AddMachineAndRecords(dcA, 0, strJob, strNc, "P8")
+        Dim liExp As IClsDataExchange = NewDataExchange(dcA, Path.Combine(_Dir, "Zip"))
+        liExp.strSrcDataComment = ""
+        Assert.True(liExp.ExportToZip("P8", "A", Nothing, Nothing), liExp.LogToKey("P8"))
+        liExp.Dispose()
+        Dim dcB As BrariTroCls = NewDb("B.accdb")
+        Dim liImp As IClsDataExchange = NewDataExchange(dcB, Path.Combine(_Dir, "B"))
+        Assert.True(liImp.ImportFromZip(Path.Combine(_Dir, "Zip", "P8_A.zip")), liImp.LogToKey("P8"))
+        liImp.Dispose()
+
+        Assert.Equal({"P8.dat", "P8.nc"}, CamFilesOf(dcB, "P8"))
     End Sub
 
     ''' <summary>

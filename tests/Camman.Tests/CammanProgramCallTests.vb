@@ -20,12 +20,13 @@ Public Class CammanProgramCallTests
     Private _Frm As Form
     Private ReadOnly _Ug As UltraGrid
 
-    ''' <summary>Starts Camman, adds machine C5Laser (job files *.job in _Dir) with records P100 and P200, and
+    ''' <summary>Starts Camman, adds machine C5Laser (job files *.job in _Dir, the PEPS stand-in as its program call) with records P100 and P200, and
     ''' opens the part window with P100 selected. An add-in row is added to Addins.xml first.</summary>
     Public Sub New()
         If Directory.Exists(_Dir) Then Directory.Delete(_Dir, True)
         Directory.CreateDirectory(_Dir)
         File.WriteAllText(Path.Combine(_Dir, "P100.job"), "job P100")
+        File.WriteAllText(Path.Combine(_Dir, "C5.env"), "")
         File.WriteAllText(Path.Combine(_Dir, "args.sh"), "#!/bin/sh" & vbLf & "echo ""$@"" > """ & Path.Combine(_Dir, "args.txt") & """" & vbLf)
         Process.Start("chmod", "+x """ & Path.Combine(_Dir, "args.sh") & """").WaitForExit()
         Dim strAddins As String = Path.Combine(EvteVik.EvteVik.ComDocsAppDir(), "Addins.xml")
@@ -42,7 +43,8 @@ Public Class CammanProgramCallTests
         Assert.True(PumpUntil(Function() _Mdi.Text.Contains(EvteVik.EvteVik.DbStd()), 60000), _Mdi.Text)
         Exec("DELETE FROM NCDATA WHERE Machine = 'C5Laser'")
         Exec("DELETE FROM MACHINE WHERE Machine = 'C5Laser'")
-        Exec("INSERT INTO MACHINE (Machine, DirectoryType, PepsDirectory, PepsFileExtension) VALUES ('C5Laser', 0, '" & _Dir & "', 'job')")
+        Exec("INSERT INTO MACHINE (Machine, DirectoryType, PepsDirectory, PepsFileExtension, PepsCall) VALUES ('C5Laser', 0, '" & _Dir & "', 'job', '""" &
+             Path.Combine(_AppDir, "solidcuta.exe") & """ -d" & _Dir & " -s" & Path.Combine(_Dir, "C5.env") & " $(FileName)')")
         Exec("INSERT INTO NCDATA (Filename, Machine, Name, OrderNumber, DataType) VALUES ('P100', 'C5Laser', 'Bracket', 'A-7', 0), ('P200', 'C5Laser', 'Cover', 'A-8', 0)")
         ' The machines are cached for all windows: they are read again, as after an edit in the machine window.
         Dim glb As Type = _Asm.GetType("Camman.clsGlobal")
@@ -145,6 +147,34 @@ Public Class CammanProgramCallTests
         Assert.Equal(String.Format("/hwnd {0} /info {1} /file {2} /dir {3} /name Bracket /key C5Args", _Mdi.Handle, strInfo, Path.Combine(_Dir, "P100.job"), _Dir),
                      File.ReadAllText(Path.Combine(_Dir, "args.txt")).Trim)
         Assert.Equal({"P100"}, XElement.Load(strInfo).<NcData>.Select(Function(x) x.<Filename>.Value))
+    End Sub
+
+    <Fact>
+    Public Sub PepsCallStartsPepsWithTheRecordsJobAndLocksTheJobToItOncePepsShowsIt()
+        SetStA("PepsExes", "/pepsfab.exe;/pepscut.exe;/solidcut.exe;/solidcuta.exe")
+        ' Should dlgPeps never see PEPS, it and any message box are closed after 30 s instead of holding the run.
+        Dim guard As New System.Windows.Forms.Timer With {.Interval = 30000}
+        AddHandler guard.Tick, Sub()
+                                   guard.Stop()
+                                   For Each f As Form In Application.OpenForms.Cast(Of Form).Where(Function(x) x.Modal).ToList
+                                       f.Close()
+                                   Next
+                               End Sub
+        guard.Start()
+        Dim strJob As String = Path.Combine(_Dir, "P100.job")
+        Dim dt As DataTable = Nothing
+        Try
+            Dim toolClick As MethodInfo = _Frm.GetType.GetMethod("UltraToolbarsManager1_ToolClick", BindingFlags.NonPublic Or BindingFlags.Instance)
+            toolClick.Invoke(_Frm, New Object() {Nothing, New ToolClickEventArgs(New ButtonTool("ToolProgramCall"), Nothing)})
+            ' dlgPeps returned OK: the job is locked to the PEPS process that shows it.
+            dt = Exec("SELECT TaskId FROM FileLockTaskId WHERE Path = '" & strJob & "'")
+            Assert.Equal(1, dt.Rows.Count)
+            Dim strCmd As String = File.ReadAllText("/proc/" & CInt(dt.Rows(0)(0)) & "/cmdline").Replace(ChrW(0), " ")
+            Assert.Contains(Path.Combine(_AppDir, "solidcuta.exe") & " -d" & _Dir & " -s" & Path.Combine(_Dir, "C5.env") & " P100", strCmd)
+        Finally
+            guard.Stop()
+            If dt IsNot Nothing AndAlso dt.Rows.Count = 1 Then Process.GetProcessById(CInt(dt.Rows(0)(0))).Kill()
+        End Try
     End Sub
 
     <Fact>

@@ -66,7 +66,9 @@ Public Class DialogPluginsTests
                                   child = frm.MdiChildren.FirstOrDefault(Function(f) f.Name = "frmData_Prt")
                                   Return child IsNot Nothing AndAlso child.Visible
                               End Function, 60000))
-        CObj(child).DataLoad()
+        ' A row filter that an earlier run left on the part window is taken off.
+        CType(CObj(child).objUltraGrid, Infragistics.Win.UltraWinGrid.UltraGrid).DisplayLayout.Bands(0).ColumnFilters.ClearAllFilters()
+        CObj(child).FilterRowApply(True)
         CObj(child).FilenameSet(filenames(0))
         Assert.Equal(filenames(0), CStr(CObj(child).FilenameGet()))
         Return child

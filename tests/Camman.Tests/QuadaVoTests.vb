@@ -41,6 +41,39 @@ Public Class QuadaVoTests
     End Sub
 
     <Fact>
+    Public Sub FindTypedIntoTheConditionActivatesTheRowThatHoldsIt()
+        Dim dir As String = Path.Combine(Path.GetTempPath(), "QuadaVoTests_" & Guid.NewGuid.ToString("N"))
+        Directory.CreateDirectory(dir)
+        Try
+            Using owner As New Form With {.Size = New Size(800, 600)}
+                Dim dt As New DataTable("NCDATA")
+                dt.Columns.Add("FILENAME", GetType(String))
+                dt.Rows.Add("Blech 1")
+                dt.Rows.Add("Welle")
+                dt.Rows.Add("Rohr")
+                Dim ug As New UltraGrid With {.Dock = DockStyle.Fill, .DataSource = dt}
+                Dim ctl As New QuadaVo.QuadaVo With {.Name = "QuadaVo1", .Dock = DockStyle.Top}
+                owner.Controls.AddRange({ug, ctl})
+                owner.Show()
+                ctl.Init("frmData", dir, dir, ug, False)
+                ctl.LoadLayout()
+                ' the user types the text into the condition's Find cell
+                Dim condition As DataGridView = ctl.Controls.OfType(Of UltraGrid).Single.Controls.OfType(Of DataGridView).Single
+                condition.CurrentCell = condition.Rows(0).Cells("Find")
+                condition.BeginEdit(False)
+                condition.EditingControl.Text = "Rohr"
+                condition.EndEdit()
+
+                PrilaTixTests.ClickTool(ctl, "ToolFind")
+
+                Assert.Equal("Rohr", ug.ActiveRow.Cells("FILENAME").Value)
+            End Using
+        Finally
+            Directory.Delete(dir, True)
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub TheConditionSavedAtTheEndIsLoadedAtTheNextStart()
         Dim dir As String = Path.Combine(Path.GetTempPath(), "QuadaVoTests_" & Guid.NewGuid.ToString("N"))
         Directory.CreateDirectory(dir)

@@ -77,6 +77,8 @@ Public Class XlsxListPluginsTests
             Dim values As Object() = keys.Select(Function(k) stA(k)).ToArray
             Try
                 prepare(stA)
+                ' The plug-in reads CAMMAN's settings from its file, which CAMMAN writes on its save timer and at exit.
+                stA.Save()
                 tGlobal.GetMethod("DsNcDataMachineRefresh").Invoke(Nothing, Nothing)
                 ' The part window opened at start shows the database it was opened on: a new one shows the prepared one.
                 For Each f As Form In frm.MdiChildren.Where(Function(c) c.Name = "frmData_Prt").ToList

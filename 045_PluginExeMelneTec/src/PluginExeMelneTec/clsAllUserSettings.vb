@@ -265,6 +265,23 @@ Public Class clsAllUserSettings
     End Property
     Private _DcCnn As String
 
+    ''' <summary>
+    ''' The CAQ connection as 039's TNT dialog (shared with this program) passes it: the CAQ records are in this
+    ''' program's database, so the source is DcCnn and the other parts stay empty.
+    ''' </summary>
+    <Browsable(False)>
+    Public ReadOnly Property CaqDataSource As Object
+        Get
+            Return DcCnn
+        End Get
+    End Property
+    <Browsable(False)>
+    Public ReadOnly Property CaqInitialCatalog As String
+    <Browsable(False)>
+    Public ReadOnly Property CaqUserId As String
+    <Browsable(False)>
+    Public ReadOnly Property CaqPassword As String
+
     <Category("CnnDataSource")>
     <DisplayName("DcCnnExtern")>
     <Description("DcCnnExtern")>

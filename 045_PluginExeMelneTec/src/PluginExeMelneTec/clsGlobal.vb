@@ -980,6 +980,22 @@ Public Class clsGlobal
         Return True
     End Function
     ''' <summary>
+    ''' The CAQ calls and the password prompt in the shape of 039's TNT dialog (dlgTnt.vb, shared with this program): the
+    ''' connection is cnnDataSource (Settings.CaqDataSource, which is DcCnn here); the other parts are not used.
+    ''' </summary>
+    Public Shared Function GetDataTableCaq(cnnDataSource As String, cnnInitialCatalog As String, cnnUserId As String, cnnPassword As String, strFilter As String, drX As DataRow) As DataTable
+        Return GetDataTableCaq(cnnDataSource, strFilter, drX)
+    End Function
+    Public Shared Function GetDataTableCaqPk(cnnDataSource As String, cnnInitialCatalog As String, cnnUserId As String, cnnPassword As String, totalWidth As Integer) As String
+        Return GetDataTableCaqPk(cnnDataSource, totalWidth)
+    End Function
+    Public Shared Function GetDataTableCaqRowAdd(cnnDataSource As String, cnnInitialCatalog As String, cnnUserId As String, cnnPassword As String, strPk As String, drX As DataRow) As Boolean
+        Return GetDataTableCaqRowAdd(cnnDataSource, strPk, drX)
+    End Function
+    Public Shared Function MyInputBoxPassword() As String
+        Return InputBox("Kennwort:", "")
+    End Function
+    ''' <summary>
     ''' Without an ORDER BY, which 100 rows TOP returns is not defined.
     ''' </summary>
     Public Shared Function GetDataTableOrd(DcCnn As String) As DataTable

@@ -131,6 +131,9 @@ namespace Infragistics.Win.UltraWinGrid
         {
             _dataSource = dataSource;
             _dataMember = dataMember ?? "";
+            // .NET's BindingContext matches a data member without case, Mono's with it: the table's own name
+            // gives the grid the same CurrencyManager as the form's BindingContext(ds, "TABLE").
+            if (dataSource is DataSet ds && ds.Tables.Contains(_dataMember)) _dataMember = ds.Tables[_dataMember].TableName;
             Bind();
         }
 
@@ -647,7 +650,7 @@ namespace Infragistics.Win.UltraWinGrid
             return -1;
         }
 
-        internal bool IsRowDirty(UltraGridRow row)
+        internal virtual bool IsRowDirty(UltraGridRow row)
         {
             if (_dirtyRows.Contains(row)) return true;
             return row.ListObject is DataRowView v && (v.IsEdit || v.IsNew);
@@ -1117,6 +1120,7 @@ namespace Infragistics.Win.UltraWinGrid
                     foreach (ComboItem item in items)
                         if (string.Equals(item.DisplayText, text, StringComparison.CurrentCulture)) return item.DataValue ?? DBNull.Value;
                 if (string.IsNullOrEmpty(text)) return DBNull.Value;
+                if (OwningColumn?.Tag is UltraGridColumn uc && uc.StyleResolved == ColumnStyle.DropDown && uc.DataType == typeof(string)) return text;
                 try { return base.ParseFormattedValue(formattedValue, cellStyle, formattedValueTypeConverter, valueTypeConverter); }
                 catch (FormatException) { return Value; }
                 catch (ArgumentException) { return Value; }
@@ -1245,6 +1249,16 @@ namespace Infragistics.Win.UltraWinGrid
             Dgv.RowValidating += Dgv_RowValidating;
             Dgv.RowValidated += Dgv_RowValidated;
             Dgv.CellDoubleClick += Dgv_CellDoubleClick;
+            // a click on a row selector activates its row as well (Mono's DataGridView only selects it and raises no row header events)
+            Dgv.MouseUp += (s, e) =>
+            {
+                DataGridView.HitTestInfo h = Dgv.HitTest(e.X, e.Y);
+                int c = Dgv.CurrentCell?.ColumnIndex ?? -1;
+                for (int i = 0; c < 0 && i < Dgv.Columns.Count; i++) if (Dgv.Columns[i].Visible) c = i;
+                if (h.Type != DataGridViewHitTestType.RowHeader || h.RowIndex < 0 || c < 0 || ModifierKeys != Keys.None || Dgv.CurrentCell?.RowIndex == h.RowIndex) return;
+                Dgv.CurrentCell = Dgv.Rows[h.RowIndex].Cells[c];
+                Dgv.Rows[h.RowIndex].Selected = true;
+            };
             Dgv.RowHeaderMouseDoubleClick += (s, e) => { UltraGridRow r = RowOfDgvIndex(e.RowIndex); if (r != null) RaiseEvent(nameof(DoubleClickRow), new DoubleClickRowEventArgs(r, RowArea.RowSelectorArea)); };
             Dgv.CellClick += Dgv_CellClick;
             Dgv.CellContentClick += Dgv_CellContentClick;
@@ -1333,6 +1347,8 @@ namespace Infragistics.Win.UltraWinGrid
 
         private readonly HashSet<UltraGridRow> _dirty = new HashSet<UltraGridRow>();
         private void MarkDirty(UltraGridRow row) { _dirty.Add(row); }
+        // a row changed in the DataGridView counts as changed until it is committed (UpdateData raises AfterRowUpdate)
+        internal override bool IsRowDirty(UltraGridRow row) { return _dirty.Contains(row) || base.IsRowDirty(row); }
         internal override void RowCommitted(UltraGridRow row) { _dirty.Remove(row); }
 
         private void Dgv_CurrentCellDirtyStateChanged(object sender, EventArgs e)
@@ -1357,7 +1373,12 @@ namespace Infragistics.Win.UltraWinGrid
                 // A list the handler has just loaded is offered in the drop-down.
                 IValueList vl = cell.Column.ValueList as IValueList;
                 if (vl != null && DgvColumnOf(cell.Column) is DataGridViewComboBoxColumn combo && combo.DataSource is List<ComboItem> items && items.Count != vl.ItemCount)
+                {
                     FillCombo(combo, cell.Column);
+                    // Mono gives a column's new list to new cells only: the edited cell's editor would show no value.
+                    DataGridViewComboBoxCell cc = (DataGridViewComboBoxCell)Dgv.CurrentCell;
+                    cc.DataSource = combo.DataSource; cc.ValueMember = combo.ValueMember; cc.DisplayMember = combo.DisplayMember;
+                }
             }
         }
 
@@ -1370,6 +1391,8 @@ namespace Infragistics.Win.UltraWinGrid
                 UltraGridCell cell = ActiveCell;
                 if (cell != null) { tb.Multiline = cell.Column.CellMultiLine == DefaultableBoolean.True; tb.CharacterCasing = cell.Column.CharacterCasing; }
             }
+            // A DropDown cell takes typed text besides its list.
+            if (e.Control is ComboBox cb) cb.DropDownStyle = ActiveCell?.StyleResolved == ColumnStyle.DropDown ? ComboBoxStyle.DropDown : ComboBoxStyle.DropDownList;
             RaiseEvent(nameof(AfterEnterEditMode), EventArgs.Empty);
         }
 
