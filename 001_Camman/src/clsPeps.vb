@@ -349,12 +349,12 @@ Public Class clsPeps
     Public Shared Sub PepsKillAll()
         Try
             'END. All left peps becomes dienstbar. If Solidcutter by default - we kill them when CAMMAN is closed.
-            Dim arrPep As Process() = Process.GetProcessesByName("solidcuta")
+            Dim arrPep As Process() = Process.GetProcesses().Where(Function(p) String.Compare(clsProcess.ProcessName(p), "solidcuta", True) = 0).ToArray()
             For Each oPepsProc As Process In arrPep
                 ' Only instances without a main window are killed; PEPS windows the user can see
                 ' are left running. Errors, for example a process that has already exited, are
                 ' ignored.
-                If oPepsProc.MainWindowHandle = 0 Then
+                If clsProcess.MainWindowHandle(oPepsProc) = 0 Then
                     oPepsProc.Kill()
                 End If
             Next

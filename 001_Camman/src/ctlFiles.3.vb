@@ -260,7 +260,7 @@ Partial Public Class ctlFiles
                                         Dim dRef As IDataObject = Clipboard.GetDataObject
                                         If dRef IsNot Nothing Then
                                             ' check if the data format is supported
-                                            If Not (FileGroupDescriptor.CanDecode(dRef)) Then
+                                            If FileGroupDescriptor.CanDecode(dRef) = FileGroupDescriptor.enumDecode.No Then
                                                 tool.SharedProps.Visible = False
                                             Else
                                                 tool.SharedProps.Visible = True

@@ -270,7 +270,9 @@ Partial Public Class ctlFiles
             ' selected, so a mixed selection drags just the files.
             If lstFiles.Count > 0 Then
                 Dim d As New DataObject
-                d.SetFileDropList(lstFiles)
+                ' FileDrop is set as a string array, the form the drop and paste handlers read (Mono's
+                ' SetFileDropList keeps the StringCollection).
+                d.SetData(DataFormats.FileDrop, lstFiles.Cast(Of String).ToArray)
                 DoDragDrop(d, DragDropEffects.All)
             Else
                 lstFiles = GetSelectionZipFileEntry()
@@ -366,7 +368,7 @@ Partial Public Class ctlFiles
             lstFiles = GetSelection()
             If lstFiles.Count > 0 Then
                 Dim d As New DataObject
-                d.SetFileDropList(lstFiles)
+                d.SetData(DataFormats.FileDrop, lstFiles.Cast(Of String).ToArray)
                 Dim s As New MemoryStream(4)
                 ' Cut writes 2 (Move) and copy writes 5 (Copy Or Link) as a four-byte value in the
                 ' shell's "Preferred DropEffect" format. PasteFromClipboard accepts exactly these
@@ -374,6 +376,8 @@ Partial Public Class ctlFiles
                 Dim flag As Byte() = New Byte() {(IIf(cut, 2, 5)), 0, 0, 0}
                 'write the effect to the stream for cut=MOVE, copy=COPY
                 s.Write(flag, 0, flag.Length)
+                ' Rewound, so a reader of the stream as stored (Mono) gets the effect byte first.
+                s.Position = 0
                 d.SetData("Preferred DropEffect", s)
                 Clipboard.SetDataObject(d)     'Now you can paste it to explorer
                 ' As with dragging, plain files win over zip entries.

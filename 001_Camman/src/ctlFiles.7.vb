@@ -356,11 +356,11 @@ Partial Public Class ctlFiles
           RaiseEvent RowUpdate2(Me, e)
         End If
         ' Machine programs go through the shared "ToolProgramCall" tool with the exe as argument;
-        ' plugin programs use the exe name itself as the tool key.
+        ' add-in programs use their tool key "PluginExe_<exe>".
         If dlg80._IsMachine Then
           RaiseEvent ToolClick("ToolProgramCall", New ctlFilesEventArgs("ToolProgramCall", dir, dlg80._Exe, "CtlFileDirPcDir", dlg80._IsMultiProgramCallFilename))
         Else
-          RaiseEvent ToolClick(dlg80._Exe, New ctlFilesEventArgs(dlg80._Exe, dir, "", "CtlFileDirPcDir", dlg80._IsMultiProgramCallFilename))
+          RaiseEvent ToolClick("PluginExe_" & dlg80._Exe, New ctlFilesEventArgs("PluginExe_" & dlg80._Exe, dir, "", "CtlFileDirPcDir", dlg80._IsMultiProgramCallFilename))
         End If
       End If
 
@@ -405,7 +405,7 @@ Partial Public Class ctlFiles
           ' passes _IsMultiProgramCallFilename.
           RaiseEvent ToolClick("ToolProgramCall", New ctlFilesEventArgs("ToolProgramCall", strFile, dlg80._Exe, "CtlFileDirPcDir", dlg80._IsPepsCall))
         Else
-          RaiseEvent ToolClick(dlg80._Exe, New ctlFilesEventArgs(dlg80._Exe, strFile, "", "CtlFileDirPcDir", False))
+          RaiseEvent ToolClick("PluginExe_" & dlg80._Exe, New ctlFilesEventArgs("PluginExe_" & dlg80._Exe, strFile, "", "CtlFileDirPcDir", False))
         End If
       End If
 

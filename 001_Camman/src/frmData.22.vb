@@ -35,13 +35,13 @@ Partial Public Class frmData
     Private Sub _CtlFiles_ToolClick(ByVal sender As Object, ByVal e As ctlFilesEventArgs) Handles _CtlFiles.ToolClick
         Try
             ' Toolbar: PlugIns, WebBrowser, ...
-            If e.Key = "ToolProgramCall" _
+            If (e.Key = "ToolProgramCall" _
                 Or e.Key = "ToolFigInsert" _
                 Or e.Key = "ToolFileImport" _
-                Or (e.Key.StartsWith("Plugin") AndAlso DemoLocked()) Then
+                Or e.Key.StartsWith("Plugin")) AndAlso DemoLocked() Then
 
-                ' Plugin keys end here while DemoLocked() returns True. This exit comes before
-                ' _IsToolClick is set.
+                ' Program calls and plugin keys end here while DemoLocked() returns True. This
+                ' exit comes before _IsToolClick is set.
                 Return
             End If
             ' Removes every "Tool", ignoring case: "ToolWebBrowser" gives "WebBrowser", the

@@ -23,13 +23,17 @@ Public Class clsDs
     End Using
   End Function
 
-  ''' <summary>Replaces the rows by those of the XML (Nothing or empty: no rows); no changes pending after.</summary>
+  ''' <summary>Replaces the rows by those of the XML (Nothing, empty or no XML, such as the caption the host's
+  ''' CtrlsClear sets: no rows); no changes pending after.</summary>
   Public Sub ReadXmlString(ByVal xmlData As String)
     If _SchemaFile Is Nothing Then Reset() Else Clear()
     If Not String.IsNullOrEmpty(xmlData) Then
-      Using sr As New StringReader(xmlData)
-        ReadXml(sr)
-      End Using
+      Try
+        Using sr As New StringReader(xmlData)
+          ReadXml(sr)
+        End Using
+      Catch ex As Xml.XmlException
+      End Try
     End If
     AcceptChanges()
   End Sub

@@ -1,6 +1,7 @@
 ' Stand-in for the CAD/CAM system PEPS (solidcuta.exe, also named pepscut.exe, pepsfab.exe, solidcut.exe), the
 ' program a machine's PepsCall starts: solidcuta.exe -d<system dir> -s<env file> -c<country> [-k <macro.kbf>] <job>.
-' It opens the job handed over (a path, or a name in the working folder that Camman sets to the job folder), shows it
+' It opens the job handed over (a path, or a name in the working folder that Camman sets to the job folder, with the
+' job extension of the environment's machine type), shows it
 ' and the macro lines of -k in a window titled "<job> - PEPS", and on closing ("Save and exit") saves the job file and ends.
 ' Under X11 the window names its process (_NET_WM_PID), as X11 programs do, so that Camman finds it as it finds PEPS.
 ' With /regserver it registers itself as the server of the PEPS 3D View (SolidCutApplication.vb).
@@ -38,20 +39,37 @@ Module Peps
     End If
     Dim strJob As String = ""
     Dim strMacro As String = ""
+    Dim strEnv As String = ""
     For i As Integer = 0 To args.Length - 1
       If args(i).Equals("-k", StringComparison.OrdinalIgnoreCase) AndAlso i + 1 < args.Length Then
         i += 1
         strMacro = args(i)
+      ElseIf args(i).StartsWith("-s", StringComparison.OrdinalIgnoreCase) Then
+        strEnv = args(i).Substring(2)
       ElseIf Not args(i).StartsWith("-") Then
         strJob = args(i)
       End If
     Next
     If strJob.Length = 0 Then Return
     strJob = Path.GetFullPath(strJob)
-    ' A bare job name opens the job file of that name in the working folder.
-    If Not File.Exists(strJob) AndAlso Directory.Exists(Path.GetDirectoryName(strJob)) Then
-      Dim arrFiles As String() = Directory.GetFiles(Path.GetDirectoryName(strJob), Path.GetFileName(strJob) & ".*")
-      If arrFiles.Length > 0 Then strJob = arrFiles(0)
+    ' A bare job name is the job of that name in the working folder. Its extension follows the machine type of the
+    ' environment (the "-t=" line of the -s file) as Camman reads it when it imports a PEPS environment: MIL for
+    ' milling and surface, TUR for turning, VDM for the others. A job that is not there yet is a new one.
+    If Not File.Exists(strJob) Then
+      Dim strType As String = ""
+      If File.Exists(strEnv) Then
+        For Each strLine As String In File.ReadAllLines(strEnv)
+          If strLine.Trim.StartsWith("-t", StringComparison.OrdinalIgnoreCase) AndAlso strLine.Contains("=") Then
+            strType = strLine.Split({"="c}, 2)(1).Trim.ToLower
+            Exit For
+          End If
+        Next
+      End If
+      Select Case strType
+        Case "milling", "surface" : strJob &= ".MIL"
+        Case "turning" : strJob &= ".TUR"
+        Case Else : strJob &= ".VDM"
+      End Select
     End If
 
     Dim txt As New TextBox With {.Multiline = True, .ReadOnly = True, .Dock = DockStyle.Fill, .ScrollBars = ScrollBars.Both}

@@ -93,6 +93,9 @@ Public Class DataPanesTests
         CObj(child).FilenameSet(filenames(0))
         ToolClick(child, key)
         Assert.True(PumpUntil(Function() child.Controls.Find(key, True).Length = 1, 10000))
+        ' The part window hands the record to its panes on its update timer: a test's own hand-over comes after it.
+        Dim timer As Timer = CType(child.GetType.GetProperty("TimerUpdate", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(child), Timer)
+        Assert.True(PumpUntil(Function() Not timer.Enabled, 10000))
         Return child
     End Function
 
@@ -149,7 +152,7 @@ Public Class DataPanesTests
 
     ''' <summary>
     ''' The memo pane shows the record's memo (DataComment) as rows; a row edited in the part window's edit mode
-    ''' goes back into the memo, which the window writes to the database.
+    ''' goes back into the memo, which the window writes to the database; cleared panes show no rows.
     ''' </summary>
     <Fact>
     Public Sub MemoUgViewSavesAnEditedMemoRow()
@@ -167,6 +170,9 @@ Public Class DataPanesTests
             Dim saved As New DataSet
             saved.ReadXml(New StringReader(CStr(Sql(cnnStr, "SELECT DataComment FROM NCDATA WHERE Filename='DP410'"))))
             Assert.Equal({"1 edited", "2 second"}, saved.Tables("Memo").Rows.Cast(Of DataRow).Select(Function(r) r("Pos") & " " & r("Note")).ToArray)
+            ' An action (a delete) clears the panes: CtrlsClear sets the pane's Text to its caption, which is no memo XML.
+            child.InAction = True
+            Assert.Equal(0, grid.Rows.Count)
             frm.Close()
         End Using
     End Sub

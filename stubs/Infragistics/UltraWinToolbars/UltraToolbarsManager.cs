@@ -417,6 +417,10 @@ namespace Infragistics.Win.UltraWinToolbars
 
         private static void SizeArea(UltraToolbarsDockArea area, List<ToolStrip> strips)
         {
+            // An empty area is hidden, not sized to 0: under Mono a docked window shrunk to 0 after it was
+            // shown leaves the designer's anchored controls (a dialog's OK/Cancel) hidden under their neighbours.
+            area.Visible = strips.Count > 0;
+            if (strips.Count == 0) return;
             if (area.DockedPosition == DockedPosition.Left || area.DockedPosition == DockedPosition.Right)
                 area.Width = strips.Sum(s => s.PreferredSize.Width);
             else

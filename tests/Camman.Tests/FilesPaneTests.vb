@@ -1,0 +1,161 @@
+Imports System.Data.Common
+Imports System.IO
+Imports System.Reflection
+Imports Infragistics.Win.UltraWinToolbars
+Imports Infragistics.Win.UltraWinTree
+
+''' <summary>
+''' The files pane (ctlFiles) of frmData_Prt as CAMMAN shows it for a record whose machine has a job
+''' folder and a template: a program call on a folder of the pane makes the new file from the machine's
+''' or the add-in's template, and a file copied to the clipboard is pasted into another folder of the record.
+''' </summary>
+Public Class FilesPaneTests
+
+    Private Shared ReadOnly AppExe As String = Path.Combine(AppContext.BaseDirectory, "../../../../../bin/app/Camman.exe")
+    Private Shared ReadOnly Flags As BindingFlags = BindingFlags.NonPublic Or BindingFlags.Public Or BindingFlags.Instance
+
+    Private Shared Function PumpUntil(ByVal cond As Func(Of Boolean), ByVal ms As Integer) As Boolean
+        Dim sw As Stopwatch = Stopwatch.StartNew
+        While Not cond() AndAlso sw.ElapsedMilliseconds < ms
+            Application.DoEvents()
+            Threading.Thread.Sleep(20)
+        End While
+        Return cond()
+    End Function
+
+    Private Shared Sub ToolClick(ByVal frm As Form, ByVal key As String)
+        frm.GetType.GetMethod("UltraToolbarsManager1_ToolClick", Flags).
+            Invoke(frm, New Object() {Nothing, New ToolClickEventArgs(New ButtonTool(key), Nothing)})
+    End Sub
+
+    ''' <summary>
+    ''' CAMMAN started on the standard database with record FP1 of machine FP_M (job folder dir/job/FP1,
+    ''' template dir/Part.job, program call: sh dir/prg.sh with the file), add-in FPAddin (*.txt, same
+    ''' template and program), both offered for the job folder's subfolder CAM; frmData_Prt open on FP1
+    ''' with its files pane showing strFile.
+    ''' </summary>
+    Private Shared Function OpenFilesPane(ByVal frm As Form, ByVal dir As String, ByVal strFile As String, ByRef tree As UltraTree) As Object
+        Dim asm As Assembly = Assembly.LoadFrom(AppExe)
+        System.Data.OleDb.Sqlite.AccessFactory.Register()
+        Dim strAddins As String = Path.Combine(EvteVik.EvteVik.ComDocsAppDir(), "Addins.xml")
+        Directory.CreateDirectory(EvteVik.EvteVik.ComDocsAppDir())
+        Dim addins As XDocument = If(File.Exists(strAddins), XDocument.Load(strAddins), New XDocument(New XElement("AddIns")))
+        addins.Root.Elements("AddIn").Where(Function(a) a.<Key>.Value = "FPAddin").Remove()
+        addins.Root.Add(New XElement("AddIn", New XElement("Key", "FPAddin"), New XElement("Path", "/bin/sh"), New XElement("Show", 1),
+                                     New XElement("Extensions", "txt"), New XElement("Template", Path.Combine(dir, "Part.job")),
+                                     New XElement("Parameter", Path.Combine(dir, "prg.sh") & " $(FullFile)"), New XElement("WinStyle", 0), New XElement("CallMode", 0)))
+        addins.Save(strAddins)
+        File.WriteAllText(Path.Combine(EvteVik.EvteVik.ComDocsAppDir(), "CtlFileDir.xml"),
+                          "<CtlFileDir><Dirs><Dir>$(DirJob)</Dir><SubDir>CAM</SubDir><Exes>FP_M;FPAddin</Exes></Dirs></CtlFileDir>")
+        frm.Show()
+        Assert.True(PumpUntil(Function() frm.Text.Contains(EvteVik.EvteVik.DbStd()), 60000), frm.Text)
+        Using cnn As DbConnection = DbProviderFactories.GetFactory("System.Data.OleDb").CreateConnection
+            cnn.ConnectionString = "Provider=Microsoft.ACE.OLEDB.12.0;Data Source=" & EvteVik.EvteVik.DbStd()
+            cnn.Open()
+            Dim cmd As DbCommand = cnn.CreateCommand
+            cmd.CommandText = "DELETE FROM NCDATA WHERE Machine = 'FP_M'"
+            cmd.ExecuteNonQuery()
+            cmd.CommandText = "DELETE FROM MACHINE WHERE Machine = 'FP_M'"
+            cmd.ExecuteNonQuery()
+            cmd.CommandText = "INSERT INTO MACHINE (Machine, DirectoryType, PepsDirectory, PepsFileExtension, TemplateFile, PepsCall) VALUES ('FP_M', 1, @p0, 'job', @p1, @p2)"
+            For Each v As String In {Path.Combine(dir, "job"), Path.Combine(dir, "Part.job"), "/bin/sh " & Path.Combine(dir, "prg.sh") & " $(FullFileJob)"}
+                Dim p As DbParameter = cmd.CreateParameter
+                p.ParameterName = "@p" & cmd.Parameters.Count
+                p.Value = v
+                cmd.Parameters.Add(p)
+            Next
+            cmd.ExecuteNonQuery()
+            cmd.Parameters.Clear()
+            cmd.CommandText = "INSERT INTO NCDATA (Filename, Machine, DataType) VALUES ('FP1', 'FP_M', 0)"
+            cmd.ExecuteNonQuery()
+        End Using
+        asm.GetType("Camman.clsGlobal").GetProperty("DsNcDataMachine").SetValue(Nothing, Nothing)
+        ToolClick(frm, "ToolfrmDataPrt")
+        Dim child As Form = Nothing
+        Assert.True(PumpUntil(Function()
+                                  child = frm.MdiChildren.FirstOrDefault(Function(f) f.Name = "frmData_Prt")
+                                  Return child IsNot Nothing AndAlso child.Visible
+                              End Function, 60000))
+        CType(CObj(child).objUltraGrid, Infragistics.Win.UltraWinGrid.UltraGrid).DisplayLayout.Bands(0).ColumnFilters.ClearAllFilters()
+        CObj(child).FilterRowApply(True)
+        Assert.True(CObj(child).FilenameSet("FP1"))
+        ToolClick(child, "ToolFiles")
+        Dim ctl As Object = Nothing
+        Dim t As UltraTree = Nothing
+        Assert.True(PumpUntil(Function()
+                                  ctl = child.GetType.GetProperty("_CtlFiles", Flags).GetValue(child)
+                                  If ctl Is Nothing Then Return False
+                                  t = CType(ctl.GetType.GetProperty("UltraTree1", Flags).GetValue(ctl), UltraTree)
+                                  Return t.GetNodeByKey(strFile) IsNot Nothing
+                              End Function, 30000))
+        tree = t
+        Return ctl
+    End Function
+
+    Private Shared Function NewDir() As String
+        Dim dir As String = Path.Combine(Path.GetTempPath, "FilesPane_" & Guid.NewGuid.ToString("N"))
+        Directory.CreateDirectory(Path.Combine(dir, "job", "FP1", "CAD"))
+        File.WriteAllText(Path.Combine(dir, "job", "FP1", "FP1.job"), "JOB")
+        File.WriteAllText(Path.Combine(dir, "Part.job"), "TEMPLATE")
+        File.WriteAllText(Path.Combine(dir, "prg.sh"), "echo ""$1"" > """ & Path.Combine(dir, "started.txt") & """" & vbLf)
+        Return dir
+    End Function
+
+    ''' <summary>The pane's program call on folder strDir, with row index chosen in its dialog (dlgCtlFileDirPcDir).</summary>
+    Private Shared Sub ProgramCallDir(ByVal ctl As Object, ByVal strDir As String, ByVal index As Integer)
+        Using t As New Timer With {.Interval = 200}
+            AddHandler t.Tick, Sub()
+                                   Dim dlg As Form = Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(f) f.Name = "dlgCtlFileDirPcDir")
+                                   If dlg Is Nothing Then Return
+                                   t.Stop()
+                                   CType(dlg.GetType.GetProperty("ComboBoxExe", Flags).GetValue(dlg), ComboBox).SelectedIndex = index
+                                   CType(dlg.GetType.GetProperty("OK_Button", Flags).GetValue(dlg), Button).PerformClick()
+                               End Sub
+            t.Start()
+            ctl.GetType.GetMethod("RunProgramCallDir", Flags).Invoke(ctl, {strDir})
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ProgramCallOnAFolderMakesTheNewFileFromTheTemplateOfTheMachineOrAddinAndStartsItsProgram()
+        Dim asm As Assembly = Assembly.LoadFrom(AppExe)
+        Dim dir As String = NewDir()
+        Dim strDir As String = Path.Combine(dir, "job", "FP1")
+        Dim strStarted As String = Path.Combine(dir, "started.txt")
+        Using frm As Form = CType(Activator.CreateInstance(asm.GetType("Camman.frmMdi")), Form)
+            Dim tree As UltraTree = Nothing
+            Dim ctl As Object = OpenFilesPane(frm, dir, strDir, tree)
+            ' Row 0: machine FP_M (*.job), row 1: add-in FPAddin (*.txt).
+            For Each strFile As String In {Path.Combine(strDir, "CAM", "FP1.job"), Path.Combine(strDir, "CAM", "FP1.txt")}
+                File.Delete(strStarted)
+                ProgramCallDir(ctl, strDir, If(strFile.EndsWith(".job"), 0, 1))
+                Assert.Equal("TEMPLATE", File.ReadAllText(strFile))
+                Assert.True(PumpUntil(Function() File.Exists(strStarted), 10000))
+                Assert.Equal(strFile, File.ReadAllText(strStarted).Trim)
+            Next
+            frm.Close()
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ClipboardCopyOfAFileOffersPasteOnAFolderAndPastesTheFileThere()
+        Dim asm As Assembly = Assembly.LoadFrom(AppExe)
+        Dim dir As String = NewDir()
+        Dim strSrc As String = Path.Combine(dir, "job", "FP1", "FP1.job")
+        Using frm As Form = CType(Activator.CreateInstance(asm.GetType("Camman.frmMdi")), Form)
+            Dim tree As UltraTree = Nothing
+            Dim ctl As Object = OpenFilesPane(frm, dir, strSrc, tree)
+            tree.ActiveNode = tree.GetNodeByKey(strSrc)
+            ctl.GetType.GetMethod("CopyToClipboard", Flags).Invoke(ctl, {False})
+            Dim strDst As String = Path.Combine(dir, "job", "FP1", "CAD")
+            tree.ActiveNode = tree.GetNodeByKey(strDst)
+            ctl.GetType.GetMethod("UltraToolbarsManager_ToolsVisible", Flags).Invoke(ctl, Nothing)
+            Dim tbm As UltraToolbarsManager = CType(ctl.GetType.GetProperty("UltraToolbarsManager1", Flags).GetValue(ctl), UltraToolbarsManager)
+            Assert.True(tbm.Tools("ToolClipboardPaste").SharedProps.Visible)
+            ctl.GetType.GetMethod("PasteFromClipboard", Flags).Invoke(ctl, Nothing)
+            Assert.Equal("JOB", File.ReadAllText(Path.Combine(strDst, "FP1.job")))
+            frm.Close()
+        End Using
+    End Sub
+
+End Class
