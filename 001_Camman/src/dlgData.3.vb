@@ -155,7 +155,8 @@ Partial Public Class dlgData
             _objDsDropDown = New DataSet
             _colUDropDown = New Control.ControlCollection(Me)
 
-            _bm = Me.BindingContext(_objDs, "NCDATA")
+            ' The member as the grid binds it: Mono's BindingContext tells members apart by case.
+            _bm = Me.BindingContext(_objDs, "NcData")
             _dv = New DataView(_objDs.Tables("NCDATA"))
             ' Until this filter is changed, the view only shows rows without a Filename.
             _dv.RowFilter = "Filename Is Null"

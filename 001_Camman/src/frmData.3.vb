@@ -153,7 +153,8 @@ Partial Public Class frmData
       Me._objDsDropDown = New DataSet() '11.2.2015 für dropDown 
       Me._colUDropDown = New Control.ControlCollection(Me)
 
-      Me._bm = Me.BindingContext(Me._objDs, "NCDATA")
+      ' The member as the grid binds it: Mono's BindingContext tells members apart by case.
+      Me._bm = Me.BindingContext(Me._objDs, "NcData")
       Me._dv = New DataView(Me._objDs.Tables("NCDATA"))
       ' Until a real filter is applied, the view shows only rows whose Filename is null.
       Me._dv.RowFilter = "Filename Is Null"

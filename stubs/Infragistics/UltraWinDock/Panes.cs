@@ -110,7 +110,7 @@ namespace Infragistics.Win.UltraWinDock
             if (control != null && control.CanFocus) control.Focus();
         }
 
-        internal bool IsPlaced { get { var p = parent; while (p != null && !(p is DockAreaPane)) p = p.parent; return p != null; } }
+        internal bool IsPlaced { get { var p = parent; while (p != null && !(p is DockAreaPane)) p = p.parent; return p != null && p.manager != null; } }
 
         /// <summary>Moves the pane into the first area of that side, making one when there is none.</summary>
         public void Dock(DockedSide side)

@@ -62,7 +62,13 @@ namespace Infragistics.Win.UltraWinDock
         public Control HostControl
         {
             get { return host; }
-            set { host = value; Changed(); }
+            set
+            {
+                if (host != null) host.VisibleChanged -= HostVisibleChanged;
+                host = value;
+                if (host != null) host.VisibleChanged += HostVisibleChanged;
+                Changed();
+            }
         }
 
         public void BeginInit() { initializing = true; }
@@ -206,12 +212,27 @@ namespace Infragistics.Win.UltraWinDock
                     host.Controls.SetChildIndex(wda, 0);
                     host.Controls.SetChildIndex(splitter, 0);
                     foreach (var f in fills) host.Controls.SetChildIndex(f, 0);
+                    splitter.SplitterMoved += (s, e) => area.Size = vertical ? new Size(wda.Width, area.Size.Height) : new Size(area.Size.Width, wda.Height);
                 }
+                RaiseUndocked();
             }
             finally
             {
                 host.ResumeLayout(true);
             }
+        }
+
+        /// <summary>Undocked controls (anchored buttons) stay in front of the docked areas.</summary>
+        private void RaiseUndocked()
+        {
+            var free = host.Controls.Cast<Control>().Where(c => c.Dock == DockStyle.None).ToList();
+            for (int i = free.Count - 1; i >= 0; i--) free[i].BringToFront();
+        }
+
+        /// <summary>Under Mono the windows shown first may stack above the undocked controls: they are raised again once shown.</summary>
+        private void HostVisibleChanged(object sender, EventArgs e)
+        {
+            if (host.Visible && host.IsHandleCreated) host.BeginInvoke((MethodInvoker)delegate { if (!host.IsDisposed) RaiseUndocked(); });
         }
 
         /// <summary>Shows the open panes in the parent: one fills it, a tab group makes tabs, else they are split.</summary>
@@ -246,6 +267,28 @@ namespace Infragistics.Win.UltraWinDock
                 order.Add(new Splitter { Dock = c.Dock });
             }
             for (int i = order.Count - 1; i >= 0; i--) parent.Controls.Add(order[i]);
+            // Split panes share the parent in the ratio of their sizes (a pane without one takes the mean), so the last keeps its part;
+            // a moved splitter writes the new sizes back.
+            EventHandler share = (s, e) =>
+            {
+                var sizes = panes.Select(p => sideBySide ? p.Size.Width : p.Size.Height).ToList();
+                int mean = sizes.Any(x => x > 0) ? (int)sizes.Where(x => x > 0).Average() : 1;
+                var weights = sizes.Select(x => x > 0 ? x : mean).ToList();
+                int room = (sideBySide ? parent.Width : parent.Height) - order.OfType<Splitter>().Sum(x => sideBySide ? x.Width : x.Height);
+                for (int i = 0; i < panes.Count - 1; i++)
+                {
+                    int part = Math.Max(0, room * weights[i] / weights.Sum());
+                    if (sideBySide) order[2 * i].Width = part; else order[2 * i].Height = part;
+                }
+            };
+            parent.Resize += share;
+            share(null, null);
+            foreach (var sp in order.OfType<Splitter>())
+                sp.SplitterMoved += (s, e) =>
+                {
+                    for (int i = 0; i < panes.Count; i++)
+                        panes[i].Size = sideBySide ? new Size(order[2 * i].Width, panes[i].Size.Height) : new Size(panes[i].Size.Width, order[2 * i].Height);
+                };
         }
 
         private Control PaneControl(DockablePaneBase pane)
@@ -285,13 +328,25 @@ namespace Infragistics.Win.UltraWinDock
 
         private XElement Layout()
         {
-            return new XElement("DockLayout",
-                DockAreas.list.Select(a => new XElement("Area", new XAttribute("key", a.Key ?? ""), new XAttribute("closed", a.Closed),
-                    new XAttribute("width", a.Size.Width), new XAttribute("height", a.Size.Height))),
-                ControlPanes.list.Select(p => new XElement("Pane", new XAttribute("key", p.Key ?? ""), new XAttribute("closed", p.Closed))));
+            return new XElement("DockLayout", DockAreas.list.Select(Node), ControlPanes.list.Where(p => !p.IsPlaced).Select(Node));
         }
 
-        /// <summary>Restores open/closed states and area sizes saved by SaveAsXML; other files are ignored.</summary>
+        /// <summary>A pane with its state and size: an area also with its side, a group with its style and children.</summary>
+        private static XElement Node(DockablePaneBase p)
+        {
+            var g = p as DockableGroupPane;
+            var e = new XElement(p is DockAreaPane ? "Area" : g != null ? "Group" : "Pane", new XAttribute("key", p.Key ?? ""),
+                new XAttribute("closed", p.Closed), new XAttribute("width", p.Size.Width), new XAttribute("height", p.Size.Height));
+            if (p is DockAreaPane) e.Add(new XAttribute("location", ((DockAreaPane)p).DockedLocation));
+            if (g != null) e.Add(new XAttribute("style", g.ChildPaneStyle), g.Panes.list.Select(Node));
+            else e.Add(new XAttribute("text", p.Text ?? ""));
+            return e;
+        }
+
+        /// <summary>
+        /// Restores the areas, groups and panes saved by SaveAsXML: a pane that does not exist yet is made and initialized,
+        /// an open one is displayed. A file without sides sets open/closed states and area sizes only; other files are ignored.
+        /// </summary>
         public void LoadFromXML(string fileName)
         {
             try
@@ -301,12 +356,15 @@ namespace Infragistics.Win.UltraWinDock
                 BeginUpdate();
                 try
                 {
+                    bool tree = root.Elements("Area").Any(e => e.Attribute("location") != null);
+                    if (tree) DockAreas.Clear();
                     foreach (var e in root.Elements("Area"))
                     {
-                        var a = DockAreas.list.FirstOrDefault(x => !string.IsNullOrEmpty(x.Key) && x.Key == (string)e.Attribute("key"));
+                        var a = tree ? new DockAreaPane((DockedLocation)Enum.Parse(typeof(DockedLocation), (string)e.Attribute("location")), (string)e.Attribute("key"))
+                                     : DockAreas.list.FirstOrDefault(x => !string.IsNullOrEmpty(x.Key) && x.Key == (string)e.Attribute("key"));
                         if (a == null) continue;
-                        a.Closed = (bool)e.Attribute("closed");
-                        a.Size = new Size((int)e.Attribute("width"), (int)e.Attribute("height"));
+                        Restore(a, e);
+                        if (tree) { DockAreas.Add(a); RestoreChildren(a, e); }
                     }
                     foreach (var e in root.Elements("Pane"))
                     {
@@ -317,6 +375,27 @@ namespace Infragistics.Win.UltraWinDock
                 finally { EndUpdate(); }
             }
             catch (Exception) { }
+        }
+
+        private static void Restore(DockablePaneBase p, XElement e)
+        {
+            p.Closed = (bool)e.Attribute("closed");
+            p.Size = new Size((int)e.Attribute("width"), (int)e.Attribute("height"));
+            var g = p as DockableGroupPane;
+            if (g != null && e.Attribute("style") != null) g.ChildPaneStyle = (ChildPaneStyle)Enum.Parse(typeof(ChildPaneStyle), (string)e.Attribute("style"));
+        }
+
+        private void RestoreChildren(DockableGroupPane g, XElement e)
+        {
+            foreach (var c in e.Elements())
+            {
+                string key = (string)c.Attribute("key");
+                DockablePaneBase p = c.Name == "Group" ? new DockableGroupPane(key)
+                    : (DockablePaneBase)ControlPanes.list.FirstOrDefault(x => x.Key == key) ?? new DockableControlPane(key, (string)c.Attribute("text"), null);
+                Restore(p, c);
+                g.Panes.Add(p);
+                if (p is DockableGroupPane) RestoreChildren((DockableGroupPane)p, c);
+            }
         }
 
         public void LoadFromXML(Stream stream)

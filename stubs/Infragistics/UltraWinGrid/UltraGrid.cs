@@ -131,9 +131,6 @@ namespace Infragistics.Win.UltraWinGrid
         {
             _dataSource = dataSource;
             _dataMember = dataMember ?? "";
-            // .NET's BindingContext matches a data member without case, Mono's with it: the table's own name
-            // gives the grid the same CurrencyManager as the form's BindingContext(ds, "TABLE").
-            if (dataSource is DataSet ds && ds.Tables.Contains(_dataMember)) _dataMember = ds.Tables[_dataMember].TableName;
             Bind();
         }
 
