@@ -1,6 +1,7 @@
 // Stand-in for Infragistics.Win.UltraWinGrid (not served by any registry), written from the project's calls:
 // UltraGrid and UltraDropDown. The grid wraps a DataGridView (not derived: the member names clash), binds the
-// data source through the form's BindingContext, shows band 0 and raises the grid's events at the matching moments.
+// data source through the form's BindingContext, shows band 0 (a MultiBand grid the child rows of its active row
+// below, see ChildBand.cs) and raises the grid's events at the matching moments.
 using System;
 using System.Collections;
 using System.Collections.Generic;
@@ -12,7 +13,7 @@ using System.Windows.Forms;
 
 namespace Infragistics.Win.UltraWinGrid
 {
-    public abstract class UltraGridBase : Control, ISupportInitialize
+    public abstract partial class UltraGridBase : Control, ISupportInitialize
     {
         internal readonly DataGridView Dgv;
         private UltraGridLayout _layout;
@@ -194,6 +195,7 @@ namespace Infragistics.Win.UltraWinGrid
         /// a changed row raises BeforeRowUpdate and AfterRowUpdate.</summary>
         public void UpdateData()
         {
+            EndChildEdit();
             if (Dgv.IsCurrentCellInEditMode) Dgv.EndEdit();
             UltraGridRow row = _committing ? null : ActiveRow;
             bool changed = row != null && IsRowDirty(row);
@@ -1010,6 +1012,7 @@ namespace Infragistics.Win.UltraWinGrid
                 int last = LastVisibleDgvColumn();
                 if (last >= 0) Dgv.Columns[last].AutoSizeMode = DataGridViewAutoSizeColumnMode.Fill;
             }
+            BindChildBand();
         }
 
         private static void ApplyStyle(DataGridViewCellStyle style, Appearance a, Appearance fallback)
@@ -1040,6 +1043,7 @@ namespace Infragistics.Win.UltraWinGrid
         /// <summary>Creates or updates the DataGridView column of a band-0 column.</summary>
         internal void SyncColumn(UltraGridColumn column, bool rebuild)
         {
+            if (_childBand != null && column.Band == _childBand && !_building) SyncChildColumn(column);
             if (!ShowsData || column.Band != Band0 || _initializing) return;
             if (_building && !rebuild) return;
             DataGridViewColumn dc = DgvColumnOf(column);
