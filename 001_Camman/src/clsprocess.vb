@@ -94,16 +94,18 @@ Public Class clsProcess
             ' Nothing here, or the outer handler shows the error and returns -1.
             If FileName.EndsWith(".exe", StringComparison.CurrentCultureIgnoreCase) AndAlso Arguments.Trim.Length = 0 Then
                 Dim lst = Process.GetProcessesByName(IO.Path.GetFileNameWithoutExtension(FileName))
+                ' Under Mono a program's process bears the runtime's name: it is found by its program file.
+                If lst.Length = 0 Then lst = Process.GetProcesses().Where(Function(p) String.Compare(ProcessName(p), IO.Path.GetFileNameWithoutExtension(FileName), True) = 0).ToArray()
 
                 For Each proc1 In lst
                     proc = proc1
                     Try
                         ' Only windowed processes count. MainModule can throw for some processes;
                         ' the inner catch skips them.
-                        If proc.MainWindowHandle <> 0 Then
+                        If MainWindowHandle(proc) <> 0 Then
                             ' The full path must match, so a program with the same name in another
                             ' folder is not reused.
-                            If proc.MainModule.FileName.ToLower() = FileName.ToLower() Then
+                            If ProcessExecutablePath(proc).ToLower() = FileName.ToLower() Then
                                 id = proc.Id
                                 If _ht.ContainsKey(key) Then
                                     _ht(key) = id
@@ -308,7 +310,12 @@ Public Class clsProcess
     Public Shared Function ProcessName(p As Process) As String
         Dim strMonoProgram As String = MonoProgramFile(p)
         If strMonoProgram.Length > 0 Then Return IO.Path.GetFileNameWithoutExtension(strMonoProgram)
-        Return p.ProcessName
+        Try
+            Return p.ProcessName
+        Catch ex As InvalidOperationException
+            ' The process has ended since the list was taken.
+            Return ""
+        End Try
     End Function
 
     Public Shared Function MainWindowHandle(p As Process) As IntPtr
@@ -568,6 +575,8 @@ Public Class clsProcess
 
             'Versuchen das Programm zu beenden
             Dim allProcesses() As Process = Process.GetProcessesByName(PluginExeName)
+            ' Under Mono a program's process bears the runtime's name: it is found by its program file.
+            If allProcesses.Length = 0 Then allProcesses = Process.GetProcesses().Where(Function(p) String.Compare(ProcessName(p), PluginExeName, True) = 0).ToArray()
             If allProcesses.Length = 0 Then
                 Return True
             End If

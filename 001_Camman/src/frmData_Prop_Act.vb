@@ -74,6 +74,12 @@ Partial Public Class frmData
         CtrlsClear()
       Else
         DataRefresh()
+        ' CtrlsClear gave the plug-in panes their caption as Text: bound panes read the record's value again.
+        For Each kvp As KeyValuePair(Of String, PluginCtl) In _pluginCtlServices.PluginCtls
+          For Each b As Binding In CType(kvp.Value.Instance.MainInterface, Control).DataBindings
+            b.ReadValue()
+          Next
+        Next
       End If
     End Set
   End Property

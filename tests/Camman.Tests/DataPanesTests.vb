@@ -152,7 +152,7 @@ Public Class DataPanesTests
 
     ''' <summary>
     ''' The memo pane shows the record's memo (DataComment) as rows; a row edited in the part window's edit mode
-    ''' goes back into the memo, which the window writes to the database; cleared panes show no rows.
+    ''' goes back into the memo, which the window writes to the database; cleared panes show no rows until the action ends.
     ''' </summary>
     <Fact>
     Public Sub MemoUgViewSavesAnEditedMemoRow()
@@ -173,6 +173,9 @@ Public Class DataPanesTests
             ' An action (a delete) clears the panes: CtrlsClear sets the pane's Text to its caption, which is no memo XML.
             child.InAction = True
             Assert.Equal(0, grid.Rows.Count)
+            ' When the action ends, the pane reads the record's memo again (not its caption, which a save would write).
+            child.InAction = False
+            Assert.Equal({"1 edited", "2 second"}, notes())
             frm.Close()
         End Using
     End Sub
