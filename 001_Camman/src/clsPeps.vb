@@ -349,7 +349,7 @@ Public Class clsPeps
     Public Shared Sub PepsKillAll()
         Try
             'END. All left peps becomes dienstbar. If Solidcutter by default - we kill them when CAMMAN is closed.
-            Dim arrPep As Process() = Process.GetProcesses().Where(Function(p) String.Compare(clsProcess.ProcessName(p), "solidcuta", True) = 0).ToArray()
+            Dim arrPep As Process() = clsProcess.ProcessesByName("solidcuta")
             For Each oPepsProc As Process In arrPep
                 ' Only instances without a main window are killed; PEPS windows the user can see
                 ' are left running. Errors, for example a process that has already exited, are
@@ -940,8 +940,9 @@ Public Class clsPeps
             ' Matches a window title starting with "<name> - " or containing "\<name> - ", in any
             ' case. Example: "D:\Jobs\A100.peps" matches "A100 - ..." and "D:\Jobs\A100 - ...".
             ' The first match wins and no version check is made.
-            If clsProcess.MainWindowTitle(proc).StartsWith(CamFileTitle & " - ", StringComparison.CurrentCultureIgnoreCase) OrElse
-               clsProcess.MainWindowTitle(proc).IndexOf("\" & CamFileTitle & " - ", StringComparison.CurrentCultureIgnoreCase) > -1 Then
+            Dim strTitle As String = clsProcess.MainWindowTitle(proc)
+            If strTitle.StartsWith(CamFileTitle & " - ", StringComparison.CurrentCultureIgnoreCase) OrElse
+               strTitle.IndexOf("\" & CamFileTitle & " - ", StringComparison.CurrentCultureIgnoreCase) > -1 Then
                 intProId = proc.Id
                 Return intProId
             End If

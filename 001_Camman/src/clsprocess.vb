@@ -93,9 +93,7 @@ Public Class clsProcess
             ' A running instance is reused only when there are no arguments. Arguments must not be
             ' Nothing here, or the outer handler shows the error and returns -1.
             If FileName.EndsWith(".exe", StringComparison.CurrentCultureIgnoreCase) AndAlso Arguments.Trim.Length = 0 Then
-                Dim lst = Process.GetProcessesByName(IO.Path.GetFileNameWithoutExtension(FileName))
-                ' Under Mono a program's process bears the runtime's name: it is found by its program file.
-                If lst.Length = 0 Then lst = Process.GetProcesses().Where(Function(p) String.Compare(ProcessName(p), IO.Path.GetFileNameWithoutExtension(FileName), True) = 0).ToArray()
+                Dim lst = ProcessesByName(IO.Path.GetFileNameWithoutExtension(FileName))
 
                 For Each proc1 In lst
                     proc = proc1
@@ -207,9 +205,7 @@ Public Class clsProcess
     ''' </summary>
     Public Function GetProcessesByName(name As String) As Integer
         Try
-            Dim procList = Process.GetProcessesByName(name)
-            ' Under Mono a program's process bears the runtime's name: it is found by its program file.
-            If procList.Length = 0 Then procList = Process.GetProcesses().Where(Function(p) String.Compare(ProcessName(p), name, True) = 0).ToArray()
+            Dim procList = ProcessesByName(name)
             For Each proc As Process In procList
                 If MainWindowHandle(proc) <> 0 Then
                     Return proc.Id
@@ -305,6 +301,16 @@ Public Class clsProcess
         Catch ex As Exception
             Return ""
         End Try
+    End Function
+
+    ''' <summary>
+    ''' Process.GetProcessesByName; under Mono, where a program's process bears the runtime's name, the
+    ''' processes whose program file has that name.
+    ''' </summary>
+    Public Shared Function ProcessesByName(name As String) As Process()
+        Dim procList = Process.GetProcessesByName(name)
+        If procList.Length = 0 Then procList = Process.GetProcesses().Where(Function(p) String.Compare(ProcessName(p), name, True) = 0).ToArray()
+        Return procList
     End Function
 
     Public Shared Function ProcessName(p As Process) As String
@@ -574,9 +580,7 @@ Public Class clsProcess
             End If
 
             'Versuchen das Programm zu beenden
-            Dim allProcesses() As Process = Process.GetProcessesByName(PluginExeName)
-            ' Under Mono a program's process bears the runtime's name: it is found by its program file.
-            If allProcesses.Length = 0 Then allProcesses = Process.GetProcesses().Where(Function(p) String.Compare(ProcessName(p), PluginExeName, True) = 0).ToArray()
+            Dim allProcesses() As Process = ProcessesByName(PluginExeName)
             If allProcesses.Length = 0 Then
                 Return True
             End If
