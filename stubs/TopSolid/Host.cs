@@ -3,7 +3,8 @@
 // side file, <local application data>/TopSolid/Pdm.xml, read on Connect and written on Disconnect. It holds project
 // folders, projects and documents (each with its document's parameters); every new project or document gets the
 // blank parameters $Description, $PartNumber and $Author (a .TopPrd definition document also $...Domain); user
-// property parameters point at their definition document. Licence modules are never valid here.
+// property parameters point at their definition document. A document's properties are its <Property Name> elements
+// there (a library project's $TopSolid.Kernel.TX.Properties.LicenseModuleIdentifier); licence modules are never valid here.
 using System;
 using System.Collections.Generic;
 using System.Drawing;
@@ -239,9 +240,10 @@ namespace TopSolid.Kernel.Automating
             Obj(id).SetAttributeValue("UniName", name);
         }
 
-        /// <summary>Documents carry no system properties here.</summary>
-        public List<string> GetProperties(DocumentId id) => new List<string>();
-        public int GetPropertyIntegerValue(DocumentId id, string name) => throw new ArgumentException("No property " + name);
+        /// <summary>A document's properties are its <Property Name="..."> elements in the PDM file (e.g. a library's licence module).</summary>
+        public List<string> GetProperties(DocumentId id) => Obj(id).Elements("Property").Select(p => (string)p.Attribute("Name")).ToList();
+        public int GetPropertyIntegerValue(DocumentId id, string name)
+            => int.Parse(Obj(id).Elements("Property").FirstOrDefault(p => (string)p.Attribute("Name") == name)?.Value ?? throw new ArgumentException("No property " + name), CultureInfo.InvariantCulture);
 
         /// <summary>The one importer (see Application) makes a part document named after the file.</summary>
         public List<DocumentId> Import(int importer, string file, PdmObjectId owner, List<string> warnings, List<DocumentId> errors)

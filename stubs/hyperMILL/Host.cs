@@ -4,7 +4,8 @@
 // document and its application properties) and shows the document until its window is closed. A document (.hmc) is
 // an XML side file: <Document> with <Property Name>, <Joblist UUID Name> (with properties) and <Object> elements
 // carrying <Tag Key Type> values (Type as TagType: 2 text, 4 integer, 8 real). The API objects read and write
-// these files; ApiObject hands each interface call on to the same-named member of a plain class below.
+// these files; ApiObject hands each interface call on to the same-named member of a plain class below. The API
+// licence that a caller registers (CheckLicense) is refused for every id.
 using System;
 using System.Collections.Generic;
 using System.Diagnostics;
@@ -144,8 +145,11 @@ namespace JALBETRA.hyperMILL.API
             return HostDocument.GetProperty(XElement.Load(_file), propName);
         }
 
+        /// <summary>The API licence (CheckLicense) is refused for every id, as the API answers a caller without one.</summary>
         public void SetProperty(string propName, string propVal)
         {
+            if (propName == "CheckLicense")
+                throw new System.Runtime.InteropServices.COMException("No licence for the hyperMILL API: licence id '" + propVal + "' refused", (int)ReturnCode.kErrorCodeNoLicense);
             XElement xApp = XElement.Load(_file);
             HostDocument.SetProperty(xApp, propName, propVal);
             xApp.Save(_file);

@@ -20,49 +20,48 @@ Partial Public Class AddinProgramsTests
         Throw New TimeoutException("hmc.exe did not start")
     End Function
 
+    ''' <summary>
+    ''' 079 (hyperMILL) and 078 (hyperCAD-S) register with the API's licence before they touch the document: the API
+    ''' refuses the id, so each run stops at the program's message with the API's answer and the document stays as it was.
+    ''' </summary>
     <Fact>
-    Public Sub HyperCadSWritesTheRecordsCammanTagsIntoTheDocument()
-        Using cnn As DbConnection = NewCammanDb("'P1', 'Mill5', 'Z-100', 'erste'", "'P2', 'Mill5', 'Z-200', 'zweite'")
-            Exec(cnn, "INSERT INTO MACHINE (Machine) VALUES ('Mill5')")
-            Dim strDocument As String = Path.Combine(_Home, "P1.hmc")
-            Call New XElement("Document", New XElement("Object",
-                                  From k In {"CAMMAN_FILENAME", "CAMMAN_DRAWINGNUMBER", "CAMMAN_MACHINE", "OTHER"} Select New XElement("Tag", New XAttribute("Key", k), New XAttribute("Type", 2), "alt"))).Save(strDocument)
-            Using host As Process = StartHyperCadS(strDocument)
-                Try
-                    RunProgram("PluginExeHyperCadS.exe", "/hwnd 0 /info " & NewCamInfo("P1") & " /file " & strDocument)
-                Finally
-                    host.Kill()
-                End Try
-            End Using
-            ' Each CAMMAN_<COLUMN> tag takes the record's value (MACHINE from the machine row); other tags stay.
-            Assert.Equal({"P1", "Z-100", "Mill5", "alt"}, XElement.Load(strDocument).Element("Object").Elements("Tag").Select(Function(t) t.Value))
-            Assert.Equal(New Object() {DBNull.Value}, Exec(cnn, "SELECT Programmer FROM NCDATA WHERE Filename = 'P2'").Rows(0).ItemArray)
-            Assert.False(IsDBNull(Exec(cnn, "SELECT LastEditDate FROM NCDATA WHERE Filename = 'P1'").Rows(0)(0)))
-        End Using
-    End Sub
-
-    <Fact>
-    Public Sub HyperMillWritesTheRecordsCammanJoblistPropertiesIntoTheDocument()
+    Public Sub HyperMillAndHyperCadSStopAtTheRefusedApiLicence()
         Using cnn As DbConnection = NewCammanDb("'P1', 'Mill5', 'Z-100', 'erste'")
             Exec(cnn, "INSERT INTO MACHINE (Machine) VALUES ('Mill5')")
-            ' The job list already lies in the document's project folder: nothing to rename, so no question is asked.
             Dim strDocument As String = Path.Combine(_Home, "P1.hmc")
-            Call New XElement("Document", New XElement("Property", New XAttribute("Name", "ProjectDir"), _Home),
-                              New XElement("Joblist", New XAttribute("UUID", "J1"), New XAttribute("Name", "OP10"),
-                                           New XElement("Property", New XAttribute("Name", "JLPof"), _Home & "\OP10\OP10.pof"),
-                                           New XElement("Property", New XAttribute("Name", "NcDir"), _Home & "\OP10\NC"))).Save(strDocument)
-            Using host As Process = StartHyperCadS(strDocument)
+            Call New XElement("Document", New XElement("Object", New XElement("Tag", New XAttribute("Key", "CAMMAN_FILENAME"), New XAttribute("Type", 2), "alt"))).Save(strDocument)
+            Dim strOld As String = File.ReadAllText(strDocument)
+            ' 079's dialog hands its settings on to 078's, which the second run then uses as they are.
+            PluginExeHyperMill.clsGlobal.StACam = New MelneNorSettings.MelneNorSettings(Path.Combine(ComDocsAppDir, "Camman.xml"))
+            PluginExeHyperMill.clsGlobal.StA = New MelneNorSettings.MelneNorSettings(Path.Combine(ComDocsAppDir, "PluginExeHyperMill.xml"))
+            PluginExeHyperMill.clsGlobal.StU = PluginExeHyperMill.clsGlobal.StA
+            PluginExeHyperMill.clsGlobal.Rm = New MelneNorResources.MelneNorResourceManager("PluginExeHyperMill.Resources", _Home, False)
+            Dim lstBoxes As New List(Of String)
+            Using host As Process = StartHyperCadS(strDocument), tmr As New Timer With {.Interval = 100}
+                AddHandler tmr.Tick, Sub()
+                                         For Each f As Form In Application.OpenForms.Cast(Of Form).Where(Function(x) x.GetType.Name = "MessageBoxForm").ToList
+                                             lstBoxes.Add(CStr(f.GetType.GetField("msgbox_text", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).GetValue(f)))
+                                             f.Close()
+                                         Next
+                                     End Sub
+                tmr.Start()
                 Try
-                    RunProgram("PluginExeHyperMill.exe", "/hwnd 0 /info " & NewCamInfo("P1") & " /file " & strDocument)
+                    For Each dlg As Form In {New PluginExeHyperMill.dlgRun, New PluginExeHyperCadS.dlgRun}
+                        CObj(dlg)._args = New Dictionary(Of String, String) From {{"info", NewCamInfo("P1")}, {"file", strDocument}}
+                        dlg.Show()
+                        Dim sw As Stopwatch = Stopwatch.StartNew
+                        While dlg.Visible AndAlso sw.ElapsedMilliseconds < 60000
+                            Application.DoEvents()
+                            Threading.Thread.Sleep(20)
+                        End While
+                    Next
                 Finally
                     host.Kill()
                 End Try
             End Using
-            ' The default comments of the settings take the record's values ($(FileName), $(Name) empty, $(DataComment)).
-            Dim jl As XElement = XElement.Load(strDocument).Element("Joblist")
-            Dim Prop = Function(n As String) jl.Elements("Property").Single(Function(p) p.@Name = n).Value
-            Assert.Equal({"OP10", "Dateiname = P1", "Bezeichnung =", "Zeichnungsnummer = Z-100", "erste"},
-                         {jl.@Name, Prop("JLComment1"), Prop("JLComment2"), Prop("JLComment3"), Prop("JLComment10")})
+            Dim strRefused As String = "No licence for the hyperMILL API: licence id 'YOUR_API_LICENSE_ID' refused"
+            Assert.Equal({strRefused, strRefused}, lstBoxes)
+            Assert.Equal(strOld, File.ReadAllText(strDocument))
         End Using
     End Sub
 
@@ -98,14 +97,22 @@ Partial Public Class AddinProgramsTests
             ' The drawing number goes into the project's $Description and the document's $PartNumber.
             Call New XElement("DocumentElement", New XElement("PropsSet", New XElement("Name", "DRAWINGNUMBER"),
                                   New XElement("TsPrjParaName", "$Description"), New XElement("TsDocParaName", "$PartNumber"))).Save(Path.Combine(ComDocsAppDir, "PluginExeTopSolid7_CamCadPropsSet.xml"))
+            ' Two libraries: one of a licence module (never licensed here), one without.
+            Dim strPdm As String = Path.Combine(_Home, ".local", "share", "TopSolid", "Pdm.xml")
+            Directory.CreateDirectory(Path.GetDirectoryName(strPdm))
+            Call New XElement("Pdm", New XAttribute("Next", 1), New XElement("Folder", New XAttribute("Id", "F0"), New XAttribute("Name", "")),
+                              From l In {"L1", "L2"} Select New XElement("Object", New XAttribute("Id", l), New XAttribute("Type", "Project"), New XAttribute("Name", l), New XAttribute("Library", True),
+                                  If(l = "L1", New XElement("Property", New XAttribute("Name", "$TopSolid.Kernel.TX.Properties.LicenseModuleIdentifier"), 12), Nothing))).Save(strPdm)
             RunProgram("PluginExeTopSolid7.exe", "/hwnd 0 /cmd open /filename P1")
-            Dim pdm As XElement = XElement.Load(Path.Combine(_Home, ".local", "share", "TopSolid", "Pdm.xml"))
+            Dim pdm As XElement = XElement.Load(strPdm)
             Dim ids As Object() = Exec(cnn, "SELECT Text04, Text05 FROM NCDATA WHERE Filename = 'P1'").Rows(0).ItemArray
             Dim prj As XElement = pdm.Elements("Object").Single(Function(o) CStr(o.@Id) = CStr(ids(0)))
             Dim doc As XElement = pdm.Elements("Object").Single(Function(o) CStr(o.@Id) = CStr(ids(1)))
             Dim Param = Function(o As XElement, n As String) o.Elements("Parameter").Single(Function(p) p.@Name = n).Value
             ' The project and the document are named after the record and carry its CAMMAN universal ids.
             Assert.Equal({"P1", "CAMMAN.PRJ", "Z-100"}, {prj.@Name, prj.@Domain, Param(prj, "$Description")})
+            ' Of the libraries the project references the one without a licence module.
+            Assert.Equal({"L2"}, prj.Elements("Reference").Select(Function(r) r.Value))
             Assert.Equal({"P1", "CAMMAN.DOC", "Z-100", prj.@Id}, {doc.@Name, doc.@Domain, Param(doc, "$PartNumber"), doc.@Owner})
             Assert.Equal(New Object() {DBNull.Value, DBNull.Value}, Exec(cnn, "SELECT Text04, Text05 FROM NCDATA WHERE Filename = 'P2'").Rows(0).ItemArray)
         End Using
