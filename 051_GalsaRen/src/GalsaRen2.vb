@@ -550,7 +550,7 @@ Public Class GalsaRen2
             ' Neither restriction applies: an empty or missing list counts as no list, and a list
             ' is ignored while the mode is off. Only this path passes attributes on.
             If ((Me.BrowsableProperties Is Nothing OrElse Me.BrowsableProperties.Count = 0) Or Not Me.BrowsablePropertiesMode) And (Me.FilterText Is Nothing OrElse Me.FilterText.Length = 0) Then
-                Return MyBase.GetProperties(attributes)
+                Return CategoriesApart(MyBase.GetProperties(attributes))
             End If
 
             ' Text filter only. The attributes argument is not used on this path.
@@ -563,7 +563,7 @@ Public Class GalsaRen2
                         myProperties.Add(prop)
                     End If
                 Next
-                Return New PropertyDescriptorCollection(myProperties.ToArray())
+                Return CategoriesApart(New PropertyDescriptorCollection(myProperties.ToArray()))
             End If
 
             Dim myPropertiesIB As New List(Of PropertyDescriptor)
@@ -585,7 +585,7 @@ Public Class GalsaRen2
                 Next
             End If
 
-            Return New PropertyDescriptorCollection(myPropertiesIB.ToArray())
+            Return CategoriesApart(New PropertyDescriptorCollection(myPropertiesIB.ToArray()))
         End Function
 
         ''' <summary>

@@ -1,3 +1,4 @@
+Imports System.ComponentModel
 Imports System.Reflection
 
 ''' <summary>
@@ -23,4 +24,30 @@ Friend Module MonoPropertyGridView
         Dim view As Object = ViewField.GetValue(pg)
         view.GetType.GetProperty("SplitterPercent", Flags).SetValue(view, CDbl(value) / Math.Max(pg.Width, 1), Nothing)
     End Sub
+
+    ''' <summary>
+    ''' Mono's categorised view looks a property's category up among the property rows first (by their labels), so a
+    ''' category bearing a property's name took that row as its category and its properties were shown nowhere. There
+    ''' such a category gets a trailing space, which keeps it apart from the row and looks the same.
+    ''' </summary>
+    Friend Function CategoriesApart(props As PropertyDescriptorCollection) As PropertyDescriptorCollection
+        If Not IsMono Then Return props
+        Dim names As New HashSet(Of String)(props.Cast(Of PropertyDescriptor).Select(Function(p) p.DisplayName))
+        Return New PropertyDescriptorCollection(props.Cast(Of PropertyDescriptor).Select(Function(p) If(names.Contains(p.Category), New CategoryApart(p), p)).ToArray)
+    End Function
+
+    ''' <summary>The settings' own (localized) descriptor with that category.</summary>
+    Private Class CategoryApart
+        Inherits GalbeVex.LocalizedPropertyDescriptor
+
+        Public Sub New(pd As PropertyDescriptor)
+            MyBase.New(pd)
+        End Sub
+
+        Public Overrides ReadOnly Property Category As String
+            Get
+                Return MyBase.Category & " "
+            End Get
+        End Property
+    End Class
 End Module

@@ -142,8 +142,9 @@ Namespace Redemption
       _Sent = True
     End Sub
 
-    ''' <summary>An SMTP address stays; a name is looked up in the address book.</summary>
+    ''' <summary>An SMTP address stays (without surrounding white space); a name is looked up in the address book.</summary>
     Private Shared Function ResolveAddress(name As String) As String
+      name = name.Trim
       If name.Contains("@") Then Return name
       Dim e = RDOAddressBook.Entries.FirstOrDefault(Function(x) String.Equals(x.Name, name, StringComparison.OrdinalIgnoreCase))
       If e Is Nothing Then Throw New InvalidOperationException($"Could not resolve the recipient: {name}")

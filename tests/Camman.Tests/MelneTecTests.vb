@@ -65,13 +65,13 @@ Public Class MelneTecTests
     End Function
 
     ''' <summary>A CamInfo.xml of record P-100: its mail addresses (NestComment), project and order number.</summary>
-    Private Function CamInfo() As String
+    Private Function CamInfo(Optional strMails As String = "shop@example.org;qs@example.org") As String
         Dim ds As New DataSet("CamInfo")
         Dim dt = ds.Tables.Add("NcData")
         For Each c In {"Filename", "NestComment", "Projectname", "Ordernumber"}
             dt.Columns.Add(c)
         Next
-        dt.Rows.Add("P-100", "shop@example.org;qs@example.org", "A-7", "4711")
+        dt.Rows.Add("P-100", strMails, "A-7", "4711")
         ds.WriteXml(Path.Combine(_Dir, "CamInfo.xml"))
         Return Path.Combine(_Dir, "CamInfo.xml")
     End Function
@@ -124,6 +124,37 @@ Public Class MelneTecTests
         Assert.Contains("Subject: A-7 4711", eml)
         Assert.Equal("<html>P-100 G-1</html>", File.ReadAllText(Path.Combine(_Dir, "Jobs", "P-100", "Schriftverkehr", "A-7_01.html")))
         Assert.Equal({"shop@example.org;qs@example.org|1"}, Exec("SELECT NestComment, NestStatus FROM NCDATA WHERE Filename = 'P-100'"))
+    End Sub
+
+    ''' <summary>/outlook: the record's own address (setting CamEmail01 names its column) is the mail's recipient.</summary>
+    <Fact>
+    Public Sub OutlookMailGoesToTheRecordsAddress()
+        clsGlobal.IsOutlookX64 = Environment.Is64BitProcess
+        ' The record's column of the technical contact; Muko and planner have their default columns, which it lacks.
+        With clsGlobal.Settings : .CamEmail01 = "NestComment" : .CamEmail02 = "Text09" : .CamEmail03 = "Text10" : End With
+        Environment.SetEnvironmentVariable("MAPI_STORE", Path.Combine(_Dir, "MAPI"))
+        Using tmr As Timer = XlsxListPluginsTests.AnswerMessageBox(DialogResult.OK), dlg As New dlgOutlook(CamInfo("shop@example.org"))
+            dlg.Show()
+            Application.DoEvents()
+            Ctl(Of Button)(dlg, "OK_Button").PerformClick()
+        End Using
+        Assert.Contains("To: shop@example.org", File.ReadAllText(Directory.GetFiles(Path.Combine(_Dir, "MAPI", "Outbox"), "*.eml").Single))
+    End Sub
+
+    ''' <summary>The settings dialog (categorised) shows every setting under a category, also those whose category bears their name.</summary>
+    <Fact>
+    Public Sub SettingsDialogShowsEverySetting()
+        Using dlg As New dlgSettings
+            dlg.Show()
+            Application.DoEvents()
+            Dim grid As PropertyGrid = dlg.Controls.OfType(Of GalsaRen.GalsaRen2).First
+            Dim root As GridItem = grid.SelectedGridItem
+            Do While root.Parent IsNot Nothing
+                root = root.Parent
+            Loop
+            Dim shown = root.GridItems.Cast(Of GridItem).SelectMany(Function(c) c.GridItems.Cast(Of GridItem)).Select(Function(g) g.Label)
+            Assert.Equal(ComponentModel.TypeDescriptor.GetProperties(grid.SelectedObject, {ComponentModel.BrowsableAttribute.Yes}).Cast(Of ComponentModel.PropertyDescriptor).Select(Function(p) p.DisplayName).OrderBy(Function(n) n), shown.OrderBy(Function(n) n))
+        End Using
     End Sub
 
 End Class
