@@ -1,8 +1,6 @@
 -- Database of PluginExeMelneTec (settings DcCnn and DcCnnExtern, default Sample\Db\Auftragsplanung.mdb): the records in
 -- the split form of 036_PluginExeTrumpfCamSap/Template/NcData43.sql, and the customer addresses in the table Company
 -- (its columns are the address fields of the Excel dialog, searched by the setting ColumnExternal, edited in dlgCustomer).
--- The mail dialog writes the addresses, a memo and the status of a record into NCDATA (default fields NestComment,
--- DataComment, NestStatus): those go into the tables that hold them.
 --   sqlite3 FILE < 001_Camman/Template/NcData10.sql && sqlite3 FILE < 036_PluginExeTrumpfCamSap/Template/NcData43.sql
 --   && sqlite3 FILE < 045_PluginExeMelneTec/Template/Auftragsplanung.sql
 
@@ -18,9 +16,3 @@ CREATE TABLE Company (
   City VARCHAR(255) COLLATE NOCASE,
   TelephoneNumber VARCHAR(100) COLLATE NOCASE
 );
-
-CREATE TRIGGER NCDATA_UPDATE INSTEAD OF UPDATE ON NCDATA BEGIN
-  UPDATE DATA SET DataComment = NEW.DataComment WHERE Filename = OLD.Filename;
-  INSERT OR IGNORE INTO NEST (Filename) VALUES (OLD.Filename);
-  UPDATE NEST SET NestComment = NEW.NestComment, NestStatus = NEW.NestStatus WHERE Filename = OLD.Filename;
-END;

@@ -32,4 +32,32 @@ Public Class QuaritraTests
         Assert.Contains("cmd=2", File.ReadAllText(strJob))
         Directory.Delete(strDir, True)
     End Sub
+
+    <Fact>
+    Public Sub ReadyArchivesTheActiveRecordAndMarksItReadyUnlessInError()
+        Dim dc As BrariTro.BrariTroCls = XlsxListPluginsTests.NewSplitDb("QuaritraReady.accdb", "046_PluginDllQuaritra/Template/Quaritra.sql")
+        XlsxListPluginsTests.Sql(dc, "INSERT INTO MACHINE (Machine) VALUES ('QT_M')")
+        For Each strRec As String() In {New String() {"Q1", "0"}, New String() {"Q2", "2"}}
+            XlsxListPluginsTests.Sql(dc, "INSERT INTO DATA (Filename, Machine, DataType) VALUES (@p0, 'QT_M', 0)", strRec(0))
+            XlsxListPluginsTests.Sql(dc, "INSERT INTO EXTRA (Filename, Integer02) VALUES (@p0, @p1)", strRec(0), CInt(strRec(1)))
+        Next
+
+        ' "ready" runs on the active record as soon as its form shows; each record gets one.
+        XlsxListPluginsTests.RunOnPartWindow("PluginDllQuaritra",
+                                             Sub(stA) stA("DcCnn") = dc.DataCnn,
+                                             Sub(st)
+                                             End Sub,
+                                             Sub(frmPlugin, child)
+                                                 For Each strFilename As String In {"Q1", "Q2"}
+                                                     Assert.True(child.FilenameSet(strFilename))
+                                                     Dim frm As Object = Activator.CreateInstance(frmPlugin.GetType)
+                                                     frm.PluginHost = CObj(frmPlugin).PluginHost
+                                                     frm.Plugin = CObj(frmPlugin).Plugin
+                                                     frm.Show(CType(child, Form))
+                                                     Assert.True(XlsxListPluginsTests.PumpUntil(Function() frm.IsDisposed, 30000))
+                                                 Next
+                                             End Sub, "ready")
+
+        Assert.Equal({"Q1|1|1", "Q2|1|2"}, XlsxListPluginsTests.Sql(dc, "SELECT Filename, DataArchive, Integer02 FROM NCDATA ORDER BY Filename"))
+    End Sub
 End Class
