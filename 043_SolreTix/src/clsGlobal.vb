@@ -559,8 +559,7 @@ Public Class clsGlobal
     ''' names GetToolFileFromNcFile builds.
     ''' </summary>
     Public Shared Function IsToolFile(strFile As String) As Boolean
-        Dim strToolFile As String = ""
-        If strFile.IndexOf("\") = -1 Then strToolFile = strFile.ToLower() Else strToolFile = Path.GetFileName(strFile).ToLower
+        Dim strToolFile As String = Path.GetFileName(strFile).ToLower
         If strToolFile.StartsWith("t") And strToolFile.EndsWith(".tap") Then
             Return True
         ElseIf strToolFile.StartsWith("t") And strToolFile.EndsWith(".ini") Then

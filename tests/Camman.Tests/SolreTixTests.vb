@@ -66,6 +66,13 @@ Public Class SolreTixTests
         Assert.Equal("", nc.Check())
     End Sub
 
+    ''' <summary>/nextdrawingindex copies the NC programs of a machine's ALT folder and takes the tool files (t*.tap, t*.ini) along with them.</summary>
+    <Fact>
+    Public Sub ToolFilesAreToldByTheirName()
+        Assert.True(SolreTix.clsGlobal.IsToolFile(Path.Combine(_Home, "ALT", "tAB-12345-01.ini")))
+        Assert.False(SolreTix.clsGlobal.IsToolFile(Path.Combine(_Home, "ALT", "AB-12345-01.arc")))
+    End Sub
+
     ''' <summary>/machine: the list editor saves its one machine unchanged on OK.</summary>
     <Fact>
     Public Sub MachineListKeepsItsOnlyMachineOnOk()
