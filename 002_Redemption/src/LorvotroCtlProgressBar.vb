@@ -13,7 +13,8 @@ Public Class LorvotroCtlProgressBar
 
     Public Overrides Property Text As String
         Get
-            Return _Text
+            ' Never Nothing, as the base control's Text: Mono creates the window with this text.
+            Return If(_Text, "")
         End Get
         Set(value As String)
             _Text = value

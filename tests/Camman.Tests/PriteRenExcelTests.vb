@@ -225,6 +225,27 @@ Public Class PriteRenExcelTests
         Assert.Equal("shop@example.org", res.Rows.Cast(Of DataRow).Single()("SMTPAddress"))
     End Sub
 
+    ''' <summary>A mailing list's lookup (its progress window) answers RedemptionRes.xml with the list and its members.</summary>
+    <Fact>
+    Public Sub RedemptionBridgeListsAMailingListsMembers()
+        Directory.CreateDirectory(Path.Combine(_Dir, "MAPI"))
+        Dim ab As New DataTable("Entry")
+        For Each c In {"EntryID", "Name", "SMTPAddress", "Members"}
+            ab.Columns.Add(c)
+        Next
+        ab.Rows.Add("1", "Shop Floor", "shop@example.org", "")
+        ab.Rows.Add("2", "Quality", "qs@example.org", "")
+        ab.Rows.Add("3", "Team", "team@example.org", "1;2")
+        ab.WriteXml(Path.Combine(_Dir, "MAPI", "AddressBook.xml"))
+        Dim dt As DataTable = clsGlobal.GetDataTableSchemaRedemption()
+        dt.Rows.Add("GetDataTableAddressMembers", "Team", 0, DBNull.Value, DBNull.Value, DBNull.Value, DBNull.Value, DBNull.Value, DBNull.Value, 0, DBNull.Value)
+        dt.WriteXml(Path.Combine(_Dir, "RedemptionCmd.xml"))
+        RunBridge()
+        Dim res As DataTable = clsGlobal.GetDataTableSchemaAddressList()
+        res.ReadXml(Path.Combine(_Dir, "RedemptionRes.xml"))
+        Assert.Equal({"team@example.org", "shop@example.org", "qs@example.org"}, res.Rows.Cast(Of DataRow).Select(Function(r) CStr(r("SMTPAddress"))))
+    End Sub
+
     Private Sub RunBridge()
         Dim psi As New ProcessStartInfo("mono", """" & Path.Combine(_AppDir, "RedemptionX86.exe") & """") With {.UseShellExecute = False}
         psi.EnvironmentVariables("TMPDIR") = _Dir
