@@ -18,6 +18,8 @@ Public Class dlgMsgBoxHtml
         Dim html As String = String.Format("<html><body style=""font-family:sans-serif;font-size:{0}pt"">{1}</body></html>", If(intFontSize > 0, intFontSize, 10), strPrompt)
         Dim view As Control
         Try
+            ' Mono creates its WebBrowser without a browser engine: it draws nothing.
+            If Type.GetType("Mono.Runtime") IsNot Nothing Then Throw New PlatformNotSupportedException()
             view = New WebBrowser With {.DocumentText = html, .AllowWebBrowserDrop = False}
         Catch ex As Exception
             ' Without a browser engine the prompt is shown as plain text.

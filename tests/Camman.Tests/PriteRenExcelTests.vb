@@ -172,9 +172,14 @@ Public Class PriteRenExcelTests
             ' Redemption in this process, no bridge program.
             clsGlobal.IsOutlookX64 = Environment.Is64BitProcess
 
+            ' The run asks for confirmation in a modal box, its prompt as plain text (no browser engine draws here): the timer answers OK.
+            Dim strPrompt As String = ""
             Using dlg As New dlgDataLake("P-100"), confirm As New Timer With {.Interval = 200}
-                ' The run asks for confirmation in a modal box: the timer answers OK.
-                AddHandler confirm.Tick, Sub() Application.OpenForms.Cast(Of Form).Where(Function(f) f.Modal).ToList.ForEach(Sub(f) f.DialogResult = DialogResult.OK)
+                AddHandler confirm.Tick, Sub() Application.OpenForms.Cast(Of Form).Where(Function(f) f.Modal).ToList.ForEach(
+                    Sub(f)
+                        strPrompt &= String.Concat(f.Controls.OfType(Of TextBox).Select(Function(t) t.Text))
+                        f.DialogResult = DialogResult.OK
+                    End Sub)
                 confirm.Start()
                 dlg.Show()
                 Application.DoEvents()
@@ -182,6 +187,7 @@ Public Class PriteRenExcelTests
                 CType(dlg.GetType.GetProperty("OK_Button", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(dlg), Button).PerformClick()
             End Using
 
+            Assert.Contains("'Shop'", strPrompt)
             Dim blobs = container.GetBlobs().Select(Function(b) b.Name).ToList
             Assert.Equal("measured 1.234", container.GetBlobClient(blobs.Single(Function(n) n.EndsWith(".pdf"))).DownloadContent().Value.Content.ToString())
             Assert.Contains("""Part"":""P-100""", container.GetBlobClient(blobs.Single(Function(n) n.EndsWith(".json"))).DownloadContent().Value.Content.ToString())
