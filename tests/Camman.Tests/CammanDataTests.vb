@@ -146,6 +146,43 @@ Public Class CammanDataTests
         End Using
     End Sub
 
+    ''' <summary>The report (dlgReport) of the selected records writes its grid as .xlsx (captions, then the rows) and as PDF.</summary>
+    <Fact>
+    Public Sub ReportWritesTheSelectedRecordsAsXlsxAndPdf()
+        Dim asm As Assembly = Assembly.LoadFrom(AppExe)
+        System.Data.OleDb.Sqlite.AccessFactory.Register()
+        Dim strFn As String = Path.Combine(Path.GetTempPath(), "CAMMAN10")
+        Using frm As Form = CType(Activator.CreateInstance(asm.GetType("Camman.frmMdi")), Form)
+            Dim child As Form = OpenPartWindow(frm, asm)
+            Dim grid As UltraGrid = CType(Member(child, "UltraGrid1"), UltraGrid)
+            AddRow(child, "ToolRowAdd", "CT100")
+            AddRow(child, "ToolRowAdd", "CT200")
+            grid.Selected.Rows.Clear()
+            grid.Rows.Cast(Of UltraGridRow).Where(Function(r) CStr(r.Cells("Filename").Value).StartsWith("CT")).ToList.ForEach(Sub(r) r.Selected = True)
+            ' Each written file goes to the desktop's opener; where Mono finds none, its message is answered.
+            Using OnDialog(Function(f) f.Name = "dlgReport",
+                           Sub(dlg)
+                               Assert.True(PumpUntil(Function() CType(Member(dlg, "UltraGrid1"), UltraGrid).Rows.Count = 2, 10000))
+                               Using OnDialog(Function(f) f.GetType.Name.Contains("MessageBox"), Sub(m) m.DialogResult = DialogResult.OK)
+                                   ToolClick(dlg, "ToolReportXlsx")
+                               End Using
+                               Using OnDialog(Function(f) f.GetType.Name.Contains("MessageBox"), Sub(m) m.DialogResult = DialogResult.OK)
+                                   ToolClick(dlg, "ToolReportPdf")
+                               End Using
+                               dlg.Close()
+                           End Sub)
+                ToolClick(child, "ToolReport")
+            End Using
+            frm.Close()
+        End Using
+        Using book As New ClosedXML.Excel.XLWorkbook(strFn & ".xlsx")
+            Dim ws As ClosedXML.Excel.IXLWorksheet = book.Worksheet(1)
+            Dim col As Integer = ws.Row(1).CellsUsed.First(Function(c) c.GetString = "Filename").Address.ColumnNumber
+            Assert.Equal({"CT100", "CT200"}, {ws.Cell(2, col).GetString, ws.Cell(3, col).GetString})
+        End Using
+        Assert.StartsWith("%PDF", File.ReadAllText(strFn & ".pdf"))
+    End Sub
+
     <Fact>
     Public Sub RowFilterOnFilenameReloadsOnlyTheMatchingRecord()
         Dim asm As Assembly = Assembly.LoadFrom(AppExe)
