@@ -214,26 +214,19 @@ Public Class PriteRenExcelTests
     ''' <summary>An address search answers RedemptionRes.xml from the address book; an unknown name is no hit.</summary>
     <Fact>
     Public Sub RedemptionBridgeAnswersAddressSearchWithRes()
-        Directory.CreateDirectory(Path.Combine(_Dir, "MAPI"))
-        Dim ab As New DataTable("Entry")
-        For Each c In {"EntryID", "Name", "SMTPAddress", "Department"}
-            ab.Columns.Add(c)
-        Next
-        ab.Rows.Add("1", "Shop Floor", "shop@example.org", "NC")
-        ab.Rows.Add("2", "Quality", "qs@example.org", "QS")
-        ab.WriteXml(Path.Combine(_Dir, "MAPI", "AddressBook.xml"))
-        Dim dt As DataTable = clsGlobal.GetDataTableSchemaRedemption()
-        dt.Rows.Add("GetDataTableAddressListFind", "shop", 0, 0, DBNull.Value, DBNull.Value, DBNull.Value, DBNull.Value, DBNull.Value, 0, DBNull.Value)
-        dt.WriteXml(Path.Combine(_Dir, "RedemptionCmd.xml"))
-        RunBridge()
-        Dim res As DataTable = clsGlobal.GetDataTableSchemaAddressList()
-        res.ReadXml(Path.Combine(_Dir, "RedemptionRes.xml"))
+        Dim res As DataTable = RunBridgeOnAddressBook("GetDataTableAddressListFind", "shop")
         Assert.Equal("shop@example.org", res.Rows.Cast(Of DataRow).Single()("SMTPAddress"))
     End Sub
 
     ''' <summary>A mailing list's lookup (its progress window) answers RedemptionRes.xml with the list and its members.</summary>
     <Fact>
     Public Sub RedemptionBridgeListsAMailingListsMembers()
+        Dim res As DataTable = RunBridgeOnAddressBook("GetDataTableAddressMembers", "Team")
+        Assert.Equal({"team@example.org", "shop@example.org", "qs@example.org"}, res.Rows.Cast(Of DataRow).Select(Function(r) CStr(r("SMTPAddress"))))
+    End Sub
+
+    ''' <summary>RedemptionX86.exe on one command about an address book of two addresses and the list "Team" of both: its RedemptionRes.xml.</summary>
+    Private Function RunBridgeOnAddressBook(ByVal strCommand As String, ByVal strFilter As String) As DataTable
         Directory.CreateDirectory(Path.Combine(_Dir, "MAPI"))
         Dim ab As New DataTable("Entry")
         For Each c In {"EntryID", "Name", "SMTPAddress", "Members"}
@@ -244,13 +237,13 @@ Public Class PriteRenExcelTests
         ab.Rows.Add("3", "Team", "team@example.org", "1;2")
         ab.WriteXml(Path.Combine(_Dir, "MAPI", "AddressBook.xml"))
         Dim dt As DataTable = clsGlobal.GetDataTableSchemaRedemption()
-        dt.Rows.Add("GetDataTableAddressMembers", "Team", 0, DBNull.Value, DBNull.Value, DBNull.Value, DBNull.Value, DBNull.Value, DBNull.Value, 0, DBNull.Value)
+        dt.Rows.Add(strCommand, strFilter, 0, 0, DBNull.Value, DBNull.Value, DBNull.Value, DBNull.Value, DBNull.Value, 0, DBNull.Value)
         dt.WriteXml(Path.Combine(_Dir, "RedemptionCmd.xml"))
         RunBridge()
         Dim res As DataTable = clsGlobal.GetDataTableSchemaAddressList()
         res.ReadXml(Path.Combine(_Dir, "RedemptionRes.xml"))
-        Assert.Equal({"team@example.org", "shop@example.org", "qs@example.org"}, res.Rows.Cast(Of DataRow).Select(Function(r) CStr(r("SMTPAddress"))))
-    End Sub
+        Return res
+    End Function
 
     Private Sub RunBridge()
         Dim psi As New ProcessStartInfo("mono", """" & Path.Combine(_AppDir, "RedemptionX86.exe") & """") With {.UseShellExecute = False}
