@@ -172,9 +172,14 @@ Public Class PriteRenExcelTests
             ' Redemption in this process, no bridge program.
             clsGlobal.IsOutlookX64 = Environment.Is64BitProcess
 
+            ' The run asks for confirmation in a modal box, its prompt as plain text (no browser engine draws here): the timer answers OK.
+            Dim strPrompt As String = ""
             Using dlg As New dlgDataLake("P-100"), confirm As New Timer With {.Interval = 200}
-                ' The run asks for confirmation in a modal box: the timer answers OK.
-                AddHandler confirm.Tick, Sub() Application.OpenForms.Cast(Of Form).Where(Function(f) f.Modal).ToList.ForEach(Sub(f) f.DialogResult = DialogResult.OK)
+                AddHandler confirm.Tick, Sub() Application.OpenForms.Cast(Of Form).Where(Function(f) f.Modal).ToList.ForEach(
+                    Sub(f)
+                        strPrompt &= String.Concat(f.Controls.OfType(Of TextBox).Select(Function(t) t.Text))
+                        f.DialogResult = DialogResult.OK
+                    End Sub)
                 confirm.Start()
                 dlg.Show()
                 Application.DoEvents()
@@ -182,6 +187,7 @@ Public Class PriteRenExcelTests
                 CType(dlg.GetType.GetProperty("OK_Button", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(dlg), Button).PerformClick()
             End Using
 
+            Assert.Contains("'Shop'", strPrompt)
             Dim blobs = container.GetBlobs().Select(Function(b) b.Name).ToList
             Assert.Equal("measured 1.234", container.GetBlobClient(blobs.Single(Function(n) n.EndsWith(".pdf"))).DownloadContent().Value.Content.ToString())
             Assert.Contains("""Part"":""P-100""", container.GetBlobClient(blobs.Single(Function(n) n.EndsWith(".json"))).DownloadContent().Value.Content.ToString())
@@ -208,22 +214,36 @@ Public Class PriteRenExcelTests
     ''' <summary>An address search answers RedemptionRes.xml from the address book; an unknown name is no hit.</summary>
     <Fact>
     Public Sub RedemptionBridgeAnswersAddressSearchWithRes()
+        Dim res As DataTable = RunBridgeOnAddressBook("GetDataTableAddressListFind", "shop")
+        Assert.Equal("shop@example.org", res.Rows.Cast(Of DataRow).Single()("SMTPAddress"))
+    End Sub
+
+    ''' <summary>A mailing list's lookup (its progress window) answers RedemptionRes.xml with the list and its members.</summary>
+    <Fact>
+    Public Sub RedemptionBridgeListsAMailingListsMembers()
+        Dim res As DataTable = RunBridgeOnAddressBook("GetDataTableAddressMembers", "Team")
+        Assert.Equal({"team@example.org", "shop@example.org", "qs@example.org"}, res.Rows.Cast(Of DataRow).Select(Function(r) CStr(r("SMTPAddress"))))
+    End Sub
+
+    ''' <summary>RedemptionX86.exe on one command about an address book of two addresses and the list "Team" of both: its RedemptionRes.xml.</summary>
+    Private Function RunBridgeOnAddressBook(ByVal strCommand As String, ByVal strFilter As String) As DataTable
         Directory.CreateDirectory(Path.Combine(_Dir, "MAPI"))
         Dim ab As New DataTable("Entry")
-        For Each c In {"EntryID", "Name", "SMTPAddress", "Department"}
+        For Each c In {"EntryID", "Name", "SMTPAddress", "Members"}
             ab.Columns.Add(c)
         Next
-        ab.Rows.Add("1", "Shop Floor", "shop@example.org", "NC")
-        ab.Rows.Add("2", "Quality", "qs@example.org", "QS")
+        ab.Rows.Add("1", "Shop Floor", "shop@example.org", "")
+        ab.Rows.Add("2", "Quality", "qs@example.org", "")
+        ab.Rows.Add("3", "Team", "team@example.org", "1;2")
         ab.WriteXml(Path.Combine(_Dir, "MAPI", "AddressBook.xml"))
         Dim dt As DataTable = clsGlobal.GetDataTableSchemaRedemption()
-        dt.Rows.Add("GetDataTableAddressListFind", "shop", 0, 0, DBNull.Value, DBNull.Value, DBNull.Value, DBNull.Value, DBNull.Value, 0, DBNull.Value)
+        dt.Rows.Add(strCommand, strFilter, 0, 0, DBNull.Value, DBNull.Value, DBNull.Value, DBNull.Value, DBNull.Value, 0, DBNull.Value)
         dt.WriteXml(Path.Combine(_Dir, "RedemptionCmd.xml"))
         RunBridge()
         Dim res As DataTable = clsGlobal.GetDataTableSchemaAddressList()
         res.ReadXml(Path.Combine(_Dir, "RedemptionRes.xml"))
-        Assert.Equal("shop@example.org", res.Rows.Cast(Of DataRow).Single()("SMTPAddress"))
-    End Sub
+        Return res
+    End Function
 
     Private Sub RunBridge()
         Dim psi As New ProcessStartInfo("mono", """" & Path.Combine(_AppDir, "RedemptionX86.exe") & """") With {.UseShellExecute = False}
