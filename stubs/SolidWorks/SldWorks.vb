@@ -1,8 +1,8 @@
 ' Stand-in for SOLIDWORKS, the CAD host program that the programs reach by CreateObject("SldWorks.Application")
 ' (found by its ProgId like the Excel stand-in). No CAD runs: a document is its file, opened, created from a template
 ' or saved as a copy; like the one running SOLIDWORKS that CreateObject attaches to, every application object of a program
-' shares its open documents. It has no window and no add-ins, and no command is ever running. A document's custom
-' properties are kept while the program runs; those AppLink (075) writes also in a side file "<file>.props.xml".
+' shares its open documents. It has no window and no add-ins, and no command is ever running; a message to the user is
+' a plain message box. A document's custom properties are kept in a side file "<file>.props.xml", each change at once.
 Imports System.IO
 Imports System.Runtime.InteropServices
 
@@ -57,9 +57,12 @@ Namespace SldWorks
       Return ""
     End Function
 
-    ''' <summary>No dialog is shown: the message is answered with its first button's result (4 swMbHitOk).</summary>
+    ''' <summary>A message box with the buttons (swMessageBoxBtn_e 1 AbortRetryIgnore .. 6 YesNoCancel) and icon (swMessageBoxIcon_e
+    ''' 1 warning .. 4 stop); the user's answer as swMessageBoxResult_e (1 abort, 2 ignore, 3 no, 4 ok, 5 retry, 6 yes, 7 cancel).</summary>
     Public Function SendMsgToUser2(Message As String, Icon As Integer, Buttons As Integer) As Integer
-      Return 4
+      Dim answer = MessageBox.Show(Message, "SOLIDWORKS", {MessageBoxButtons.AbortRetryIgnore, MessageBoxButtons.OK, MessageBoxButtons.OKCancel, MessageBoxButtons.RetryCancel,
+                                   MessageBoxButtons.YesNo, MessageBoxButtons.YesNoCancel}(Buttons - 1), {MessageBoxIcon.Warning, MessageBoxIcon.Information, MessageBoxIcon.Question, MessageBoxIcon.Stop}(Icon - 1))
+      Return {0, 4, 7, 1, 5, 2, 6, 3}(answer)
     End Function
 
     Public Function GetDocumentCount() As Integer
@@ -162,10 +165,15 @@ Namespace SldWorks
       Return Template IsNot Nothing
     End Function
 
+    ''' <summary>Writes the custom properties into the side file (the file itself is the document); a new document has no file to save to.</summary>
     Public Function Save3(Options As Integer, ByRef Errors As Integer, ByRef Warnings As Integer) As Boolean
       Warnings = 0
       Errors = If(GetSaveFlag(), 1, 0)
-      Return Errors = 0
+      Return Errors = 0 AndAlso SaveCustomInfo()
+    End Function
+
+    Public Function Save() As Boolean
+      Return Save3(1, 0, 0)
     End Function
 
     ''' <summary>Writes the document under a new name: a copy of its file or template.</summary>
@@ -176,7 +184,7 @@ Namespace SldWorks
       _Title = Path.GetFileName(Name)
       Errors = 0
       Warnings = 0
-      Return True
+      Return SaveCustomInfo()
     End Function
 
     ''' <summary>The custom properties (configuration "" the document's own): name to type (swCustomInfoType_e) and text.</summary>
@@ -196,20 +204,21 @@ Namespace SldWorks
       End Get
       Set(value As String)
         If _CustomInfo.ContainsKey(FieldName) Then _CustomInfo(FieldName) = New KeyValuePair(Of Integer, String)(_CustomInfo(FieldName).Key, value)
+        SaveCustomInfo()
       End Set
     End Property
 
     Public Function AddCustomInfo3(Configuration As String, FieldName As String, FieldType As Integer, FieldValue As String) As Boolean
       If _CustomInfo.ContainsKey(FieldName) Then Return False
       _CustomInfo.Add(FieldName, New KeyValuePair(Of Integer, String)(FieldType, FieldValue))
-      Return True
+      Return SaveCustomInfo()
     End Function
 
     Public Function DeleteCustomInfo2(Configuration As String, FieldName As String) As Boolean
-      Return _CustomInfo.Remove(FieldName)
+      Return _CustomInfo.Remove(FieldName) AndAlso SaveCustomInfo()
     End Function
 
-    ''' <summary>The custom properties as AppLink (075) reaches them; each change is kept in the side file "&lt;file&gt;.props.xml".</summary>
+    ''' <summary>The custom properties as AppLink (075) reaches them.</summary>
     Public Function GetCustomInfoNames() As String()
       Return _CustomInfo.Keys.ToArray
     End Function
@@ -219,8 +228,7 @@ Namespace SldWorks
     End Function
 
     Public Function AddCustomInfo2(FieldName As String, FieldType As Integer, FieldValue As Object) As Boolean
-      AddCustomInfo3("", FieldName, FieldType, CStr(FieldValue))
-      Return SaveCustomInfo()
+      Return AddCustomInfo3("", FieldName, FieldType, CStr(FieldValue))
     End Function
 
     Public Property CustomInfo(FieldName As String) As String
@@ -229,7 +237,6 @@ Namespace SldWorks
       End Get
       Set(value As String)
         CustomInfo2("", FieldName) = value
-        SaveCustomInfo()
       End Set
     End Property
 

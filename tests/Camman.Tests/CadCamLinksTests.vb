@@ -86,9 +86,9 @@ Partial Public Class AddinProgramsTests
         Finally
             If oldProps Is Nothing Then File.Delete(strProps) Else File.WriteAllBytes(strProps, oldProps)
         End Try
-        ' SolidCAM CAD (the default mode) has the record's document open with its properties.
-        Dim doc As Object = New SldWorks.SldWorks().OpenDoc6(strPart, 1, 0, "", 0, 0)
-        Assert.Equal({"P1", "Z-100", "Mill5", ""}, names.Select(Function(n) CStr(doc.GetCustomInfoValue("", n))))
+        ' SolidCAM CAD (the default mode) has the record's document open with its properties, kept in its side file.
+        Dim props As XElement = XElement.Load(strPart & ".props.xml")
+        Assert.Equal({"P1", "Z-100", "Mill5", ""}, names.Select(Function(n) If(props.Elements.FirstOrDefault(Function(x) x.@Name = n)?.Value, "")))
     End Sub
 
     <Fact>
