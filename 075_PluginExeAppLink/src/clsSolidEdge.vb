@@ -127,7 +127,21 @@ Public Class clsSolidEdge
     End Function
 
     Private Shared Sub PropertySet(ByRef doc As Object)
-
+        Try
+            Dim dr As DataRow = clsMain.GetDr
+            ' Without a current record the properties stay as they are.
+            If dr Is Nothing Then Exit Sub
+            ' Only custom properties already in the document are updated, those named after a
+            ' column of the current record; changed values only.
+            For Each prop As Object In doc.Properties.Item("Custom")
+                If dr.Table.Columns.Contains(prop.Name) AndAlso CStr(prop.Value) <> dr.Item(prop.Name).ToString Then
+                    prop.Value = dr.Item(prop.Name).ToString
+                End If
+            Next
+            doc.Properties.Save()
+        Catch ex As Exception
+            Throw
+        End Try
     End Sub
 
 End Class

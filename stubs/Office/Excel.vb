@@ -3,6 +3,7 @@
 ' one too). No Excel runs: a visible application is a small window titled with its caption that lists the open
 ' workbooks; a workbook is opened from its file and written by ClosedXML; names, ranges and pictures are ClosedXML's.
 ' Printing has no printer here: PrintOut does nothing. A workbook of another name (.xls) is Open XML content under that name.
+' A workbook has a VBA project when its package holds one (xl/vbaProject.bin). The PDF export writes the cells' text.
 Imports System.IO
 Imports System.Runtime.InteropServices
 Imports ClosedXML.Excel
@@ -104,7 +105,7 @@ Namespace Excel
     Public Function Add(Optional Template As Object = Nothing) As Workbook
       Dim xl = If(Template Is Nothing, New XLWorkbook(), New XLWorkbook(CStr(Template)))
       If Template Is Nothing Then xl.AddWorksheet("Sheet1")
-      Dim wb As New Workbook(_App, xl, Nothing, $"Book{List.Count + 1}", If(Template IsNot Nothing AndAlso CStr(Template).EndsWith("m", StringComparison.OrdinalIgnoreCase), 52, 51))
+      Dim wb As New Workbook(_App, xl, Nothing, $"Book{List.Count + 1}", If(Template IsNot Nothing AndAlso CStr(Template).EndsWith("m", StringComparison.OrdinalIgnoreCase), 52, 51), CStr(Template))
       List.Add(wb)
       _App.Refresh()
       Return wb
@@ -121,7 +122,7 @@ Namespace Excel
         xl = New XLWorkbook(New MemoryStream(File.ReadAllBytes(Filename)))
       End If
       Dim fileFormat As Integer = If(Filename.EndsWith(".xls", StringComparison.OrdinalIgnoreCase), 56, If(Filename.EndsWith("m", StringComparison.OrdinalIgnoreCase), 52, 51))
-      Dim wb As New Workbook(_App, xl, Filename, Path.GetFileName(Filename), fileFormat)
+      Dim wb As New Workbook(_App, xl, Filename, Path.GetFileName(Filename), fileFormat, Filename)
       List.Add(wb)
       _App.Refresh()
       Return wb
@@ -139,10 +140,16 @@ Namespace Excel
     Public Property Name As String
     Public Property FullName As String
     Public ReadOnly Property FileFormat As Integer
-    Public ReadOnly Property HasVBProject As Boolean = False
+    Public ReadOnly Property HasVBProject As Boolean
     Public ReadOnly Property Windows As New List(Of Window) From {Nothing, New Window}
 
-    Friend Sub New(app As Application, xl As XLWorkbook, file As String, name As String, fileFormat As Integer)
+    ''' <summary>A workbook loaded from its file or template (source), or a new one (source Nothing).</summary>
+    Friend Sub New(app As Application, xl As XLWorkbook, file As String, name As String, fileFormat As Integer, source As String)
+      If source IsNot Nothing Then
+        Using pkg = DocumentFormat.OpenXml.Packaging.SpreadsheetDocument.Open(source, False)
+          HasVBProject = pkg.WorkbookPart.VbaProjectPart IsNot Nothing
+        End Using
+      End If
       Parent = app
       Application = app
       Me.XL = xl
@@ -201,6 +208,12 @@ Namespace Excel
 
     Public Sub Save()
       XL.Save()
+    End Sub
+
+    ''' <summary>0 (xlTypePDF): the sheets' cell text as a PDF, a line per row with the cells apart by spaces (no layout, no pictures).</summary>
+    Public Sub ExportAsFixedFormat(Type As Integer, Filename As Object, Optional Quality As Object = Nothing, Optional IncludeDocProperties As Object = Nothing,
+                                   Optional IgnorePrintAreas As Object = Nothing, Optional From As Object = Nothing, Optional [To] As Object = Nothing, Optional OpenAfterPublish As Object = Nothing)
+      Word.Document.WriteTextPdf(CStr(Filename), XL.Worksheets.Where(Function(ws) ws.RangeUsed IsNot Nothing).SelectMany(Function(ws) ws.RangeUsed.Rows.Select(Function(r) String.Join(" ", r.Cells.Select(Function(c) c.GetFormattedString)))))
     End Sub
 
     Public Sub PrintOut(Optional From As Object = Nothing, Optional [To] As Object = Nothing, Optional Copies As Object = Nothing, Optional Preview As Object = Nothing, Optional ActivePrinter As Object = Nothing, Optional PrintToFile As Object = Nothing, Optional Collate As Object = Nothing)

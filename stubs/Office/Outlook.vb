@@ -2,6 +2,7 @@
 ' (found by its ProgId like the Excel stand-in) to show a new mail to the user. No Outlook runs: a mail that is
 ' displayed goes as an .eml file into the outbox of the message store of the Redemption stand-in (RDOSession.StoreDir).
 ' The programs start Outlook first by the name "outlook": the script "outlook" beside them stands in for that program.
+' A mail template (.oft, a saved message) is read through the MsgReader package.
 Imports System.IO
 Imports System.Runtime.InteropServices
 
@@ -13,6 +14,15 @@ Namespace Outlook
     Public Function CreateItem(ItemType As Integer) As MailItem
       If ItemType <> 0 Then Throw New COMException($"Item type {ItemType} is not a mail item")
       Return New MailItem
+    End Function
+
+    ''' <summary>A new mail with the template's subject, recipients (To/CC/BCC, their addresses) and plain-text body.</summary>
+    Public Function CreateItemFromTemplate(TemplatePath As String, Optional InFolder As Object = Nothing) As MailItem
+      Using tpl As New MsgReader.Outlook.Storage.Message(TemplatePath)
+        Dim Recips = Function(t As MsgReader.Outlook.RecipientType) String.Join(";", tpl.Recipients.Where(Function(r) r.Type = t).Select(Function(r) If(r.Email, r.DisplayName)))
+        Return New MailItem With {.Subject = If(tpl.Subject, ""), .Body = If(tpl.BodyText, ""), .To = Recips(MsgReader.Outlook.RecipientType.To),
+                                  .CC = Recips(MsgReader.Outlook.RecipientType.Cc), .BCC = Recips(MsgReader.Outlook.RecipientType.Bcc)}
+      End Using
     End Function
   End Class
 

@@ -162,15 +162,17 @@ Namespace Word
                                    Optional Range As Object = Nothing, Optional From As Object = Nothing, Optional [To] As Object = Nothing, Optional Item As Object = Nothing,
                                    Optional IncludeDocProps As Object = Nothing, Optional KeepIRM As Object = Nothing, Optional CreateBookmarks As Object = Nothing,
                                    Optional DocStructureTags As Object = Nothing, Optional BitmapMissingFonts As Object = Nothing, Optional UseISO19005_1 As Object = Nothing)
+      WriteTextPdf(OutputFileName, Body.Elements(Of W.Paragraph).Select(Function(p) String.Concat(p.Descendants.Select(Function(e) If(TypeOf e Is W.Text, e.InnerText, If(TypeOf e Is W.TabChar, vbTab, If(TypeOf e Is W.Break, vbLf, "")))))))
+    End Sub
+
+    ''' <summary>Lines of text as a PDF, one after the other over the pages (also Excel's export).</summary>
+    Friend Shared Sub WriteTextPdf(OutputFileName As String, lines As IEnumerable(Of String))
       ' The PDF library asks for the region of the culture, which Mono has not for a neutral one ("en"): a specific one meanwhile.
       Dim ci = Threading.Thread.CurrentThread.CurrentCulture
       If ci.IsNeutralCulture Then Threading.Thread.CurrentThread.CurrentCulture = Globalization.CultureInfo.CreateSpecificCulture(ci.Name)
       Try
         Dim pdf As New iText.Layout.Document(New iText.Kernel.Pdf.PdfDocument(New iText.Kernel.Pdf.PdfWriter(OutputFileName)))
-        For Each p In Body.Elements(Of W.Paragraph)
-          Dim text = String.Concat(p.Descendants.Select(Function(e) If(TypeOf e Is W.Text, e.InnerText, If(TypeOf e Is W.TabChar, vbTab, If(TypeOf e Is W.Break, vbLf, "")))))
-          pdf.Add(New iText.Layout.Element.Paragraph(text))
-        Next
+        pdf.Add(New iText.Layout.Element.Paragraph(String.Join(vbLf, lines)))
         pdf.Close()
       Finally
         Threading.Thread.CurrentThread.CurrentCulture = ci

@@ -1,6 +1,7 @@
 ' Stand-in for Solid Edge, the CAD host program that AppLink (075) reaches by CreateObject/GetObject("SolidEdge.Application")
 ' (Mono's CreateObject finds it by its ProgId beside the program). No CAD runs: a document is its file, SaveAs2 writes
-' a copy of it (or of its template, or an empty file for a new one). No templates are installed.
+' a copy of it (or of its template, or an empty file for a new one). No templates are installed. The document's custom
+' properties are kept in a side file "<file>.props.xml".
 Imports System.IO
 Imports System.Runtime.InteropServices
 
@@ -42,9 +43,11 @@ Namespace SolidEdge
   Public Class Document
     Private ReadOnly _Source As String
     Public Property FullName As String
+    Public ReadOnly Property Properties As PropertySets
 
     Friend Sub New(strSource As String)
       _Source = strSource
+      Properties = New PropertySets(Me, strSource)
     End Sub
 
     Public Sub Activate()
@@ -53,7 +56,46 @@ Namespace SolidEdge
     Public Sub SaveAs2(NewName As String)
       If File.Exists(_Source) Then File.Copy(_Source, NewName, True) Else File.WriteAllBytes(NewName, New Byte() {})
       FullName = NewName
+      Properties.Save()
     End Sub
+  End Class
+
+  ''' <summary>The document's property sets: "Custom" only, read from the side file of the document or template; Save writes them.</summary>
+  Public Class PropertySets
+    Private ReadOnly _Doc As Document
+    Private ReadOnly _Custom As New Properties
+
+    Friend Sub New(doc As Document, strSource As String)
+      _Doc = doc
+      If File.Exists(strSource & ".props.xml") Then
+        _Custom.List.AddRange(XElement.Load(strSource & ".props.xml").Elements.Select(Function(x) New [Property] With {.Name = x.@Name, .Value = x.Value}))
+      End If
+    End Sub
+
+    Public ReadOnly Property Item(Index As String) As Properties
+      Get
+        Return _Custom
+      End Get
+    End Property
+
+    Public Sub Save()
+      If String.IsNullOrEmpty(_Doc.FullName) Then Return
+      Call New XElement("Properties", _Custom.List.Select(Function(p) New XElement("Property", New XAttribute("Name", p.Name), p.Value))).Save(_Doc.FullName & ".props.xml")
+    End Sub
+  End Class
+
+  Public Class Properties
+    Implements IEnumerable
+    Friend ReadOnly List As New List(Of [Property])
+
+    Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
+      Return List.GetEnumerator
+    End Function
+  End Class
+
+  Public Class [Property]
+    Public Property Name As String
+    Public Property Value As Object
   End Class
 
 End Namespace

@@ -96,6 +96,67 @@ Public Class AddinPrograms3Tests
         Assert.Equal({"Material=St37", "Remark="}, XElement.Load(strFile & ".props.xml").Elements.Select(Function(x) x.@Name & "=" & x.Value))
     End Sub
 
+    <Fact>
+    Public Sub AppLinkWritesTheRecordIntoTheSolidEdgeDocumentsCustomProperties()
+        Dim strCamInfo As String = Path.Combine(_Home, "CamInfo.xml")
+        Call New XElement("DocumentElement", New XElement("NcData", New XElement("Filename", "P1"), New XElement("Material", "St37"))).Save(strCamInfo)
+        ' The document's custom properties (the Solid Edge stand-in's side file): two named after columns, one not.
+        Dim strFile As String = Path.Combine(_Home, "P1.par")
+        File.WriteAllText(strFile, "")
+        Call New XElement("Properties", From n In {"Filename", "Material", "Other"} Select New XElement("Property", New XAttribute("Name", n), "old")).Save(strFile & ".props.xml")
+        RunProgram("PluginExeAppLink.exe", "/hwnd 0 /cmd solidedge /xml """ & strCamInfo & """ /file """ & strFile & """")
+        Assert.Equal({"Filename=P1", "Material=St37", "Other=old"}, XElement.Load(strFile & ".props.xml").Elements.Select(Function(x) x.@Name & "=" & x.Value))
+    End Sub
+
+    <Fact>
+    Public Sub AppLinkMailFromTheChosenTemplateTakesTheRecordsValues()
+        Dim strCamInfo As String = Path.Combine(_Home, "CamInfo.xml")
+        Call New XElement("DocumentElement", New XElement("NcData", New XElement("Filename", "P1"), New XElement("Name", "Bracket"), New XElement("Material", "St37"), New XElement("Machine", "Laser"))).Save(strCamInfo)
+        ' An Outlook template with $(column) fields in its subject and body, in the template folder of the settings.
+        Dim strTpl As String = Path.Combine(_Home, "oft", "Job.oft")
+        Directory.CreateDirectory(Path.GetDirectoryName(strTpl))
+        File.Copy(Path.Combine(AppContext.BaseDirectory, "Data", "Job.oft"), strTpl)
+        ' AppLink in this process, as its /cmd outlook runs it; the user picks the template in the file dialog.
+        Dim asm As Reflection.Assembly = Reflection.Assembly.LoadFrom(Path.Combine(_AppDir, "PluginExeAppLink.exe"))
+        Dim st As New MelneNorSettings.MelneNorSettings(Path.Combine(ComDocsAppDir, "PluginExeAppLink.xml"))
+        st("OutlookTplDir") = Path.GetDirectoryName(strTpl)
+        asm.GetType("PluginExeAppLink.clsGlobal").GetField("StA").SetValue(Nothing, st)
+        asm.GetType("PluginExeAppLink.clsMain").GetField("_xml").SetValue(Nothing, strCamInfo)
+        Environment.SetEnvironmentVariable("MAPI_STORE", Path.Combine(_Home, "MAPI"))
+        Using tmr As New Timer With {.Interval = 500}
+            AddHandler tmr.Tick, Sub()
+                                     For Each f As Form In Application.OpenForms.Cast(Of Form).ToArray
+                                         Dim cbFile As ComboBox = f.Controls.OfType(Of ComboBox).FirstOrDefault(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown)
+                                         ' Another window is the program's error message: closed, so that the test ends.
+                                         If cbFile Is Nothing Then f.Close() : Continue For
+                                         cbFile.Text = strTpl
+                                         f.Controls.OfType(Of Button).First(Function(b) b.Text.Replace("&", "") = "Open").PerformClick()
+                                     Next
+                                 End Sub
+            tmr.Start()
+            asm.GetType("PluginExeAppLink.clsOutlook").GetMethod("Open").Invoke(Nothing, {""})
+        End Using
+        Environment.SetEnvironmentVariable("MAPI_STORE", Nothing)
+        Dim eml As String = File.ReadAllText(Directory.GetFiles(Path.Combine(_Home, "MAPI", "Outbox"), "*.eml").Single)
+        Assert.Contains("To: planning@example.com", eml)
+        Assert.Contains("Subject: Job P1 - Bracket", eml)
+        Assert.Contains("Part P1 (Bracket), material St37, machine Laser.", eml)
+    End Sub
+
+    <Fact>
+    Public Sub AppLinkConvertsTheWorkbookIntoAPdfWithItsValues()
+        Dim strFile As String = Path.Combine(_Home, "P1.xlsx")
+        Using wb As New XLWorkbook
+            Dim ws = wb.AddWorksheet("Job")
+            ws.Cell("A1").Value = "Filename" : ws.Cell("B1").Value = "P1" : ws.Cell("A2").Value = "Thickness" : ws.Cell("B2").Value = 2.5
+            wb.SaveAs(strFile)
+        End Using
+        RunProgram("PluginExeAppLink.exe", "/hwnd 0 /cmd pdf /file """ & strFile & """")
+        Using pdf = UglyToad.PdfPig.PdfDocument.Open(Path.ChangeExtension(strFile, ".pdf"))
+            Assert.Equal("Filename P1Thickness 2.5", pdf.GetPage(1).Text)
+        End Using
+    End Sub
+
     Private Shared Function Exec(ByVal cnn As DbConnection, ByVal strSql As String) As String()
         Using cmd As DbCommand = cnn.CreateCommand()
             cmd.CommandText = strSql
