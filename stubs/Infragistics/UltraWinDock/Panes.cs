@@ -85,6 +85,8 @@ namespace Infragistics.Win.UltraWinDock
             var m = Manager;
             if (m == null) return;
             if (!IsPlaced) { Dock(DockedSide.Right); return; }
+            // A closed pane's control left its window: it waits in the host, as a new pane's does, so the pane's handlers find the form.
+            if (control != null && control.Parent == null && m.HostControl != null) { control.Visible = false; m.HostControl.Controls.Add(control); }
             m.Changed();
             if (!wasVisible) m.OnPaneDisplayed(this);
         }

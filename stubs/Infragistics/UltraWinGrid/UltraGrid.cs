@@ -118,7 +118,8 @@ namespace Infragistics.Win.UltraWinGrid
         public object DataSource
         {
             get { return _dataSource; }
-            set { SetDataBinding(value, _dataMember); }
+            // A data member that the new source lacks (a table name when a table itself comes) is dropped.
+            set { SetDataBinding(value, value == null || ListBindingHelper.GetListItemProperties(value).Find(_dataMember.Split('.')[0], true) != null ? _dataMember : ""); }
         }
         public string DataMember
         {
@@ -367,6 +368,8 @@ namespace Infragistics.Win.UltraWinGrid
                 _childActiveRow = null;
                 Dgv.CancelEdit();
                 Dgv.EditMode = DataGridViewEditMode.EditProgrammatically;
+                // Mono's grid keeps the add row of an unbound list as an empty row of the next (ApplyLayout sets it again).
+                Dgv.AllowUserToAddRows = false;
                 Dgv.DataSource = null;
                 Dgv.Columns.Clear();
                 BuildBands();
