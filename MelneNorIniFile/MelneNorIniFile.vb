@@ -47,8 +47,10 @@ Public Module MelneNorIniFile
     Return lines
   End Function
 
-  ''' <summary>Sets key=value in the section, adding the key, the section or the file as needed.</summary>
+  ''' <summary>Sets key=value in the section, adding the key, the section or the file (and its folder, as the
+  ''' settings store does) as needed.</summary>
   Public Sub WriteINIValue(ByVal file As String, ByVal section As String, ByVal key As String, ByVal value As String)
+    Directory.CreateDirectory(Path.GetDirectoryName(Path.GetFullPath(file)))
     Dim lines As New List(Of String)(ReadLines(file))
     Dim sectionLine As Integer = -1
     Dim lastLine As Integer = -1

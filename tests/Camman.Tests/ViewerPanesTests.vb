@@ -74,9 +74,10 @@ Public Class ViewerPanesTests
         Dim key As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.ClassesRoot.CreateSubKey("CLSID\{EA326F2C-ADE6-4C11-95BE-12CAC331BC4D}\LocalServer32")
         Dim registered As Object = key.GetValue("")
         key.SetValue("", Path.Combine(AppContext.BaseDirectory, "solidcuta.exe"))
-        Dim dir As String = Directory.CreateDirectory(Path.Combine(EvteVik.EvteVik.ComDocsAppDir, "PluginCtlPepsView")).FullName
+        ' A new user: the pane's own folder is not there yet.
+        Dim dir As String = Path.Combine(EvteVik.EvteVik.ComDocsAppDir, "PluginCtlPepsView")
+        If Directory.Exists(dir) Then Directory.Delete(dir, True)
         Dim env As String = Path.Combine(dir, "pepsv7.env")
-        File.Delete(env)
         Try
             Using frm As New Form With {.Name = "frmData"}
                 Dim plugin As IPlugin = PaneOpen("PluginCtlPepsView", frm)
