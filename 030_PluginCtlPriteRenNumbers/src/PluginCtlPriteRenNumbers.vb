@@ -1830,15 +1830,16 @@ Imports SolmeFen.MyTask
             UltraGrid1.SuspendLayout()
             UltraGrid1.BeginUpdate()
 
-            Dim dlg As New dlgPriteRenNumbers
+            Using dlg As New dlgPriteRenNumbers
 
-            dlg.Ds = _objDs.Copy
-            Dim ret As System.Windows.Forms.DialogResult = dlg.ShowDialog(Me)
-            If ret = DialogResult.OK Then
-                _objDs.Clear()
-                _objDs.Merge(dlg.Ds)
-                NodeExpand()
-            End If
+                dlg.Ds = _objDs.Copy
+                Dim ret As System.Windows.Forms.DialogResult = dlg.ShowDialog(Me)
+                If ret = DialogResult.OK Then
+                    _objDs.Clear()
+                    _objDs.Merge(dlg.Ds)
+                    NodeExpand()
+                End If
+            End Using
         Catch ex As Exception
             MsgBox(ex.ToString, MsgBoxStyle.Critical)
         Finally
@@ -1935,12 +1936,13 @@ Imports SolmeFen.MyTask
             If _dataReadOnly Then Exit Sub
             Dim strFilename = e.Cell.Value.ToString
             If _pluginParent.DV IsNot Nothing AndAlso _pluginParent.DV.Count > 0 Then
-                Dim dlg As New dlgUid
-                dlg.Dr = _pluginParent.DV(0).Row
-                If dlg.ShowDialog(Me) = DialogResult.OK Then
-                    strFilename = dlg.Uid
-                    If strFilename.Length > 0 Then e.Cell.Value = strFilename
-                End If
+                Using dlg As New dlgUid
+                    dlg.Dr = _pluginParent.DV(0).Row
+                    If dlg.ShowDialog(Me) = DialogResult.OK Then
+                        strFilename = dlg.Uid
+                        If strFilename.Length > 0 Then e.Cell.Value = strFilename
+                    End If
+                End Using
             End If
         Catch ex As Exception
             MsgBox(ex.ToString, MsgBoxStyle.Critical)

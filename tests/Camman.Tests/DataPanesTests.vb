@@ -62,9 +62,10 @@ Public Class DataPanesTests
 
     ''' <summary>
     ''' CAMMAN started with the pane of key shown in its part windows (Plugins.xml), records of machine DP_M in the
-    ''' standard database, frmData_Prt open on the first one and the pane opened by its tool as frmData opens it.
+    ''' standard database (column memoCol holding memo, where {0} stands for the record's name), frmData_Prt open on
+    ''' the first one and the pane opened by its tool as frmData opens it.
     ''' </summary>
-    Private Shared Function OpenPaneInPartWindow(ByVal frm As Form, ByVal key As String, ByVal memo01 As String, ParamArray filenames() As String) As Form
+    Private Shared Function OpenPaneInPartWindow(ByVal frm As Form, ByVal key As String, ByVal memoCol As String, ByVal memo As String, ParamArray filenames() As String) As Form
         Dim asm As Assembly = Assembly.LoadFrom(Path.Combine(AppDir, "Camman.exe"))
         System.Data.OleDb.Sqlite.AccessFactory.Register()
         frm.Show()
@@ -74,7 +75,7 @@ Public Class DataPanesTests
         Sql(cnnStr, "DELETE FROM MACHINE WHERE Machine='DP_M'")
         Sql(cnnStr, "INSERT INTO MACHINE (Machine, DirectoryType) VALUES ('DP_M', 0)")
         For Each strFilename As String In filenames
-            Sql(cnnStr, "INSERT INTO NCDATA (Filename, Machine, DataType, Memo01) VALUES (@p0, 'DP_M', 0, @p1)", strFilename, memo01)
+            Sql(cnnStr, "INSERT INTO NCDATA (Filename, Machine, DataType, " & memoCol & ") VALUES (@p0, 'DP_M', 0, @p1)", strFilename, If(memo Is Nothing, Nothing, String.Format(memo, strFilename)))
         Next
         asm.GetType("Camman.clsGlobal").GetProperty("DsNcDataMachine").SetValue(Nothing, Nothing)
         Dim ds As DataSet = CType(Activator.CreateInstance(asm.GetType("Camman.clsDsPlugins")), DataSet)
@@ -118,7 +119,7 @@ Public Class DataPanesTests
     <Fact>
     Public Sub DataSetsLoadsTheRecordOfTheStandardDbIntoItsGrid()
         Using frm As Form = CType(Activator.CreateInstance(Assembly.LoadFrom(Path.Combine(AppDir, "Camman.exe")).GetType("Camman.frmMdi")), Form)
-            Dim child As Object = OpenPaneInPartWindow(frm, "PluginCtlDataSets", Nothing, "DP100", "DP200")
+            Dim child As Object = OpenPaneInPartWindow(frm, "PluginCtlDataSets", "Memo01", Nothing, "DP100", "DP200")
             Dim plugin As Object = child.pluginCtlServices.PluginCtlGet("PluginCtlDataSets").Instance
             ' The databases to read (setting lstDcs): the one of the part window.
             Dim settings As Object = plugin.MainInterface.GetType.Assembly.GetType("PluginCtlDataSets.clsGlobal").GetField("AppSettings").GetValue(Nothing)
@@ -135,7 +136,7 @@ Public Class DataPanesTests
     <Fact>
     Public Sub PriteRenNumbersShowsTheRecordsNumbersSortedAndSavesThemInItsMemo()
         Using frm As Form = CType(Activator.CreateInstance(Assembly.LoadFrom(Path.Combine(AppDir, "Camman.exe")).GetType("Camman.frmMdi")), Form)
-            Dim child As Object = OpenPaneInPartWindow(frm, "PluginCtlPriteRenNumbers", "<DS><T1 U1=""H000002"" /><T1 U1=""H000001"" /></DS>", "DP300")
+            Dim child As Object = OpenPaneInPartWindow(frm, "PluginCtlPriteRenNumbers", "Memo01", "<DS><T1 U1=""H000002"" /><T1 U1=""H000001"" /></DS>", "DP300")
             Dim ctl As Control = CType(child, Form).Controls.Find("PluginCtlPriteRenNumbers", True).Single
             Dim grid As Infragistics.Win.UltraWinGrid.UltraGrid = ctl.Controls.Find("UltraGrid1", True).Single
             Dim numbers = Function() grid.Rows.Cast(Of Infragistics.Win.UltraWinGrid.UltraGridRow).Select(Function(r) CStr(r.Cells("U1").Value)).ToArray
@@ -151,24 +152,74 @@ Public Class DataPanesTests
     End Sub
 
     ''' <summary>
-    ''' The memo pane shows the record's memo (DataComment) as rows; a row edited in the part window's edit mode
-    ''' goes back into the memo, which the window writes to the database; cleared panes show no rows until the action ends.
+    ''' The UID button of a number cell asks the code service that the setting UidBaseUri names (here its stand-in) with
+    ''' the record's SAP number (Text06) and puts the UID it answers into the cell; the dialog is disposed after use.
     ''' </summary>
     <Fact>
-    Public Sub MemoUgViewSavesAnEditedMemoRow()
+    Public Sub PriteRenNumbersPutsTheUidOfTheCodeServiceIntoTheCell()
+        Dim tcp As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
+        tcp.Start()
+        Dim url As String = "http://127.0.0.1:" & CType(tcp.LocalEndpoint, Net.IPEndPoint).Port & "/GetCode"
+        tcp.Stop()
+        Dim st As New MelneNorSettings.MelneNorSettings(Path.Combine(EvteVik.EvteVik.ComDocsAppDir, "PluginCtlPriteRenNumbers.xml"))
+        st("UidBaseUri") = url
+        st.Save()
+        Using service As Process = Process.Start(New ProcessStartInfo("mono", """" & Path.Combine(AppDir, "UidCodeService.exe") & """ " & url) With {.UseShellExecute = False, .RedirectStandardOutput = True})
+            Try
+                service.StandardOutput.ReadLine()
+                Using frm As Form = CType(Activator.CreateInstance(Assembly.LoadFrom(Path.Combine(AppDir, "Camman.exe")).GetType("Camman.frmMdi")), Form)
+                    Dim child As Object = OpenPaneInPartWindow(frm, "PluginCtlPriteRenNumbers", "Memo01", "<DS><T1 U1=""H000001"" /></DS>", "DP500")
+                    ' The user fills the record's SAP number, name and order number, which the dialog offers.
+                    Dim dr As DataRowView = CType(child.DV, DataView)(0)
+                    dr("Text06") = "1234567890123-045" : dr("Name") = "AB-Part" : dr("ProjectName") = "ORD-1"
+                    child.pluginCtlServices.PluginCtlsDataReadOnly = False
+                    Dim ctl As Control = CType(child, Form).Controls.Find("PluginCtlPriteRenNumbers", True).Single
+                    Dim grid As Infragistics.Win.UltraWinGrid.UltraGrid = ctl.Controls.Find("UltraGrid1", True).Single
+                    Dim dlg As Form = Nothing
+                    Dim t As New Timer With {.Interval = 200}
+                    AddHandler t.Tick, Sub()
+                                           dlg = Application.OpenForms.OfType(Of Form).FirstOrDefault(Function(f) f.Name = "dlgUid")
+                                           If dlg Is Nothing Then Exit Sub
+                                           t.Stop()
+                                           CType(dlg.Controls.Find("Button2", True).Single, Button).PerformClick()
+                                           CType(dlg.Controls.Find(If(CObj(dlg).Uid.Length > 0, "OK_Button", "Cancel_Button"), True).Single, Button).PerformClick()
+                                       End Sub
+                    t.Start()
+                    ctl.GetType.GetMethod("UltraGrid1_ClickCellButton", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(ctl, New Object() {grid, New Infragistics.Win.UltraWinGrid.CellEventArgs(grid.Rows(0).Cells("U1"))})
+                    Assert.Equal("1234567890-04_0001", CStr(grid.Rows(0).Cells("U1").Value))
+                    Assert.True(dlg.IsDisposed)
+                    frm.Close()
+                End Using
+            Finally
+                service.Kill()
+            End Try
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' The memo pane shows the memo (DataComment) of the record the user selects as rows; a row edited in the part
+    ''' window's edit mode goes back into the memo, which the window writes to the database; cleared panes show no rows
+    ''' until the action ends.
+    ''' </summary>
+    <Fact>
+    Public Sub MemoUgViewShowsAndSavesTheSelectedRecordsMemo()
         Using frm As Form = CType(Activator.CreateInstance(Assembly.LoadFrom(Path.Combine(AppDir, "Camman.exe")).GetType("Camman.frmMdi")), Form)
-            Dim child As Object = OpenPaneInPartWindow(frm, "PluginCtlMemoUgView", Nothing, "DP410")
+            Dim child As Object = OpenPaneInPartWindow(frm, "PluginCtlMemoUgView", "DataComment", "<NewDataSet><Memo><Pos>1</Pos><Note>{0}</Note></Memo><Memo><Pos>2</Pos><Note>second</Note></Memo></NewDataSet>", "DP410", "DP420")
             Dim cnnStr As String = CStr(child.dbDc.CnnStr)
-            Sql(cnnStr, "UPDATE NCDATA SET DataComment=@p0, ProgramNumber='410' WHERE Filename='DP410'", "<NewDataSet><Memo><Pos>1</Pos><Note>first</Note></Memo><Memo><Pos>2</Pos><Note>second</Note></Memo></NewDataSet>")
-            child.DataReadOnlyOff()
             Dim grid As Infragistics.Win.UltraWinGrid.UltraGrid = CType(child, Form).Controls.Find("PluginCtlMemoUgView", True).Single.Controls.Find("UltraGrid1", True).Single
-            Dim notes = Function() grid.Rows.Cast(Of Infragistics.Win.UltraWinGrid.UltraGridRow).Select(Function(r) CStr(r.Cells("Pos").Value) & " " & CStr(r.Cells("Note").Value)).ToArray
-            Assert.Equal({"1 first", "2 second"}, notes())
+            Dim notes = Function() grid.Rows.Cast(Of Infragistics.Win.UltraWinGrid.UltraGridRow).Select(Function(r) r.Cells("Pos").Value & " " & r.Cells("Note").Value).ToArray
+            Assert.Equal({"1 DP410", "2 second"}, notes())
+            child.FilenameSet("DP420")
+            Dim timer As Timer = CType(child.GetType.GetProperty("TimerUpdate", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(child), Timer)
+            Assert.True(PumpUntil(Function() Not timer.Enabled, 10000))
+            Assert.Equal({"1 DP420", "2 second"}, notes())
+            child.DataReadOnlyOff()
+            Assert.Equal({"1 DP420", "2 second"}, notes())
             grid.Rows(0).Cells("Note").Value = "edited"
             grid.UpdateData()
             child.DataUpdateToDb()
             Dim saved As New DataSet
-            saved.ReadXml(New StringReader(CStr(Sql(cnnStr, "SELECT DataComment FROM NCDATA WHERE Filename='DP410'"))))
+            saved.ReadXml(New StringReader(CStr(Sql(cnnStr, "SELECT DataComment FROM NCDATA WHERE Filename='DP420'"))))
             Assert.Equal({"1 edited", "2 second"}, saved.Tables("Memo").Rows.Cast(Of DataRow).Select(Function(r) r("Pos") & " " & r("Note")).ToArray)
             ' An action (a delete) clears the panes: CtrlsClear sets the pane's Text to its caption, which is no memo XML.
             child.InAction = True
