@@ -304,6 +304,7 @@ namespace Infragistics.Win.UltraWinGrid
                         new XAttribute("SortIndicator", c.SortIndicator));
                     if (c.Header.CaptionIsSet) ce.Add(new XAttribute("Caption", c.Header.Caption));
                     if (c.Format != null) ce.Add(new XAttribute("Format", c.Format));
+                    if (c.Style != ColumnStyle.Default) ce.Add(new XAttribute("Style", c.Style));
                     b.Add(ce);
                 }
                 foreach (ColumnFilter f in band.ColumnFilters)
@@ -346,6 +347,8 @@ namespace Infragistics.Win.UltraWinGrid
                         if (ce.Attribute("Format") != null) c.Format = (string)ce.Attribute("Format");
                         SortIndicator si;
                         if (Enum.TryParse((string)ce.Attribute("SortIndicator"), out si)) c.SortIndicator = si;
+                        ColumnStyle cs;
+                        if (Enum.TryParse((string)ce.Attribute("Style"), out cs)) c.Style = cs;
                     }
                     foreach (XElement fe in b.Elements("Filter"))
                     {
