@@ -13,6 +13,7 @@ namespace Infragistics.Win.UltraWinDock
     public class DockableWindow : Panel
     {
         public UltraDockManager Owner { get; set; }
+        internal Label Caption;
     }
 
     /// <summary>Tab strip of unpinned panes; panes stay pinned in the stand-in, so it stays empty.</summary>

@@ -18,7 +18,20 @@ namespace Infragistics.Win.UltraWinDock
         public DockablePaneBase() { Settings = new DockablePaneSettings(); Key = ""; }
 
         public string Key { get; set; }
-        public string Text { get { return text; } set { text = value; Changed(); } }
+        public string Text
+        {
+            get { return text; }
+            set
+            {
+                if (text == value) return;
+                text = value;
+                // A shown pane takes a new caption in place (frmData sets one on each row change), the rest when shown.
+                var w = this is DockableControlPane ? ((DockableControlPane)this).window : null;
+                if (w == null || w.IsDisposed) { Changed(); return; }
+                w.Caption.Text = value ?? Key;
+                if (w.Parent is TabPage) w.Parent.Text = string.IsNullOrEmpty(value) ? Key : value;
+            }
+        }
         public Size Size { get; set; }
         public DockablePaneSettings Settings { get; private set; }
         public DockablePaneBase Parent { get { return parent; } }
@@ -102,6 +115,8 @@ namespace Infragistics.Win.UltraWinDock
             var m = Manager;
             if (m == null) return;
             m.ActivePane = this;
+            // Its tab is chosen in each tab group on its way, also when the groups are shown later (after EndUpdate).
+            for (DockablePaneBase p = this; p.parent != null; p = p.parent) ((DockableGroupPane)p.parent).selectedTab = p;
             if (window != null)
             {
                 var page = window.Parent as TabPage;
@@ -133,6 +148,7 @@ namespace Infragistics.Win.UltraWinDock
 
         public DockablePanesCollection Panes { get; private set; }
         public ChildPaneStyle ChildPaneStyle { get; set; }
+        internal DockablePaneBase selectedTab;
 
         internal override IEnumerable<DockableControlPane> Leaves() { return Panes.list.SelectMany(p => p.Leaves()); }
         internal override DockablePaneBase Find(string key) { return base.Find(key) ?? Panes.list.Select(p => p.Find(key)).FirstOrDefault(p => p != null); }

@@ -24,6 +24,7 @@ namespace Infragistics.Win.UltraWinDock
         private Control host;
         private bool initializing, dirty;
         private int updateCount;
+        private EventHandler fillShare;
 
         public UltraDockManager()
         {
@@ -167,6 +168,11 @@ namespace Infragistics.Win.UltraWinDock
             }
         }
 
+        private static bool Sideways(DockedLocation l) { return l == DockedLocation.DockedLeft || l == DockedLocation.DockedRight; }
+
+        /// <summary>The width of a size for an area docked left or right, else its height.</summary>
+        private static int Extent(DockedLocation l, Size size) { return Sideways(l) ? size.Width : size.Height; }
+
         private static bool HasOpenLeaf(DockablePaneBase p)
         {
             return !p.Closed && (p is DockableControlPane ? ((DockableControlPane)p).Control != null : ((DockableGroupPane)p).Panes.list.Any(HasOpenLeaf));
@@ -190,30 +196,48 @@ namespace Infragistics.Win.UltraWinDock
                 foreach (Control c in host.Controls)
                     if (c is WindowDockingArea && ((WindowDockingArea)c).Owner == this) c.Visible = false;
 
-                var areas = DockAreas.list.ToList();
+                var areas = DockAreas.list.Where(a => !a.Closed && a.Panes.list.Any(HasOpenLeaf)).ToList();
                 var unplaced = ControlPanes.list.Where(p => !p.IsPlaced && !p.Closed && p.Control != null).ToList();
                 foreach (var p in unplaced) if (p.Control.Parent == host) p.Control.Visible = false;
+                // FillContainer: the last area fills the host, the others take their part of it in the ratio of the areas' sizes.
+                bool fillLast = LayoutStyle == DockAreaLayoutStyle.FillContainer;
+                var placed = new List<WindowDockingArea>();
+                if (fillShare != null) host.Resize -= fillShare;
+                fillShare = (s, e) =>
+                {
+                    int sum = areas.Sum(a => Extent(a.DockedLocation, a.Size)), room = Extent(areas.Last().DockedLocation, host.ClientSize);
+                    for (int i = 0; i < placed.Count - 1; i++)
+                        if (Sideways(areas[i].DockedLocation)) placed[i].Width = room * areas[i].Size.Width / sum; else placed[i].Height = room * areas[i].Size.Height / sum;
+                };
                 foreach (var area in areas)
                 {
-                    var open = area.Panes.list.Where(HasOpenLeaf).ToList();
-                    if (area.Closed || open.Count == 0) continue;
-                    var dock = DockOf(area.DockedLocation);
+                    var dock = fillLast && area == areas.Last() ? DockStyle.Fill : DockOf(area.DockedLocation);
                     var wda = new WindowDockingArea { Owner = this, Dock = dock };
                     bool vertical = dock == DockStyle.Left || dock == DockStyle.Right;
                     if (vertical) wda.Width = area.Size.Width > 0 ? area.Size.Width : 250;
                     else wda.Height = area.Size.Height > 0 ? area.Size.Height : 200;
-                    Fill(wda, open, area.ChildPaneStyle);
-                    var splitter = new Splitter { Dock = dock };
+                    Fill(wda, area);
                     host.Controls.Add(wda);
-                    host.Controls.Add(splitter);
                     shown.Add(wda);
-                    shown.Add(splitter);
+                    placed.Add(wda);
                     var fills = host.Controls.Cast<Control>().Where(c => c.Dock == DockStyle.Fill).ToList();
                     host.Controls.SetChildIndex(wda, 0);
-                    host.Controls.SetChildIndex(splitter, 0);
+                    if (dock != DockStyle.Fill)
+                    {
+                        var splitter = new Splitter { Dock = dock };
+                        host.Controls.Add(splitter);
+                        shown.Add(splitter);
+                        host.Controls.SetChildIndex(splitter, 0);
+                        splitter.SplitterMoved += (s, e) =>
+                        {
+                            for (int i = 0; i < placed.Count; i++)
+                                if (fillLast || placed[i] == wda)
+                                    areas[i].Size = Sideways(areas[i].DockedLocation) ? new Size(placed[i].Width, areas[i].Size.Height) : new Size(areas[i].Size.Width, placed[i].Height);
+                        };
+                    }
                     foreach (var f in fills) host.Controls.SetChildIndex(f, 0);
-                    splitter.SplitterMoved += (s, e) => area.Size = vertical ? new Size(wda.Width, area.Size.Height) : new Size(area.Size.Width, wda.Height);
                 }
+                if (fillLast && placed.Count > 1 && areas.Sum(a => Extent(a.DockedLocation, a.Size)) > 0) { host.Resize += fillShare; fillShare(null, null); }
                 RaiseUndocked();
             }
             finally
@@ -235,9 +259,11 @@ namespace Infragistics.Win.UltraWinDock
             if (host.Visible && host.IsHandleCreated) host.BeginInvoke((MethodInvoker)delegate { if (!host.IsDisposed) RaiseUndocked(); });
         }
 
-        /// <summary>Shows the open panes in the parent: one fills it, a tab group makes tabs, else they are split.</summary>
-        private void Fill(Control parent, List<DockablePaneBase> panes, ChildPaneStyle style)
+        /// <summary>Shows the group's open panes in the parent: one fills it, a tab group makes tabs (the chosen tab stays), else they are split.</summary>
+        private void Fill(Control parent, DockableGroupPane group)
         {
+            var panes = group.Panes.list.Where(HasOpenLeaf).ToList();
+            var style = group.ChildPaneStyle;
             if (panes.Count == 1) { var c = PaneControl(panes[0]); c.Dock = DockStyle.Fill; parent.Controls.Add(c); return; }
             if (style == ChildPaneStyle.TabGroup)
             {
@@ -250,6 +276,8 @@ namespace Infragistics.Win.UltraWinDock
                     page.Controls.Add(c);
                     tabs.TabPages.Add(page);
                 }
+                tabs.SelectedIndex = Math.Max(0, panes.IndexOf(group.selectedTab));
+                tabs.SelectedIndexChanged += (s, e) => { if (tabs.SelectedIndex >= 0) group.selectedTab = panes[tabs.SelectedIndex]; };
                 parent.Controls.Add(tabs);
                 return;
             }
@@ -297,17 +325,19 @@ namespace Infragistics.Win.UltraWinDock
             if (g != null)
             {
                 var panel = new Panel();
-                Fill(panel, g.Panes.list.Where(HasOpenLeaf).ToList(), g.ChildPaneStyle);
+                Fill(panel, g);
                 return panel;
             }
             var cp = (DockableControlPane)pane;
             var w = new DockableWindow { Owner = this };
             cp.window = w;
+            w.Enter += (s, e) => ActivePane = cp; // the pane the user works in is the active one
             cp.Control.Dock = DockStyle.Fill;
             cp.Control.Visible = true;
             w.Controls.Add(cp.Control);
             var caption = new Panel { Dock = DockStyle.Top, Height = 20, BackColor = SystemColors.ActiveCaption };
-            caption.Controls.Add(new Label { Text = cp.Text ?? cp.Key, Dock = DockStyle.Fill, ForeColor = SystemColors.ActiveCaptionText, TextAlign = ContentAlignment.MiddleLeft });
+            w.Caption = new Label { Text = cp.Text ?? cp.Key, Dock = DockStyle.Fill, ForeColor = SystemColors.ActiveCaptionText, TextAlign = ContentAlignment.MiddleLeft };
+            caption.Controls.Add(w.Caption);
             var allowClose = cp.Settings.AllowClose != DefaultableBoolean.Default ? cp.Settings.AllowClose : DefaultPaneSettings.AllowClose;
             if (ShowCloseButton && allowClose != DefaultableBoolean.False)
             {

@@ -146,7 +146,8 @@ namespace Infragistics.Win.UltraWinGrid
             {
                 if (_childActiveRow != null) return _childActiveRow;
                 DataGridViewRow r = Dgv.CurrentRow;
-                return r != null && !r.IsNewRow ? Wrap(r) : null;
+                // a bound row whose record is gone (the list deleted it, the grid is removing the row) is no longer active
+                return r != null && !r.IsNewRow && !(r.DataBoundItem == null && Dgv.DataSource != null) ? Wrap(r) : null;
             }
             set { if (value == null) { _childActiveRow = null; Dgv.CurrentCell = null; } else ActivateRow(value); }
         }
@@ -1583,6 +1584,8 @@ namespace Infragistics.Win.UltraWinGrid
     /// <summary>A list for drop-down cells: its band-0 rows give the values (ValueMember) and texts (DisplayMember).</summary>
     public class UltraDropDown : UltraGridBase, IValueList
     {
+        // Only its list shows (in the cells it serves): the control itself stays hidden, also where it is added to a form's collection.
+        public UltraDropDown() { Visible = false; }
         internal override bool ShowsData { get { return false; } }
         public string DisplayMember { get; set; }
         public string ValueMember { get; set; }
