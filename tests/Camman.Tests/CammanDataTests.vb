@@ -199,6 +199,38 @@ Public Class CammanDataTests
         End Using
     End Sub
 
+    ''' <summary>
+    ''' The tab the user chose in a pane group (Memo beside WebBrowser) stays when the part window moves to another
+    ''' record and sets its panes' captions; the window's ribbon tabs, merged into CAMMAN's menu, go when it closes.
+    ''' </summary>
+    <Fact>
+    Public Sub ChosenPaneTabStaysOnARowChangeAndTheMergedMenuGoesWithTheWindow()
+        Dim asm As Assembly = Assembly.LoadFrom(AppExe)
+        System.Data.OleDb.Sqlite.AccessFactory.Register()
+        Using frm As Form = CType(Activator.CreateInstance(asm.GetType("Camman.frmMdi")), Form)
+            Dim child As Form = OpenPartWindow(frm, asm)
+            AddRow(child, "ToolRowAdd", "CT200")
+            AddRow(child, "ToolRowAdd", "CT201")
+            ToolClick(child, "ToolWebBrowser")
+            ToolClick(child, "ToolMemoView")
+            Dim dock As Infragistics.Win.UltraWinDock.UltraDockManager = CType(Member(child, "UltraDockManager1"), Infragistics.Win.UltraWinDock.UltraDockManager)
+            Dim memoPage = Function() CType(dock.ControlPanes("TbMemo").Control.Parent.Parent, TabPage)
+            CType(memoPage().Parent, TabControl).SelectedTab = memoPage()
+            CObj(child).FilenameSet("CT200")
+            Assert.True(PumpUntil(Function() dock.ControlPanes("CtlFiles").Text.Contains("CT200"), 10000))
+            CObj(child).FilenameSet("CT201")
+            Assert.True(PumpUntil(Function() dock.ControlPanes("CtlFiles").Text.Contains("CT201"), 10000))
+            Assert.Same(memoPage(), CType(memoPage().Parent, TabControl).SelectedTab)
+
+            Dim menuTabs = Function() frm.Controls.OfType(Of UltraToolbarsDockArea).SelectMany(Function(a) a.Controls.OfType(Of MenuStrip)).SelectMany(Function(m) m.Items.Cast(Of ToolStripItem)).Select(Function(i) i.Name).ToArray
+            Assert.True(PumpUntil(Function() menuTabs().Contains("RibbonTabTool"), 10000))
+            child.Close()
+            Assert.True(PumpUntil(Function() Not menuTabs().Contains("RibbonTabTool"), 10000), String.Join(",", menuTabs()))
+            Assert.Contains("RibbonTabView", menuTabs())
+            frm.Close()
+        End Using
+    End Sub
+
     ''' <summary>Feedback as a plug-in sends it (plug-ins' PluginEventArgs are EventArgs).</summary>
     Private Class FeedbackArgs
         Inherits EventArgs

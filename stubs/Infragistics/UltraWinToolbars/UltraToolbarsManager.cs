@@ -658,7 +658,10 @@ namespace Infragistics.Win.UltraWinToolbars
         {
             if (disposing)
             {
+                // A closed MDI child's merged tabs leave its parent's menu.
+                var parent = MdiParentManager;
                 lock (managers) managers.Remove(this);
+                if (parent != null) parent.Changed();
                 if (keyForm != null) keyForm.KeyDown -= KeyFormKeyDown;
                 if (container != null) Unhook(container);
                 if (popup != null) popup.Dispose();
