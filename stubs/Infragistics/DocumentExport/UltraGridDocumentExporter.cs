@@ -31,30 +31,37 @@ namespace Infragistics.Win.UltraWinGrid.DocumentExport
             if (format == GridExportFileFormat.PDF) WritePdf(pages, fileName); else WriteXps(pages, fileName);
         }
 
-        /// <summary>Pages of cells in points: the captions on top of each page, columns as wide as in the grid,
-        /// narrowed together where they are wider than the page.</summary>
+        /// <summary>Pages of cells in points: columns as wide as in the grid (at most a page wide), as many side by side
+        /// as the page width takes, the next ones on the pages after it; the captions on top of each page.</summary>
         private static List<List<Box>> Layout(GridTable table)
         {
-            double scale = Math.Min(0.75, (PageWidth - 2 * Margin) / Math.Max(1, table.Columns.Sum(c => c.Width)));
+            double room = PageWidth - 2 * Margin;
+            List<double> widths = table.Columns.Select(c => Math.Min(room, c.Width * 0.75)).ToList();
+            List<List<int>> blocks = new List<List<int>> { new List<int>() };
+            double used = 0;
+            for (int c = 0; c < widths.Count; c++)
+            {
+                if (used + widths[c] > room && used > 0) { blocks.Add(new List<int>()); used = 0; }
+                blocks[blocks.Count - 1].Add(c);
+                used += widths[c];
+            }
+            int perPage = (int)((PageHeight - 2 * Margin) / RowHeight) - 1;
             List<List<Box>> pages = new List<List<Box>>();
-            List<Box> page = null;
-            double y = 0;
-            void Row(int r)
-            {
-                double x = Margin;
-                for (int c = 0; c < table.Columns.Count; c++)
+            for (int first = 0; first == 0 || first < table.Rows.Count; first += perPage)
+                foreach (List<int> block in blocks)
                 {
-                    double w = table.Columns[c].Width * scale;
-                    page.Add(new Box { X = x, Y = y, W = w, Text = r < 0 ? table.Caption(c) : table.Text(r, c), Header = r < 0 });
-                    x += w;
+                    List<Box> page = new List<Box>();
+                    pages.Add(page);
+                    for (int r = first - 1; r < Math.Min(first + perPage, table.Rows.Count); r++)
+                    {
+                        double x = Margin, y = Margin + (r - first + 1) * RowHeight;
+                        foreach (int c in block)
+                        {
+                            page.Add(new Box { X = x, Y = y, W = widths[c], Text = r < first ? table.Caption(c) : table.Text(r, c), Header = r < first });
+                            x += widths[c];
+                        }
+                    }
                 }
-                y += RowHeight;
-            }
-            for (int r = 0; r == 0 || r < table.Rows.Count; r++)
-            {
-                if (page == null || y + RowHeight > PageHeight - Margin) { page = new List<Box>(); pages.Add(page); y = Margin; Row(-1); }
-                if (r < table.Rows.Count) Row(r);
-            }
             return pages;
         }
 
