@@ -231,6 +231,39 @@ Public Class CammanDataTests
         End Using
     End Sub
 
+    ''' <summary>
+    ''' The report's PDF of a part window row (the data view's 96 columns) keeps the grid's column widths: the columns
+    ''' past a page width go on the next pages, the last one after the first.
+    ''' </summary>
+    <Fact>
+    Public Sub ReportPdfPutsTheColumnsPastThePageWidthOnFurtherPages()
+        Dim asm As Assembly = Assembly.LoadFrom(AppExe)
+        System.Data.OleDb.Sqlite.AccessFactory.Register()
+        Using frm As Form = CType(Activator.CreateInstance(asm.GetType("Camman.frmMdi")), Form)
+            Dim child As Form = OpenPartWindow(frm, asm)
+            AddRow(child, "ToolRowAdd", "CT300")
+            Dim grid As UltraGrid = CType(Member(child, "UltraGrid1"), UltraGrid)
+            grid.Rows.Cast(Of UltraGridRow).First(Function(r) CStr(r.Cells("Filename").Value) = "CT300").Selected = True
+            ' The written PDF goes to the desktop's opener, which Mono lacks: its message is closed.
+            Using OnDialog(Function(f) f.Name = "dlgReport",
+                           Sub(dlg)
+                               OnDialog(Function(f) f.GetType.Name.Contains("MessageBox"), Sub(m) m.Close())
+                               ToolClick(dlg, "ToolReportPdf")
+                               dlg.Close()
+                           End Sub)
+                ToolClick(child, "ToolReport")
+            End Using
+            Dim columns = grid.DisplayLayout.Bands(0).Columns.Cast(Of UltraGridColumn).Where(Function(c) Not c.Hidden).OrderBy(Function(c) c.Header.VisiblePosition).ToArray
+            Using doc = UglyToad.PdfPig.PdfDocument.Open(Path.Combine(Path.GetTempPath, "CAMMAN10.pdf"))
+                Dim pageOf = Function(text As String) doc.GetPages().First(Function(pg) pg.Text.Contains(text)).Number
+                Assert.Equal(1, pageOf(columns.First.Header.Caption))
+                Assert.True(pageOf(columns.Last.Header.Caption) > 1, doc.NumberOfPages & " pages")
+                Assert.Equal(1, pageOf("CT300"))
+            End Using
+            frm.Close()
+        End Using
+    End Sub
+
     ''' <summary>Feedback as a plug-in sends it (plug-ins' PluginEventArgs are EventArgs).</summary>
     Private Class FeedbackArgs
         Inherits EventArgs
