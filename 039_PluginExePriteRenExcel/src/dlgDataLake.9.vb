@@ -125,7 +125,7 @@ Partial Public Class dlgDataLake
         ElseIf _DataLakeExportFilenameMode = 2 Then
             ' Mode 2 flattens the path below DirBase into the name, so fi must lie under DirBase.
             ' With DirBase "C:\A" and file "C:\A\B\c.txt", Filename "X" gives "X_B_c.txt".
-            strDirFile = strArchFilename & "_" & fi.FullName.Substring(strDirBase.Length + 1).Replace("\", "_")
+            strDirFile = strArchFilename & "_" & fi.FullName.Substring(strDirBase.Length + 1).Replace("\", "_").Replace(Path.DirectorySeparatorChar, "_"c)
         End If
 
         ' Mode 0 returns fi.Name as it is and skips the length rule.
@@ -150,7 +150,7 @@ Partial Public Class dlgDataLake
                     ' the prefix and never the end of the file name.
                     strDirFile = strArchFilename
                 ElseIf _DataLakeExportFilenameMode = 2 Then
-                    strDirFile = strArchFilename & "_" & fi.DirectoryName.Substring(strDirBase.Length + 1).Replace("\", "_")
+                    strDirFile = strArchFilename & "_" & fi.DirectoryName.Substring(strDirBase.Length + 1).Replace("\", "_").Replace(Path.DirectorySeparatorChar, "_"c)
                 End If
 
                 If intLenFile > 0 Then

@@ -139,6 +139,28 @@ Public Class PriteRenExcelTests
         Dim key As New StorageSharedKeyCredential("devstoreaccount1", "Eby8vdM02xNOcqFlqUwJPLlmEtlCDXJ1OUzFT50uSRZ6IFsuFq2UVErCz4I6tq/K1SZFPTOtr/KBHBeksoGMGw==")
         Dim container = New BlobServiceClient(New Uri("https://127.0.0.1:10000/devstoreaccount1"), key).GetBlobContainerClient("dl" & Guid.NewGuid.ToString("N"))
         container.Create()
+        Using cnn As DbConnection = DataLakeRecord(container.GenerateSasUri(BlobContainerSasPermissions.All, DateTimeOffset.UtcNow.AddHours(1)).ToString), cmd = cnn.CreateCommand()
+            Assert.Contains("'Shop'", RunDataLake())
+            Dim blobs = container.GetBlobs().Select(Function(b) b.Name).ToList
+            Assert.Equal("measured 1.234", container.GetBlobClient(blobs.Single(Function(n) n.EndsWith(".pdf"))).DownloadContent().Value.Content.ToString())
+            Assert.Contains("""Part"":""P-100""", container.GetBlobClient(blobs.Single(Function(n) n.EndsWith(".json"))).DownloadContent().Value.Content.ToString())
+            cmd.CommandText = "SELECT Memo05 FROM NCDATA"
+            Assert.Contains("FullFile=""$(DirJob)/07_Messprotokolle/P-100_report.pdf""", CStr(cmd.ExecuteScalar()))
+        End Using
+    End Sub
+
+    ''' <summary>Into a local folder, file name mode 2 puts the file's path below its job folder into its name.</summary>
+    <Fact>
+    Public Sub DataLakeCopiesCheckedFileIntoLocalFolderUnderPathName()
+        Using cnn As DbConnection = DataLakeRecord(Path.Combine(_Dir, "Lake"))
+            clsGlobal.StA("DataLakeExportFilenameMode") = 2
+            RunDataLake()
+        End Using
+        Assert.Equal("measured 1.234", File.ReadAllText(Path.Combine(_Dir, "Lake", "P-100_07_Messprotokolle_P-100_report.pdf")))
+    End Sub
+
+    ''' <summary>Record P-100 (machine M1, job folders in the test folder) with a measurement file, 039's data-lake settings to dataLakeDir.</summary>
+    Private Function DataLakeRecord(dataLakeDir As String) As DbConnection
         Dim report = Path.Combine(_Dir, "P-100", "07_Messprotokolle", "P-100_report.pdf")
         Directory.CreateDirectory(Path.GetDirectoryName(report))
         File.WriteAllText(report, "measured 1.234")
@@ -149,52 +171,53 @@ Public Class PriteRenExcelTests
         Dim db = Path.Combine(_Dir, "Camman.accdb")
         File.WriteAllBytes(db, {})
         System.Data.OleDb.Sqlite.AccessFactory.Register()
-        Using cnn As DbConnection = DbProviderFactories.GetFactory("System.Data.OleDb").CreateConnection(), cmd = cnn.CreateCommand()
-            cnn.ConnectionString = "Provider=Microsoft.ACE.OLEDB.12.0;Data Source=" & db
-            cnn.Open()
+        Dim cnn As DbConnection = DbProviderFactories.GetFactory("System.Data.OleDb").CreateConnection()
+        cnn.ConnectionString = "Provider=Microsoft.ACE.OLEDB.12.0;Data Source=" & db
+        cnn.Open()
+        Using cmd = cnn.CreateCommand()
             cmd.CommandText = File.ReadAllText(Path.Combine(_AppDir, "../../001_Camman/Template/NcData10.sql")) &
                 $";INSERT INTO MACHINE (Machine, DirectoryType, PepsDirectory) VALUES ('M1', 2, '{_Dir}');" &
                 "INSERT INTO NCDATA (Filename, Machine, Adresstext, ElecTranslMode, ElecFamily) VALUES ('P-100', 'M1', 'Shop', 'QS', 'Dock')"
             cmd.ExecuteNonQuery()
-            clsGlobal.StACam = New MelneNorSettings.MelneNorSettings(Path.Combine(_Dir, "Camman.xml"))
-            clsGlobal.StACam("DcCnn") = "Camman.accdb|MicrosoftAccess|System.Data.OleDb|" & cnn.ConnectionString
-            clsGlobal.StA = New MelneNorSettings.MelneNorSettings(Path.Combine(_Dir, "StA.xml"))
-            clsGlobal.StA("DataLakeDir") = container.GenerateSasUri(BlobContainerSasPermissions.All, DateTimeOffset.UtcNow.AddHours(1)).ToString
-            clsGlobal.StA("DataLakeSearchPatternDirs") = "$(DirJob)/07_Messprotokolle/*"
-            clsGlobal.StA("DataLakeSearchPatternExtensions") = "*.pdf"
-            clsGlobal.StA("DataLakeSearchPatternExclusions") = ""
-            clsGlobal.StA("DataLakeColChooserFile") = Path.Combine(_Dir, "ColChooser.xml")
-            clsGlobal.StA("DataLakeInfoFileFormat") = 1
-            clsGlobal.StU = New MelneNorSettings.MelneNorSettings(Path.Combine(_Dir, "StU.xml"))
-            clsGlobal.Rm = New MelneNorResources.MelneNorResourceManager("PluginExePriteRenExcel.Resources", _Dir, False)
-            clsGlobal.Settings = New clsAllUserSettings(clsGlobal.StA) With {.DirTpl = _Dir, .SmtpEmailToCamFld = "ElecProgram"}
-
-            ' Redemption in this process, no bridge program.
-            clsGlobal.IsOutlookX64 = Environment.Is64BitProcess
-
-            ' The run asks for confirmation in a modal box, its prompt as plain text (no browser engine draws here): the timer answers OK.
-            Dim strPrompt As String = ""
-            Using dlg As New dlgDataLake("P-100"), confirm As New Timer With {.Interval = 200}
-                AddHandler confirm.Tick, Sub() Application.OpenForms.Cast(Of Form).Where(Function(f) f.Modal).ToList.ForEach(
-                    Sub(f)
-                        strPrompt &= String.Concat(f.Controls.OfType(Of TextBox).Select(Function(t) t.Text))
-                        f.DialogResult = DialogResult.OK
-                    End Sub)
-                confirm.Start()
-                dlg.Show()
-                Application.DoEvents()
-                CType(dlg.GetType.GetProperty("UltraTree1", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(dlg), UltraTree).GetNodeByKey(report).CheckedState = CheckState.Checked
-                CType(dlg.GetType.GetProperty("OK_Button", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(dlg), Button).PerformClick()
-            End Using
-
-            Assert.Contains("'Shop'", strPrompt)
-            Dim blobs = container.GetBlobs().Select(Function(b) b.Name).ToList
-            Assert.Equal("measured 1.234", container.GetBlobClient(blobs.Single(Function(n) n.EndsWith(".pdf"))).DownloadContent().Value.Content.ToString())
-            Assert.Contains("""Part"":""P-100""", container.GetBlobClient(blobs.Single(Function(n) n.EndsWith(".json"))).DownloadContent().Value.Content.ToString())
-            cmd.CommandText = "SELECT Memo05 FROM NCDATA"
-            Assert.Contains("FullFile=""$(DirJob)/07_Messprotokolle/P-100_report.pdf""", CStr(cmd.ExecuteScalar()))
         End Using
-    End Sub
+        clsGlobal.StACam = New MelneNorSettings.MelneNorSettings(Path.Combine(_Dir, "Camman.xml"))
+        clsGlobal.StACam("DcCnn") = "Camman.accdb|MicrosoftAccess|System.Data.OleDb|" & cnn.ConnectionString
+        clsGlobal.StA = New MelneNorSettings.MelneNorSettings(Path.Combine(_Dir, "StA.xml"))
+        clsGlobal.StA("DataLakeDir") = dataLakeDir
+        clsGlobal.StA("DataLakeSearchPatternDirs") = "$(DirJob)/07_Messprotokolle/*"
+        clsGlobal.StA("DataLakeSearchPatternExtensions") = "*.pdf"
+        clsGlobal.StA("DataLakeSearchPatternExclusions") = ""
+        clsGlobal.StA("DataLakeColChooserFile") = Path.Combine(_Dir, "ColChooser.xml")
+        clsGlobal.StA("DataLakeInfoFileFormat") = 1
+        clsGlobal.StU = New MelneNorSettings.MelneNorSettings(Path.Combine(_Dir, "StU.xml"))
+        clsGlobal.Rm = New MelneNorResources.MelneNorResourceManager("PluginExePriteRenExcel.Resources", _Dir, False)
+        clsGlobal.Settings = New clsAllUserSettings(clsGlobal.StA) With {.DirTpl = _Dir, .SmtpEmailToCamFld = "ElecProgram"}
+
+        ' Redemption in this process, no bridge program.
+        clsGlobal.IsOutlookX64 = Environment.Is64BitProcess
+        Return cnn
+    End Function
+
+    ''' <summary>
+    ''' dlgDataLake on P-100 with its measurement file checked, OK: the run asks for confirmation in a modal box, its prompt as
+    ''' plain text (no browser engine draws here), which the timer answers OK. Returns that prompt.
+    ''' </summary>
+    Private Function RunDataLake() As String
+        Dim strPrompt As String = ""
+        Using dlg As New dlgDataLake("P-100"), confirm As New Timer With {.Interval = 200}
+            AddHandler confirm.Tick, Sub() Application.OpenForms.Cast(Of Form).Where(Function(f) f.Modal).ToList.ForEach(
+                Sub(f)
+                    strPrompt &= String.Concat(f.Controls.OfType(Of TextBox).Select(Function(t) t.Text))
+                    f.DialogResult = DialogResult.OK
+                End Sub)
+            confirm.Start()
+            dlg.Show()
+            Application.DoEvents()
+            CType(dlg.GetType.GetProperty("UltraTree1", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(dlg), UltraTree).GetNodeByKey(Path.Combine(_Dir, "P-100", "07_Messprotokolle", "P-100_report.pdf")).CheckedState = CheckState.Checked
+            CType(dlg.GetType.GetProperty("OK_Button", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(dlg), Button).PerformClick()
+        End Using
+        Return strPrompt
+    End Function
 
     ''' <summary>RedemptionX86.exe answers a send command in RedemptionCmd.xml: Return 1 and the mail in the outbox.</summary>
     <Fact>
