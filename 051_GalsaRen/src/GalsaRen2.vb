@@ -287,9 +287,13 @@ Public Class GalsaRen2
             _SelectedObject.BrowsablePropertiesMode = _BrowsablePropertiesMode
             _SelectedObject.BrowsableProperties = _BrowsableProperties
 
-            MyBase.SelectedObject = _SelectedObject
+            KeepToolbarItems(Me, Sub() MyBase.SelectedObject = _SelectedObject)
         End Set
     End Property
+
+    Public Overrides Sub Refresh()
+        KeepToolbarItems(Me, AddressOf MyBase.Refresh)
+    End Sub
 
     Sub FilterApply()
         ' Each property is only assigned when it differs. Setting Checked raises CheckedChanged,

@@ -26,6 +26,19 @@ Friend Module MonoPropertyGridView
     End Sub
 
     ''' <summary>
+    ''' Mono's PropertyGrid rebuilds its toolbar of its own buttons (its nested types) alone on each SelectedObjects and
+    ''' Refresh, so the items that GalsaRen2 and its dialogs add to that toolbar were gone: they are added again behind them.
+    ''' </summary>
+    Friend Sub KeepToolbarItems(pg As PropertyGrid, rebuild As Action)
+        Dim tls As ToolStrip = pg.Controls.OfType(Of ToolStrip).FirstOrDefault
+        Dim items As ToolStripItem() = If(tls Is Nothing, {}, tls.Items.Cast(Of ToolStripItem).Where(Function(i) i.GetType.DeclaringType IsNot GetType(PropertyGrid)).ToArray)
+        rebuild()
+        For Each item As ToolStripItem In items.Where(Function(i) Not tls.Items.Contains(i))
+            tls.Items.Add(item)
+        Next
+    End Sub
+
+    ''' <summary>
     ''' Mono's categorised view looks a property's category up among the property rows first (by their labels), so a
     ''' category bearing a property's name took that row as its category and its properties were shown nowhere. There
     ''' such a category gets a trailing space, which keeps it apart from the row and looks the same.

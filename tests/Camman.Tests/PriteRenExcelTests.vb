@@ -219,6 +219,22 @@ Public Class PriteRenExcelTests
         Return strPrompt
     End Function
 
+    ''' <summary>The settings dialog's buttons (address-list file, templates, connections ...) stay on its grid's toolbar after a sort (Mono's grid rebuilt it on each Refresh).</summary>
+    <Fact>
+    Public Sub SettingsDialogKeepsItsToolbarButtons()
+        clsGlobal.StA = New MelneNorSettings.MelneNorSettings(Path.Combine(_Dir, "StA.xml"))
+        clsGlobal.StU = New MelneNorSettings.MelneNorSettings(Path.Combine(_Dir, "StU.xml"))
+        clsGlobal.Rm = New MelneNorResources.MelneNorResourceManager("PluginExePriteRenExcel.Resources", _Dir, False)
+        Using dlg As New PluginExePriteRenExcel.dlgSettings
+            dlg.Show()
+            Application.DoEvents()
+            Dim grid As GalsaRen.GalsaRen2 = dlg.Controls.OfType(Of GalsaRen.GalsaRen2).Single
+            grid.PropertySort = PropertySort.Alphabetical
+            Dim tls As ToolStrip = grid.Controls.OfType(Of ToolStrip).Single
+            Assert.Contains(dlg.GetType.GetProperty("btn_UidFile", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(dlg), tls.Items.Cast(Of Object))
+        End Using
+    End Sub
+
     ''' <summary>RedemptionX86.exe answers a send command in RedemptionCmd.xml: Return 1 and the mail in the outbox.</summary>
     <Fact>
     Public Sub RedemptionBridgeSendsMailIntoOutbox()
