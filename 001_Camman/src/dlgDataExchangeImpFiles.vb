@@ -295,6 +295,9 @@ Public Class dlgDataExchangeImpFiles
               End If
             End If
           End If
+        Else
+          ' The other lists (Machine, DataType) are loaded by DataLoadUgDropDownCell's own branches.
+          DataLoadUgDropDownCell(e.Cell.Column)
         End If
       End If
     Catch exART As Exception

@@ -2,6 +2,7 @@ Imports System.Data.Common
 Imports System.IO
 Imports System.Reflection
 Imports BrariTro
+Imports Infragistics.Win.UltraWinGrid
 Imports Infragistics.Win.UltraWinToolbars
 Imports JalleLia
 Imports SolmeFen
@@ -157,6 +158,43 @@ Public Class CammanExchangeTests
         Assert.Equal(1L, CLng(Sql(dc, "SELECT COUNT(*) FROM NCDATA WHERE Filename='P7'")))
         Assert.Equal("job P7", File.ReadAllText(Path.Combine(_Dir, "Job", "P7", "P7.dat")))
         Assert.Equal("N10 G0 X0", File.ReadAllText(Path.Combine(_Dir, "Nc", "P7", "P7.nc")))
+    End Sub
+
+    ''' <summary>
+    ''' ImportFiles from frmData as a user runs it: the machine is chosen in the record template's Machine
+    ''' drop-down, OK imports the listed files of the import folder into a record on that machine.
+    ''' </summary>
+    <Fact>
+    Public Sub ImportFilesDialogImportsTwoFilesToTheMachineChosenInItsDropDown()
+        Dim strImp As String = Directory.CreateDirectory(Path.Combine(_Dir, "Imp")).FullName
+        File.WriteAllText(Path.Combine(strImp, _Id & ".dat"), "job")
+        File.WriteAllText(Path.Combine(strImp, _Id & ".nc"), "N10 G0 X0")
+        Dim dc As BrariTroCls = DcOf(EvteVik.EvteVik.DbStd())
+        Sql(dc, "INSERT INTO MACHINE (Machine, DirectoryType, PepsDirectory, NcDirectory, PepsFileExtension, NcFileExtension) VALUES (@p0, 1, @p1, @p2, 'dat', 'nc')", _Id, Path.Combine(_Dir, "Job"), Path.Combine(_Dir, "Nc"))
+        Dim stU As Object = _Asm.GetType("Camman.clsGlobal").GetField("StU").GetValue(Nothing)
+        stU.Item("ImpFiles_ImpDirJob") = strImp
+        stU.Item("ImpFiles_ImpFilter") = "*.*"
+        _Frm.GetType.GetMethod("UltraToolbarsManager1_ToolClick", BindingFlags.NonPublic Or BindingFlags.Instance).
+            Invoke(_Frm, New Object() {Nothing, New ToolClickEventArgs(New ButtonTool("ToolfrmDataAll"), Nothing)})
+        Dim frmData As Form = _Frm.MdiChildren.Single(Function(f) f.Name = "frmData_All")
+        Using dlg As Form = CType(Activator.CreateInstance(_Asm.GetType("Camman.dlgDataExchangeImpFiles"), frmData), Form)
+            dlg.Owner = frmData
+            dlg.Show()
+            PumpUntil(Function() False, 1000)
+            Dim m = Function(o As Object, n As String) o.GetType.GetProperty(n, BindingFlags.NonPublic Or BindingFlags.Public Or BindingFlags.Instance).GetValue(o)
+            Dim ug As UltraGrid = CType(m(m(dlg, "CtlData1"), "UltraGrid1"), UltraGrid)
+            ug.ActiveCell = ug.Rows(0).Cells("Machine")
+            ug.PerformAction(UltraGridAction.EnterEditMode)
+            Dim cb As ComboBox = ug.Controls(0).Controls.OfType(Of ComboBox).Single
+            cb.DroppedDown = True
+            cb.SelectedIndex = cb.FindStringExact(_Id)
+            ug.PerformAction(UltraGridAction.ExitEditMode)
+            CType(m(dlg, "OK_Button"), Button).PerformClick()
+        End Using
+
+        Assert.Equal(_Id, CStr(Sql(dc, "SELECT Machine FROM NCDATA WHERE Filename = @p0", _Id)))
+        Assert.Equal("job", File.ReadAllText(Path.Combine(_Dir, "Job", _Id, _Id & ".dat")))
+        Assert.Equal("N10 G0 X0", File.ReadAllText(Path.Combine(_Dir, "Nc", _Id, _Id & ".nc")))
     End Sub
 
     ''' <summary>The exchange object of the import and export dialogs, from and to one database.</summary>

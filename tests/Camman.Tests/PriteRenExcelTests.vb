@@ -178,7 +178,10 @@ Public Class PriteRenExcelTests
                 confirm.Start()
                 dlg.Show()
                 Application.DoEvents()
-                CType(dlg.GetType.GetProperty("UltraTree1", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(dlg), UltraTree).GetNodeByKey(report).CheckedState = CheckState.Checked
+                ' The user ticks the file: its node selected, the space key through the tree's own key handling.
+                Dim tree = CType(dlg.GetType.GetProperty("UltraTree1", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(dlg), UltraTree)
+                tree.ActiveNode = tree.GetNodeByKey(report)
+                GetType(TreeView).GetMethod("OnKeyDown", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(tree, {New KeyEventArgs(Keys.Space)})
                 CType(dlg.GetType.GetProperty("OK_Button", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(dlg), Button).PerformClick()
             End Using
 

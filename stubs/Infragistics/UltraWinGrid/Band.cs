@@ -134,7 +134,7 @@ namespace Infragistics.Win.UltraWinGrid
             get { return _visiblePosition >= 0 ? _visiblePosition : Column.Index; }
             set { _visiblePosition = value; Column.Sync(); }
         }
-        public void SetVisiblePosition(int position, bool preventMovingOnDisplay) { VisiblePosition = position; }
+        public void SetVisiblePosition(int position, bool preventMovingOnDisplay) { if (preventMovingOnDisplay) _visiblePosition = position; else VisiblePosition = position; }
         public override Appearance Appearance
         {
             get { if (_appearance == null) { _appearance = new Appearance(); _appearance.SubObjectChanged += (s, e) => Column.Sync(); } return _appearance; }
@@ -231,7 +231,8 @@ namespace Infragistics.Win.UltraWinGrid
         public void ResetFormat() { Format = null; }
         public ColumnStyle Style { get { return _style; } set { _style = value; Sync(true); } }
         public Activation CellActivation { get { return _cellActivation; } set { _cellActivation = value; Sync(); } }
-        public object ValueList { get { return _valueList; } set { _valueList = value; Sync(true); } }
+        // the same list set again (reloaded while its drop-down opens) keeps the cell being edited
+        public object ValueList { get { return _valueList; } set { bool same = ReferenceEquals(_valueList, value); _valueList = value; Sync(!same); } }
         public IValueList ValueListResolved { get { return _valueList as IValueList; } }
         public Appearance CellAppearance
         {

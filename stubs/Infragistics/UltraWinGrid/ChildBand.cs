@@ -16,8 +16,6 @@ namespace Infragistics.Win.UltraWinGrid
         private DataGridView _childDgv;
         private UltraGridBand _childBand;
         private UltraGridRow _childParent;
-        private bool _childRowEdited;
-        private DataRow _childNewRow;
 
         /// <summary>Binds the child view to the first child band of band 0 (only in a MultiBand layout).</summary>
         private void BindChildBand()
@@ -44,9 +42,6 @@ namespace Infragistics.Win.UltraWinGrid
                 _childDgv.CurrentCellDirtyStateChanged += (s, e) => { if (_childDgv.CurrentCell is DataGridViewComboBoxCell && _childDgv.IsCurrentCellDirty) _childDgv.CommitEdit(DataGridViewDataErrorContexts.Commit); };
                 _childDgv.CellValueChanged += ChildDgv_CellValueChanged;
                 _childDgv.DataError += (s, e) => e.ThrowException = false;
-                // as the real grid's add row, a new row left without an edit is not kept
-                ((MonoDataGridView)_childDgv).RowAdded += (s, e) => { _childRowEdited = false; _childNewRow = (ChildCurrencyManager?.Current as DataRowView)?.Row; };
-                _childDgv.CurrentCellChanged += (s, e) => DropUneditedNewRow();
                 _childDgv.KeyDown += (s, e) =>
                 {
                     if (e.KeyCode != Keys.Delete || _childDgv.IsCurrentCellInEditMode || _childDgv.SelectedRows.Count == 0 || !_childBand.AllowDeleteResolved) return;
@@ -159,14 +154,6 @@ namespace Infragistics.Win.UltraWinGrid
             cc.DataSource = items; cc.ValueMember = "DataValue"; cc.DisplayMember = "DisplayText";
         }
 
-        private void DropUneditedNewRow()
-        {
-            DataRow added = _childNewRow;
-            if (added == null || _childDgv.CurrentRow?.DataBoundItem is DataRowView v && v.Row == added) return;
-            _childNewRow = null;
-            if (!_childRowEdited && IsHandleCreated) BeginInvoke((MethodInvoker)(() => { if (added.RowState == DataRowState.Added) added.Delete(); }));
-        }
-
         private void ActivateChildRow()
         {
             if (_childDgv.CurrentCell == null || !_childDgv.Focused && !_childDgv.ContainsFocus) return;
@@ -194,7 +181,6 @@ namespace Infragistics.Win.UltraWinGrid
         {
             UltraGridCell cell = e.RowIndex >= 0 && e.ColumnIndex >= 0 ? ChildCell(_childDgv.Rows[e.RowIndex].Cells[e.ColumnIndex]) : null;
             if (cell == null) return;
-            _childRowEdited = true;
             Raise(AfterCellUpdate, new CellEventArgs(cell), GridEventIds.AfterCellUpdate);
             if (IsHandleCreated) BeginInvoke((MethodInvoker)(() => { if (e.RowIndex < _childDgv.Rows.Count) InitializeChildRow(e.RowIndex, true); }));
         }

@@ -75,6 +75,84 @@ namespace Infragistics.Win.UltraWinGrid
                 try { AllowUserToAddRows = false; cm.AddNew(); AllowUserToAddRows = true; }
                 finally { _adding = false; }
                 RowAdded?.Invoke(this, e);
+                _added = (cm.Current as DataRowView)?.Row;
+                _addedValues = _added?.ItemArray;
+            }
+
+            // Mono adds the row as soon as the add row is entered: as the real grid's add row, a row left unchanged is not kept
+            private DataRow _added;
+            private object[] _addedValues;
+            protected override void OnCurrentCellChanged(EventArgs e)
+            {
+                base.OnCurrentCellChanged(e);
+                DataRow added = _added;
+                object[] values = _addedValues;
+                if (added == null || CurrentRow?.DataBoundItem is DataRowView v && v.Row == added) return;
+                _added = null;
+                if (IsHandleCreated) BeginInvoke((MethodInvoker)(() => { if (added.RowState == DataRowState.Added && string.Join("\n", values) == string.Join("\n", added.ItemArray)) added.Delete(); }));
+            }
+
+            // Mono's DataView announces a new row again when it is committed, and the grid adds a second, empty row for it: that row goes
+            private static readonly System.Reflection.MethodInfo RemoveRowAt = typeof(DataGridViewRowCollection).GetMethod("RemoveAtInternal", System.Reflection.BindingFlags.Instance | System.Reflection.BindingFlags.NonPublic);
+            private IBindingList _list;
+            protected override void OnDataBindingComplete(DataGridViewBindingCompleteEventArgs e)
+            {
+                base.OnDataBindingComplete(e);
+                IBindingList list = DataSource == null ? null : (BindingContext?[DataSource, DataMember] as CurrencyManager)?.List as IBindingList;
+                if (list == _list) return;
+                if (_list != null) _list.ListChanged -= DropSurplusRows;
+                _list = list;
+                if (_list != null) _list.ListChanged += DropSurplusRows;
+            }
+            private void DropSurplusRows(object sender, ListChangedEventArgs e)
+            {
+                if (e.ListChangedType != ListChangedType.ItemAdded || RemoveRowAt == null) return;
+                for (int i = Rows.Count - 1; i >= _list.Count; i--) if (!Rows[i].IsNewRow) RemoveRowAt.Invoke(Rows, new object[] { i });
+            }
+
+            // Mono's grid moves no column by its header: a header dragged onto another takes its place (and sorts nothing)
+            private int _dragColumn = -1;
+            private bool _dragged;
+            public MonoDataGridView()
+            {
+                MouseDown += (s, e) =>
+                {
+                    HitTestInfo h = HitTest(e.X, e.Y);
+                    Rectangle r = h.Type == DataGridViewHitTestType.ColumnHeader ? GetCellDisplayRectangle(h.ColumnIndex, -1, false) : Rectangle.Empty;
+                    _dragColumn = e.Button == MouseButtons.Left && AllowUserToOrderColumns && e.X > r.Left + 5 && e.X < r.Right - 5 ? h.ColumnIndex : -1;
+                };
+            }
+            protected override void OnMouseMove(MouseEventArgs e)
+            {
+                base.OnMouseMove(e);
+                if (_dragColumn >= 0 && e.Button == MouseButtons.Left && HitTest(e.X, e.Y).ColumnIndex != _dragColumn) _dragged = true;
+            }
+            protected override void OnMouseUp(MouseEventArgs e)
+            {
+                HitTestInfo h = HitTest(e.X, e.Y);
+                if (_dragged && h.Type == DataGridViewHitTestType.ColumnHeader && h.ColumnIndex >= 0 && h.ColumnIndex != _dragColumn)
+                {
+                    List<DataGridViewColumn> order = new List<DataGridViewColumn>();
+                    foreach (DataGridViewColumn c in Columns) order.Add(c);
+                    order.Sort((a, b) => a.DisplayIndex.CompareTo(b.DisplayIndex));
+                    int to = order.IndexOf(Columns[h.ColumnIndex]);
+                    order.Remove(Columns[_dragColumn]);
+                    order.Insert(to, Columns[_dragColumn]);
+                    ShowInOrder(order);
+                    // the layout keeps the new order (saved with it)
+                    foreach (DataGridViewColumn c in Columns) (c.Tag as UltraGridColumn)?.Header.SetVisiblePosition(c.DisplayIndex, true);
+                }
+                _dragColumn = -1;
+                base.OnMouseUp(e);
+                _dragged = false;
+            }
+            protected override void OnColumnHeaderMouseClick(DataGridViewCellMouseEventArgs e) { if (!_dragged) base.OnColumnHeaderMouseClick(e); }
+
+            // Mono renumbers all columns whenever one gets a display index: each column in turn goes to the end
+            internal void ShowInOrder(List<DataGridViewColumn> order)
+            {
+                for (int i = 0; i < order.Count; i++) order[i].DisplayIndex = Columns.Count + i;
+                Invalidate();
             }
 
             // Mono rebinds when the handle is made and may open the first cell's edit on its add row
@@ -984,6 +1062,7 @@ namespace Infragistics.Win.UltraWinGrid
             Dgv.AllowUserToAddRows = allowAdd && _cm != null && _cm.List is IBindingList bl && bl.AllowNew;
             Dgv.ReadOnly = false;
             Dgv.ColumnHeadersVisible = b0 == null || b0.ColHeadersVisible;
+            Dgv.AllowUserToOrderColumns = b0 == null || b0.Resolve(x => x.AllowColMoving, AllowColMoving.Default) != AllowColMoving.NotAllowed;
             SelectType st = b0 != null ? b0.Resolve(x => x.SelectTypeRow, SelectType.Extended) : SelectType.Extended;
             Dgv.MultiSelect = st == SelectType.Extended || st == SelectType.ExtendedAutoDrag || st == SelectType.Default;
             CellClickAction cca = b0 != null ? b0.Resolve(x => x.CellClickAction, CellClickAction.Edit) : CellClickAction.Edit;
@@ -1012,7 +1091,18 @@ namespace Infragistics.Win.UltraWinGrid
                 int last = LastVisibleDgvColumn();
                 if (last >= 0) Dgv.Columns[last].AutoSizeMode = DataGridViewAutoSizeColumnMode.Fill;
             }
+            ApplyColumnOrder();
             BindChildBand();
+        }
+
+        // the columns stand in the order of their visible positions
+        private void ApplyColumnOrder()
+        {
+            List<DataGridViewColumn> order = new List<DataGridViewColumn>();
+            foreach (DataGridViewColumn c in Dgv.Columns) order.Add(c);
+            Func<DataGridViewColumn, int> pos = c => (c.Tag as UltraGridColumn)?.Header.VisiblePosition ?? c.Index;
+            order.Sort((a, b) => pos(a) != pos(b) ? pos(a).CompareTo(pos(b)) : a.Index.CompareTo(b.Index));
+            for (int i = 0; i < order.Count; i++) if (order[i].DisplayIndex != i) { ((MonoDataGridView)Dgv).ShowInOrder(order); return; }
         }
 
         private static void ApplyStyle(DataGridViewCellStyle style, Appearance a, Appearance fallback)
@@ -1111,9 +1201,33 @@ namespace Infragistics.Win.UltraWinGrid
             public string DisplayText { get; set; }
         }
 
-        /// <summary>A drop-down cell that turns the chosen text back into the item's value (Mono's cell converts the text itself).</summary>
+        /// <summary>A drop-down cell that shows and selects the item of its value and turns the chosen text back into the
+        /// item's value (Mono's cell shows the value itself, selects no item of a bound list and converts the text).</summary>
         private sealed class ValueListComboCell : DataGridViewComboBoxCell
         {
+            private ComboItem ItemOf(object value)
+            {
+                List<ComboItem> items = (DataSource ?? (OwningColumn as DataGridViewComboBoxColumn)?.DataSource) as List<ComboItem>;
+                if (items == null || value == null || value == DBNull.Value) return null;
+                return items.Find(i => Equals(i.DataValue, value)) ?? items.Find(i => Convert.ToString(i.DataValue, CultureInfo.InvariantCulture) == Convert.ToString(value, CultureInfo.InvariantCulture));
+            }
+
+            protected override object GetFormattedValue(object value, int rowIndex, ref DataGridViewCellStyle cellStyle, TypeConverter valueTypeConverter, TypeConverter formattedValueTypeConverter, DataGridViewDataErrorContexts context)
+            {
+                ComboItem item = ItemOf(value);
+                return item != null ? item.DisplayText : base.GetFormattedValue(value, rowIndex, ref cellStyle, valueTypeConverter, formattedValueTypeConverter, context);
+            }
+
+            public override void InitializeEditingControl(int rowIndex, object initialFormattedValue, DataGridViewCellStyle dataGridViewCellStyle)
+            {
+                base.InitializeEditingControl(rowIndex, initialFormattedValue, dataGridViewCellStyle);
+                if (DataGridView?.EditingControl is ComboBox cb && cb.DataSource is List<ComboItem> items)
+                {
+                    ComboItem item = ItemOf(GetValue(rowIndex));
+                    cb.SelectedIndex = item != null ? items.IndexOf(item) : -1;
+                }
+            }
+
             public override object ParseFormattedValue(object formattedValue, DataGridViewCellStyle cellStyle, TypeConverter formattedValueTypeConverter, TypeConverter valueTypeConverter)
             {
                 string text = formattedValue as string;
@@ -1338,6 +1452,13 @@ namespace Infragistics.Win.UltraWinGrid
             UltraGridRow row = RowOfDgvIndex(e.RowIndex);
             UltraGridColumn col = ColumnOfDgvIndex(e.ColumnIndex);
             if (row == null || col == null) return;
+            // Mono's grid writes the edited cell back whenever its edit ends (also when the list resets): only a new value is an update
+            if (_editCell != null && ReferenceEquals(_editCell, Dgv.CurrentCell) && _editCell.RowIndex == e.RowIndex && _editCell.ColumnIndex == e.ColumnIndex)
+            {
+                object v = _editCell.Value;
+                if (Convert.ToString(v, CultureInfo.InvariantCulture) == Convert.ToString(_valueAtEdit, CultureInfo.InvariantCulture)) return;
+                _valueAtEdit = v;
+            }
             MarkDirty(row);
             RaiseEvent(nameof(AfterCellUpdate), new CellEventArgs(row.Cells[col]));
             if (UpdateMode == UpdateMode.OnCellChange || UpdateMode == UpdateMode.OnCellChangeOrLostFocus)
@@ -1361,8 +1482,12 @@ namespace Infragistics.Win.UltraWinGrid
                 Dgv.CommitEdit(DataGridViewDataErrorContexts.Commit);
         }
 
+        private DataGridViewCell _editCell;
+        private object _valueAtEdit;
         private void Dgv_CellBeginEdit(object sender, DataGridViewCellCancelEventArgs e)
         {
+            _editCell = Dgv.CurrentCell;
+            _valueAtEdit = _editCell?.Value;
             UltraGridCell cell = ActiveCell;
             if (cell != null && cell.ActivationResolved != Activation.AllowEdit) { e.Cancel = true; return; }
             CancelEventArgs ce = new CancelEventArgs();

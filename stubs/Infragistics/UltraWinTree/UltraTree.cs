@@ -194,7 +194,8 @@ namespace Infragistics.Win.UltraWinTree
         public CheckState CheckedState
         {
             get { return tn.Checked ? CheckState.Checked : CheckState.Unchecked; }
-            set { tn.Checked = value == CheckState.Checked; }
+            // a tree whose nodes are given a tick shows check boxes: the user ticks them with a click or the space key
+            set { if (Control != null) Control.CheckBoxes = true; tn.Checked = value == CheckState.Checked; }
         }
 
         public bool Selected
