@@ -213,7 +213,10 @@ Public Class PriteRenExcelTests
             confirm.Start()
             dlg.Show()
             Application.DoEvents()
-            CType(dlg.GetType.GetProperty("UltraTree1", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(dlg), UltraTree).GetNodeByKey(Path.Combine(_Dir, "P-100", "07_Messprotokolle", "P-100_report.pdf")).CheckedState = CheckState.Checked
+            ' The user ticks the file: its node selected, the space key through the tree's own key handling.
+            Dim tree = CType(dlg.GetType.GetProperty("UltraTree1", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(dlg), UltraTree)
+            tree.ActiveNode = tree.GetNodeByKey(Path.Combine(_Dir, "P-100", "07_Messprotokolle", "P-100_report.pdf"))
+            GetType(TreeView).GetMethod("OnKeyDown", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(tree, {New KeyEventArgs(Keys.Space)})
             CType(dlg.GetType.GetProperty("OK_Button", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(dlg), Button).PerformClick()
         End Using
         Return strPrompt
