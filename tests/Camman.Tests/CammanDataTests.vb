@@ -147,6 +147,28 @@ Public Class CammanDataTests
     End Sub
 
     <Fact>
+    Public Sub DeleteFromDbMovesEverySelectedRecord()
+        Dim asm As Assembly = Assembly.LoadFrom(AppExe)
+        System.Data.OleDb.Sqlite.AccessFactory.Register()
+        Using frm As Form = CType(Activator.CreateInstance(asm.GetType("Camman.frmMdi")), Form)
+            Dim child As Form = OpenPartWindow(frm, asm)
+            Dim grid As UltraGrid = CType(Member(child, "UltraGrid1"), UltraGrid)
+            AddRow(child, "ToolRowAdd", "CT300")
+            AddRow(child, "ToolRowAdd", "CT301")
+            grid.Selected.Rows.Clear()
+            For Each r As UltraGridRow In grid.Rows
+                If CStr(r.Cells("Filename").Value).StartsWith("CT30") Then r.Selected = True
+            Next
+            Assert.Equal(2, grid.Selected.Rows.Count)
+            Using OnDialog(Function(f) f.GetType.Name.Contains("MessageBox"), Sub(m) m.DialogResult = DialogResult.Yes)
+                ToolClick(child, "ToolDeleteFromDb")
+            End Using
+            Assert.Equal(0, NcDataCount(child, "Filename LIKE 'CT30%'"))
+            frm.Close()
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub RowFilterOnFilenameReloadsOnlyTheMatchingRecord()
         Dim asm As Assembly = Assembly.LoadFrom(AppExe)
         System.Data.OleDb.Sqlite.AccessFactory.Register()

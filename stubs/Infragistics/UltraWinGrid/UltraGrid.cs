@@ -36,6 +36,7 @@ namespace Infragistics.Win.UltraWinGrid
         {
             Dgv = new MonoDataGridView
             {
+                Grid = this,
                 Dock = DockStyle.Fill,
                 AutoGenerateColumns = false,
                 AllowUserToAddRows = false,
@@ -55,6 +56,55 @@ namespace Infragistics.Win.UltraWinGrid
             Dgv.RowsRemoved += (s, e) => InvalidateRows();
             Dgv.Sorted += (s, e) => InvalidateRows();
             Dgv.DataBindingComplete += (s, e) => InvalidateRows();
+            Dgv.RowPrePaint += (s, e) => ShowDataErrors(e.RowIndex);
+        }
+
+        // The row the data source refused stays active with its values (Escape cancels it); the
+        // Error event or a message tells the user why.
+        private void RowCommitFailed(DataException ex)
+        {
+            int pos = _cm != null ? _cm.Position : -1;
+            if (pos >= 0 && pos < Dgv.Rows.Count && Dgv.CurrentCell != null && Dgv.CurrentCell.RowIndex != pos) MoveTo(pos, Dgv.CurrentCell.ColumnIndex);
+            RaiseDataError(ex, ActiveRow, null);
+        }
+
+        // SupportDataErrorInfo: a DataRow's errors (RowError, column errors) show on its row selector and cells.
+        private void ShowDataErrors(int index)
+        {
+            SupportDataErrorInfo show = Band0 != null ? Band0.Resolve(o => o.SupportDataErrorInfo, SupportDataErrorInfo.None) : SupportDataErrorInfo.None;
+            DataRow dr = show != SupportDataErrorInfo.None && index >= 0 && index < Dgv.Rows.Count ? (Dgv.Rows[index].DataBoundItem as DataRowView)?.Row : null;
+            if (dr == null) return;
+            DataGridViewRow r = Dgv.Rows[index];
+            if (show != SupportDataErrorInfo.CellsOnly && r.ErrorText != dr.RowError) r.ErrorText = dr.RowError;
+            if (show == SupportDataErrorInfo.RowsOnly) return;
+            foreach (DataGridViewCell c in r.Cells)
+            {
+                string text = dr.Table.Columns.Contains(c.OwningColumn.DataPropertyName) ? dr.GetColumnError(c.OwningColumn.DataPropertyName) : "";
+                if (c.ErrorText != text) c.ErrorText = text;
+            }
+        }
+
+        // The active row is new and has no value of its own (only its columns' defaults).
+        internal bool NewRowAsAdded { get { return _cm?.Current is DataRowView v && v.IsNew && AsAdded(v.Row); } }
+
+        // Cancels the active row's changes. A new row goes: Mono's grid moves to its add row meanwhile,
+        // which adds no row then; leaveAddRow: the cell goes to the row above instead of staying there.
+        private void CancelActiveRow(bool leaveAddRow)
+        {
+            MonoDataGridView m = (MonoDataGridView)Dgv;
+            bool adding = m._adding;
+            m._adding = true;
+            try { Dgv.CancelEdit(); _cm?.CancelCurrentEdit(); }
+            finally { m._adding = adding; }
+            DataGridViewRow r = Dgv.CurrentRow;
+            if (leaveAddRow && r != null && r.IsNewRow && r.Index > 0) MoveTo(r.Index - 1, Dgv.CurrentCell.ColumnIndex);
+        }
+
+        private static bool AsAdded(DataRow r)
+        {
+            // (an empty cell's edit writes "" where the column has no default)
+            foreach (DataColumn c in r.Table.Columns) if (!c.AutoIncrement && !Equals(r[c], c.DefaultValue) && !(c.DefaultValue == DBNull.Value && "".Equals(r[c]))) return false;
+            return true;
         }
 
         /// <summary>What Mono's DataGridView lacks: it calls AddNew a second time while it adds a bound
@@ -63,7 +113,8 @@ namespace Infragistics.Win.UltraWinGrid
         /// convert DBNull instead of showing no image.</summary>
         internal sealed class MonoDataGridView : DataGridView
         {
-            private bool _adding, _byUser;
+            private bool _byUser;
+            internal bool _adding;
             internal event DataGridViewRowEventHandler RowAdded;
 
             protected override void OnUserAddedRow(DataGridViewRowEventArgs e)
@@ -72,8 +123,9 @@ namespace Infragistics.Win.UltraWinGrid
                 if (cm == null) { base.OnUserAddedRow(e); return; }
                 if (_adding || !_byUser) return;
                 _adding = true;
-                try { AllowUserToAddRows = false; cm.AddNew(); AllowUserToAddRows = true; }
-                finally { _adding = false; }
+                // (AddNew commits the row before: one its data source refuses keeps the add row too)
+                try { AllowUserToAddRows = false; cm.AddNew(); }
+                finally { AllowUserToAddRows = true; _adding = false; }
                 RowAdded?.Invoke(this, e);
             }
 
@@ -95,8 +147,40 @@ namespace Infragistics.Win.UltraWinGrid
 
             // Only a click or a key of the user adds a row; the list's own changes (rows read in) move
             // the current cell too.
-            protected override void OnMouseDown(MouseEventArgs e) { _byUser = true; try { base.OnMouseDown(e); } finally { _byUser = false; } }
-            protected override bool ProcessDataGridViewKey(KeyEventArgs e) { _byUser = true; try { return base.ProcessDataGridViewKey(e); } finally { _byUser = false; } }
+            // A row that its data source refuses (a unique or not-null constraint) goes to the grid's data error route.
+            protected override void OnMouseDown(MouseEventArgs e) { _byUser = true; try { base.OnMouseDown(e); } catch (DataException ex) { Grid.RowCommitFailed(ex); } finally { _byUser = false; } }
+            protected override bool ProcessDataGridViewKey(KeyEventArgs e)
+            {
+                bool editing = IsCurrentCellInEditMode;
+                _byUser = true;
+                try
+                {
+                    // Escape out of the cells cancels the row's changes (a row its data source refused, a new row)
+                    if (e.KeyCode == Keys.Escape && !editing && Grid.ActiveRow != null && Grid.IsRowDirty(Grid.ActiveRow)) { Grid.CancelRowUpdate(Grid.ActiveRow); return true; }
+                    return base.ProcessDataGridViewKey(e);
+                }
+                catch (DataException ex) { Grid.RowCommitFailed(ex); return true; }
+                // the grid keeps the focus when a key ends the cell edit (Mono hands it to the next control)
+                finally { _byUser = false; if (editing && !IsCurrentCellInEditMode && !ContainsFocus && CanFocus) Focus(); }
+            }
+            internal UltraGridBase Grid;
+
+            // The row added when the user entered the add row goes when the user leaves it as it came
+            // for a row above; below it there is only the add row again, so it stays.
+            protected override bool SetCurrentCellAddressCore(int columnIndex, int rowIndex, bool setAnchorCellAddress, bool validateCurrentCell, bool throughMouseClick)
+            {
+                int from = CurrentCell?.RowIndex ?? -1;
+                bool typed = IsCurrentCellDirty || (IsCurrentCellInEditMode && EditingControl != null && EditingControl.Text != Convert.ToString(CurrentCell.FormattedValue));
+                if (_byUser && !_adding && _moving == 0 && from >= 0 && rowIndex != from && !typed && Grid.NewRowAsAdded)
+                {
+                    if (rowIndex > from) return false;
+                    Grid.CancelActiveRow(false);
+                }
+                _moving++;
+                try { return base.SetCurrentCellAddressCore(columnIndex, rowIndex, setAnchorCellAddress, validateCurrentCell, throughMouseClick); }
+                finally { _moving--; }
+            }
+            private int _moving;
         }
 
         /// <summary>UltraGrid shows its rows; a drop-down only lends its list to cells.</summary>
@@ -475,12 +559,12 @@ namespace Infragistics.Win.UltraWinGrid
             _boundList = _cm?.List as IBindingList;
             if (_boundList != null) _boundList.ListChanged += OnListChanged;
             _boundTable = TableOf(_boundList, new PropertyDescriptor[0]);
-            if (_boundTable != null) _boundTable.TableClearing += OnTableClearing;
+            if (_boundTable != null) { _boundTable.TableClearing += OnTableClearing; _boundTable.RowChanging += OnRowCommitting; }
         }
         private void UnhookList()
         {
             if (_boundList != null) _boundList.ListChanged -= OnListChanged;
-            if (_boundTable != null) _boundTable.TableClearing -= OnTableClearing;
+            if (_boundTable != null) { _boundTable.TableClearing -= OnTableClearing; _boundTable.RowChanging -= OnRowCommitting; }
             _boundList = null; _boundTable = null; _cm = null;
         }
         private DataTable _boundTable;
@@ -496,9 +580,21 @@ namespace Infragistics.Win.UltraWinGrid
         }
         private bool _addRowOff;
 
+        // Mono's DataView resets its list when the table accepts its changes (rows saved), and its
+        // DataGridView makes new rows without their selection: the selected rows are selected again.
+        private void OnRowCommitting(object sender, DataRowChangeEventArgs e)
+        {
+            if (e.Action == DataRowAction.Commit && _selectedBeforeReset == null) _selectedBeforeReset = SelectedRowsList().ConvertAll(r => RowKey(r.ListObject));
+        }
+        private List<object> _selectedBeforeReset;
+
         private void OnListChanged(object sender, ListChangedEventArgs e)
         {
             InvalidateRows();
+            List<object> selected = _selectedBeforeReset;
+            _selectedBeforeReset = null;
+            if (selected != null && selected.Count > 0 && e.ListChangedType == ListChangedType.Reset)
+                foreach (UltraGridRow r in TopRows()) if (selected.Contains(RowKey(r.ListObject))) SetRowSelected(r, true);
             if (_building) return;
             switch (e.ListChangedType)
             {
@@ -515,6 +611,8 @@ namespace Infragistics.Win.UltraWinGrid
         private void AfterListChange()
         {
             if (IsDisposed) return;
+            // Mono's DataView announces a new row again when it is committed, and its DataGridView shows it twice: the rows are read again.
+            if (ShowsData && _cm != null && Dgv.DataSource != null && Dgv.Rows.Count - (Dgv.AllowUserToAddRows ? 1 : 0) > _cm.Count) _cm.Refresh();
             foreach (UltraGridRow r in TopRows()) if (!_initialized.Contains(r)) FireInitializeRow(r, false);
             if (_addRowOff && _cm != null && _cm.Count > 0) { _addRowOff = false; ApplyLayout(); }
             ApplyFilters();
@@ -775,6 +873,7 @@ namespace Infragistics.Win.UltraWinGrid
             try
             {
                 if (Dgv.IsCurrentCellInEditMode) Dgv.CancelEdit();
+                _deletingRows = true;
                 foreach (UltraGridRow r in rows)
                 {
                     _dirtyRows.Remove(r);
@@ -784,9 +883,13 @@ namespace Infragistics.Win.UltraWinGrid
                 }
             }
             catch (Exception ex) { RaiseDataError(ex, null, null); return false; }
+            finally { _deletingRows = false; }
             Raise(AfterRowsDeleted, GridEventIds.AfterRowsDeleted);
             return true;
         }
+
+        // no cell edit opens while rows go (Mono's grid opens the next row's cell and writes its text into another row)
+        internal bool _deletingRows;
 
         internal bool CommitRow(UltraGridRow row)
         {
@@ -801,7 +904,7 @@ namespace Infragistics.Win.UltraWinGrid
 
         internal void CancelRowUpdate(UltraGridRow row)
         {
-            if (ReferenceEquals(row, ActiveRow)) { Dgv.CancelEdit(); _cm?.CancelCurrentEdit(); }
+            if (ReferenceEquals(row, ActiveRow)) CancelActiveRow(true);
             else if (row.ListObject is IEditableObject eo) eo.CancelEdit();
             _dirtyRows.Remove(row);
             Raise(AfterRowCancelUpdate, new RowEventArgs(row), null);
@@ -981,7 +1084,8 @@ namespace Infragistics.Win.UltraWinGrid
             };
             Dgv.RowHeadersVisible = flag(x => x.RowSelectors, true);
             bool allowAdd = b0 != null ? b0.AllowAddNewResolved : o.AllowAddNew != AllowAddNew.No && o.AllowAddNew != AllowAddNew.Default;
-            Dgv.AllowUserToAddRows = allowAdd && _cm != null && _cm.List is IBindingList bl && bl.AllowNew;
+            // (not while the grid adds the add row's row: its add row is off then)
+            if (!((MonoDataGridView)Dgv)._adding) Dgv.AllowUserToAddRows = allowAdd && _cm != null && _cm.List is IBindingList bl && bl.AllowNew;
             Dgv.ReadOnly = false;
             Dgv.ColumnHeadersVisible = b0 == null || b0.ColHeadersVisible;
             SelectType st = b0 != null ? b0.Resolve(x => x.SelectTypeRow, SelectType.Extended) : SelectType.Extended;
@@ -1096,6 +1200,7 @@ namespace Infragistics.Win.UltraWinGrid
                 case ColumnStyle.DropDownValidate:
                     return column.ValueList is IValueList ? typeof(DataGridViewComboBoxColumn) : typeof(DataGridViewTextBoxColumn);
                 case ColumnStyle.EditButton:
+                    return column.Editor is EmbeddableImageRenderer ? typeof(DataGridViewButtonColumn) : typeof(EditButtonColumn);
                 case ColumnStyle.Button:
                     return typeof(DataGridViewButtonColumn);
                 case ColumnStyle.Image:
@@ -1109,6 +1214,28 @@ namespace Infragistics.Win.UltraWinGrid
         {
             public object DataValue { get; set; }
             public string DisplayText { get; set; }
+        }
+
+        /// <summary>EditButton: a text cell with a button at its right end; a click on the button raises ClickCellButton.</summary>
+        internal sealed class EditButtonColumn : DataGridViewTextBoxColumn { public EditButtonColumn() { CellTemplate = new EditButtonCell(); } }
+        internal sealed class EditButtonCell : DataGridViewTextBoxCell
+        {
+            private const int ButtonWidth = 18;
+            internal bool OnButton(int x) { return x >= Size.Width - ButtonWidth; }
+
+            public override void PositionEditingControl(bool setLocation, bool setSize, Rectangle cellBounds, Rectangle cellClip, DataGridViewCellStyle cellStyle, bool singleVerticalBorderAdded, bool singleHorizontalBorderAdded, bool isFirstDisplayedColumn, bool isFirstDisplayedRow)
+            {
+                cellBounds.Width = Math.Max(0, cellBounds.Width - ButtonWidth);
+                base.PositionEditingControl(setLocation, setSize, cellBounds, cellClip, cellStyle, singleVerticalBorderAdded, singleHorizontalBorderAdded, isFirstDisplayedColumn, isFirstDisplayedRow);
+            }
+
+            protected override void Paint(Graphics graphics, Rectangle clipBounds, Rectangle cellBounds, int rowIndex, DataGridViewElementStates cellState, object value, object formattedValue, string errorText, DataGridViewCellStyle cellStyle, DataGridViewAdvancedBorderStyle advancedBorderStyle, DataGridViewPaintParts paintParts)
+            {
+                base.Paint(graphics, clipBounds, cellBounds, rowIndex, cellState, value, formattedValue, errorText, cellStyle, advancedBorderStyle, paintParts);
+                Rectangle b = new Rectangle(cellBounds.Right - ButtonWidth - 1, cellBounds.Y + 1, ButtonWidth, cellBounds.Height - 3);
+                ControlPaint.DrawButton(graphics, b, ButtonState.Normal);
+                TextRenderer.DrawText(graphics, "...", cellStyle.Font, b, SystemColors.ControlText, TextFormatFlags.HorizontalCenter | TextFormatFlags.VerticalCenter);
+            }
         }
 
         /// <summary>A drop-down cell that turns the chosen text back into the item's value (Mono's cell converts the text itself).</summary>
@@ -1256,13 +1383,19 @@ namespace Infragistics.Win.UltraWinGrid
                 DataGridView.HitTestInfo h = Dgv.HitTest(e.X, e.Y);
                 int c = Dgv.CurrentCell?.ColumnIndex ?? -1;
                 for (int i = 0; c < 0 && i < Dgv.Columns.Count; i++) if (Dgv.Columns[i].Visible) c = i;
-                if (h.Type != DataGridViewHitTestType.RowHeader || h.RowIndex < 0 || c < 0 || ModifierKeys != Keys.None || Dgv.CurrentCell?.RowIndex == h.RowIndex) return;
-                Dgv.CurrentCell = Dgv.Rows[h.RowIndex].Cells[c];
-                Dgv.Rows[h.RowIndex].Selected = true;
+                if (h.Type != DataGridViewHitTestType.RowHeader || h.RowIndex < 0 || c < 0) return;
+                if (ModifierKeys == Keys.None && Dgv.CurrentCell?.RowIndex != h.RowIndex) { Dgv.CurrentCell = Dgv.Rows[h.RowIndex].Cells[c]; Dgv.Rows[h.RowIndex].Selected = true; }
+                // nor is a cell of the row edited (EditOnEnter opens it): Delete deletes the selected rows
+                if (Dgv.IsCurrentCellInEditMode) Dgv.EndEdit();
             };
             Dgv.RowHeaderMouseDoubleClick += (s, e) => { UltraGridRow r = RowOfDgvIndex(e.RowIndex); if (r != null) RaiseEvent(nameof(DoubleClickRow), new DoubleClickRowEventArgs(r, RowArea.RowSelectorArea)); };
             Dgv.CellClick += Dgv_CellClick;
             Dgv.CellContentClick += Dgv_CellContentClick;
+            Dgv.CellMouseClick += (s, e) =>
+            {
+                if (e.Button == MouseButtons.Left && e.RowIndex >= 0 && e.ColumnIndex >= 0 && Dgv.Rows[e.RowIndex].Cells[e.ColumnIndex] is EditButtonCell b && b.OnButton(e.X))
+                    RaiseCellButton(e.RowIndex, e.ColumnIndex);
+            };
             Dgv.DataError += Dgv_DataError;
             ((MonoDataGridView)Dgv).RowAdded += (s, e) => { UltraGridRow r = ActiveRow; if (r != null) RaiseEvent(nameof(AfterRowInsert), new RowEventArgs(r)); };
             Dgv.ColumnDisplayIndexChanged += Dgv_ColumnDisplayIndexChanged;
@@ -1364,7 +1497,7 @@ namespace Infragistics.Win.UltraWinGrid
         private void Dgv_CellBeginEdit(object sender, DataGridViewCellCancelEventArgs e)
         {
             UltraGridCell cell = ActiveCell;
-            if (cell != null && cell.ActivationResolved != Activation.AllowEdit) { e.Cancel = true; return; }
+            if (_deletingRows || (cell != null && cell.ActivationResolved != Activation.AllowEdit)) { e.Cancel = true; return; }
             CancelEventArgs ce = new CancelEventArgs();
             RaiseEvent(nameof(BeforeEnterEditMode), ce);
             if (ce.Cancel) { e.Cancel = true; return; }
@@ -1460,9 +1593,18 @@ namespace Infragistics.Win.UltraWinGrid
         private void Dgv_CellContentClick(object sender, DataGridViewCellEventArgs e)
         {
             if (e.ColumnIndex < 0 || !(Dgv.Columns[e.ColumnIndex] is DataGridViewButtonColumn)) return;
-            UltraGridRow row = RowOfDgvIndex(e.RowIndex);
-            UltraGridColumn col = ColumnOfDgvIndex(e.ColumnIndex);
-            if (row != null && col != null) RaiseEvent(nameof(ClickCellButton), new CellEventArgs(row.Cells[col]));
+            RaiseCellButton(e.RowIndex, e.ColumnIndex);
+        }
+
+        private void RaiseCellButton(int rowIndex, int columnIndex)
+        {
+            UltraGridRow row = RowOfDgvIndex(rowIndex);
+            UltraGridColumn col = ColumnOfDgvIndex(columnIndex);
+            if (row == null || col == null) return;
+            RaiseEvent(nameof(ClickCellButton), new CellEventArgs(row.Cells[col]));
+            // The click added the add row's row (Mono's grid adds it when its cell is entered): a
+            // button whose dialog set nothing leaves no empty row.
+            if (ReferenceEquals(row, ActiveRow) && NewRowAsAdded) CancelRowUpdate(row);
         }
 
         private void Dgv_DataError(object sender, DataGridViewDataErrorEventArgs e)
