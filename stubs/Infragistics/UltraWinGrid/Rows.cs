@@ -259,6 +259,7 @@ namespace Infragistics.Win.UltraWinGrid
                     _editor = new EditorWithText();
                     _editor.EditingControlSource = () => IsInEditMode ? Row.Grid.EditingControl : null;
                     _editor.ValueSource = () => Value;
+                    _editor.DataTypeSource = () => Column.DataType;
                     _editor.ValueSink = v => Value = v;
                     _editor.ExitEditModeAction = () => Row.Grid.PerformAction(UltraGridAction.ExitEditMode);
                 }

@@ -84,6 +84,8 @@ namespace Infragistics.Win.UltraWinGrid
             }
         }
 
+        internal virtual bool BeforeEditEnds() { return true; }
+
         // The active row is new and has no value of its own (only its columns' defaults).
         internal bool NewRowAsAdded { get { return _cm?.Current is DataRowView v && v.IsNew && AsAdded(v.Row); } }
 
@@ -148,7 +150,7 @@ namespace Infragistics.Win.UltraWinGrid
             // Only a click or a key of the user adds a row; the list's own changes (rows read in) move
             // the current cell too.
             // A row that its data source refuses (a unique or not-null constraint) goes to the grid's data error route.
-            protected override void OnMouseDown(MouseEventArgs e) { _byUser = true; try { base.OnMouseDown(e); } catch (DataException ex) { Grid.RowCommitFailed(ex); } finally { _byUser = false; } }
+            protected override void OnMouseDown(MouseEventArgs e) { HitTestInfo h = HitTest(e.X, e.Y); if (!EditMayEnd(h.ColumnIndex, h.RowIndex)) return; _byUser = true; try { base.OnMouseDown(e); } catch (DataException ex) { Grid.RowCommitFailed(ex); } finally { _byUser = false; } }
             protected override bool ProcessDataGridViewKey(KeyEventArgs e)
             {
                 bool editing = IsCurrentCellInEditMode;
@@ -157,6 +159,7 @@ namespace Infragistics.Win.UltraWinGrid
                 {
                     // Escape out of the cells cancels the row's changes (a row its data source refused, a new row)
                     if (e.KeyCode == Keys.Escape && !editing && Grid.ActiveRow != null && Grid.IsRowDirty(Grid.ActiveRow)) { Grid.CancelRowUpdate(Grid.ActiveRow); return true; }
+                    if (editing && (e.KeyCode == Keys.Enter || e.KeyCode == Keys.Tab) && !Grid.BeforeEditEnds()) return true;
                     return base.ProcessDataGridViewKey(e);
                 }
                 catch (DataException ex) { Grid.RowCommitFailed(ex); return true; }
@@ -165,11 +168,18 @@ namespace Infragistics.Win.UltraWinGrid
             }
             internal UltraGridBase Grid;
 
+            // BeforeExitEditMode comes before the grid reads the cell's edited text (see BeforeEditEnds)
+            private bool EditMayEnd(int columnIndex, int rowIndex)
+            {
+                return _moving > 0 || !IsCurrentCellInEditMode || (rowIndex == CurrentCell.RowIndex && columnIndex == CurrentCell.ColumnIndex) || Grid.BeforeEditEnds();
+            }
+
             // The row added when the user entered the add row goes when the user leaves it as it came
             // for a row above; below it there is only the add row again, so it stays.
             protected override bool SetCurrentCellAddressCore(int columnIndex, int rowIndex, bool setAnchorCellAddress, bool validateCurrentCell, bool throughMouseClick)
             {
                 int from = CurrentCell?.RowIndex ?? -1;
+                if (!EditMayEnd(columnIndex, rowIndex)) return false;
                 bool typed = IsCurrentCellDirty || (IsCurrentCellInEditMode && EditingControl != null && EditingControl.Text != Convert.ToString(CurrentCell.FormattedValue));
                 if (_byUser && !_adding && _moving == 0 && from >= 0 && rowIndex != from && !typed && Grid.NewRowAsAdded)
                 {
@@ -280,7 +290,7 @@ namespace Infragistics.Win.UltraWinGrid
         public void UpdateData()
         {
             EndChildEdit();
-            if (Dgv.IsCurrentCellInEditMode) Dgv.EndEdit();
+            if (Dgv.IsCurrentCellInEditMode && BeforeEditEnds()) Dgv.EndEdit();
             UltraGridRow row = _committing ? null : ActiveRow;
             bool changed = row != null && IsRowDirty(row);
             _committing = true;
@@ -321,7 +331,7 @@ namespace Infragistics.Win.UltraWinGrid
                 {
                     case UltraGridAction.ExitEditMode:
                         if (!Dgv.IsCurrentCellInEditMode) return true;
-                        return Dgv.EndEdit();
+                        return BeforeEditEnds() && Dgv.EndEdit();
                     case UltraGridAction.EnterEditMode:
                         return Dgv.CurrentCell != null && Dgv.BeginEdit(true);
                     case UltraGridAction.CommitRow:
@@ -1373,7 +1383,7 @@ namespace Infragistics.Win.UltraWinGrid
             Dgv.CellBeginEdit += Dgv_CellBeginEdit;
             Dgv.EditingControlShowing += Dgv_EditingControlShowing;
             Dgv.CellValidating += Dgv_CellValidating;
-            Dgv.CellEndEdit += (s, e) => RaiseEvent(nameof(AfterExitEditMode), EventArgs.Empty);
+            Dgv.CellEndEdit += (s, e) => { _exitRaised = false; RaiseEvent(nameof(AfterExitEditMode), EventArgs.Empty); };
             Dgv.RowValidating += Dgv_RowValidating;
             Dgv.RowValidated += Dgv_RowValidated;
             Dgv.CellDoubleClick += Dgv_CellDoubleClick;
@@ -1496,6 +1506,7 @@ namespace Infragistics.Win.UltraWinGrid
 
         private void Dgv_CellBeginEdit(object sender, DataGridViewCellCancelEventArgs e)
         {
+            _exitRaised = false;
             UltraGridCell cell = ActiveCell;
             if (_deletingRows || (cell != null && cell.ActivationResolved != Activation.AllowEdit)) { e.Cancel = true; return; }
             CancelEventArgs ce = new CancelEventArgs();
@@ -1536,12 +1547,23 @@ namespace Infragistics.Win.UltraWinGrid
             if (cell != null && Dgv.IsCurrentCellInEditMode) RaiseEvent(nameof(CellChange), new CellEventArgs(cell));
         }
 
+        // BeforeExitEditMode comes before the grid reads the edited text, so that a handler's change of
+        // the text is what the cell gets (Mono's grid reads it before it raises CellValidating).
+        internal override bool BeforeEditEnds()
+        {
+            if (!Dgv.IsCurrentCellInEditMode || _exitRaised) return true;
+            _exitRaised = true;
+            BeforeExitEditModeEventArgs be = new BeforeExitEditModeEventArgs(false, false);
+            RaiseEvent(nameof(BeforeExitEditMode), be);
+            if (be.Cancel) _exitRaised = false;
+            return !be.Cancel;
+        }
+        private bool _exitRaised;
+
         private void Dgv_CellValidating(object sender, DataGridViewCellValidatingEventArgs e)
         {
             if (!Dgv.IsCurrentCellInEditMode) return;
-            BeforeExitEditModeEventArgs be = new BeforeExitEditModeEventArgs(false, false);
-            RaiseEvent(nameof(BeforeExitEditMode), be);
-            if (be.Cancel) { e.Cancel = true; return; }
+            if (!BeforeEditEnds()) { e.Cancel = true; return; }
             if (Dgv.IsCurrentCellDirty)
             {
                 UltraGridCell cell = ActiveCell;
@@ -1726,6 +1748,10 @@ namespace Infragistics.Win.UltraWinGrid
     public class UltraDropDown : UltraGridBase, IValueList
     {
         internal override bool ShowsData { get { return false; } }
+        // it shows nothing of its own on the form that holds it
+        public UltraDropDown() { Visible = false; }
+        /// <summary>The drop-down's key: its name (the column's key it is made for).</summary>
+        public string Key { get { return Name; } set { Name = value; } }
         public string DisplayMember { get; set; }
         public string ValueMember { get; set; }
         public int DropDownWidth { get; set; }

@@ -1,7 +1,9 @@
 // Stand-in for Infragistics.Win embeddable editors (not served by any registry), written from the project's calls.
 // A grid cell in edit mode is edited by the DataGridView's own editing control; these editors wrap it.
 using System;
+using System.ComponentModel;
 using System.Drawing;
+using System.Globalization;
 using System.Windows.Forms;
 
 namespace Infragistics.Win
@@ -27,6 +29,7 @@ namespace Infragistics.Win
         internal Func<object> ValueSource;
         internal Action<object> ValueSink;
         internal Func<bool> ExitEditModeAction;
+        internal Func<Type> DataTypeSource;
 
         internal TextBoxBase EditingTextBox { get { return EditingControlSource?.Invoke() as TextBoxBase; } }
 
@@ -39,7 +42,18 @@ namespace Infragistics.Win
             set { Control c = EditingControlSource?.Invoke(); if (c != null) c.Text = Convert.ToString(value); else ValueSink?.Invoke(value); }
         }
         public string CurrentEditText { get { Control c = EditingControlSource?.Invoke(); return c != null ? c.Text : Convert.ToString(ValueSource?.Invoke()); } }
-        public bool IsValid { get { return true; } }
+        /// <summary>True when the edited text fits the type of the owner's values (no text stands for no value).</summary>
+        public bool IsValid
+        {
+            get
+            {
+                Type t = DataTypeSource?.Invoke();
+                string text = CurrentEditText;
+                if (t == null || t == typeof(string) || t == typeof(object) || string.IsNullOrEmpty(text)) return true;
+                try { TypeDescriptor.GetConverter(t).ConvertFromString(null, CultureInfo.CurrentCulture, text); return true; }
+                catch (Exception) { return false; }
+            }
+        }
         public int SelectionStart
         {
             get { TextBoxBase t = EditingTextBox; return t != null ? t.SelectionStart : 0; }
