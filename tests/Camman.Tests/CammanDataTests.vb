@@ -7,7 +7,8 @@ Imports Infragistics.Win.UltraWinToolbars
 ''' <summary>
 ''' frmData_Prt as the View menu opens it on the standard database (demo mode): records are added,
 ''' copied and deleted with its tools, the grid's row filter reloads the records, and plug-in
-''' feedback reaches the form. Camman.exe is loaded from the app folder as in CammanStartTests.
+''' feedback reaches the form; the machine window refuses a machine name that is there. Camman.exe
+''' is loaded from the app folder as in CammanStartTests.
 ''' </summary>
 Public Class CammanDataTests
 
@@ -142,6 +143,48 @@ Public Class CammanDataTests
             End Using
             Assert.Equal(0, NcDataCount(child, "Filename = 'CT101'"))
             Assert.Equal(1, NcDataCount(child, "Filename = 'CT100'"))
+            frm.Close()
+        End Using
+    End Sub
+
+    ''' <summary>A key of the user to a grid, as its DataGridView gets it.</summary>
+    Private Shared Sub GridKey(ByVal grid As UltraGrid, ByVal key As Keys)
+        Dim dgv As DataGridView = grid.Controls.OfType(Of DataGridView).First
+        GetType(DataGridView).GetMethod("ProcessDataGridViewKey", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(dgv, {New KeyEventArgs(key)})
+    End Sub
+
+    <Fact>
+    Public Sub MachineWithAnExistingNameIsRefusedWithItsMessageAndCammanGoesOn()
+        Dim asm As Assembly = Assembly.LoadFrom(AppExe)
+        System.Data.OleDb.Sqlite.AccessFactory.Register()
+        Using frm As Form = CType(Activator.CreateInstance(asm.GetType("Camman.frmMdi")), Form)
+            OpenPartWindow(frm, asm)
+            ToolClick(frm, "ToolMachine")
+            Dim child As Form = Nothing
+            Assert.True(PumpUntil(Function()
+                                      child = frm.MdiChildren.FirstOrDefault(Function(f) f.Name = "frmMachine")
+                                      Return child IsNot Nothing AndAlso child.Visible
+                                  End Function, 30000))
+            Dim grid As UltraGrid = CType(child.Controls.Find("UltraGrid1", True)(0), UltraGrid)
+            Dim rows As Integer = grid.Rows.Count
+
+            ' Down from the last row enters the add row; the name is typed into its new row; Down leaves it.
+            grid.ActiveRow = grid.Rows(rows - 1)
+            GridKey(grid, Keys.Down)
+            Dim row As UltraGridRow = grid.ActiveRow
+            Assert.Equal(rows + 1, grid.Rows.Count)
+            grid.ActiveCell = row.Cells("Machine")
+            grid.PerformAction(UltraGridAction.EnterEditMode)
+            row.Cells("Machine").EditorResolved.Value = "CT_M"
+            GridKey(grid, Keys.Down)
+            Assert.Contains("CT_M", CType(row.ListObject, DataRowView).Row.RowError)
+            Assert.Same(row, grid.ActiveRow)
+
+            ' Escape leaves the cell, a second one cancels the new row.
+            GridKey(grid, Keys.Escape)
+            GridKey(grid, Keys.Escape)
+            Assert.Equal(rows, grid.Rows.Count)
+            Assert.True(child.Visible)
             frm.Close()
         End Using
     End Sub
