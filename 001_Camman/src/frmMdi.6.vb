@@ -781,10 +781,11 @@ Partial Public Class frmMdi
   End Sub
 
   ''' <summary>
-  ''' Adds the PluginExe programs of the program folder that Addins.xml does not list yet.
+  ''' A new Addins.xml lists the PluginExe programs of the program folder (a row the user deleted stays deleted).
   ''' </summary>
   Private Sub AddInsDefault()
     Try
+      If File.Exists(clsGlobal.GetFileAddins) Then Return
       Dim ds As New clsDsAddins
       ds.DataLoad()
       For Each strFile As String In Directory.GetFiles(EvteVik.EvteVik.AppDir, "PluginExe*.exe")

@@ -141,7 +141,7 @@ Public Class DataPanesTests
     <Fact>
     Public Sub DataSetsJobsReachTheRecordInTwoDatabases()
         Using frm As Form = CType(Activator.CreateInstance(Assembly.LoadFrom(Path.Combine(AppDir, "Camman.exe")).GetType("Camman.frmMdi")), Form)
-            Dim child As Object = OpenPaneInPartWindow(frm, "PluginCtlDataSets", Nothing, "DP150")
+            Dim child As Object = OpenPaneInPartWindow(frm, "PluginCtlDataSets", "Memo01", Nothing, "DP150")
             Dim plugin As Object = child.pluginCtlServices.PluginCtlGet("PluginCtlDataSets").Instance
             ' The record's NC file, in the machine's NC folder.
             Dim ncDir As String = Directory.CreateDirectory(Path.Combine(Path.GetTempPath, "DataPanesTestsNc")).FullName
