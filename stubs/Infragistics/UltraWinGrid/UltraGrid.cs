@@ -86,27 +86,12 @@ namespace Infragistics.Win.UltraWinGrid
 
         internal virtual bool BeforeEditEnds() { return true; }
 
-        // The active row is new and has no value of its own (only its columns' defaults).
-        internal bool NewRowAsAdded { get { return _cm?.Current is DataRowView v && v.IsNew && AsAdded(v.Row); } }
-
-        // Cancels the active row's changes. A new row goes: Mono's grid moves to its add row meanwhile,
-        // which adds no row then; leaveAddRow: the cell goes to the row above instead of staying there.
-        private void CancelActiveRow(bool leaveAddRow)
+        // Cancels the active row's changes (a new row goes); the cell goes to the row above instead of staying on the add row.
+        private void CancelActiveRow()
         {
-            MonoDataGridView m = (MonoDataGridView)Dgv;
-            bool adding = m._adding;
-            m._adding = true;
-            try { Dgv.CancelEdit(); _cm?.CancelCurrentEdit(); }
-            finally { m._adding = adding; }
+            ((MonoDataGridView)Dgv).CancelRow();
             DataGridViewRow r = Dgv.CurrentRow;
-            if (leaveAddRow && r != null && r.IsNewRow && r.Index > 0) MoveTo(r.Index - 1, Dgv.CurrentCell.ColumnIndex);
-        }
-
-        private static bool AsAdded(DataRow r)
-        {
-            // (an empty cell's edit writes "" where the column has no default)
-            foreach (DataColumn c in r.Table.Columns) if (!c.AutoIncrement && !Equals(r[c], c.DefaultValue) && !(c.DefaultValue == DBNull.Value && "".Equals(r[c]))) return false;
-            return true;
+            if (r != null && r.IsNewRow && r.Index > 0) MoveTo(r.Index - 1, Dgv.CurrentCell.ColumnIndex);
         }
 
         /// <summary>What Mono's DataGridView lacks: it calls AddNew a second time while it adds a bound
@@ -119,9 +104,11 @@ namespace Infragistics.Win.UltraWinGrid
             internal bool _adding;
             internal event DataGridViewRowEventHandler RowAdded;
 
+            private CurrencyManager Manager { get { return DataSource == null ? null : BindingContext?[DataSource, DataMember] as CurrencyManager; } }
+
             protected override void OnUserAddedRow(DataGridViewRowEventArgs e)
             {
-                CurrencyManager cm = DataSource == null ? null : BindingContext[DataSource, DataMember] as CurrencyManager;
+                CurrencyManager cm = Manager;
                 if (cm == null) { base.OnUserAddedRow(e); return; }
                 if (_adding || !_byUser) return;
                 _adding = true;
@@ -133,17 +120,20 @@ namespace Infragistics.Win.UltraWinGrid
                 _addedValues = _added?.ItemArray;
             }
 
-            // Mono adds the row as soon as the add row is entered: as the real grid's add row, a row left unchanged is not kept
+            // Mono adds the row as soon as the add row is entered: as the real grid's add row, a row left as it came
+            // (its values after AddNew and AfterRowInsert, also when the code has ended its edit) is not kept
+            // (see SetCurrentCellAddressCore, RaiseCellButton)
             private DataRow _added;
             private object[] _addedValues;
-            protected override void OnCurrentCellChanged(EventArgs e)
+            internal bool NewRowAsAdded { get { return CurrentRow?.DataBoundItem is DataRowView v && v.Row == _added && (v.IsNew || _added.RowState == DataRowState.Added) && string.Join("\n", _addedValues) == string.Join("\n", _added.ItemArray); } }
+
+            // Cancels the current row's changes; a new row as it came goes (Mono's grid moves to its add row meanwhile, which adds no row then)
+            internal void CancelRow()
             {
-                base.OnCurrentCellChanged(e);
-                DataRow added = _added;
-                object[] values = _addedValues;
-                if (added == null || CurrentRow?.DataBoundItem is DataRowView v && v.Row == added) return;
-                _added = null;
-                if (IsHandleCreated) BeginInvoke((MethodInvoker)(() => { if (added.RowState == DataRowState.Added && string.Join("\n", values) == string.Join("\n", added.ItemArray)) added.Delete(); }));
+                bool drop = NewRowAsAdded, adding = _adding;
+                _adding = true;
+                try { CancelEdit(); Manager?.CancelCurrentEdit(); if (drop && _added.RowState == DataRowState.Added) _added.Delete(); }
+                finally { _adding = adding; }
             }
 
             // Mono's DataView announces a new row again when it is committed, and the grid adds a second, empty row for it: that row goes
@@ -152,7 +142,7 @@ namespace Infragistics.Win.UltraWinGrid
             protected override void OnDataBindingComplete(DataGridViewBindingCompleteEventArgs e)
             {
                 base.OnDataBindingComplete(e);
-                IBindingList list = DataSource == null ? null : (BindingContext?[DataSource, DataMember] as CurrencyManager)?.List as IBindingList;
+                IBindingList list = Manager?.List as IBindingList;
                 if (list == _list) return;
                 if (_list != null) _list.ListChanged -= DropSurplusRows;
                 _list = list;
@@ -228,7 +218,7 @@ namespace Infragistics.Win.UltraWinGrid
             // Only a click or a key of the user adds a row; the list's own changes (rows read in) move
             // the current cell too.
             // A row that its data source refuses (a unique or not-null constraint) goes to the grid's data error route.
-            protected override void OnMouseDown(MouseEventArgs e) { HitTestInfo h = HitTest(e.X, e.Y); if (!EditMayEnd(h.ColumnIndex, h.RowIndex)) return; _byUser = true; try { base.OnMouseDown(e); } catch (DataException ex) { Grid.RowCommitFailed(ex); } finally { _byUser = false; } }
+            protected override void OnMouseDown(MouseEventArgs e) { HitTestInfo h = HitTest(e.X, e.Y); if (!EditMayEnd(h.ColumnIndex, h.RowIndex)) return; _byUser = true; try { base.OnMouseDown(e); } catch (DataException ex) when (Grid != null) { Grid.RowCommitFailed(ex); } finally { _byUser = false; } }
             protected override bool ProcessDataGridViewKey(KeyEventArgs e)
             {
                 bool editing = IsCurrentCellInEditMode;
@@ -236,11 +226,11 @@ namespace Infragistics.Win.UltraWinGrid
                 try
                 {
                     // Escape out of the cells cancels the row's changes (a row its data source refused, a new row)
-                    if (e.KeyCode == Keys.Escape && !editing && Grid.ActiveRow != null && Grid.IsRowDirty(Grid.ActiveRow)) { Grid.CancelRowUpdate(Grid.ActiveRow); return true; }
-                    if (editing && (e.KeyCode == Keys.Enter || e.KeyCode == Keys.Tab) && !Grid.BeforeEditEnds()) return true;
+                    if (e.KeyCode == Keys.Escape && !editing && Grid?.ActiveRow != null && Grid.IsRowDirty(Grid.ActiveRow)) { Grid.CancelRowUpdate(Grid.ActiveRow); return true; }
+                    if (editing && (e.KeyCode == Keys.Enter || e.KeyCode == Keys.Tab) && Grid?.BeforeEditEnds() == false) return true;
                     return base.ProcessDataGridViewKey(e);
                 }
-                catch (DataException ex) { Grid.RowCommitFailed(ex); return true; }
+                catch (DataException ex) when (Grid != null) { Grid.RowCommitFailed(ex); return true; }
                 // the grid keeps the focus when a key ends the cell edit (Mono hands it to the next control)
                 finally { _byUser = false; if (editing && !IsCurrentCellInEditMode && !ContainsFocus && CanFocus) Focus(); }
             }
@@ -249,20 +239,20 @@ namespace Infragistics.Win.UltraWinGrid
             // BeforeExitEditMode comes before the grid reads the cell's edited text (see BeforeEditEnds)
             private bool EditMayEnd(int columnIndex, int rowIndex)
             {
-                return _moving > 0 || !IsCurrentCellInEditMode || (rowIndex == CurrentCell.RowIndex && columnIndex == CurrentCell.ColumnIndex) || Grid.BeforeEditEnds();
+                return _moving > 0 || !IsCurrentCellInEditMode || (rowIndex == CurrentCell.RowIndex && columnIndex == CurrentCell.ColumnIndex) || Grid?.BeforeEditEnds() != false;
             }
 
-            // The row added when the user entered the add row goes when the user leaves it as it came
-            // for a row above; below it there is only the add row again, so it stays.
+            // The row added when the user entered the add row goes when the cell leaves it as it came (for a row
+            // above, or none when the list is bound anew); below it there is only the add row again, so it stays.
             protected override bool SetCurrentCellAddressCore(int columnIndex, int rowIndex, bool setAnchorCellAddress, bool validateCurrentCell, bool throughMouseClick)
             {
                 int from = CurrentCell?.RowIndex ?? -1;
                 if (!EditMayEnd(columnIndex, rowIndex)) return false;
                 bool typed = IsCurrentCellDirty || (IsCurrentCellInEditMode && EditingControl != null && EditingControl.Text != Convert.ToString(CurrentCell.FormattedValue));
-                if (_byUser && !_adding && _moving == 0 && from >= 0 && rowIndex != from && !typed && Grid.NewRowAsAdded)
+                if (!_adding && _moving == 0 && from >= 0 && rowIndex != from && !typed && NewRowAsAdded)
                 {
                     if (rowIndex > from) return false;
-                    Grid.CancelActiveRow(false);
+                    CancelRow();
                 }
                 _moving++;
                 try { return base.SetCurrentCellAddressCore(columnIndex, rowIndex, setAnchorCellAddress, validateCurrentCell, throughMouseClick); }
@@ -703,8 +693,6 @@ namespace Infragistics.Win.UltraWinGrid
         private void AfterListChange()
         {
             if (IsDisposed) return;
-            // Mono's DataView announces a new row again when it is committed, and its DataGridView shows it twice: the rows are read again.
-            if (ShowsData && _cm != null && Dgv.DataSource != null && Dgv.Rows.Count - (Dgv.AllowUserToAddRows ? 1 : 0) > _cm.Count) _cm.Refresh();
             foreach (UltraGridRow r in TopRows()) if (!_initialized.Contains(r)) FireInitializeRow(r, false);
             if (_addRowOff && _cm != null && _cm.Count > 0) { _addRowOff = false; ApplyLayout(); }
             ApplyFilters();
@@ -996,7 +984,7 @@ namespace Infragistics.Win.UltraWinGrid
 
         internal void CancelRowUpdate(UltraGridRow row)
         {
-            if (ReferenceEquals(row, ActiveRow)) CancelActiveRow(true);
+            if (ReferenceEquals(row, ActiveRow)) CancelActiveRow();
             else if (row.ListObject is IEditableObject eo) eo.CancelEdit();
             _dirtyRows.Remove(row);
             Raise(AfterRowCancelUpdate, new RowEventArgs(row), null);
@@ -1755,7 +1743,7 @@ namespace Infragistics.Win.UltraWinGrid
             RaiseEvent(nameof(ClickCellButton), new CellEventArgs(row.Cells[col]));
             // The click added the add row's row (Mono's grid adds it when its cell is entered): a
             // button whose dialog set nothing leaves no empty row.
-            if (ReferenceEquals(row, ActiveRow) && NewRowAsAdded) CancelRowUpdate(row);
+            if (ReferenceEquals(row, ActiveRow) && ((MonoDataGridView)Dgv).NewRowAsAdded) CancelRowUpdate(row);
         }
 
         private void Dgv_DataError(object sender, DataGridViewDataErrorEventArgs e)
