@@ -221,28 +221,28 @@ Partial Public Class frmData
                     .Name = name
                 End With
 
-            ElseIf (strPre.ToLower = "CtlNstAsm".ToLower) Then
+            ElseIf (strPre.ToLower = "CtlNstAsm".ToLower) AndAlso clsNst.GetNstMode Then
                 ctrl = New ctlNstAsm
                 _CtlNstAsm = ctrl    ' zur Entladeprüfung
                 With _CtlNstAsm
                     .Name = name
                 End With
 
-            ElseIf (strPre.ToLower = "CtlNstOrd".ToLower) Then
+            ElseIf (strPre.ToLower = "CtlNstOrd".ToLower) AndAlso clsNst.GetNstMode Then
                 ctrl = New ctlNstOrd
                 _CtlNstOrd = ctrl    ' zur Entladeprüfung
                 With _CtlNstOrd
                     .Name = name
                 End With
 
-            ElseIf (strPre.ToLower = "CtlNstPrt".ToLower) Then
+            ElseIf (strPre.ToLower = "CtlNstPrt".ToLower) AndAlso clsNst.GetNstMode Then
                 ctrl = New ctlNstPrt
                 _CtlNstPrt = ctrl    ' zur Entladeprüfung
                 With _CtlNstPrt
                     .Name = name
                 End With
 
-            ElseIf (strPre.ToLower = "CtlNstRel".ToLower) Then
+            ElseIf (strPre.ToLower = "CtlNstRel".ToLower) AndAlso clsNst.GetNstMode Then
                 ctrl = New ctlNstRel
                 _CtlNstRel = ctrl    ' zur Entladeprüfung
                 With _CtlNstRel

@@ -426,6 +426,9 @@ Partial Public Class frmMdi
     Try
       UltraTabbedMdiMngInit()
       For Each strKeyfrm As String In _lstKeyfrm
+        ' Nesting and the electrode window reopen only where the licence and modes show their tools.
+        If strKeyfrm = "frmNstCfg" AndAlso Not clsNst.GetNstMode Then Continue For
+        If strKeyfrm = "frmData_Elc" AndAlso Not GetElcMode() Then Continue For
         If CBool(clsGlobal.StU(Name & "." & strKeyfrm, False)) Then MdiChildShow(strKeyfrm)
       Next
       _bolMdiChildShow = True

@@ -128,10 +128,12 @@ Public Class LorvotroFrmTask
         If Me.ObjTask IsNot Nothing Then
             Await Me.ObjTask.RunAsync(0)
 
+            ' The modal dialog ends through its DialogResult: a Close is dropped while another modal
+            ' dialog (a task run from a timer meanwhile) is active, and this one would stay open.
             If Me.InvokeRequired = True Then
-                Me.Invoke(Sub() Me.Close())
+                Me.Invoke(Sub() Me.DialogResult = DialogResult.OK)
             Else
-                Me.Close()
+                Me.DialogResult = DialogResult.OK
             End If
 
         End If

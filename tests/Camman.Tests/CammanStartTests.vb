@@ -42,4 +42,95 @@ Public Class CammanStartTests
             frm.Close()
         End Using
     End Sub
+
+    Private Shared Sub ToolClick(ByVal frm As Form, ByVal key As String)
+        frm.GetType.GetMethod("UltraToolbarsManager1_ToolClick", BindingFlags.NonPublic Or BindingFlags.Instance).
+            Invoke(frm, New Object() {Nothing, New ToolClickEventArgs(New ButtonTool(key), Nothing)})
+    End Sub
+
+    ''' <summary>
+    ''' A first CAMMAN opens the windows of the View tools (records of every data type on one machine, so that each
+    ''' window has an active record and loads its Files pane) and is closed through its menu; CAMMAN is started again and handed to
+    ''' check once its start is over. A "Daten laden" task dialog that stays open for a minute is closed here
+    ''' and fails the test.
+    ''' </summary>
+    Private Shared Sub Restart(ByVal tools() As String, ByVal check As Action(Of Assembly, Form))
+        Dim asm As Assembly = Assembly.LoadFrom(Path.Combine(AppContext.BaseDirectory, "../../../../../bin/app/Camman.exe"))
+        System.Data.OleDb.Sqlite.AccessFactory.Register()
+        Dim stuck As Boolean = False
+        Using watch As New Timer With {.Interval = 60000}
+            AddHandler watch.Tick, Sub()
+                                       For Each f As Form In Application.OpenForms.Cast(Of Form).Where(Function(o) o.GetType.Name = "LorvotroFrmTask").ToList
+                                           stuck = True
+                                           f.DialogResult = DialogResult.Cancel
+                                       Next
+                                   End Sub
+            watch.Start()
+            Using frm As Form = CType(Activator.CreateInstance(asm.GetType("Camman.frmMdi")), Form)
+                frm.Show()
+                Assert.True(PumpUntil(Function() frm.Text.Contains(EvteVik.EvteVik.DbStd()), 60000), frm.Text)
+                Using cnn As Data.Common.DbConnection = Data.Common.DbProviderFactories.GetFactory("System.Data.OleDb").CreateConnection
+                    cnn.ConnectionString = "Provider=Microsoft.ACE.OLEDB.12.0;Data Source=" & EvteVik.EvteVik.DbStd()
+                    cnn.Open()
+                    Dim cmd As Data.Common.DbCommand = cnn.CreateCommand
+                    cmd.CommandText = "DELETE FROM NCDATA WHERE Machine = 'RST'"
+                    cmd.ExecuteNonQuery()
+                    cmd.CommandText = "DELETE FROM MACHINE WHERE Machine = 'RST'"
+                    cmd.ExecuteNonQuery()
+                    cmd.CommandText = "INSERT INTO MACHINE (Machine, DirectoryType, PepsDirectory) VALUES ('RST', 1, '" & Path.Combine(Path.GetTempPath, "CammanStartTests") & "')"
+                    cmd.ExecuteNonQuery()
+                    For intType As Integer = 0 To 5
+                        cmd.CommandText = "INSERT INTO NCDATA (Filename, Machine, DataType) VALUES ('RST" & intType & "', 'RST', " & intType & ")"
+                        cmd.ExecuteNonQuery()
+                    Next
+                End Using
+                asm.GetType("Camman.clsGlobal").GetProperty("DsNcDataMachine").SetValue(Nothing, Nothing)
+                ' A window's record loads its files 1 ms after the window, i.e. while the next window loads.
+                asm.GetType("Camman.clsGlobal").GetField("StA").GetValue(Nothing).Item("DataTimerUpdateInterval") = 1
+                ' The windows of an earlier test close first.
+                For Each child As Form In frm.MdiChildren
+                    child.Close()
+                Next
+                For Each strTool As String In tools
+                    ToolClick(frm, strTool)
+                    Assert.True(PumpUntil(Function() frm.ActiveMdiChild IsNot Nothing AndAlso frm.ActiveMdiChild.Visible, 60000), strTool)
+                Next
+                ToolClick(frm, "ToolClose")
+            End Using
+            ' As in a new process, the loads of the start show their task dialogs at once (the time-outs are read
+            ' after the windows are reopened).
+            asm.GetType("Camman.clsGlobal").GetField("TaskTimeoutDataLoad").SetValue(Nothing, 0)
+            asm.GetType("Camman.clsGlobal").GetField("TaskTimeoutCamFiles").SetValue(Nothing, 0)
+            Using frm As Form = CType(Activator.CreateInstance(asm.GetType("Camman.frmMdi")), Form)
+                frm.Show()
+                Assert.True(PumpUntil(Function() frm.Text.Contains(EvteVik.EvteVik.DbStd()), 60000), frm.Text)
+                Assert.False(stuck)
+                check(asm, frm)
+                frm.Close()
+            End Using
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub RestartReopensEveryDataWindowThatWasOpenWithItsRecords()
+        Dim keys() As String = {"All", "Prt", "Asm", "Ord", "Sht", "Prg"}
+        Restart(keys.Select(Function(k) "ToolfrmData" & k).ToArray,
+                Sub(asm, frm)
+                    For Each k As String In keys
+                        Dim child As Object = frm.MdiChildren.Single(Function(f) f.Name = "frmData_" & k)
+                        Assert.True(PumpUntil(Function() CType(child.objUltraGrid, Infragistics.Win.UltraWinGrid.UltraGrid).Rows.Count > 0, 30000), k)
+                    Next
+                End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub RestartInDemoModeReopensNeitherNestingNorItsPanesNorElectrodesOutOfElectrodeMode()
+        Restart({"ToolfrmDataPrt", "ToolfrmNstCfg", "ToolfrmDataElc"},
+                Sub(asm, frm)
+                    Assert.Equal({"frmData_Prt"}, frm.MdiChildren.Select(Function(f) f.Name).ToArray)
+                    ' A saved dock layout of the part window gets no nesting pane either.
+                    Dim ctrlCreate As MethodInfo = frm.MdiChildren(0).GetType.GetMethod("CtrlCreate", BindingFlags.NonPublic Or BindingFlags.Instance)
+                    Assert.Null(ctrlCreate.Invoke(frm.MdiChildren(0), New Object() {"CtlNstOrd"}))
+                End Sub)
+    End Sub
 End Class

@@ -188,8 +188,20 @@ namespace Infragistics.Win.UltraWinGrid
         public void BeginUpdate() { if (_updateLevel++ == 0) SuspendLayout(); }
         public void EndUpdate() { EndUpdate(true); }
         public void EndUpdate(bool invalidate) { if (_updateLevel > 0 && --_updateLevel == 0) { ResumeLayout(); if (invalidate) Dgv.Invalidate(); } }
-        public void SuspendRowSynchronization() { }
-        public void ResumeRowSynchronization() { }
+        /// <summary>The rows stop following the data source while another thread fills it: the DataGridView lets go
+        /// of its list (it must take no list change off its own thread) until ResumeRowSynchronization reads it in again.</summary>
+        public void SuspendRowSynchronization()
+        {
+            if (_rowSyncSuspended++ > 0 || Dgv.DataSource == null) return;
+            UnhookList();
+            _building = true;
+            try { Dgv.DataSource = null; } finally { _building = false; }
+        }
+        public void ResumeRowSynchronization()
+        {
+            if (_rowSyncSuspended > 0 && --_rowSyncSuspended == 0 && Dgv.DataSource == null && ShowsData && _dataSource != null) Bind();
+        }
+        private int _rowSyncSuspended;
 
         /// <summary>Commits the cell being edited and the row's pending changes to the data source;
         /// a changed row raises BeforeRowUpdate and AfterRowUpdate.</summary>
