@@ -66,12 +66,12 @@ Public Class dlgDataAdd
     End Try
   End Sub
 
-  ''' <summary>A Filename that is empty or already in the table keeps the dialog open.</summary>
+  ''' <summary>A Filename that is empty or already in the database keeps the dialog open.</summary>
   Protected Overrides Function Accept() As Boolean
     Dim strFilename As String = TextBoxFilename.Text.Trim
     If strFilename.Length = 0 OrElse ComboBoxMachine.SelectedIndex < 0 Then Return False
     Dim dt As DataTable = _frmData.objDs.Tables("NcData")
-    If dt.Rows.Find(strFilename) IsNot Nothing Then
+    If dt.Rows.Find(strFilename) IsNot Nothing OrElse _frmData.DataRowExists(strFilename) Then
       MelneNor.MyMsgBox.Show(clsGlobal.Rm.GetString("Msg_FilenameExists", "'{0}' ist bereits vorhanden!", strFilename), MsgBoxStyle.Information)
       Return False
     End If
@@ -90,7 +90,8 @@ Public Class dlgDataAdd
     drNew("LastEditDate") = Now
     dt.Rows.Add(drNew)
     If _frmData.DataUpdateToDb() <= 0 Then
-      dt.Rows.Remove(drNew)
+      ' A refused save has already dropped the new row (RejectChanges).
+      If drNew.RowState <> DataRowState.Detached Then dt.Rows.Remove(drNew)
       Return False
     End If
     dt.AcceptChanges()

@@ -524,7 +524,7 @@ Partial Public Class frmData
     End Try
   End Sub
 
-  Private Function DataRowExists(ByVal strFilename As String) As Boolean
+  Friend Function DataRowExists(ByVal strFilename As String) As Boolean
     Dim cnn As Common.DbConnection = _dbDc.Pf.CreateConnection
     cnn.ConnectionString = _dbDc.CnnStr
     If cnn.State = ConnectionState.Closed Then cnn.Open()
