@@ -222,4 +222,34 @@ Public Class DialogPluginsTests
             regBase.DeleteSubKeyTree("Software\CNC Software, Inc.")
         End Try
     End Sub
+    <Fact>
+    Public Sub PluginsWindowOpensTheSettingsDialogOfItsSelectedPlugin()
+        System.Data.OleDb.Sqlite.AccessFactory.Register()
+        Dim asm As Assembly = Assembly.LoadFrom(Path.Combine(AppDir, "Camman.exe"))
+        Dim toolClick As Action(Of Form, String) = Sub(f, key) f.GetType.GetMethod("UltraToolbarsManager1_ToolClick", BindingFlags.NonPublic Or BindingFlags.Instance).
+            Invoke(f, New Object() {Nothing, New ToolClickEventArgs(New ButtonTool(key), Nothing)})
+        Using frm As Form = CType(Activator.CreateInstance(asm.GetType("Camman.frmMdi")), Form)
+            frm.Show()
+            Assert.True(PumpUntil(Function() frm.Text.Contains(EvteVik.EvteVik.DbStd()), 60000), frm.Text)
+            toolClick(frm, "ToolPlugins")
+            Dim plugins As Form = frm.MdiChildren.Single(Function(f) f.Name = "frmPlugins")
+            Dim grid As Infragistics.Win.UltraWinGrid.UltraGrid = plugins.GetType.GetProperty("UltraGrid1", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(plugins)
+            grid.ActiveRow = grid.Rows.Cast(Of Infragistics.Win.UltraWinGrid.UltraGridRow).Single(Function(r) CStr(r.Cells("Key").Value) = "PluginDllPriteRenXReport_main")
+            ' The plug-in's settings dialog opens modal; it is noted and closed (so is the question to save the list).
+            Dim seen As New List(Of String)
+            Using t As New Timer With {.Interval = 200}
+                AddHandler t.Tick, Sub()
+                                       For Each f As Form In Application.OpenForms.Cast(Of Form).Where(Function(o) o.Modal).ToList
+                                           seen.Add(f.GetType.FullName)
+                                           f.Close()
+                                       Next
+                                   End Sub
+                t.Start()
+                toolClick(plugins, "ToolPluginProps")
+                Assert.Equal({"PluginDllPriteRenXReport.dlgSettings"}, seen)
+                frm.Close()
+            End Using
+        End Using
+    End Sub
+
 End Class
