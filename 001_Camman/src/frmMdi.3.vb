@@ -426,6 +426,9 @@ Partial Public Class frmMdi
 
             ' Xml laden in Table
             Dim dsNew As DsNcData = New DsNcData()
+            ' A file may hold records without their machines: the merge into the database's data
+            ' checks the relations, the file alone is read without them.
+            dsNew.EnforceConstraints = False
             MyTask.DataSetReadXml(objMyTask, xmlFile, dsNew)
 
             ' Wenn alle anderen verfügbar sind und NcData noch kein Datensatz enthält
