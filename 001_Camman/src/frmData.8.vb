@@ -367,6 +367,8 @@ Partial Public Class frmData
 		UltraGrid1.EventManager.AllEventsEnabled = False
 		UltraGrid1.BeginUpdate()
 		UltraGrid1.SuspendRowSynchronization()
+		' The detail pane's grid shows the same table, which the load's task fills.
+		If _CtlData IsNot Nothing Then _CtlData.UltraGrid1.SuspendRowSynchronization()
 		UltraGrid1.SuspendLayout()
 
 
@@ -407,6 +409,7 @@ Partial Public Class frmData
 	Public Sub DataLoad_After()
 		Me.UltraGrid1.ResumeLayout()
 		Me.UltraGrid1.ResumeRowSynchronization()
+		If _CtlData IsNot Nothing Then _CtlData.UltraGrid1.ResumeRowSynchronization()
 		Me.UltraGrid1.EndUpdate()
 		Me.UltraGrid1.EventManager.AllEventsEnabled = True
 
