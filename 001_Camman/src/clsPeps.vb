@@ -19,6 +19,7 @@ Public Class clsPeps
     ''' </summary>
     Private Shared _DtPepsEnv As DataTable = Nothing
     Private Shared _DtCamMachine As DataTable = Nothing
+    Private Shared ReadOnly _LockPepsCamStatus As New Object
 
     ''' <summary>
     ''' Returns "" when the file does not exist in the Windows directory; callers test the result
@@ -566,10 +567,13 @@ Public Class clsPeps
             strDataSourceFile = objDc.DataSourceFile
         End If
         '
-        If EvteVik.MelneNorPeps.X64 = True Then
-            SetPepsCamStatusX(bolActive, strComDocsAppDir, strAppDir, strDataSource, strDataProvider, strCnnStrEncrypt, strDataSourceFile, True)
-        End If
-        SetPepsCamStatusX(bolActive, strComDocsAppDir, strAppDir, strDataSource, strDataProvider, strCnnStrEncrypt, strDataSourceFile, False)
+        ' The data windows' load tasks set the status at once; Mono's registry and camman.cfg take one at a time.
+        SyncLock _LockPepsCamStatus
+            If EvteVik.MelneNorPeps.X64 = True Then
+                SetPepsCamStatusX(bolActive, strComDocsAppDir, strAppDir, strDataSource, strDataProvider, strCnnStrEncrypt, strDataSourceFile, True)
+            End If
+            SetPepsCamStatusX(bolActive, strComDocsAppDir, strAppDir, strDataSource, strDataProvider, strCnnStrEncrypt, strDataSourceFile, False)
+        End SyncLock
     End Sub
     Public Shared Sub SetPepsCamStatusX(bolActive As Boolean, _
                                         strComDocsAppDir As String, _

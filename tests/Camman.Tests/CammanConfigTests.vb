@@ -66,4 +66,15 @@ Public Class CammanConfigTests
             If Directory.Exists(strDir) Then Directory.Delete(strDir, True)
         End Try
     End Sub
+
+    <Fact>
+    Public Sub PepsCamStatusOfTheDataWindowsLoadTasksWritesCammanCfgAtOnce()
+        ' ToolDbDataLoad loads every data window in a task of its own, each setting the status; a failed registry or
+        ' camman.cfg write ends in a message box on its task, which hung the load.
+        Dim asm As Assembly = Assembly.LoadFrom(Path.Combine(AppContext.BaseDirectory, "../../../../../bin/app/Camman.exe"))
+        Dim mi As MethodInfo = asm.GetType("Camman.clsPeps").GetMethod("SetPepsCamStatus")
+        Dim tasks As Task() = Enumerable.Range(0, 6).Select(Function(i) Task.Run(Sub() mi.Invoke(Nothing, New Object() {True, Nothing}))).ToArray
+        Assert.True(Task.WaitAll(tasks, 30000))
+        Assert.Contains("DbNameCurrent=", File.ReadAllText(Path.Combine(EvteVik.EvteVik.ComDocsAppDir(), "camman.cfg")))
+    End Sub
 End Class
