@@ -23,6 +23,7 @@ Public Class clsAllUserSettings
     End Sub
 
     <DisplayName("lstDcs"), Description("lstDcs"), CategoryAttribute("List")>
+    <Editor(GetType(BrariTro.LocalizedDcCollectionEditor), GetType(System.Drawing.Design.UITypeEditor))>
     Public Property lstDcs() As ObservableCollection(Of BrariTro.BrariTroCls)
         Get
             Return _lstDcs

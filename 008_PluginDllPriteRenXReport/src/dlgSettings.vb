@@ -1,5 +1,5 @@
 ''' <summary>
-''' The plug-in's settings dialog: MelneNor's property grid over its all-user settings; changes are saved when it closes.
+''' The plug-in's settings dialog: MelneNor's property grid over its all-user settings; its settings are saved when it closes.
 ''' </summary>
 Public Class dlgSettings
     Inherits MelneNor.dlgPropertyGrid
@@ -19,7 +19,8 @@ Public Class dlgSettings
     End Sub
 
     Private Sub dlgSettings_FormClosed(sender As Object, e As FormClosedEventArgs) Handles Me.FormClosed
-        If _Settings.HasChanges Then _Settings.SaveSettings()
+        ' Saved every time: the grid's collection editors change the lists in place, which no setter (HasChanges) sees.
+        _Settings.SaveSettings()
     End Sub
 
 End Class

@@ -295,6 +295,11 @@ Public Class GalsaRen2
         KeepToolbarItems(Me, AddressOf MyBase.Refresh)
     End Sub
 
+    Protected Overrides Sub OnLayout(e As LayoutEventArgs)
+        MyBase.OnLayout(e)
+        If MonoPropertyGridView.IsMono Then FitView(Me)
+    End Sub
+
     Sub FilterApply()
         ' Each property is only assigned when it differs. Setting Checked raises CheckedChanged,
         ' which calls FilterApply again; the comparison stops that loop after one round.

@@ -26,6 +26,16 @@ Friend Module MonoPropertyGridView
     End Sub
 
     ''' <summary>
+    ''' Mono's view is not docked: its border panel fits it when the panel is resized, and a form's auto-scaling then
+    ''' scales the view once more, so it stood wider than the grid and the selected row's "..." button lay outside the
+    ''' grid. After each layout of the grid the view is fitted to the panel again.
+    ''' </summary>
+    Friend Sub FitView(pg As PropertyGrid)
+        Dim view As Control = CType(ViewField.GetValue(pg), Control)
+        If view.Parent IsNot Nothing Then view.Size = view.Parent.ClientSize - New Size(2, 2)
+    End Sub
+
+    ''' <summary>
     ''' Mono's PropertyGrid rebuilds its toolbar of its own buttons (its nested types) alone on each SelectedObjects and
     ''' Refresh, so the items that GalsaRen2 and its dialogs add to that toolbar were gone: they are added again behind them.
     ''' </summary>

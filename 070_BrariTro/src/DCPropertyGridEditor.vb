@@ -77,3 +77,22 @@ Public Class LocalizedDcEditor
         Return value
     End Function
 End Class
+
+''' <summary>
+''' Collection editor of a list of connections. Mono's collection editor shows a class item's own properties, and
+''' BrariTroCls has none to set, so Add asks for the new connection in BrariTroDlg, as LocalizedDcEditor does.
+''' </summary>
+Public Class LocalizedDcCollectionEditor
+    Inherits CollectionEditor
+
+    Public Sub New(ByVal type As Type)
+        MyBase.New(type)
+    End Sub
+
+    Protected Overrides Function CreateInstance(ByVal itemType As Type) As Object
+        Dim DataSource As String = "", DataProvider As String = "", CnnStr As String = ""
+        ' On cancel an empty connection is added, as LocalizedDcEditor returns one; Remove takes it out.
+        If BrariTroDlg.GetDataSource(DataSource, DataProvider, CnnStr) Then Return New BrariTroCls(DataSource, DataProvider, CnnStr)
+        Return New BrariTroCls
+    End Function
+End Class

@@ -222,31 +222,59 @@ Public Class DialogPluginsTests
             regBase.DeleteSubKeyTree("Software\CNC Software, Inc.")
         End Try
     End Sub
+    Private Shared Function Descendants(ByVal c As Control) As IEnumerable(Of Control)
+        Return c.Controls.Cast(Of Control).SelectMany(Function(x) {x}.Concat(Descendants(x)))
+    End Function
+
+    ''' <summary>
+    ''' Config → Plugins, 008's row, PluginProps: in its settings dialog the user opens lstDcs ("..."), adds the connection
+    ''' of a second database (a copy of the standard one, its record on another machine) and closes; 008's report then
+    ''' lists that database's record. The user's steps are taken from a timer, one a tick.
+    ''' </summary>
     <Fact>
     Public Sub PluginsWindowOpensTheSettingsDialogOfItsSelectedPlugin()
         System.Data.OleDb.Sqlite.AccessFactory.Register()
-        Dim asm As Assembly = Assembly.LoadFrom(Path.Combine(AppDir, "Camman.exe"))
         Dim toolClick As Action(Of Form, String) = Sub(f, key) f.GetType.GetMethod("UltraToolbarsManager1_ToolClick", BindingFlags.NonPublic Or BindingFlags.Instance).
             Invoke(f, New Object() {Nothing, New ToolClickEventArgs(New ButtonTool(key), Nothing)})
-        Using frm As Form = CType(Activator.CreateInstance(asm.GetType("Camman.frmMdi")), Form)
-            frm.Show()
-            Assert.True(PumpUntil(Function() frm.Text.Contains(EvteVik.EvteVik.DbStd()), 60000), frm.Text)
+        Using frm As Form = CType(Activator.CreateInstance(Assembly.LoadFrom(Path.Combine(AppDir, "Camman.exe")).GetType("Camman.frmMdi")), Form)
+            Dim key As String = "PluginDllPriteRenXReport_main"
+            Dim child As Object = OpenPartWindow(frm, key, "XRP", "XRP1")
+            Dim second As String = Path.Combine(Path.GetTempPath, "DialogPluginsTests2.accdb")
+            File.Copy(EvteVik.EvteVik.DbStd(), second, True)
+            Sql("Provider=Microsoft.ACE.OLEDB.12.0;Data Source=" & second, "UPDATE NCDATA SET Machine='XRP2' WHERE Filename='XRP1'")
+            File.Delete(Path.Combine(EvteVik.EvteVik.TmpDir, "Report.txt"))
             toolClick(frm, "ToolPlugins")
             Dim plugins As Form = frm.MdiChildren.Single(Function(f) f.Name = "frmPlugins")
             Dim grid As Infragistics.Win.UltraWinGrid.UltraGrid = plugins.GetType.GetProperty("UltraGrid1", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(plugins)
-            grid.ActiveRow = grid.Rows.Cast(Of Infragistics.Win.UltraWinGrid.UltraGridRow).Single(Function(r) CStr(r.Cells("Key").Value) = "PluginDllPriteRenXReport_main")
-            ' The plug-in's settings dialog opens modal; it is noted and closed (so is the question to save the list).
-            Dim seen As New List(Of String)
-            Using t As New Timer With {.Interval = 200}
+            grid.ActiveRow = grid.Rows.Cast(Of Infragistics.Win.UltraWinGrid.UltraGridRow).Single(Function(r) CStr(r.Cells("Key").Value) = key)
+            Dim steps As Integer = 0
+            Using t As New Timer With {.Interval = 300}
                 AddHandler t.Tick, Sub()
-                                       For Each f As Form In Application.OpenForms.Cast(Of Form).Where(Function(o) o.Modal).ToList
-                                           seen.Add(f.GetType.FullName)
+                                       Dim f As Form = Application.OpenForms.Cast(Of Form).LastOrDefault(Function(o) o.Modal)
+                                       Dim click As Action(Of Func(Of Button, Boolean)) = Sub(match)
+                                                                                              Dim btn As Button = Descendants(f).OfType(Of Button).FirstOrDefault(match)
+                                                                                              If btn Is Nothing Then f.Close() Else f.BeginInvoke(New MethodInvoker(AddressOf btn.PerformClick))
+                                                                                          End Sub
+                                       If f Is Nothing Then
+                                       ElseIf f.GetType.FullName = "PluginDllPriteRenXReport.dlgSettings" AndAlso steps = 0 Then
+                                           ' The "..." of lstDcs, the selected row, lies inside the dialog (a dialog without it is closed).
+                                           steps = 1 : click(Function(b) b.Visible AndAlso f.ClientRectangle.Contains(f.RectangleToClient(b.RectangleToScreen(b.ClientRectangle))))
+                                       ElseIf f.GetType.Name.EndsWith("CollectionForm") Then
+                                           steps += 1 : click(Function(b) b.Text = If(steps = 2, "Add", "OK"))
+                                       ElseIf f.GetType.Name = "BrariTroDlg" Then
+                                           For Each nv In {({"_txtDataSource", "MicrosoftAccess"}), ({"_cboDataProvider", "System.Data.OleDb"}), ({"_txtCnnStr", "Provider=Microsoft.ACE.OLEDB.12.0;Data Source=" & second})}
+                                               CType(f.GetType.GetField(nv(0), BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(f), Control).Text = nv(1)
+                                           Next
+                                           f.AcceptButton.PerformClick()
+                                       Else
                                            f.Close()
-                                       Next
+                                       End If
                                    End Sub
                 t.Start()
                 toolClick(plugins, "ToolPluginProps")
-                Assert.Equal({"PluginDllPriteRenXReport.dlgSettings"}, seen)
+                ' The report's message boxes, and at the end the question to save the plug-in list, are closed by the timer.
+                RunPlugin(child, key, Sub(f) Exit Sub)
+                Assert.Contains("XRP2", File.ReadAllText(Path.Combine(EvteVik.EvteVik.TmpDir, "Report.txt")))
                 frm.Close()
             End Using
         End Using
