@@ -43,7 +43,9 @@ Public Class GalsaRen
                     Next
                     '==================================================================================
 
-                    _tsTextBox = New ToolStripTextBox()
+                    ' Mono lays this fixed-size toolbar out by each item's preferred size, which a ToolStripTextBox
+                    ' gives no width: there it is GalsaRen2's box, which takes the free width.
+                    _tsTextBox = If(MonoPropertyGridView.IsMono, New GalsaRen2.ToolStripSpringTextBox(), New ToolStripTextBox())
                     ' The text box holds both the Find text and the Filter text.
                     _tsTextBox.DisplayStyle = ToolStripItemDisplayStyle.Image
                     _tsTextBox.Name = "tsText"
@@ -142,12 +144,21 @@ Public Class GalsaRen
             Return MyBase.SelectedObject
         End Get
         Set(ByVal value As Object)
-            MyBase.SelectedObject = value
+            KeepToolbarItems(Me, Sub() MyBase.SelectedObject = value)
             ' Rebuilt after the base setter so GetDt walks the grid items of the new object.
             ' GetDt starts from SelectedGridItem, so with no selection the table is empty.
             _dt = GetDt()
         End Set
     End Property
+
+    Public Overrides Sub Refresh()
+        KeepToolbarItems(Me, AddressOf MyBase.Refresh)
+    End Sub
+
+    Protected Overrides Sub OnLayout(e As LayoutEventArgs)
+        MyBase.OnLayout(e)
+        If MonoPropertyGridView.IsMono Then FitView(Me)
+    End Sub
     Public Property BrowsableAttributesString() As String
         Get
             Return _BrowsableAttributesString

@@ -37,7 +37,7 @@ Friend Module MonoPropertyGridView
 
     ''' <summary>
     ''' Mono's PropertyGrid rebuilds its toolbar of its own buttons (its nested types) alone on each SelectedObjects and
-    ''' Refresh, so the items that GalsaRen2 and its dialogs add to that toolbar were gone: they are added again behind them.
+    ''' Refresh, so the items that GalsaRen, GalsaRen2 and its dialogs add to that toolbar were gone: they are added again behind them.
     ''' </summary>
     Friend Sub KeepToolbarItems(pg As PropertyGrid, rebuild As Action)
         Dim tls As ToolStrip = pg.Controls.OfType(Of ToolStrip).FirstOrDefault

@@ -409,4 +409,29 @@ Public Class CammanDataTests
             frm.Close()
         End Using
     End Sub
+
+    ''' <summary>Config -> Settings (GalsaRen under Mono): the grid keeps its find/filter box, and its rows stand inside the grid.</summary>
+    <Fact>
+    Public Sub SettingsDialogKeepsItsFilterBoxAndFitsTheGrid()
+        Dim asm As Assembly = Assembly.LoadFrom(AppExe)
+        System.Data.OleDb.Sqlite.AccessFactory.Register()
+        Using frm As Form = CType(Activator.CreateInstance(asm.GetType("Camman.frmMdi")), Form)
+            frm.Show()
+            Assert.True(PumpUntil(Function() frm.Text.Contains(EvteVik.EvteVik.DbStd()), 60000), frm.Text)
+            Dim boxWidth As Integer? = Nothing
+            Dim outside As Control() = Nothing
+            Using OnDialog(Function(f) f.Name = "dlgSettings",
+                           Sub(dlg)
+                               Dim grid As PropertyGrid = CType(Member(dlg, "GalsaRen1"), PropertyGrid)
+                               boxWidth = grid.Controls.OfType(Of ToolStrip).First.Items("tsText")?.Width
+                               outside = grid.Controls.Cast(Of Control).SelectMany(Function(c) c.Controls.Cast(Of Control)).Where(Function(c) c.Right > c.Parent.ClientSize.Width).ToArray
+                               dlg.Close()
+                           End Sub)
+                ToolClick(frm, "ToolSettings")
+            End Using
+            Assert.True(boxWidth > 0)
+            Assert.Empty(outside)
+            frm.Close()
+        End Using
+    End Sub
 End Class
