@@ -7,7 +7,7 @@ Imports Infragistics.Win.UltraWinToolbars
 ''' <summary>
 ''' frmData_Prt as the View menu opens it on the standard database (demo mode): records are added,
 ''' copied and deleted with its tools, the grid's row filter reloads the records, and plug-in
-''' feedback reaches the form; the machine window refuses a machine name that is there. Camman.exe
+''' feedback reaches the form; the machine window saves a row's edit when the row is left and refuses a machine name that is there. Camman.exe
 ''' is loaded from the app folder as in CammanStartTests.
 ''' </summary>
 Public Class CammanDataTests
@@ -33,20 +33,26 @@ Public Class CammanDataTests
             Dim cmd As DbCommand = cnn.CreateCommand
             cmd.CommandText = "DELETE FROM NCDATA WHERE Filename LIKE 'CT%'"
             cmd.ExecuteNonQuery()
-            cmd.CommandText = "DELETE FROM MACHINE WHERE Machine = 'CT_M'"
+            cmd.CommandText = "DELETE FROM MACHINE WHERE Machine LIKE 'CT_%'"
             cmd.ExecuteNonQuery()
             cmd.CommandText = "INSERT INTO MACHINE (Machine, DirectoryType) VALUES ('CT_M', 0)"
             cmd.ExecuteNonQuery()
         End Using
         asm.GetType("Camman.clsGlobal").GetProperty("DsNcDataMachine").SetValue(Nothing, Nothing)
-        ToolClick(frm, "ToolfrmDataPrt")
-        Dim child As Form = Nothing
-        Assert.True(PumpUntil(Function()
-                                  child = frm.MdiChildren.FirstOrDefault(Function(f) f.Name = "frmData_Prt")
-                                  Return child IsNot Nothing AndAlso child.Visible
-                              End Function, 60000))
+        Dim child As Form = OpenChild(frm, "ToolfrmDataPrt", "frmData_Prt")
         ' A window the start reopened was loaded before the machine was there.
         CObj(child).DataLoad()
+        Return child
+    End Function
+
+    ''' <summary>Opens an MDI window of CAMMAN with its tool.</summary>
+    Private Shared Function OpenChild(ByVal frm As Form, ByVal key As String, ByVal name As String) As Form
+        ToolClick(frm, key)
+        Dim child As Form = Nothing
+        Assert.True(PumpUntil(Function()
+                                  child = frm.MdiChildren.FirstOrDefault(Function(f) f.Name = name)
+                                  Return child IsNot Nothing AndAlso child.Visible
+                              End Function, 60000))
         Return child
     End Function
 
@@ -191,17 +197,41 @@ Public Class CammanDataTests
     End Sub
 
     <Fact>
+    Public Sub MachineCellEditIsSavedOnceWhenItsRowIsLeft()
+        Dim asm As Assembly = Assembly.LoadFrom(AppExe)
+        System.Data.OleDb.Sqlite.AccessFactory.Register()
+        Using frm As Form = CType(Activator.CreateInstance(asm.GetType("Camman.frmMdi")), Form)
+            OpenPartWindow(frm, asm)
+            Using cnn As DbConnection = DbProviderFactories.GetFactory("System.Data.OleDb").CreateConnection
+                cnn.ConnectionString = CnnStr(asm)
+                cnn.Open()
+                Dim cmd As DbCommand = cnn.CreateCommand
+                cmd.CommandText = "INSERT INTO MACHINE (Machine, DirectoryType) VALUES ('CT_N', 0)"
+                cmd.ExecuteNonQuery()
+                Dim grid As UltraGrid = CType(OpenChild(frm, "ToolMachine", "frmMachine").Controls.Find("UltraGrid1", True)(0), UltraGrid)
+                Dim updates As Integer = 0
+                AddHandler grid.AfterRowUpdate, Sub(s, e) updates += 1
+                ' The second row's cell is edited and Up leaves the row: the row is written then, once.
+                grid.ActiveCell = grid.Rows(1).Cells("PepsFileExtension")
+                grid.PerformAction(UltraGridAction.EnterEditMode)
+                grid.ActiveCell.EditorResolved.Value = "ct"
+                GridKey(grid, Keys.Up)
+                PumpUntil(Function() False, 1000)
+                Assert.Equal(1, updates)
+                cmd.CommandText = "SELECT COUNT(*) FROM MACHINE WHERE PepsFileExtension = 'ct'"
+                Assert.Equal(1, CInt(cmd.ExecuteScalar))
+            End Using
+            frm.Close()
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub MachineWithAnExistingNameIsRefusedWithItsMessageAndCammanGoesOn()
         Dim asm As Assembly = Assembly.LoadFrom(AppExe)
         System.Data.OleDb.Sqlite.AccessFactory.Register()
         Using frm As Form = CType(Activator.CreateInstance(asm.GetType("Camman.frmMdi")), Form)
             OpenPartWindow(frm, asm)
-            ToolClick(frm, "ToolMachine")
-            Dim child As Form = Nothing
-            Assert.True(PumpUntil(Function()
-                                      child = frm.MdiChildren.FirstOrDefault(Function(f) f.Name = "frmMachine")
-                                      Return child IsNot Nothing AndAlso child.Visible
-                                  End Function, 30000))
+            Dim child As Form = OpenChild(frm, "ToolMachine", "frmMachine")
             Dim grid As UltraGrid = CType(child.Controls.Find("UltraGrid1", True)(0), UltraGrid)
             Dim rows As Integer = grid.Rows.Count
 

@@ -253,10 +253,21 @@ namespace Infragistics.Win.UltraWinGrid
                 {
                     if (rowIndex > from) return false;
                     CancelRow();
+                    from = -1;
                 }
+                // Mono's grid raises no RowValidating/RowValidated: a row left for another gets them here, once its cell edit
+                // has ended (a grid that updates on UpdateData only commits nothing then)
+                bool leave = _moving == 0 && from >= 0 && rowIndex >= 0 && rowIndex != from && Grid?.UpdateMode != UpdateMode.OnUpdate;
+                DataGridViewCellCancelEventArgs rv = new DataGridViewCellCancelEventArgs(CurrentCell?.ColumnIndex ?? -1, from);
+                if (leave && IsCurrentCellInEditMode && !EndEdit()) return false;
+                if (leave) OnRowValidating(rv);
+                if (rv.Cancel) return false;
+                bool moved;
                 _moving++;
-                try { return base.SetCurrentCellAddressCore(columnIndex, rowIndex, setAnchorCellAddress, validateCurrentCell, throughMouseClick); }
+                try { moved = base.SetCurrentCellAddressCore(columnIndex, rowIndex, setAnchorCellAddress, validateCurrentCell, throughMouseClick); }
                 finally { _moving--; }
+                if (moved && leave) OnRowValidated(new DataGridViewCellEventArgs(rv.ColumnIndex, from));
+                return moved;
             }
             private int _moving;
         }
