@@ -22,6 +22,8 @@ Public Class LocalizedDisplayModeAttribute
     ' The semicolon wrapping forces whole-entry matches: "A" matches "A;B" but not "AB".
     Dim opts As String = ";" & Me.mode & ";"
     Dim attOpts As String = ";" & attrib.mode & ";"
+    ' .NET asks the property's attribute to match the filter, Mono asks the filter: there the two swap.
+    If Type.GetType("Mono.Runtime") IsNot Nothing Then opts = attOpts : attOpts = ";" & Me.mode & ";"
 
     If attOpts.IndexOf(opts) = -1 Then
       Return False

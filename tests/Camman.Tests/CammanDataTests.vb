@@ -440,7 +440,7 @@ Public Class CammanDataTests
         End Using
     End Sub
 
-    ''' <summary>Config -> Settings (GalsaRen under Mono): the grid keeps its find/filter box, and its rows stand inside the grid.</summary>
+    ''' <summary>Config -> Settings (GalsaRen under Mono): the grid keeps its find/filter box, its rows stand inside the grid, and its filter keeps the matching rows.</summary>
     <Fact>
     Public Sub SettingsDialogKeepsItsFilterBoxAndFitsTheGrid()
         Dim asm As Assembly = Assembly.LoadFrom(AppExe)
@@ -450,17 +450,29 @@ Public Class CammanDataTests
             Assert.True(PumpUntil(Function() frm.Text.Contains(EvteVik.EvteVik.DbStd()), 60000), frm.Text)
             Dim boxWidth As Integer? = Nothing
             Dim outside As Control() = Nothing
+            Dim rows As String() = Nothing
             Using OnDialog(Function(f) f.Name = "dlgSettings",
                            Sub(dlg)
                                Dim grid As PropertyGrid = CType(Member(dlg, "GalsaRen1"), PropertyGrid)
                                boxWidth = grid.Controls.OfType(Of ToolStrip).First.Items("tsText")?.Width
                                outside = grid.Controls.Cast(Of Control).SelectMany(Function(c) c.Controls.Cast(Of Control)).Where(Function(c) c.Right > c.Parent.ClientSize.Width).ToArray
+                               ' "Save" and F2 (filter by DisplayName) keeps every setting whose name holds it.
+                               Dim tls As ToolStrip = grid.Controls.OfType(Of ToolStrip).First
+                               tls.Items("tsText").Text = "Save"
+                               tls.Items.OfType(Of ToolStripSplitButton).First.DropDownItems("tsmiFilter0").PerformClick()
+                               Dim gi As GridItem = grid.SelectedGridItem
+                               Do While gi?.Parent IsNot Nothing
+                                   gi = gi.Parent
+                               Loop
+                               rows = If(gi?.GridItems.Cast(Of GridItem).SelectMany(Function(c) c.GridItems.Cast(Of GridItem)).Select(Function(r) r.Label).ToArray, {})
                                dlg.Close()
                            End Sub)
                 ToolClick(frm, "ToolSettings")
             End Using
             Assert.True(boxWidth > 0)
             Assert.Empty(outside)
+            Assert.Contains("DataSaveMode", rows)
+            Assert.Contains("LayoutSave", rows)
             frm.Close()
         End Using
     End Sub
