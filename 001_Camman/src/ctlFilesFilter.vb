@@ -595,7 +595,7 @@ Public Class ctlFilesFilter
     ''' Text box that takes the width left over by the other items of its tool strip.
     ''' </summary>
     Friend Class ToolStripSpringTextBox
-        Inherits ToolStripTextBox
+        Inherits ctlFilterOverColumns.ToolStripSpringTextBox
 
         ''' <summary>
         ''' Override the GetPreferredSize method so that the control takes up the remaining 

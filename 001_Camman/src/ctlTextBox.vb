@@ -28,6 +28,8 @@ Public Class ctlTextBox
     Try
       _pluginParent = GetParentForm()
       SetPluginParentCtrlCaption()
+      ' Mono's TextBox shows a menu of its own ahead of its ContextMenuStrip (with Find/Replace): it is taken away.
+      TextBox1.ContextMenu = Nothing
     Catch ex As Exception
       MsgBox(ex.ToString, MsgBoxStyle.Critical)
     End Try

@@ -276,4 +276,31 @@ Public Class DataPanesTests
             frm.Close()
         End Using
     End Sub
+
+    <Fact>
+    Public Sub MemoViewsMenuFindsTheTextOfItsFindBox()
+        Using frm As Form = CType(Activator.CreateInstance(Assembly.LoadFrom(Path.Combine(AppDir, "Camman.exe")).GetType("Camman.frmMdi")), Form)
+            Dim child As Form = OpenPaneInPartWindow(frm, "PluginCtlMemoUgView", "DataComment", "first line {0}", "DP430")
+            ToolClick(child, "ToolMemoView")
+            Dim memo As UserControl = Nothing
+            Assert.True(PumpUntil(Function()
+                                      memo = CType(child.GetType.GetProperty("_TbMemo", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(child), UserControl)
+                                      Return memo IsNot Nothing AndAlso memo.Text = "first line DP430"
+                                  End Function, 10000))
+            Dim box As TextBox = CType(memo.GetType.GetProperty("TextBox1", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(memo), TextBox)
+            ' A right click (WM_CONTEXTMENU) on the text opens the control's menu: Mono showed its TextBox's own menu
+            ' (Control.context_menu, modal) instead.
+            Assert.Null(GetType(Control).GetField("context_menu", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(box))
+            Dim pt As Point = box.PointToScreen(New Point(5, 5))
+            box.GetType.GetMethod("WndProc", BindingFlags.NonPublic Or BindingFlags.Instance).
+                Invoke(box, New Object() {Message.Create(box.Handle, &H7B, box.Handle, New IntPtr(pt.Y << 16 Or pt.X))})
+            Dim menu As ContextMenuStrip = box.ContextMenuStrip
+            Assert.True(PumpUntil(Function() menu.Visible, 5000))
+            CType(memo.GetType.GetProperty("ToolFindStr", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(memo), ToolStripTextBox).Text = "dp430"
+            CType(memo.GetType.GetProperty("ToolFind", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(memo), ToolStripMenuItem).PerformClick()
+            Assert.Equal("DP430", box.SelectedText)
+            menu.Close()
+            frm.Close()
+        End Using
+    End Sub
 End Class

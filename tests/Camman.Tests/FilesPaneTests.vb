@@ -158,4 +158,27 @@ Public Class FilesPaneTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub FilesFilterBoxTakesTheStripWidthAndItsTextFiltersTheTree()
+        Dim dir As String = NewDir()
+        Using frm As Form = CType(Activator.CreateInstance(Assembly.LoadFrom(AppExe).GetType("Camman.frmMdi")), Form)
+            Dim tree As UltraTree = Nothing
+            Dim ctl As Object = OpenFilesPane(frm, dir, Path.Combine(dir, "job", "FP1", "CAD"), tree)
+            ctl.GetType.GetMethod("UltraToolbarsManager1_ToolClick", Flags).
+                Invoke(ctl, New Object() {Nothing, New ToolClickEventArgs(New ButtonTool("ToolFilesFilter"), Nothing)})
+            Dim filter As ToolStrip = CType(ctl.GetType.GetProperty("_CtlFilesFilter", Flags).GetValue(ctl), ToolStrip)
+            Dim box As ToolStripTextBox = filter.Items.OfType(Of ToolStripTextBox).Single
+            Application.DoEvents()
+            ' Mono kept the hosted box at its default width in the middle of the stretched item.
+            Assert.Equal(box.Width, box.TextBox.Width)
+            Dim node As UltraTreeNode = tree.GetNodeByKey(Path.Combine(dir, "job", "FP1", "FP1.job"))
+            box.TextBox.Text = "*.txt"
+            CObj(filter).FilterApplyToTree()
+            Assert.False(node.Visible)
+            box.TextBox.Text = "*.job"
+            CObj(filter).FilterApplyToTree()
+            Assert.True(node.Visible)
+            frm.Close()
+        End Using
+    End Sub
 End Class
