@@ -73,8 +73,10 @@ Public Class dlgSmtp
   End Sub
 
   Private Sub OK_Button_Click(sender As Object, e As EventArgs) Handles OK_Button.Click
-    If tb_To.Text.Trim.Length = 0 Then Exit Sub
-    If clsGlobal.RdoSendMail(clsGlobal.Settings.SmtpEmailFrom, tb_To.Text.Trim, "", tb_Subject.Text, _Body) Then
+    ' The recipients are a list separated by ";" (039 keeps ";To;Cc;Cc" in the CAM field): the first address is To, the others Cc.
+    Dim lstTo As List(Of String) = clsGlobal.StringToList(tb_To.Text).Select(Function(a) a.Trim).Where(Function(a) a.Length > 0).ToList
+    If lstTo.Count = 0 Then Exit Sub
+    If clsGlobal.RdoSendMail(clsGlobal.Settings.SmtpEmailFrom, lstTo(0), String.Join(";", lstTo.Skip(1)), tb_Subject.Text, _Body) Then
       DialogResult = DialogResult.OK
       Close()
     End If

@@ -100,31 +100,33 @@ Public Class PriteRenExcelTests
         End Using
     End Sub
 
-    ''' <summary>The SAP call (/t): dlgSmtp mails the first record through the HTML template to the address of its CAM field.</summary>
+    ''' <summary>The SAP call (/t): dlgSmtp mails the first record through the HTML template to the addresses of its CAM field, the list ";To;Cc" that 039 keeps.</summary>
     <Fact>
     Public Sub SmtpMailsFirstRecordIntoOutbox()
         File.WriteAllText(Path.Combine(_Dir, "Order.htm"), "<html>$(ncdata_Filename) $(dialog_Guid)</html>")
         clsGlobal.StA = New MelneNorSettings.MelneNorSettings(Path.Combine(_Dir, "StA.xml"))
         clsGlobal.StU = New MelneNorSettings.MelneNorSettings(Path.Combine(_Dir, "StU.xml"))
         clsGlobal.Rm = New MelneNorResources.MelneNorResourceManager("PluginExePriteRenExcel.Resources", _Dir, False)
-        clsGlobal.Settings = New clsAllUserSettings(clsGlobal.StA) With {.SmtpDirTpl = _Dir, .SmtpEmailFrom = "cam@example.org", .SmtpEmailToCamFld = "Machine",
+        clsGlobal.Settings = New clsAllUserSettings(clsGlobal.StA) With {.SmtpDirTpl = _Dir, .SmtpEmailFrom = "cam@example.org", .SmtpEmailToCamFld = "ElecProgram",
             .SmtpOrderFromCamFld = "Filename", .SmtpOrdernumberFromCamFld = "Ordernumber", .SmtpSendMode = clsSmtp.clsOutlookEmail.enumSendMode.smEmailAddress}
         clsGlobal.IsOutlookX64 = Environment.Is64BitProcess
         Environment.SetEnvironmentVariable("MAPI_STORE", Path.Combine(_Dir, "MAPI"))
         Dim info = CamInfo()
         Dim ds As New DataSet
         ds.ReadXml(info)
-        ds.Tables("NcData").Rows(0)("Machine") = "shop@example.org"
+        ds.Tables("NcData").Columns.Add("ElecProgram")
+        ds.Tables("NcData").Rows(0)("ElecProgram") = ";a@x.de;b@y.de"
         ds.WriteXml(info)
 
         Using dlg As New dlgSmtp(info, "Order.htm", "G-1")
             dlg.Show()
             Application.DoEvents()
-            CType(dlg.GetType.GetProperty("OK_Button", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(dlg), Button).PerformClick()
+            AnswerBoxes(Sub() CType(dlg.GetType.GetProperty("OK_Button", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(dlg), Button).PerformClick())
         End Using
 
         Dim eml = File.ReadAllText(Directory.GetFiles(Path.Combine(_Dir, "MAPI", "Outbox"), "*.eml").Single)
-        Assert.Contains("To: shop@example.org", eml)
+        Assert.Contains("To: a@x.de", eml)
+        Assert.Contains("Cc: b@y.de", eml)
         Assert.Contains("Subject: P-100 4711", eml)
         Assert.Contains("<html>P-100 G-1</html>", eml)
     End Sub
@@ -140,7 +142,8 @@ Public Class PriteRenExcelTests
         Dim container = New BlobServiceClient(New Uri("https://127.0.0.1:10000/devstoreaccount1"), key).GetBlobContainerClient("dl" & Guid.NewGuid.ToString("N"))
         container.Create()
         Using cnn As DbConnection = DataLakeRecord(container.GenerateSasUri(BlobContainerSasPermissions.All, DateTimeOffset.UtcNow.AddHours(1)).ToString), cmd = cnn.CreateCommand()
-            Assert.Contains("'Shop'", RunDataLake())
+            Assert.Contains("shop@example.org", RunDataLake())
+            Assert.Contains("To: shop@example.org", File.ReadAllText(Directory.GetFiles(Path.Combine(_Dir, "MAPI", "Outbox"), "*.eml").Single))
             Dim blobs = container.GetBlobs().Select(Function(b) b.Name).ToList
             Assert.Equal("measured 1.234", container.GetBlobClient(blobs.Single(Function(n) n.EndsWith(".pdf"))).DownloadContent().Value.Content.ToString())
             Assert.Contains("""Part"":""P-100""", container.GetBlobClient(blobs.Single(Function(n) n.EndsWith(".json"))).DownloadContent().Value.Content.ToString())
@@ -164,8 +167,6 @@ Public Class PriteRenExcelTests
         Dim report = Path.Combine(_Dir, "P-100", "07_Messprotokolle", "P-100_report.pdf")
         Directory.CreateDirectory(Path.GetDirectoryName(report))
         File.WriteAllText(report, "measured 1.234")
-        Directory.CreateDirectory(Path.Combine(_Dir, "Datalake"))
-        File.WriteAllText(Path.Combine(_Dir, "Datalake", "Datalake01.html"), "<html>$(ncdata_Filename)</html>")
         ' The info file keeps the record's Filename as Part.
         File.WriteAllText(Path.Combine(_Dir, "ColChooser.xml"), "<DataLakeCols><DataLakeCol Key=""Filename"" DataLakeName=""Part""/></DataLakeCols>")
         Dim db = Path.Combine(_Dir, "Camman.accdb")
@@ -191,10 +192,12 @@ Public Class PriteRenExcelTests
         clsGlobal.StA("DataLakeInfoFileFormat") = 1
         clsGlobal.StU = New MelneNorSettings.MelneNorSettings(Path.Combine(_Dir, "StU.xml"))
         clsGlobal.Rm = New MelneNorResources.MelneNorResourceManager("PluginExePriteRenExcel.Resources", _Dir, False)
-        clsGlobal.Settings = New clsAllUserSettings(clsGlobal.StA) With {.DirTpl = _Dir, .SmtpEmailToCamFld = "ElecProgram"}
+        clsGlobal.Settings = New clsAllUserSettings(clsGlobal.StA) With {.DirTpl = _AppDir, .SmtpEmailToCamFld = "ElecProgram"}
 
-        ' Redemption in this process, no bridge program.
+        ' Redemption in this process, no bridge program; the mail store with the address book in the test folder.
         clsGlobal.IsOutlookX64 = Environment.Is64BitProcess
+        AddressBook()
+        Environment.SetEnvironmentVariable("MAPI_STORE", Path.Combine(_Dir, "MAPI"))
         Return cnn
     End Function
 
@@ -203,21 +206,31 @@ Public Class PriteRenExcelTests
     ''' plain text (no browser engine draws here), which the timer answers OK. Returns that prompt.
     ''' </summary>
     Private Function RunDataLake() As String
+        Using dlg As New dlgDataLake("P-100")
+            Return AnswerBoxes(
+                Sub()
+                    dlg.Show()
+                    Application.DoEvents()
+                    ' The user ticks the file: its node selected, the space key through the tree's own key handling.
+                    Dim tree = CType(dlg.GetType.GetProperty("UltraTree1", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(dlg), UltraTree)
+                    tree.ActiveNode = tree.GetNodeByKey(Path.Combine(_Dir, "P-100", "07_Messprotokolle", "P-100_report.pdf"))
+                    GetType(TreeView).GetMethod("OnKeyDown", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(tree, {New KeyEventArgs(Keys.Space)})
+                    CType(dlg.GetType.GetProperty("OK_Button", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(dlg), Button).PerformClick()
+                End Sub)
+        End Using
+    End Function
+
+    ''' <summary>Runs act while a timer answers every modal box OK (an error box too); returns the text of the boxes' text fields.</summary>
+    Private Function AnswerBoxes(act As Action) As String
         Dim strPrompt As String = ""
-        Using dlg As New dlgDataLake("P-100"), confirm As New Timer With {.Interval = 200}
+        Using confirm As New Timer With {.Interval = 200}
             AddHandler confirm.Tick, Sub() Application.OpenForms.Cast(Of Form).Where(Function(f) f.Modal).ToList.ForEach(
                 Sub(f)
                     strPrompt &= String.Concat(f.Controls.OfType(Of TextBox).Select(Function(t) t.Text))
                     f.DialogResult = DialogResult.OK
                 End Sub)
             confirm.Start()
-            dlg.Show()
-            Application.DoEvents()
-            ' The user ticks the file: its node selected, the space key through the tree's own key handling.
-            Dim tree = CType(dlg.GetType.GetProperty("UltraTree1", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(dlg), UltraTree)
-            tree.ActiveNode = tree.GetNodeByKey(Path.Combine(_Dir, "P-100", "07_Messprotokolle", "P-100_report.pdf"))
-            GetType(TreeView).GetMethod("OnKeyDown", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(tree, {New KeyEventArgs(Keys.Space)})
-            CType(dlg.GetType.GetProperty("OK_Button", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(dlg), Button).PerformClick()
+            act()
         End Using
         Return strPrompt
     End Function
@@ -267,8 +280,20 @@ Public Class PriteRenExcelTests
         Assert.Equal({"team@example.org", "shop@example.org", "qs@example.org"}, res.Rows.Cast(Of DataRow).Select(Function(r) CStr(r("SMTPAddress"))))
     End Sub
 
-    ''' <summary>RedemptionX86.exe on one command about an address book of two addresses and the list "Team" of both: its RedemptionRes.xml.</summary>
+    ''' <summary>RedemptionX86.exe on one command about the address book: its RedemptionRes.xml.</summary>
     Private Function RunBridgeOnAddressBook(ByVal strCommand As String, ByVal strFilter As String) As DataTable
+        AddressBook()
+        Dim dt As DataTable = clsGlobal.GetDataTableSchemaRedemption()
+        dt.Rows.Add(strCommand, strFilter, 0, 0, DBNull.Value, DBNull.Value, DBNull.Value, DBNull.Value, DBNull.Value, 0, DBNull.Value)
+        dt.WriteXml(Path.Combine(_Dir, "RedemptionCmd.xml"))
+        RunBridge()
+        Dim res As DataTable = clsGlobal.GetDataTableSchemaAddressList()
+        res.ReadXml(Path.Combine(_Dir, "RedemptionRes.xml"))
+        Return res
+    End Function
+
+    ''' <summary>The address book of the mail store in the test folder: two addresses and the list "Team" of both.</summary>
+    Private Sub AddressBook()
         Directory.CreateDirectory(Path.Combine(_Dir, "MAPI"))
         Dim ab As New DataTable("Entry")
         For Each c In {"EntryID", "Name", "SMTPAddress", "Members"}
@@ -278,14 +303,7 @@ Public Class PriteRenExcelTests
         ab.Rows.Add("2", "Quality", "qs@example.org", "")
         ab.Rows.Add("3", "Team", "team@example.org", "1;2")
         ab.WriteXml(Path.Combine(_Dir, "MAPI", "AddressBook.xml"))
-        Dim dt As DataTable = clsGlobal.GetDataTableSchemaRedemption()
-        dt.Rows.Add(strCommand, strFilter, 0, 0, DBNull.Value, DBNull.Value, DBNull.Value, DBNull.Value, DBNull.Value, 0, DBNull.Value)
-        dt.WriteXml(Path.Combine(_Dir, "RedemptionCmd.xml"))
-        RunBridge()
-        Dim res As DataTable = clsGlobal.GetDataTableSchemaAddressList()
-        res.ReadXml(Path.Combine(_Dir, "RedemptionRes.xml"))
-        Return res
-    End Function
+    End Sub
 
     Private Sub RunBridge()
         Dim psi As New ProcessStartInfo("mono", """" & Path.Combine(_AppDir, "RedemptionX86.exe") & """") With {.UseShellExecute = False}
