@@ -256,6 +256,23 @@ Public Class CammanDataTests
         End Using
     End Sub
 
+    ''' <summary>The machine window opened again keeps its directory types' drop-down list (from its saved grid layout).</summary>
+    <Fact>
+    Public Sub MachineWindowOpenedAgainKeepsItsDropDownList()
+        Dim asm As Assembly = Assembly.LoadFrom(AppExe)
+        System.Data.OleDb.Sqlite.AccessFactory.Register()
+        Using frm As Form = CType(Activator.CreateInstance(asm.GetType("Camman.frmMdi")), Form)
+            OpenPartWindow(frm, asm)
+            For i As Integer = 1 To 2
+                Dim child As Form = OpenChild(frm, "ToolMachine", "frmMachine")
+                Dim grid As UltraGrid = CType(child.Controls.Find("UltraGrid1", True)(0), UltraGrid)
+                Assert.Equal("0 - Dateibezogen", grid.Rows.Cast(Of UltraGridRow).First(Function(r) CStr(r.Cells("Machine").Value) = "CT_M").Cells("DirectoryType").Text)
+                child.Close()
+            Next
+            frm.Close()
+        End Using
+    End Sub
+
     <Fact>
     Public Sub DeleteFromDbMovesEverySelectedRecord()
         Dim asm As Assembly = Assembly.LoadFrom(AppExe)

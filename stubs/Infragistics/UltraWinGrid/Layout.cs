@@ -294,6 +294,14 @@ namespace Infragistics.Win.UltraWinGrid
             XElement root = new XElement(RootName,
                 new XAttribute("ViewStyle", ViewStyle), new XAttribute("ViewStyleBand", ViewStyleBand), new XAttribute("AutoFitStyle", AutoFitStyle),
                 new XAttribute("AllowAddNew", Override.AllowAddNew), new XAttribute("AllowUpdate", Override.AllowUpdate), new XAttribute("AllowDelete", Override.AllowDelete));
+            foreach (ValueList vl in ValueLists)
+            {
+                XElement ve = new XElement("ValueList", new XAttribute("Key", vl.Key ?? ""));
+                foreach (ValueListItem i in vl.ValueListItems)
+                    ve.Add(new XElement("Item", new XAttribute("Text", i.DisplayText), i.DataValue == null ? null : new object[] {
+                        new XAttribute("Value", Convert.ToString(i.DataValue, System.Globalization.CultureInfo.InvariantCulture)), new XAttribute("Type", i.DataValue.GetType().FullName) }));
+                root.Add(ve);
+            }
             foreach (UltraGridBand band in Bands)
             {
                 XElement b = new XElement("Band", new XAttribute("Key", band.Key ?? ""), new XAttribute("Hidden", band.Hidden));
@@ -305,6 +313,8 @@ namespace Infragistics.Win.UltraWinGrid
                     if (c.Header.CaptionIsSet) ce.Add(new XAttribute("Caption", c.Header.Caption));
                     if (c.Format != null) ce.Add(new XAttribute("Format", c.Format));
                     if (c.Style != ColumnStyle.Default) ce.Add(new XAttribute("Style", c.Style));
+                    ValueList cvl = c.ValueList as ValueList;
+                    if (cvl?.Key != null && ValueLists.Exists(cvl.Key)) ce.Add(new XAttribute("ValueList", cvl.Key));
                     b.Add(ce);
                 }
                 foreach (ColumnFilter f in band.ColumnFilters)
@@ -333,6 +343,18 @@ namespace Infragistics.Win.UltraWinGrid
                 if (Enum.TryParse((string)root.Attribute("AllowAddNew"), out aan)) Override.AllowAddNew = aan;
                 if (Enum.TryParse((string)root.Attribute("AllowUpdate"), out au)) Override.AllowUpdate = au;
                 if (Enum.TryParse((string)root.Attribute("AllowDelete"), out ad)) Override.AllowDelete = ad;
+                foreach (XElement ve in root.Elements("ValueList"))
+                {
+                    string key = (string)ve.Attribute("Key");
+                    ValueList vl = ValueLists.Exists(key) ? ValueLists[key] : ValueLists.Add(key);
+                    vl.ValueListItems.Clear();
+                    foreach (XElement ie in ve.Elements("Item"))
+                    {
+                        Type t = ie.Attribute("Type") == null ? null : Type.GetType((string)ie.Attribute("Type"));
+                        object v = t != null && typeof(IConvertible).IsAssignableFrom(t) ? Convert.ChangeType((string)ie.Attribute("Value"), t, System.Globalization.CultureInfo.InvariantCulture) : (string)ie.Attribute("Value");
+                        vl.ValueListItems.Add(v, (string)ie.Attribute("Text"));
+                    }
+                }
                 foreach (XElement b in root.Elements("Band"))
                 {
                     UltraGridBand band = Bands.GetOrAddPending((string)b.Attribute("Key"));
@@ -349,6 +371,7 @@ namespace Infragistics.Win.UltraWinGrid
                         if (Enum.TryParse((string)ce.Attribute("SortIndicator"), out si)) c.SortIndicator = si;
                         ColumnStyle cs;
                         if (Enum.TryParse((string)ce.Attribute("Style"), out cs)) c.Style = cs;
+                        if (ce.Attribute("ValueList") != null && ValueLists.Exists((string)ce.Attribute("ValueList"))) c.ValueList = ValueLists[(string)ce.Attribute("ValueList")];
                     }
                     foreach (XElement fe in b.Elements("Filter"))
                     {
