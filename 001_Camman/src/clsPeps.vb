@@ -350,7 +350,7 @@ Public Class clsPeps
     Public Shared Sub PepsKillAll()
         Try
             'END. All left peps becomes dienstbar. If Solidcutter by default - we kill them when CAMMAN is closed.
-            Dim arrPep As Process() = clsProcess.ProcessesByName("solidcuta")
+            Dim arrPep As Process() = Common.ProcessesByName("solidcuta")
             For Each oPepsProc As Process In arrPep
                 ' Only instances without a main window are killed; PEPS windows the user can see
                 ' are left running. Errors, for example a process that has already exited, are

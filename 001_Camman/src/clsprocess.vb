@@ -93,7 +93,7 @@ Public Class clsProcess
             ' A running instance is reused only when there are no arguments. Arguments must not be
             ' Nothing here, or the outer handler shows the error and returns -1.
             If FileName.EndsWith(".exe", StringComparison.CurrentCultureIgnoreCase) AndAlso Arguments.Trim.Length = 0 Then
-                Dim lst = ProcessesByName(IO.Path.GetFileNameWithoutExtension(FileName))
+                Dim lst = Common.ProcessesByName(IO.Path.GetFileNameWithoutExtension(FileName))
 
                 For Each proc1 In lst
                     proc = proc1
@@ -205,7 +205,7 @@ Public Class clsProcess
     ''' </summary>
     Public Function GetProcessesByName(name As String) As Integer
         Try
-            Dim procList = ProcessesByName(name)
+            Dim procList = Common.ProcessesByName(name)
             For Each proc As Process In procList
                 If MainWindowHandle(proc) <> 0 Then
                     Return proc.Id
@@ -240,7 +240,7 @@ Public Class clsProcess
             Dim list = Process.GetProcesses()
             For Each proc In list
                 Try
-                    If names.IndexOf(ProcessName(proc), StringComparison.CurrentCultureIgnoreCase) > -1 Then
+                    If names.IndexOf(Common.ProcessName(proc), StringComparison.CurrentCultureIgnoreCase) > -1 Then
                         If MainWindowHandle(proc) <> 0 Then
                             Dim s = clsProcess.ProcessExecutablePath(proc)
                             s = WinApi.GetLongPath(s)
@@ -267,9 +267,7 @@ Public Class clsProcess
     ''' </summary>
     Public Shared Function ProcessExecutablePath(p As Process) As String
         Try
-            Dim strMonoProgram As String = MonoProgramFile(p)
-            If strMonoProgram.Length > 0 Then Return strMonoProgram
-            Return p.MainModule.FileName
+            Return Common.ProgramFile(p)
         Catch
 
             '' select exename.exe path even exename process started without full path
@@ -288,42 +286,6 @@ Public Class clsProcess
         End Try
         Return ""
     End Function
-    ''' <summary>
-    ''' Under Mono a program runs inside the runtime, so its process bears the runtime's name and
-    ''' file; the program is then the first .exe on the process's command line. "" otherwise.
-    ''' </summary>
-    Private Shared Function MonoProgramFile(p As Process) As String
-        Try
-            If Environment.OSVersion.Platform <> PlatformID.Unix Then Return ""
-            Dim args = IO.File.ReadAllText("/proc/" & p.Id & "/cmdline").Split(ChrW(0))
-            If Not IO.Path.GetFileName(args(0)).StartsWith("mono") Then Return ""
-            Return If(args.Skip(1).FirstOrDefault(Function(a) a.EndsWith(".exe", StringComparison.OrdinalIgnoreCase)), "")
-        Catch ex As Exception
-            Return ""
-        End Try
-    End Function
-
-    ''' <summary>
-    ''' Process.GetProcessesByName; under Mono, where a program's process bears the runtime's name, the
-    ''' processes whose program file has that name.
-    ''' </summary>
-    Public Shared Function ProcessesByName(name As String) As Process()
-        Dim procList = Process.GetProcessesByName(name)
-        If procList.Length = 0 Then procList = Process.GetProcesses().Where(Function(p) String.Compare(ProcessName(p), name, True) = 0).ToArray()
-        Return procList
-    End Function
-
-    Public Shared Function ProcessName(p As Process) As String
-        Dim strMonoProgram As String = MonoProgramFile(p)
-        If strMonoProgram.Length > 0 Then Return IO.Path.GetFileNameWithoutExtension(strMonoProgram)
-        Try
-            Return p.ProcessName
-        Catch ex As InvalidOperationException
-            ' The process has ended since the list was taken.
-            Return ""
-        End Try
-    End Function
-
     Public Shared Function MainWindowHandle(p As Process) As IntPtr
         If p.MainWindowHandle <> IntPtr.Zero Then Return p.MainWindowHandle
         Return X11MainWindow(p.Id, Nothing)
@@ -580,7 +542,7 @@ Public Class clsProcess
             End If
 
             'Versuchen das Programm zu beenden
-            Dim allProcesses() As Process = ProcessesByName(PluginExeName)
+            Dim allProcesses() As Process = Common.ProcessesByName(PluginExeName)
             If allProcesses.Length = 0 Then
                 Return True
             End If

@@ -20,8 +20,8 @@ Module modMain
       End If
 
       ' CAMMAN is closing: its files can be replaced once it has ended.
-      For Each p As Process In Process.GetProcessesByName("Camman")
-        If String.Equals(p.MainModule.FileName, strCammanFile, StringComparison.OrdinalIgnoreCase) AndAlso Not p.WaitForExit(30000) Then
+      For Each p As Process In MelneNor.Common.ProcessesByName("Camman")
+        If String.Equals(MelneNor.Common.ProgramFile(p), strCammanFile, StringComparison.OrdinalIgnoreCase) AndAlso Not MelneNor.Common.WaitForExit(p, 30000) Then
           MsgBox(My.Resources.msg_Instance_Close & vbCrLf & My.Resources.msg_Update03, MsgBoxStyle.Exclamation, My.Resources.Form1_Text_Upd)
           Return
         End If

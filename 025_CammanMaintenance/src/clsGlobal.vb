@@ -20,8 +20,8 @@ Public Class clsGlobal
   ''' (/cmd), so a running CAMMAN is given some seconds to end.
   ''' </summary>
   Public Shared Function CammanIsRunning(ByVal strCammanFile As String) As Boolean
-    For Each p As Process In Process.GetProcessesByName(Path.GetFileNameWithoutExtension(strCammanFile))
-      If String.Equals(p.MainModule.FileName, strCammanFile, StringComparison.OrdinalIgnoreCase) AndAlso Not p.WaitForExit(10000) Then Return True
+    For Each p As Process In MelneNor.Common.ProcessesByName(Path.GetFileNameWithoutExtension(strCammanFile))
+      If String.Equals(MelneNor.Common.ProgramFile(p), strCammanFile, StringComparison.OrdinalIgnoreCase) AndAlso Not MelneNor.Common.WaitForExit(p, 10000) Then Return True
     Next
     Return False
   End Function

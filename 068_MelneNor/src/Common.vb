@@ -55,5 +55,69 @@ Public Module CommonModule
         End With
     End Function
 
+    Private Declare Function readlink Lib "libc" (ByVal path As String, ByVal buf As Byte(), ByVal size As IntPtr) As IntPtr
+
+    ''' <summary>
+    ''' Under Mono a program runs inside the runtime, so its process bears the runtime's name and
+    ''' file; the program is then the first .exe on the process's command line, taken from the
+    ''' process's working folder when it is relative. "" otherwise.
+    ''' </summary>
+    Private Function MonoProgramFile(p As Process) As String
+        Try
+            If Environment.OSVersion.Platform <> PlatformID.Unix Then Return ""
+            Dim args = System.IO.File.ReadAllText("/proc/" & p.Id & "/cmdline").Split(ChrW(0))
+            If Not System.IO.Path.GetFileName(args(0)).StartsWith("mono") Then Return ""
+            Dim strProgram As String = If(args.Skip(1).FirstOrDefault(Function(a) a.EndsWith(".exe", StringComparison.OrdinalIgnoreCase)), "")
+            Dim buf(4095) As Byte
+            Dim n As Integer = readlink("/proc/" & p.Id & "/cwd", buf, New IntPtr(buf.Length)).ToInt32()
+            If strProgram.Length = 0 OrElse n <= 0 Then Return strProgram
+            Return System.IO.Path.GetFullPath(System.IO.Path.Combine(System.Text.Encoding.UTF8.GetString(buf, 0, n), strProgram))
+        Catch ex As Exception
+            Return ""
+        End Try
+    End Function
+
+    ''' <summary>
+    ''' The file of the program a process runs: under Mono the runtime's program, else its main module.
+    ''' </summary>
+    Public Function ProgramFile(p As Process) As String
+        Dim strMonoProgram As String = MonoProgramFile(p)
+        If strMonoProgram.Length > 0 Then Return strMonoProgram
+        Return p.MainModule.FileName
+    End Function
+
+    ''' <summary>
+    ''' Process.GetProcessesByName; under Mono, where a program's process bears the runtime's name, the
+    ''' processes whose program file has that name.
+    ''' </summary>
+    Public Function ProcessesByName(name As String) As Process()
+        Dim procList = Process.GetProcessesByName(name)
+        If procList.Length = 0 Then procList = Process.GetProcesses().Where(Function(p) String.Compare(ProcessName(p), name, True) = 0).ToArray()
+        Return procList
+    End Function
+
+    Public Function ProcessName(p As Process) As String
+        Dim strMonoProgram As String = MonoProgramFile(p)
+        If strMonoProgram.Length > 0 Then Return System.IO.Path.GetFileNameWithoutExtension(strMonoProgram)
+        Try
+            Return p.ProcessName
+        Catch ex As InvalidOperationException
+            ' The process has ended since the list was taken.
+            Return ""
+        End Try
+    End Function
+
+    ''' <summary>
+    ''' Process.WaitForExit(ms) for a process of another program, which Mono does not wait for (it
+    ''' returns False at once): True when the process has ended within ms.
+    ''' </summary>
+    Public Function WaitForExit(p As Process, ms As Integer) As Boolean
+        Dim sw As Stopwatch = Stopwatch.StartNew()
+        While Not p.HasExited AndAlso sw.ElapsedMilliseconds < ms
+            Threading.Thread.Sleep(100)
+        End While
+        Return p.HasExited
+    End Function
+
 End Module
 End Namespace

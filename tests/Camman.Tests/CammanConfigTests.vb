@@ -68,6 +68,22 @@ Public Class CammanConfigTests
     End Sub
 
     <Fact>
+    Public Sub MaintenanceSeesStartedCammanUntilItEnds()
+        ' CAMMAN started in its folder as the README says; under Mono its process is named after mono.
+        Dim strAppDir As String = Path.GetFullPath(Path.Combine(AppContext.BaseDirectory, "../../../../../bin/app"))
+        Dim strCammanFile As String = Path.Combine(strAppDir, "Camman.exe")
+        Using p As Process = Process.Start(New ProcessStartInfo("mono", "Camman.exe") With {.UseShellExecute = False, .WorkingDirectory = strAppDir})
+            Try
+                Assert.True(CammanMaintenance.clsGlobal.CammanIsRunning(strCammanFile))
+                Task.Delay(2000).ContinueWith(Sub(t) p.Kill())
+                Assert.False(CammanMaintenance.clsGlobal.CammanIsRunning(strCammanFile))
+            Finally
+                If Not p.HasExited Then p.Kill()
+            End Try
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub PepsCamStatusOfTheDataWindowsLoadTasksWritesCammanCfgAtOnce()
         ' ToolDbDataLoad loads every data window in a task of its own, each setting the status; a failed registry or
         ' camman.cfg write ends in a message box on its task, which hung the load.
