@@ -169,32 +169,81 @@ Public Class CammanExchangeTests
         Dim strImp As String = Directory.CreateDirectory(Path.Combine(_Dir, "Imp")).FullName
         File.WriteAllText(Path.Combine(strImp, _Id & ".dat"), "job")
         File.WriteAllText(Path.Combine(strImp, _Id & ".nc"), "N10 G0 X0")
+        Using dlg As Form = ImportFilesDialog(strImp)
+            CType(Member(dlg, "OK_Button"), Button).PerformClick()
+        End Using
+
+        Assert.Equal(_Id, CStr(Sql(DcOf(EvteVik.EvteVik.DbStd()), "SELECT Machine FROM NCDATA WHERE Filename = @p0", _Id)))
+        Assert.Equal("job", File.ReadAllText(Path.Combine(_Dir, "Job", _Id, _Id & ".dat")))
+        Assert.Equal("N10 G0 X0", File.ReadAllText(Path.Combine(_Dir, "Nc", _Id, _Id & ".nc")))
+    End Sub
+
+    ''' <summary>
+    ''' The files the user chooses in ImportFiles' files grid, a click on the first one's row selector and a Ctrl+click
+    ''' on the third one's, are imported, each into a record; the second is not.
+    ''' </summary>
+    <Fact>
+    Public Sub ImportFilesDialogImportsTheFilesClickedInItsFilesGrid()
+        Dim strImp As String = Directory.CreateDirectory(Path.Combine(_Dir, "Imp")).FullName
+        For Each strC As String In {"A", "B", "C"}
+            File.WriteAllText(Path.Combine(strImp, _Id & strC & ".nc"), "N10 G0 X0")
+        Next
+        Dim strChosen As New List(Of String)
+        Using dlg As Form = ImportFilesDialog(strImp)
+            ' The user moves the dialog onto the screen and makes it taller: the files grid takes the room.
+            dlg.Bounds = New Rectangle(0, 0, dlg.Width, dlg.Height + 100)
+            PumpUntil(Function() False, 500)
+            Dim dgv As DataGridView = CType(Member(dlg, "UltraGrid1"), Control).Controls.OfType(Of DataGridView).First
+            strChosen.AddRange({0, 2}.Select(Function(i) Path.GetFileNameWithoutExtension(CStr(dgv.Rows(i).Cells("Filename").Value))))
+            XClick(dgv, dgv.GetCellDisplayRectangle(-1, 0, True), "click 1")
+            XClick(dgv, dgv.GetCellDisplayRectangle(-1, 2, True), "keydown ctrl", "click 1", "keyup ctrl")
+            Dim ok As Button = CType(Member(dlg, "OK_Button"), Button)
+            XClick(ok, ok.ClientRectangle, "click 1")
+            Assert.True(PumpUntil(Function() Not dlg.Visible, 60000))
+        End Using
+
         Dim dc As BrariTroCls = DcOf(EvteVik.EvteVik.DbStd())
-        Sql(dc, "INSERT INTO MACHINE (Machine, DirectoryType, PepsDirectory, NcDirectory, PepsFileExtension, NcFileExtension) VALUES (@p0, 1, @p1, @p2, 'dat', 'nc')", _Id, Path.Combine(_Dir, "Job"), Path.Combine(_Dir, "Nc"))
+        Assert.Equal(2L, CLng(Sql(dc, "SELECT COUNT(*) FROM NCDATA WHERE Filename IN (@p0, @p1)", strChosen(0), strChosen(1))))
+        Assert.Equal(2L, CLng(Sql(dc, "SELECT COUNT(*) FROM NCDATA WHERE Filename LIKE @p0", _Id & "%")))
+    End Sub
+
+    ''' <summary>
+    ''' frmData_All's ImportFiles dialog on the import folder (setting ImpDirJob, filter *.*), its record template's
+    ''' Machine chosen in the drop-down: a new machine whose job and NC folders lie in the test's folder.
+    ''' </summary>
+    Private Function ImportFilesDialog(ByVal strImp As String) As Form
+        Sql(DcOf(EvteVik.EvteVik.DbStd()), "INSERT INTO MACHINE (Machine, DirectoryType, PepsDirectory, NcDirectory, PepsFileExtension, NcFileExtension) VALUES (@p0, 1, @p1, @p2, 'dat', 'nc')", _Id, Path.Combine(_Dir, "Job"), Path.Combine(_Dir, "Nc"))
         Dim stU As Object = _Asm.GetType("Camman.clsGlobal").GetField("StU").GetValue(Nothing)
         stU.Item("ImpFiles_ImpDirJob") = strImp
         stU.Item("ImpFiles_ImpFilter") = "*.*"
         _Frm.GetType.GetMethod("UltraToolbarsManager1_ToolClick", BindingFlags.NonPublic Or BindingFlags.Instance).
             Invoke(_Frm, New Object() {Nothing, New ToolClickEventArgs(New ButtonTool("ToolfrmDataAll"), Nothing)})
         Dim frmData As Form = _Frm.MdiChildren.Single(Function(f) f.Name = "frmData_All")
-        Using dlg As Form = CType(Activator.CreateInstance(_Asm.GetType("Camman.dlgDataExchangeImpFiles"), frmData), Form)
-            dlg.Owner = frmData
-            dlg.Show()
-            PumpUntil(Function() False, 1000)
-            Dim m = Function(o As Object, n As String) o.GetType.GetProperty(n, BindingFlags.NonPublic Or BindingFlags.Public Or BindingFlags.Instance).GetValue(o)
-            Dim ug As UltraGrid = CType(m(m(dlg, "CtlData1"), "UltraGrid1"), UltraGrid)
-            ug.ActiveCell = ug.Rows(0).Cells("Machine")
-            ug.PerformAction(UltraGridAction.EnterEditMode)
-            Dim cb As ComboBox = ug.Controls(0).Controls.OfType(Of ComboBox).Single
-            cb.DroppedDown = True
-            cb.SelectedIndex = cb.FindStringExact(_Id)
-            ug.PerformAction(UltraGridAction.ExitEditMode)
-            CType(m(dlg, "OK_Button"), Button).PerformClick()
-        End Using
+        Dim dlg As Form = CType(Activator.CreateInstance(_Asm.GetType("Camman.dlgDataExchangeImpFiles"), frmData), Form)
+        dlg.Owner = frmData
+        dlg.Show()
+        PumpUntil(Function() False, 1000)
+        Dim ug As UltraGrid = CType(Member(Member(dlg, "CtlData1"), "UltraGrid1"), UltraGrid)
+        ug.ActiveCell = ug.Rows(0).Cells("Machine")
+        ug.PerformAction(UltraGridAction.EnterEditMode)
+        Dim cb As ComboBox = ug.Controls(0).Controls.OfType(Of ComboBox).Single
+        cb.DroppedDown = True
+        cb.SelectedIndex = cb.FindStringExact(_Id)
+        ug.PerformAction(UltraGridAction.ExitEditMode)
+        Return dlg
+    End Function
 
-        Assert.Equal(_Id, CStr(Sql(dc, "SELECT Machine FROM NCDATA WHERE Filename = @p0", _Id)))
-        Assert.Equal("job", File.ReadAllText(Path.Combine(_Dir, "Job", _Id, _Id & ".dat")))
-        Assert.Equal("N10 G0 X0", File.ReadAllText(Path.Combine(_Dir, "Nc", _Id, _Id & ".nc")))
+    Private Shared Function Member(ByVal obj As Object, ByVal strName As String) As Object
+        Return obj.GetType.GetProperty(strName, BindingFlags.NonPublic Or BindingFlags.Public Or BindingFlags.Instance).GetValue(obj)
+    End Function
+
+    ''' <summary>The user's mouse and keys (xdotool on the test's display) in the middle of a part of a control, one after the other.</summary>
+    Private Shared Sub XClick(ByVal ctl As Control, ByVal rc As Rectangle, ParamArray strActions() As String)
+        Dim pt As Point = ctl.PointToScreen(New Point(rc.X + rc.Width \ 2, rc.Y + rc.Height \ 2))
+        For Each strAction As String In strActions.Prepend($"mousemove {pt.X} {pt.Y}")
+            Process.Start("xdotool", strAction).WaitForExit()
+            PumpUntil(Function() False, 300)
+        Next
     End Sub
 
     ''' <summary>The exchange object of the import and export dialogs, from and to one database.</summary>

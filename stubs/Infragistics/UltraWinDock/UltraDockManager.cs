@@ -199,8 +199,9 @@ namespace Infragistics.Win.UltraWinDock
                 var areas = DockAreas.list.Where(a => !a.Closed && a.Panes.list.Any(HasOpenLeaf)).ToList();
                 var unplaced = ControlPanes.list.Where(p => !p.IsPlaced && !p.Closed && p.Control != null).ToList();
                 foreach (var p in unplaced) if (p.Control.Parent == host) p.Control.Visible = false;
-                // FillContainer: the last area fills the host, the others take their part of it in the ratio of the areas' sizes.
-                bool fillLast = LayoutStyle == DockAreaLayoutStyle.FillContainer;
+                // FillContainer: the last area fills the host, the others take their part of it in the ratio of the areas' sizes;
+                // a control of the host's own that fills it (ImportFiles' files grid) keeps the room the areas leave.
+                bool fillLast = LayoutStyle == DockAreaLayoutStyle.FillContainer && !host.Controls.Cast<Control>().Any(c => c.Dock == DockStyle.Fill && !(c is WindowDockingArea) && PaneFromControl(c) == null);
                 var placed = new List<WindowDockingArea>();
                 if (fillShare != null) host.Resize -= fillShare;
                 fillShare = (s, e) =>
