@@ -197,8 +197,8 @@ namespace Infragistics.Win.UltraWinDock
                     if (c is WindowDockingArea && ((WindowDockingArea)c).Owner == this) c.Visible = false;
 
                 var areas = DockAreas.list.Where(a => !a.Closed && a.Panes.list.Any(HasOpenLeaf)).ToList();
-                var unplaced = ControlPanes.list.Where(p => !p.IsPlaced && !p.Closed && p.Control != null).ToList();
-                foreach (var p in unplaced) if (p.Control.Parent == host) p.Control.Visible = false;
+                // A pane's control that waits in the host stays hidden, also one of a pane closed before it was shown (frmData's placeholder panel).
+                foreach (var p in ControlPanes.list) if (p.Control != null && p.Control.Parent == host) p.Control.Visible = false;
                 // FillContainer: the last area fills the host, the others take their part of it in the ratio of the areas' sizes;
                 // a control of the host's own that fills it (ImportFiles' files grid) keeps the room the areas leave.
                 bool fillLast = LayoutStyle == DockAreaLayoutStyle.FillContainer && !host.Controls.Cast<Control>().Any(c => c.Dock == DockStyle.Fill && !(c is WindowDockingArea) && PaneFromControl(c) == null);
