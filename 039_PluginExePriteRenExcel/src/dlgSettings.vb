@@ -135,6 +135,11 @@ Public Class dlgSettings
       btn_DataLakeColChooser.ToolTipText = clsGlobal.Rm.GetString("btn_DataLakeColChooser_ToolTipText", "btn_DataLakeColChooser")
       btn_DataLakeColChooser.Overflow = ToolStripItemOverflow.AsNeeded
 
+      ' An image that no resource file holds is a blank placeholder: each button also shows its tooltip text.
+      For Each btn As ToolStripMenuItem In {btn_TplFile, btn_UidFile, btn_Cnn, btn_Rdo, btn_Edt, btn_Caq, btn_Das, btn_Ord, btn_Pdf, btn_PdfExtraction, btn_DataLakeColChooser}
+        If btn IsNot Nothing Then btn.Text = btn.ToolTipText
+      Next
+
       ' The buttons go onto every ToolStrip among the grid's child controls. The order of the
       ' Add calls is the order they appear on screen.
       For Each ctrl As Control In GalsaRen1.Controls

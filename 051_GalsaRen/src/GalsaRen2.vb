@@ -204,6 +204,7 @@ Public Class GalsaRen2
                         .Overflow = ToolStripItemOverflow.AsNeeded
                     End With
                     CType(ctl, ToolStrip).Items.Add(_tsmiFilterClear)
+                    If MonoPropertyGridView.IsMono Then KeepOverflowInOrder(tls)
 
                     Exit For
                 End If

@@ -49,6 +49,19 @@ Friend Module MonoPropertyGridView
     End Sub
 
     ''' <summary>
+    ''' Mono's toolbar hands an item that moves from its overflow back onto the bar over to the bar, which lays the
+    ''' overflow out with its old items first: the item kept its place in the drop-down, was drawn over the bar's first
+    ''' buttons and was missing from the drop-down. The overflow's layout waits until the bar's is done. A click on an
+    ''' item in the overflow closed only the bar's own drop-downs, so the overflow stayed open over the dialog the item
+    ''' opened, and on screen for good: it closes on the click.
+    ''' </summary>
+    Friend Sub KeepOverflowInOrder(tls As ToolStrip)
+        AddHandler tls.Layout, Sub() tls.OverflowButton.DropDown.SuspendLayout()
+        AddHandler tls.LayoutCompleted, Sub() tls.OverflowButton.DropDown.ResumeLayout()
+        AddHandler tls.OverflowButton.DropDown.ItemClicked, Sub() tls.OverflowButton.HideDropDown()
+    End Sub
+
+    ''' <summary>
     ''' Mono's categorised view looks a property's category up among the property rows first (by their labels), so a
     ''' category bearing a property's name took that row as its category and its properties were shown nowhere. There
     ''' such a category gets a trailing space, which keeps it apart from the row and looks the same.

@@ -238,6 +238,42 @@ Public Class PriteRenExcelTests
         End Using
     End Sub
 
+    ''' <summary>
+    ''' The settings dialog's buttons show their tooltip text (their images are blank), a click on the last one in the toolbar's
+    ''' overflow opens its dialog and closes the overflow, and afterwards each button lies on the bar behind the filter box or
+    ''' in the overflow (Mono laid an item out in the drop-down as it moved back onto the bar: drawn over the bar's first buttons).
+    ''' </summary>
+    <Fact>
+    Public Sub SettingsDialogButtonsShowAndOpenTheirDialogs()
+        clsGlobal.StA = New MelneNorSettings.MelneNorSettings(Path.Combine(_Dir, "StA.xml"))
+        clsGlobal.StU = New MelneNorSettings.MelneNorSettings(Path.Combine(_Dir, "StU.xml"))
+        clsGlobal.Rm = New MelneNorResources.MelneNorResourceManager("PluginExePriteRenExcel.Resources", _Dir, False)
+        Dim opened As New List(Of String)
+        Using dlg As New PluginExePriteRenExcel.dlgSettings, answer As New Timer With {.Interval = 200}
+            Dim tls As ToolStrip = dlg.Controls.OfType(Of GalsaRen.GalsaRen2).Single.Controls.OfType(Of ToolStrip).Single
+            ' The dialogs opened, each with whether the overflow was still open over it.
+            AddHandler answer.Tick, Sub() Application.OpenForms.Cast(Of Form).Where(Function(f) f.Modal).ToList.ForEach(
+                Sub(f)
+                    opened.Add(f.Name & " " & tls.OverflowButton.DropDown.Visible)
+                    f.DialogResult = DialogResult.Cancel
+                End Sub)
+            answer.Start()
+            dlg.Show()
+            Application.DoEvents()
+            Dim buttons = tls.Items.OfType(Of ToolStripMenuItem).Where(Function(i) i.ToolTipText.StartsWith("btn_")).ToList
+            Assert.All(buttons, Sub(b) Assert.Equal(b.ToolTipText, b.Text))
+            tls.OverflowButton.ShowDropDown()
+            Application.DoEvents()
+            Dim mouse As New MouseEventArgs(MouseButtons.Left, 1, buttons.Last.Bounds.X + 5, buttons.Last.Bounds.Y + 5, 0)
+            For Each m In {"OnMouseMove", "OnMouseDown", "OnMouseUp"}
+                GetType(Control).GetMethod(m, BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(tls.OverflowButton.DropDown, {mouse})
+            Next
+            Assert.Equal({"dlgDataLakeColChooser False"}, opened)
+            Dim filterBox = tls.Items.OfType(Of ToolStripTextBox).Single
+            Assert.All(buttons, Sub(b) Assert.True(b.IsOnOverflow OrElse b.Bounds.Left > filterBox.Bounds.Right, b.Text & " at " & b.Bounds.ToString))
+        End Using
+    End Sub
+
     ''' <summary>RedemptionX86.exe answers a send command in RedemptionCmd.xml: Return 1 and the mail in the outbox.</summary>
     <Fact>
     Public Sub RedemptionBridgeSendsMailIntoOutbox()
