@@ -126,14 +126,14 @@ Public Class Plugin
         End Get
     End Property
 
-    ''' <summary>Shows the settings in a property grid and saves them when they were changed.</summary>
+    ''' <summary>Shows the settings in a property grid and saves them when it is closed (lstDcs' editor changes the list in place, which marks no change).</summary>
     Public Sub AllUserSettingsShowDialog(ByVal owner As IWin32Window) Implements IPlugin.AllUserSettingsShowDialog
         Try
             Using dlg As New Form With {.Text = Caption, .StartPosition = FormStartPosition.CenterParent, .Size = New Size(500, 400)}
                 dlg.Controls.Add(New PropertyGrid With {.Dock = DockStyle.Fill, .SelectedObject = AllUserSettings})
                 dlg.ShowDialog(owner)
             End Using
-            If AllUserSettings.HasChanges Then AllUserSettings.SaveSettings()
+            AllUserSettings.SaveSettings()
         Catch ex As Exception
             MsgBox(ex.Message, MsgBoxStyle.Critical)
         End Try

@@ -55,6 +55,7 @@ Public Class clsAllUserSettings
     <DisplayName("lstDcs"), _
     Description("lstDcs"), _
     Category("List"), _
+    Editor(GetType(BrariTro.LocalizedDcCollectionEditor), GetType(System.Drawing.Design.UITypeEditor)), _
     LocalizedDisplayModeAttribute("301"), _
     [ReadOnly](True), Browsable(True)> _
     Public Property lstDcs() As ObjectModel.ObservableCollection(Of BrariTro.BrariTroCls)

@@ -55,6 +55,7 @@ Public Class clsAllUserSettings
 
     End Property
     <DisplayName("lstDcs"), Description("lstDcs"), CategoryAttribute("List")>
+    <Editor(GetType(BrariTro.LocalizedDcCollectionEditor), GetType(System.Drawing.Design.UITypeEditor))>
     <GalbeVex.LocalizedDisplayModeAttribute("301")>
     <[ReadOnly](True)>
     <Browsable(True)>

@@ -134,23 +134,26 @@ Public Class DataPanesTests
     End Sub
 
     ''' <summary>
-    ''' 042 with two databases in lstDcs that both hold the record: its records and files grids lie in the pane's view
+    ''' 042 with two databases that both hold the record, both added to lstDcs in its settings dialog (Config → Plugins,
+    ''' PluginProps) before the part window opens: its records and files grids lie in the pane's view
     ''' (no drop-down list covers them), the files grid the user works in offers the zip, and the pane's delete tool
     ''' moves the record of the second database to the recycle bin, the part window's one stays.
     ''' </summary>
     <Fact>
     Public Sub DataSetsJobsReachTheRecordInTwoDatabases()
-        Using frm As Form = CType(Activator.CreateInstance(Assembly.LoadFrom(Path.Combine(AppDir, "Camman.exe")).GetType("Camman.frmMdi")), Form)
+        Using frm As Form = CType(Activator.CreateInstance(Assembly.LoadFrom(Path.Combine(AppDir, "Camman.exe")).GetType("Camman.frmMdi")), Form), answer As Timer = XlsxListPluginsTests.AnswerMessageBox(DialogResult.Yes)
+            Dim secondFile As String = Path.Combine(Path.GetTempPath, "DataPanesTests2.accdb")
+            DialogPluginsTests.AddDcsInPluginProps(frm, "PluginCtlDataSets", EvteVik.EvteVik.DbStd(), secondFile)
+            ' The second database is there when the pane first reads both; it takes the record once that is made.
+            File.Copy(EvteVik.EvteVik.DbStd(), secondFile, True)
             Dim child As Object = OpenPaneInPartWindow(frm, "PluginCtlDataSets", "Memo01", Nothing, "DP150")
             Dim plugin As Object = child.pluginCtlServices.PluginCtlGet("PluginCtlDataSets").Instance
             ' The record's NC file, in the machine's NC folder.
             Dim ncDir As String = Directory.CreateDirectory(Path.Combine(Path.GetTempPath, "DataPanesTestsNc")).FullName
             File.WriteAllText(Path.Combine(ncDir, "DP150.nc"), "N10 M30")
             Sql(CStr(child.dbDc.CnnStr), "UPDATE MACHINE SET NcDirectory=@p0, NcFileExtension='nc' WHERE Machine='DP_M'", ncDir)
-            Dim second As String = "Provider=Microsoft.ACE.OLEDB.12.0;Data Source=" & Path.Combine(Path.GetTempPath, "DataPanesTests2.accdb")
-            File.Copy(EvteVik.EvteVik.DbStd(), Path.Combine(Path.GetTempPath, "DataPanesTests2.accdb"), True)
-            Dim settings As Object = plugin.MainInterface.GetType.Assembly.GetType("PluginCtlDataSets.clsGlobal").GetField("AppSettings").GetValue(Nothing)
-            settings.Item("lstDcs") = New ObjectModel.ObservableCollection(Of BrariTro.BrariTroCls) From {child.dbDc, New BrariTro.BrariTroCls("Second", "MicrosoftAccess", "System.Data.OleDb", second)}
+            Dim second As String = "Provider=Microsoft.ACE.OLEDB.12.0;Data Source=" & secondFile
+            File.Copy(EvteVik.EvteVik.DbStd(), secondFile, True)
             plugin.Filename = ""
             Dim pane As Control = plugin.MainInterface
             Dim grids = {"UltraGrid1", "UltraGrid2"}.Select(Function(n) CType(pane.Controls.Find(n, True).Single, Infragistics.Win.UltraWinGrid.UltraGrid)).ToArray
@@ -165,14 +168,8 @@ Public Class DataPanesTests
             grids(1).Selected.Rows.AddRange(grids(1).Rows.Cast(Of Infragistics.Win.UltraWinGrid.UltraGridRow).ToArray)
             Assert.True(CType(pane.GetType.GetProperty("UltraToolbarsManager1", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(pane), Infragistics.Win.UltraWinToolbars.UltraToolbarsManager).Tools("ToolZip").SharedProps.Visible)
             CType(pane, ContainerControl).ActiveControl = grids(0)
-            grids(0).Rows.Cast(Of Infragistics.Win.UltraWinGrid.UltraGridRow).First(Function(r) CStr(r.Cells("Key").Value) = "Second").Selected = True
-            Dim answer As New Timer With {.Interval = 200, .Enabled = True}
-            AddHandler answer.Tick, Sub()
-                                        Dim box As Form = Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(f) f.GetType.Name.Contains("MessageBox"))
-                                        If box IsNot Nothing Then answer.Stop() : box.DialogResult = DialogResult.Yes
-                                    End Sub
+            grids(0).Rows.Cast(Of Infragistics.Win.UltraWinGrid.UltraGridRow).First(Function(r) CStr(r.Cells("Key").Value) = "DataPanesTests2.accdb").Selected = True
             ToolClick(pane, "ToolDeleteFromDb")
-            answer.Dispose()
             Assert.Equal(0, CInt(Sql(second, "SELECT COUNT(*) FROM NCDATA WHERE Filename='DP150'")))
             Assert.Equal(1, CInt(Sql(CStr(child.dbDc.CnnStr), "SELECT COUNT(*) FROM NCDATA WHERE Filename='DP150'")))
             frm.Close()

@@ -227,15 +227,63 @@ Public Class DialogPluginsTests
     End Function
 
     ''' <summary>
-    ''' Config → Plugins, 008's row, PluginProps: in its settings dialog the user opens lstDcs ("..."), adds the connection
-    ''' of a second database (a copy of the standard one, its record on another machine) and closes; 008's report then
-    ''' lists that database's record. The user's steps are taken from a timer, one a tick.
+    ''' CAMMAN started, Config → Plugins, the row of key, PluginProps: in the plug-in's settings dialog the user selects lstDcs, opens it ("...")
+    ''' and adds the connection of each database file (Add, BrariTroDlg, OK), then closes the dialog and the Plugins window.
+    ''' The user's steps are taken from a timer, one a tick; other boxes (the question to save the plug-in list) are closed.
+    ''' </summary>
+    Friend Shared Sub AddDcsInPluginProps(ByVal frm As Form, ByVal key As String, ParamArray dbFiles() As String)
+        Dim toolClick As Action(Of Form, String) = Sub(f, k) f.GetType.GetMethod("UltraToolbarsManager1_ToolClick", BindingFlags.NonPublic Or BindingFlags.Instance).
+            Invoke(f, New Object() {Nothing, New ToolClickEventArgs(New ButtonTool(k), Nothing)})
+        frm.Show()
+        Assert.True(PumpUntil(Function() frm.Text.Contains(EvteVik.EvteVik.DbStd()), 60000), frm.Text)
+        toolClick(frm, "ToolPlugins")
+        Dim plugins As Form = frm.MdiChildren.Single(Function(f) f.Name = "frmPlugins")
+        Dim grid As Infragistics.Win.UltraWinGrid.UltraGrid = plugins.GetType.GetProperty("UltraGrid1", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(plugins)
+        grid.ActiveRow = grid.Rows.Cast(Of Infragistics.Win.UltraWinGrid.UltraGridRow).Single(Function(r) CStr(r.Cells("Key").Value) = key)
+        Dim steps As Integer = 0, added As Integer = 0
+        Using t As New Timer With {.Interval = 300}
+            AddHandler t.Tick, Sub()
+                                   Dim f As Form = Application.OpenForms.Cast(Of Form).LastOrDefault(Function(o) o.Modal)
+                                   Dim click As Action(Of Func(Of Button, Boolean)) = Sub(match)
+                                                                                          Dim btn As Button = Descendants(f).OfType(Of Button).FirstOrDefault(match)
+                                                                                          If btn Is Nothing Then f.Close() Else f.BeginInvoke(New MethodInvoker(AddressOf btn.PerformClick))
+                                                                                      End Sub
+                                   Dim pg As PropertyGrid = If(f Is Nothing, Nothing, Descendants(f).OfType(Of PropertyGrid).FirstOrDefault)
+                                   If f Is Nothing Then
+                                   ElseIf f.GetType.Name.EndsWith("CollectionForm") Then
+                                       added += 1 : click(Function(b) b.Text = If(added <= dbFiles.Length, "Add", "OK"))
+                                   ElseIf f.GetType.Name = "BrariTroDlg" Then
+                                       For Each nv In {({"_txtDataSource", "MicrosoftAccess"}), ({"_cboDataProvider", "System.Data.OleDb"}), ({"_txtCnnStr", "Provider=Microsoft.ACE.OLEDB.12.0;Data Source=" & dbFiles(added - 1)})}
+                                           CType(f.GetType.GetField(nv(0), BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(f), Control).Text = nv(1)
+                                       Next
+                                       f.AcceptButton.PerformClick()
+                                   ElseIf pg IsNot Nothing AndAlso steps = 0 Then
+                                       ' The user clicks the row of lstDcs (in its category or, sorted by name, at the top level).
+                                       Dim root As GridItem = pg.SelectedGridItem
+                                       While root.Parent IsNot Nothing : root = root.Parent : End While
+                                       steps = 1 : pg.SelectedGridItem = root.GridItems.Cast(Of GridItem).SelectMany(Function(c) {c}.Concat(c.GridItems.Cast(Of GridItem))).
+                                           First(Function(i) i.PropertyDescriptor IsNot Nothing AndAlso i.PropertyDescriptor.Name = "lstDcs")
+                                   ElseIf pg IsNot Nothing AndAlso steps = 1 Then
+                                       ' The "..." of lstDcs, the selected row, lies inside the dialog (a dialog without it is closed).
+                                       steps = 2 : click(Function(b) b.Visible AndAlso f.ClientRectangle.Contains(f.RectangleToClient(b.RectangleToScreen(b.ClientRectangle))))
+                                   Else
+                                       f.Close()
+                                   End If
+                               End Sub
+            t.Start()
+            toolClick(plugins, "ToolPluginProps")
+            plugins.Close()
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' Config → Plugins, 008's row, PluginProps: in its settings dialog the user adds the connection of a second database to
+    ''' lstDcs (a copy of the standard one, its record on another machine) and closes; 008's report then lists that database's
+    ''' record.
     ''' </summary>
     <Fact>
     Public Sub PluginsWindowOpensTheSettingsDialogOfItsSelectedPlugin()
         System.Data.OleDb.Sqlite.AccessFactory.Register()
-        Dim toolClick As Action(Of Form, String) = Sub(f, key) f.GetType.GetMethod("UltraToolbarsManager1_ToolClick", BindingFlags.NonPublic Or BindingFlags.Instance).
-            Invoke(f, New Object() {Nothing, New ToolClickEventArgs(New ButtonTool(key), Nothing)})
         Using frm As Form = CType(Activator.CreateInstance(Assembly.LoadFrom(Path.Combine(AppDir, "Camman.exe")).GetType("Camman.frmMdi")), Form)
             Dim key As String = "PluginDllPriteRenXReport_main"
             Dim child As Object = OpenPartWindow(frm, key, "XRP", "XRP1")
@@ -243,40 +291,11 @@ Public Class DialogPluginsTests
             File.Copy(EvteVik.EvteVik.DbStd(), second, True)
             Sql("Provider=Microsoft.ACE.OLEDB.12.0;Data Source=" & second, "UPDATE NCDATA SET Machine='XRP2' WHERE Filename='XRP1'")
             File.Delete(Path.Combine(EvteVik.EvteVik.TmpDir, "Report.txt"))
-            toolClick(frm, "ToolPlugins")
-            Dim plugins As Form = frm.MdiChildren.Single(Function(f) f.Name = "frmPlugins")
-            Dim grid As Infragistics.Win.UltraWinGrid.UltraGrid = plugins.GetType.GetProperty("UltraGrid1", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(plugins)
-            grid.ActiveRow = grid.Rows.Cast(Of Infragistics.Win.UltraWinGrid.UltraGridRow).Single(Function(r) CStr(r.Cells("Key").Value) = key)
-            Dim steps As Integer = 0
-            Using t As New Timer With {.Interval = 300}
-                AddHandler t.Tick, Sub()
-                                       Dim f As Form = Application.OpenForms.Cast(Of Form).LastOrDefault(Function(o) o.Modal)
-                                       Dim click As Action(Of Func(Of Button, Boolean)) = Sub(match)
-                                                                                              Dim btn As Button = Descendants(f).OfType(Of Button).FirstOrDefault(match)
-                                                                                              If btn Is Nothing Then f.Close() Else f.BeginInvoke(New MethodInvoker(AddressOf btn.PerformClick))
-                                                                                          End Sub
-                                       If f Is Nothing Then
-                                       ElseIf f.GetType.FullName = "PluginDllPriteRenXReport.dlgSettings" AndAlso steps = 0 Then
-                                           ' The "..." of lstDcs, the selected row, lies inside the dialog (a dialog without it is closed).
-                                           steps = 1 : click(Function(b) b.Visible AndAlso f.ClientRectangle.Contains(f.RectangleToClient(b.RectangleToScreen(b.ClientRectangle))))
-                                       ElseIf f.GetType.Name.EndsWith("CollectionForm") Then
-                                           steps += 1 : click(Function(b) b.Text = If(steps = 2, "Add", "OK"))
-                                       ElseIf f.GetType.Name = "BrariTroDlg" Then
-                                           For Each nv In {({"_txtDataSource", "MicrosoftAccess"}), ({"_cboDataProvider", "System.Data.OleDb"}), ({"_txtCnnStr", "Provider=Microsoft.ACE.OLEDB.12.0;Data Source=" & second})}
-                                               CType(f.GetType.GetField(nv(0), BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(f), Control).Text = nv(1)
-                                           Next
-                                           f.AcceptButton.PerformClick()
-                                       Else
-                                           f.Close()
-                                       End If
-                                   End Sub
-                t.Start()
-                toolClick(plugins, "ToolPluginProps")
-                ' The report's message boxes, and at the end the question to save the plug-in list, are closed by the timer.
-                RunPlugin(child, key, Sub(f) Exit Sub)
-                Assert.Contains("XRP2", File.ReadAllText(Path.Combine(EvteVik.EvteVik.TmpDir, "Report.txt")))
-                frm.Close()
-            End Using
+            AddDcsInPluginProps(frm, key, second)
+            ' The report's message boxes are closed.
+            RunPlugin(child, key, Sub(f) f.Close())
+            Assert.Contains("XRP2", File.ReadAllText(Path.Combine(EvteVik.EvteVik.TmpDir, "Report.txt")))
+            frm.Close()
         End Using
     End Sub
 
