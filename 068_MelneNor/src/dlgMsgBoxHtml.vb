@@ -24,7 +24,7 @@ Public Class dlgMsgBoxHtml
         Catch ex As Exception
             ' Without a browser engine the prompt is shown as plain text.
             view = New TextBox With {.Multiline = True, .ReadOnly = True, .ScrollBars = ScrollBars.Vertical,
-                                     .Text = System.Text.RegularExpressions.Regex.Replace(strPrompt, "<[^>]*>", "")}
+                                     .Text = System.Net.WebUtility.HtmlDecode(System.Text.RegularExpressions.Regex.Replace(strPrompt, "<[^>]*>", ""))}
         End Try
         view.Dock = DockStyle.Fill
 
