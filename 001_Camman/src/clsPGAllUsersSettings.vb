@@ -817,6 +817,735 @@ Partial Public Class clsPGAllUsersSettings
     End Set
   End Property
 
+  <DisplayName("PepsMacroFigIns"), Description("PepsMacroFigIns")>
+  <Category("Peps")>
+  <LocalizedDisplayMode("119")>
+  <[ReadOnly](False)>
+  <Browsable(True)>
+  Public Property PepsMacroFigIns() As String
+    Get
+      Return _PepsMacroFigIns
+    End Get
+    Set(ByVal Value As String)
+      If _PepsMacroFigIns <> CType(Value, String) Then
+        _PepsMacroFigIns = Value
+        _SettingsChanged = True
+      End If
+    End Set
+  End Property
+
+  <DisplayName("PepsMacroFigInsExts"), Description("PepsMacroFigInsExts")>
+  <Category("Peps")>
+  <LocalizedDisplayMode("120")>
+  <[ReadOnly](False)>
+  <Browsable(True)>
+  <Editor(GetType(LocalizedStrArrayEditor), GetType(UITypeEditor))>
+  Public Property PepsMacroFigInsExts() As String
+    Get
+      Return _PepsMacroFigInsExts
+    End Get
+    Set(ByVal Value As String)
+      If _PepsMacroFigInsExts <> CType(Value, String) Then
+        _PepsMacroFigInsExts = Value
+        _SettingsChanged = True
+      End If
+    End Set
+  End Property
+
+  <DisplayName("PepsMacroFileImportKbf"), Description("PepsMacroFileImportKbf")>
+  <Category("Peps")>
+  <LocalizedDisplayMode("121")>
+  <[ReadOnly](False)>
+  <Browsable(True)>
+  <TypeConverter(GetType(LocalizedBoolYesNoConverter))>
+  Public Property PepsMacroFileImportKbf() As Boolean
+    Get
+      Return _PepsMacroFileImportKbf
+    End Get
+    Set(ByVal Value As Boolean)
+      If _PepsMacroFileImportKbf <> CType(Value, Boolean) Then
+        _PepsMacroFileImportKbf = Value
+        _SettingsChanged = True
+      End If
+    End Set
+  End Property
+
+  <DisplayName("PepsMacroFileImport"), Description("PepsMacroFileImport")>
+  <Category("Peps")>
+  <LocalizedDisplayMode("122")>
+  <[ReadOnly](False)>
+  <Browsable(True)>
+  Public Property PepsMacroFileImport() As String
+    Get
+      Return _PepsMacroFileImport
+    End Get
+    Set(ByVal Value As String)
+      If _PepsMacroFileImport <> CType(Value, String) Then
+        _PepsMacroFileImport = Value
+        _SettingsChanged = True
+      End If
+    End Set
+  End Property
+
+  <DisplayName("PepsFileImportExts"), Description("PepsFileImportExts")>
+  <Category("Peps")>
+  <LocalizedDisplayMode("123")>
+  <[ReadOnly](False)>
+  <Browsable(True)>
+  <Editor(GetType(LocalizedStrArrayEditor), GetType(UITypeEditor))>
+  Public Property PepsFileImportExts() As String
+    Get
+      Return _PepsFileImportExts
+    End Get
+    Set(ByVal Value As String)
+      If _PepsFileImportExts <> CType(Value, String) Then
+        _PepsFileImportExts = Value
+        _SettingsChanged = True
+      End If
+    End Set
+  End Property
+
+  <DisplayName("PepsCamCadMode"), Description("PepsCamCadMode")>
+  <Category("Peps")>
+  <LocalizedDisplayMode("124")>
+  <[ReadOnly](False)>
+  <Browsable(True)>
+  <TypeConverter(GetType(LocalizedEnumConverter))>
+  Public Property PepsCamCadMode() As enumPepsCamCadMode
+    Get
+      Return _PepsCamCadMode
+    End Get
+    Set(ByVal Value As enumPepsCamCadMode)
+      If _PepsCamCadMode <> CType(Value, enumPepsCamCadMode) Then
+        _PepsCamCadMode = Value
+        _SettingsChanged = True
+      End If
+    End Set
+  End Property
+
+  <DisplayName("PepsMacroSheetOpenKbf"), Description("PepsMacroSheetOpenKbf")>
+  <Category("Peps")>
+  <LocalizedDisplayMode("125")>
+  <[ReadOnly](False)>
+  <Browsable(True)>
+  <TypeConverter(GetType(LocalizedBoolYesNoConverter))>
+  Public Property PepsMacroSheetOpenKbf() As Boolean
+    Get
+      Return _PepsMacroSheetOpenKbf
+    End Get
+    Set(ByVal Value As Boolean)
+      If _PepsMacroSheetOpenKbf <> CType(Value, Boolean) Then
+        _PepsMacroSheetOpenKbf = Value
+        _SettingsChanged = True
+      End If
+    End Set
+  End Property
+
+  <DisplayName("PepsMacroSheetOpen"), Description("PepsMacroSheetOpen")>
+  <Category("Peps")>
+  <LocalizedDisplayMode("126")>
+  <[ReadOnly](False)>
+  <Browsable(True)>
+  Public Property PepsMacroSheetOpen() As String
+    Get
+      Return _PepsMacroSheetOpen
+    End Get
+    Set(ByVal Value As String)
+      If _PepsMacroSheetOpen <> CType(Value, String) Then
+        _PepsMacroSheetOpen = Value
+        _SettingsChanged = True
+      End If
+    End Set
+  End Property
+
+  <DisplayName("PepsPrgCallDirNcCreate"), Description("PepsPrgCallDirNcCreate")>
+  <Category("Peps")>
+  <LocalizedDisplayMode("127")>
+  <[ReadOnly](False)>
+  <Browsable(True)>
+  <TypeConverter(GetType(LocalizedBoolYesNoConverter))>
+  Public Property PepsPrgCallDirNcCreate() As Boolean
+    Get
+      Return _PepsPrgCallDirNcCreate
+    End Get
+    Set(ByVal Value As Boolean)
+      If _PepsPrgCallDirNcCreate <> CType(Value, Boolean) Then
+        _PepsPrgCallDirNcCreate = Value
+        _SettingsChanged = True
+      End If
+    End Set
+  End Property
+
+#End Region
+
+#Region "OptiCam"
+
+  <DisplayName("OptiCamMode"), Description("OptiCamMode")>
+  <Category("OptiCam")>
+  <LocalizedDisplayMode("128")>
+  <[ReadOnly](False)>
+  <Browsable(True)>
+  <TypeConverter(GetType(LocalizedBoolYesNoConverter))>
+  Public Property OptiCamMode() As Boolean
+    Get
+      Return _OptiCamMode
+    End Get
+    Set(ByVal Value As Boolean)
+      If _OptiCamMode <> CType(Value, Boolean) Then
+        _OptiCamMode = Value
+        _SettingsChanged = True
+      End If
+    End Set
+  End Property
+
+  <DisplayName("OptiCam_P2C_ALLOW_MACHINE_CHANGE"), Description("OptiCam_P2C_ALLOW_MACHINE_CHANGE")>
+  <Category("OptiCam")>
+  <LocalizedDisplayMode("129")>
+  <[ReadOnly](False)>
+  <Browsable(True)>
+  <TypeConverter(GetType(LocalizedEnumConverter))>
+  Public Property OptiCam_P2C_ALLOW_MACHINE_CHANGE() As enumOptiCamTriStateBoolean
+    Get
+      Return _OptiCam_P2C_ALLOW_MACHINE_CHANGE
+    End Get
+    Set(ByVal Value As enumOptiCamTriStateBoolean)
+      If _OptiCam_P2C_ALLOW_MACHINE_CHANGE <> CType(Value, enumOptiCamTriStateBoolean) Then
+        _OptiCam_P2C_ALLOW_MACHINE_CHANGE = Value
+        _SettingsChanged = True
+      End If
+    End Set
+  End Property
+
+  <DisplayName("OptiCam_P2C_USE_DOC_FOLDER"), Description("OptiCam_P2C_USE_DOC_FOLDER")>
+  <Category("OptiCam")>
+  <LocalizedDisplayMode("130")>
+  <[ReadOnly](False)>
+  <Browsable(True)>
+  <TypeConverter(GetType(LocalizedEnumConverter))>
+  Public Property OptiCam_P2C_USE_DOC_FOLDER() As enumOptiCamTriStateBoolean
+    Get
+      Return _OptiCam_P2C_USE_DOC_FOLDER
+    End Get
+    Set(ByVal Value As enumOptiCamTriStateBoolean)
+      If _OptiCam_P2C_USE_DOC_FOLDER <> CType(Value, enumOptiCamTriStateBoolean) Then
+        _OptiCam_P2C_USE_DOC_FOLDER = Value
+        _SettingsChanged = True
+      End If
+    End Set
+  End Property
+
+#End Region
+
+#Region "PrimaryKey"
+
+  <DisplayName("PrimaryKeySynchron"), Description("PrimaryKeySynchron")>
+  <Category("PrimaryKey")>
+  <LocalizedDisplayMode("131")>
+  <[ReadOnly](False)>
+  <Browsable(True)>
+  <TypeConverter(GetType(LocalizedBoolYesNoConverter))>
+  Public Property PrimaryKeySynchron() As Boolean
+    Get
+      Return _PrimaryKeySynchron
+    End Get
+    Set(ByVal Value As Boolean)
+      If _PrimaryKeySynchron <> CType(Value, Boolean) Then
+        _PrimaryKeySynchron = Value
+        _SettingsChanged = True
+      End If
+    End Set
+  End Property
+
+  <DisplayName("PrimaryKeyMode"), Description("PrimaryKeyMode")>
+  <Category("PrimaryKey")>
+  <LocalizedDisplayMode("132")>
+  <[ReadOnly](False)>
+  <Browsable(True)>
+  <TypeConverter(GetType(LocalizedEnumConverter))>
+  Public Property PrimaryKeyMode() As enumPrimaryKeyMode
+    Get
+      Return _PrimaryKeyMode
+    End Get
+    Set(ByVal Value As enumPrimaryKeyMode)
+      If _PrimaryKeyMode <> CType(Value, enumPrimaryKeyMode) Then
+        _PrimaryKeyMode = Value
+        _SettingsChanged = True
+      End If
+    End Set
+  End Property
+
+  <DisplayName("PrimaryKeyMaxLength"), Description("PrimaryKeyMaxLength")>
+  <Category("PrimaryKey")>
+  <LocalizedDisplayMode("133")>
+  <[ReadOnly](False)>
+  <Browsable(True)>
+  Public Property PrimaryKeyMaxLength() As Integer
+    Get
+      Return _PrimaryKeyMaxLength
+    End Get
+    Set(ByVal Value As Integer)
+      If _PrimaryKeyMaxLength <> CType(Value, Integer) Then
+        _PrimaryKeyMaxLength = Value
+        _SettingsChanged = True
+      End If
+    End Set
+  End Property
+
+  <DisplayName("PrimaryKeyNumLength"), Description("PrimaryKeyNumLength")>
+  <Category("PrimaryKey")>
+  <LocalizedDisplayMode("134")>
+  <[ReadOnly](False)>
+  <Browsable(True)>
+  Public Property PrimaryKeyNumLength() As Integer
+    Get
+      Return _PrimaryKeyNumLength
+    End Get
+    Set(ByVal Value As Integer)
+      If _PrimaryKeyNumLength <> CType(Value, Integer) Then
+        _PrimaryKeyNumLength = Value
+        _SettingsChanged = True
+      End If
+    End Set
+  End Property
+
+  <DisplayName("PrimaryKeyNumStep"), Description("PrimaryKeyNumStep")>
+  <Category("PrimaryKey")>
+  <LocalizedDisplayMode("135")>
+  <[ReadOnly](False)>
+  <Browsable(True)>
+  Public Property PrimaryKeyNumStep() As Integer
+    Get
+      Return _PrimaryKeyNumStep
+    End Get
+    Set(ByVal Value As Integer)
+      If _PrimaryKeyNumStep <> CType(Value, Integer) Then
+        _PrimaryKeyNumStep = Value
+        _SettingsChanged = True
+      End If
+    End Set
+  End Property
+
+  <DisplayName("PrimaryKeyCharacterCasing"), Description("PrimaryKeyCharacterCasing")>
+  <Category("PrimaryKey")>
+  <LocalizedDisplayMode("136")>
+  <[ReadOnly](False)>
+  <Browsable(True)>
+  <TypeConverter(GetType(LocalizedEnumConverter))>
+  Public Property PrimaryKeyCharacterCasing() As CharacterCasing
+    Get
+      Return _PrimaryKeyCharacterCasing
+    End Get
+    Set(ByVal Value As CharacterCasing)
+      If _PrimaryKeyCharacterCasing <> CType(Value, CharacterCasing) Then
+        _PrimaryKeyCharacterCasing = Value
+        _SettingsChanged = True
+      End If
+    End Set
+  End Property
+
+  <DisplayName("PartNumberUnique"), Description("PartNumberUnique")>
+  <Category("PrimaryKey")>
+  <LocalizedDisplayMode("137")>
+  <[ReadOnly](False)>
+  <Browsable(True)>
+  <TypeConverter(GetType(LocalizedBoolYesNoConverter))>
+  Public Property PartNumberUnique() As Boolean
+    Get
+      Return _PartNumberUnique
+    End Get
+    Set(ByVal Value As Boolean)
+      If _PartNumberUnique <> CType(Value, Boolean) Then
+        _PartNumberUnique = Value
+        _SettingsChanged = True
+      End If
+    End Set
+  End Property
+
+#End Region
+
+#Region "WebBrowser"
+
+  <DisplayName("WebBrowserExts"), Description("WebBrowserExts")>
+  <Category("WebBrowser")>
+  <LocalizedDisplayMode("138")>
+  <[ReadOnly](False)>
+  <Browsable(True)>
+  <Editor(GetType(LocalizedStrArrayEditor), GetType(UITypeEditor))>
+  Public Property WebBrowserExts() As String
+    Get
+      Return _WebBrowserExts
+    End Get
+    Set(ByVal Value As String)
+      If _WebBrowserExts <> CType(Value, String) Then
+        _WebBrowserExts = Value
+        _SettingsChanged = True
+      End If
+    End Set
+  End Property
+
+  <DisplayName("WebBrowserTimerInterval"), Description("WebBrowserTimerInterval")>
+  <Category("WebBrowser")>
+  <LocalizedDisplayMode("139")>
+  <[ReadOnly](False)>
+  <Browsable(True)>
+  Public Property WebBrowserTimerInterval() As Integer
+    Get
+      Return _WebBrowserTimerInterval
+    End Get
+    Set(ByVal Value As Integer)
+      If _WebBrowserTimerInterval <> CType(Value, Integer) Then
+        _WebBrowserTimerInterval = Value
+        _SettingsChanged = True
+      End If
+    End Set
+  End Property
+
+  <DisplayName("WebBrowserFileCopyTimeout"), Description("WebBrowserFileCopyTimeout")>
+  <Category("WebBrowser")>
+  <LocalizedDisplayMode("140")>
+  <[ReadOnly](False)>
+  <Browsable(True)>
+  Public Property WebBrowserFileCopyTimeout() As Integer
+    Get
+      Return _WebBrowserFileCopyTimeout
+    End Get
+    Set(ByVal Value As Integer)
+      If _WebBrowserFileCopyTimeout <> CType(Value, Integer) Then
+        _WebBrowserFileCopyTimeout = Value
+        _SettingsChanged = True
+      End If
+    End Set
+  End Property
+
+#End Region
+
+#Region "Elc"
+
+  <DisplayName("ElcMode"), Description("ElcMode")>
+  <Category("Elc")>
+  <LocalizedDisplayMode("141")>
+  <[ReadOnly](False)>
+  <Browsable(True)>
+  <TypeConverter(GetType(LocalizedBoolYesNoConverter))>
+  Public Property ElcMode() As Boolean
+    Get
+      Return _ElcMode
+    End Get
+    Set(ByVal Value As Boolean)
+      If _ElcMode <> CType(Value, Boolean) Then
+        _ElcMode = Value
+        _SettingsChanged = True
+      End If
+    End Set
+  End Property
+
+#End Region
+
+#Region "Nesting"
+
+  <DisplayName("NstMode"), Description("NstMode")>
+  <Category("Nesting")>
+  <LocalizedDisplayMode("142")>
+  <[ReadOnly](False)>
+  <Browsable(True)>
+  <TypeConverter(GetType(LocalizedBoolYesNoConverter))>
+  Public Property NstMode() As Boolean
+    Get
+      Return _NstMode
+    End Get
+    Set(ByVal Value As Boolean)
+      If _NstMode <> CType(Value, Boolean) Then
+        _NstMode = Value
+        _SettingsChanged = True
+      End If
+    End Set
+  End Property
+
+  <DisplayName("NstWaitTime"), Description("NstWaitTime")>
+  <Category("Nesting")>
+  <LocalizedDisplayMode("143")>
+  <[ReadOnly](False)>
+  <Browsable(True)>
+  Public Property NstWaitTime() As Integer
+    Get
+      Return _NstWaitTime
+    End Get
+    Set(ByVal Value As Integer)
+      If _NstWaitTime <> CType(Value, Integer) Then
+        _NstWaitTime = Value
+        _SettingsChanged = True
+      End If
+    End Set
+  End Property
+
+  <DisplayName("NstPrgName"), Description("NstPrgName")>
+  <Category("Nesting")>
+  <LocalizedDisplayMode("144")>
+  <[ReadOnly](False)>
+  <Browsable(True)>
+  Public Property NstPrgName() As String
+    Get
+      Return _NstPrgName
+    End Get
+    Set(ByVal Value As String)
+      If _NstPrgName <> CType(Value, String) Then
+        _NstPrgName = Value
+        _SettingsChanged = True
+      End If
+    End Set
+  End Property
+
+  <DisplayName("NstShtOpenMacro"), Description("NstShtOpenMacro")>
+  <Category("Nesting")>
+  <LocalizedDisplayMode("145")>
+  <[ReadOnly](False)>
+  <Browsable(True)>
+  Public Property NstShtOpenMacro() As String
+    Get
+      Return _NstShtOpenMacro
+    End Get
+    Set(ByVal Value As String)
+      If _NstShtOpenMacro <> CType(Value, String) Then
+        _NstShtOpenMacro = Value
+        _SettingsChanged = True
+      End If
+    End Set
+  End Property
+
+  <DisplayName("NstPepsShell"), Description("NstPepsShell")>
+  <Category("Nesting")>
+  <LocalizedDisplayMode("146")>
+  <[ReadOnly](False)>
+  <Browsable(True)>
+  <TypeConverter(GetType(LocalizedEnumConverter))>
+  Public Property NstPepsShell() As enumNstPepsShellMode
+    Get
+      Return CType(_NstPepsShell, enumNstPepsShellMode)
+    End Get
+    Set(ByVal Value As enumNstPepsShellMode)
+      If _NstPepsShell <> CInt(Value) Then
+        _NstPepsShell = CInt(Value)
+        _SettingsChanged = True
+      End If
+    End Set
+  End Property
+
+  <DisplayName("NstSelFlagPrtAsm"), Description("NstSelFlagPrtAsm")>
+  <Category("Nesting")>
+  <LocalizedDisplayMode("147")>
+  <[ReadOnly](False)>
+  <Browsable(True)>
+  <TypeConverter(GetType(LocalizedEnumConverter))>
+  Public Property NstSelFlagPrtAsm() As enumNstMode
+    Get
+      Return _NstSelFlagPrtAsm
+    End Get
+    Set(ByVal Value As enumNstMode)
+      If _NstSelFlagPrtAsm <> CType(Value, enumNstMode) Then
+        _NstSelFlagPrtAsm = Value
+        _SettingsChanged = True
+      End If
+    End Set
+  End Property
+
+  <DisplayName("NstSelFlagAsmPrt"), Description("NstSelFlagAsmPrt")>
+  <Category("Nesting")>
+  <LocalizedDisplayMode("148")>
+  <[ReadOnly](False)>
+  <Browsable(True)>
+  <TypeConverter(GetType(LocalizedEnumConverter))>
+  Public Property NstSelFlagAsmPrt() As enumNstMode
+    Get
+      Return _NstSelFlagAsmPrt
+    End Get
+    Set(ByVal Value As enumNstMode)
+      If _NstSelFlagAsmPrt <> CType(Value, enumNstMode) Then
+        _NstSelFlagAsmPrt = Value
+        _SettingsChanged = True
+      End If
+    End Set
+  End Property
+
+  <DisplayName("NstSelFlagOrdPrt"), Description("NstSelFlagOrdPrt")>
+  <Category("Nesting")>
+  <LocalizedDisplayMode("149")>
+  <[ReadOnly](False)>
+  <Browsable(True)>
+  <TypeConverter(GetType(LocalizedEnumConverter))>
+  Public Property NstSelFlagOrdPrt() As enumNstMode
+    Get
+      Return _NstSelFlagOrdPrt
+    End Get
+    Set(ByVal Value As enumNstMode)
+      If _NstSelFlagOrdPrt <> CType(Value, enumNstMode) Then
+        _NstSelFlagOrdPrt = Value
+        _SettingsChanged = True
+      End If
+    End Set
+  End Property
+
+  <DisplayName("NstSelFlagOrdAsm"), Description("NstSelFlagOrdAsm")>
+  <Category("Nesting")>
+  <LocalizedDisplayMode("150")>
+  <[ReadOnly](False)>
+  <Browsable(True)>
+  <TypeConverter(GetType(LocalizedEnumConverter))>
+  Public Property NstSelFlagOrdAsm() As enumNstMode
+    Get
+      Return _NstSelFlagOrdAsm
+    End Get
+    Set(ByVal Value As enumNstMode)
+      If _NstSelFlagOrdAsm <> CType(Value, enumNstMode) Then
+        _NstSelFlagOrdAsm = Value
+        _SettingsChanged = True
+      End If
+    End Set
+  End Property
+
+  <DisplayName("NstSelFlagCfgOrd"), Description("NstSelFlagCfgOrd")>
+  <Category("Nesting")>
+  <LocalizedDisplayMode("151")>
+  <[ReadOnly](False)>
+  <Browsable(True)>
+  <TypeConverter(GetType(LocalizedEnumConverter))>
+  Public Property NstSelFlagCfgOrd() As enumNstMode
+    Get
+      Return _NstSelFlagCfgOrd
+    End Get
+    Set(ByVal Value As enumNstMode)
+      If _NstSelFlagCfgOrd <> CType(Value, enumNstMode) Then
+        _NstSelFlagCfgOrd = Value
+        _SettingsChanged = True
+      End If
+    End Set
+  End Property
+
+  <DisplayName("NstSelFlagCfgPrt"), Description("NstSelFlagCfgPrt")>
+  <Category("Nesting")>
+  <LocalizedDisplayMode("152")>
+  <[ReadOnly](False)>
+  <Browsable(True)>
+  <TypeConverter(GetType(LocalizedEnumConverter))>
+  Public Property NstSelFlagCfgPrt() As enumNstMode
+    Get
+      Return _NstSelFlagCfgPrt
+    End Get
+    Set(ByVal Value As enumNstMode)
+      If _NstSelFlagCfgPrt <> CType(Value, enumNstMode) Then
+        _NstSelFlagCfgPrt = Value
+        _SettingsChanged = True
+      End If
+    End Set
+  End Property
+
+  <DisplayName("NstSelFlagCfgSht"), Description("NstSelFlagCfgSht")>
+  <Category("Nesting")>
+  <LocalizedDisplayMode("165")>
+  <[ReadOnly](False)>
+  <Browsable(True)>
+  <TypeConverter(GetType(LocalizedEnumConverter))>
+  Public Property NstSelFlagCfgSht() As enumNstMode
+    Get
+      Return _NstSelFlagCfgSht
+    End Get
+    Set(ByVal Value As enumNstMode)
+      If _NstSelFlagCfgSht <> CType(Value, enumNstMode) Then
+        _NstSelFlagCfgSht = Value
+        _SettingsChanged = True
+      End If
+    End Set
+  End Property
+
+  <DisplayName("NstCfgLockedMachine"), Description("NstCfgLockedMachine")>
+  <Category("Nesting")>
+  <LocalizedDisplayMode("170")>
+  <[ReadOnly](False)>
+  <Browsable(True)>
+  <TypeConverter(GetType(LocalizedEnumConverter))>
+  Public Property NstCfgLockedMachine() As enumNstMode
+    Get
+      Return _NstCfgLockedMachine
+    End Get
+    Set(ByVal Value As enumNstMode)
+      If _NstCfgLockedMachine <> CType(Value, enumNstMode) Then
+        _NstCfgLockedMachine = Value
+        _SettingsChanged = True
+      End If
+    End Set
+  End Property
+
+  <DisplayName("NstCfgPrtNewMachine"), Description("NstCfgPrtNewMachine")>
+  <Category("Nesting")>
+  <LocalizedDisplayMode("176")>
+  <[ReadOnly](False)>
+  <Browsable(True)>
+  <TypeConverter(GetType(LocalizedEnumConverter))>
+  Public Property NstCfgPrtNewMachine() As enumNstMode
+    Get
+      Return _NstCfgPrtNewMachine
+    End Get
+    Set(ByVal Value As enumNstMode)
+      If _NstCfgPrtNewMachine <> CType(Value, enumNstMode) Then
+        _NstCfgPrtNewMachine = Value
+        _SettingsChanged = True
+      End If
+    End Set
+  End Property
+
+  <DisplayName("NstCfgPrtSelMachine"), Description("NstCfgPrtSelMachine")>
+  <Category("Nesting")>
+  <LocalizedDisplayMode("179")>
+  <[ReadOnly](False)>
+  <Browsable(True)>
+  <TypeConverter(GetType(LocalizedEnumConverter))>
+  Public Property NstCfgPrtSelMachine() As enumNstMode
+    Get
+      Return _NstCfgPrtSelMachine
+    End Get
+    Set(ByVal Value As enumNstMode)
+      If _NstCfgPrtSelMachine <> CType(Value, enumNstMode) Then
+        _NstCfgPrtSelMachine = Value
+        _SettingsChanged = True
+      End If
+    End Set
+  End Property
+
+  <DisplayName("NstCfgShtNewRel"), Description("NstCfgShtNewRel")>
+  <Category("Nesting")>
+  <LocalizedDisplayMode("181")>
+  <[ReadOnly](False)>
+  <Browsable(True)>
+  <TypeConverter(GetType(LocalizedEnumConverter))>
+  Public Property NstCfgShtNewRel() As enumNstMode
+    Get
+      Return _NstCfgShtNewRel
+    End Get
+    Set(ByVal Value As enumNstMode)
+      If _NstCfgShtNewRel <> CType(Value, enumNstMode) Then
+        _NstCfgShtNewRel = Value
+        _SettingsChanged = True
+      End If
+    End Set
+  End Property
+
+  <DisplayName("NstRecordDeleteMode"), Description("NstRecordDeleteMode")>
+  <Category("Nesting")>
+  <LocalizedDisplayMode("182")>
+  <[ReadOnly](False)>
+  <Browsable(True)>
+  <TypeConverter(GetType(LocalizedEnumConverter))>
+  Public Property NstRecordDeleteMode() As enumNstMode
+    Get
+      Return _NstRecordDeleteMode
+    End Get
+    Set(ByVal Value As enumNstMode)
+      If _NstRecordDeleteMode <> CType(Value, enumNstMode) Then
+        _NstRecordDeleteMode = Value
+        _SettingsChanged = True
+      End If
+    End Set
+  End Property
+
 #End Region
 
 #End Region

@@ -474,14 +474,7 @@ Public Class CammanDataTests
                                boxWidth = grid.Controls.OfType(Of ToolStrip).First.Items("tsText")?.Width
                                outside = grid.Controls.Cast(Of Control).SelectMany(Function(c) c.Controls.Cast(Of Control)).Where(Function(c) c.Right > c.Parent.ClientSize.Width).ToArray
                                ' "Save" and F2 (filter by DisplayName) keeps every setting whose name holds it.
-                               Dim tls As ToolStrip = grid.Controls.OfType(Of ToolStrip).First
-                               tls.Items("tsText").Text = "Save"
-                               tls.Items.OfType(Of ToolStripSplitButton).First.DropDownItems("tsmiFilter0").PerformClick()
-                               Dim gi As GridItem = grid.SelectedGridItem
-                               Do While gi?.Parent IsNot Nothing
-                                   gi = gi.Parent
-                               Loop
-                               rows = If(gi?.GridItems.Cast(Of GridItem).SelectMany(Function(c) c.GridItems.Cast(Of GridItem)).Select(Function(r) r.Label).ToArray, {})
+                               rows = FilterRows(grid, "Save").Select(Function(r) r.Label).ToArray
                                dlg.Close()
                            End Sub)
                 ToolClick(frm, "ToolSettings")
@@ -490,6 +483,50 @@ Public Class CammanDataTests
             Assert.Empty(outside)
             Assert.Contains("DataSaveMode", rows)
             Assert.Contains("LayoutSave", rows)
+            frm.Close()
+        End Using
+    End Sub
+
+    ''' <summary>The setting rows the settings grid shows after the user's filter by DisplayName (F2) on text.</summary>
+    Private Shared Function FilterRows(ByVal grid As PropertyGrid, ByVal text As String) As GridItem()
+        Dim tls As ToolStrip = grid.Controls.OfType(Of ToolStrip).First
+        tls.Items("tsText").Text = text
+        tls.Items.OfType(Of ToolStripSplitButton).First.DropDownItems("tsmiFilter0").PerformClick()
+        Dim gi As GridItem = grid.SelectedGridItem
+        Do While gi?.Parent IsNot Nothing
+            gi = gi.Parent
+        Loop
+        Return If(gi?.GridItems.Cast(Of GridItem).SelectMany(Function(c) c.GridItems.Cast(Of GridItem)).ToArray, {})
+    End Function
+
+    ''' <summary>Config -> Settings lists the primary-key settings that name a new record (059): a step typed there is saved.</summary>
+    <Fact>
+    Public Sub SettingsDialogSavesATypedPrimaryKeyNumStep()
+        Dim asm As Assembly = Assembly.LoadFrom(AppExe)
+        System.Data.OleDb.Sqlite.AccessFactory.Register()
+        Using frm As Form = CType(Activator.CreateInstance(asm.GetType("Camman.frmMdi")), Form)
+            frm.Show()
+            Assert.True(PumpUntil(Function() frm.Text.Contains(EvteVik.EvteVik.DbStd()), 60000), frm.Text)
+            Using OnDialog(Function(f) f.Name = "dlgSettings",
+                           Sub(dlg)
+                               Dim grid As PropertyGrid = CType(Member(dlg, "GalsaRen1"), PropertyGrid)
+                               ' The user picks the setting's row, clicks its value box, types the step and closes the dialog.
+                               Dim row As GridItem = FilterRows(grid, "PrimaryKeyNumStep").FirstOrDefault(Function(r) r.Label = "PrimaryKeyNumStep")
+                               If row IsNot Nothing Then
+                                   grid.SelectedGridItem = row
+                                   Dim view As Control = grid.Controls.Cast(Of Control).SelectMany(Function(c) c.Controls.Cast(Of Control)).First(Function(c) c.GetType.Name = "PropertyGridView")
+                                   Dim box As Control = view.Controls.Cast(Of Control).First(Function(c) c.Visible)
+                                   Dim pt As Point = box.PointToScreen(New Point(box.Width \ 2, box.Height \ 2))
+                                   ' Keys reach the dialog through its own loop (Return and Escape need it), and Escape closes it.
+                                   Process.Start("xdotool", $"mousemove {pt.X} {pt.Y} click 1 sleep 0.5 key ctrl+a 1 Return sleep 0.5 key Escape")
+                               Else
+                                   dlg.Close()
+                               End If
+                           End Sub)
+                ToolClick(frm, "ToolSettings")
+            End Using
+            Dim st As MelneNorSettings.MelneNorSettings = asm.GetType("Camman.clsGlobal").GetField("StA").GetValue(Nothing)
+            Assert.Equal(1, CInt(New MelneNorSettings.MelneNorSettings(st.Path).Item("PrimaryKeyNumStep")))
             frm.Close()
         End Using
     End Sub
