@@ -184,12 +184,8 @@ Public Class CammanExchangeTests
     ''' </summary>
     <Fact>
     Public Sub ImportFilesDialogImportsTheFilesClickedInItsFilesGrid()
-        Dim strImp As String = Directory.CreateDirectory(Path.Combine(_Dir, "Imp")).FullName
-        For Each strC As String In {"A", "B", "C"}
-            File.WriteAllText(Path.Combine(strImp, _Id & strC & ".nc"), "N10 G0 X0")
-        Next
         Dim strChosen As New List(Of String)
-        Using dlg As Form = ImportFilesDialog(strImp)
+        Using dlg As Form = ImportFilesDialog(ImpDirOfThreeFiles())
             ' The user moves the dialog onto the screen and makes it taller: the files grid takes the room.
             dlg.Bounds = New Rectangle(0, 0, dlg.Width, dlg.Height + 100)
             PumpUntil(Function() False, 500)
@@ -206,6 +202,37 @@ Public Class CammanExchangeTests
         Assert.Equal(2L, CLng(Sql(dc, "SELECT COUNT(*) FROM NCDATA WHERE Filename IN (@p0, @p1)", strChosen(0), strChosen(1))))
         Assert.Equal(2L, CLng(Sql(dc, "SELECT COUNT(*) FROM NCDATA WHERE Filename LIKE @p0", _Id & "%")))
     End Sub
+
+    ''' <summary>
+    ''' A click on the first file's row selector and Shift+Down in ImportFiles' files grid choose the first two files:
+    ''' both are imported, the third is not.
+    ''' </summary>
+    <Fact>
+    Public Sub ImportFilesDialogImportsTheRowsShiftDownSelectsInItsFilesGrid()
+        Using dlg As Form = ImportFilesDialog(ImpDirOfThreeFiles())
+            ' The user moves the dialog onto the screen, so low that its files grid shows a part of its first row (as in a fresh HOME).
+            Dim dgv As DataGridView = CType(Member(dlg, "UltraGrid1"), Control).Controls.OfType(Of DataGridView).First
+            dlg.Bounds = New Rectangle(0, 0, dlg.Width, dlg.Height - dgv.ClientSize.Height + dgv.ColumnHeadersHeight + dgv.RowTemplate.Height * 3 \ 4 + SystemInformation.HorizontalScrollBarHeight)
+            PumpUntil(Function() False, 500)
+            XClick(dgv, dgv.GetCellDisplayRectangle(-1, 0, True), "click 1", "key shift+Down")
+            Dim ok As Button = CType(Member(dlg, "OK_Button"), Button)
+            XClick(ok, ok.ClientRectangle, "click 1")
+            Assert.True(PumpUntil(Function() Not dlg.Visible, 60000))
+        End Using
+
+        Dim dc As BrariTroCls = DcOf(EvteVik.EvteVik.DbStd())
+        Assert.Equal(2L, CLng(Sql(dc, "SELECT COUNT(*) FROM NCDATA WHERE Filename IN (@p0, @p1)", _Id & "A", _Id & "B")))
+        Assert.Equal(2L, CLng(Sql(dc, "SELECT COUNT(*) FROM NCDATA WHERE Filename LIKE @p0", _Id & "%")))
+    End Sub
+
+    ''' <summary>The import folder with three NC files, the test's record names with A, B and C.</summary>
+    Private Function ImpDirOfThreeFiles() As String
+        Dim strImp As String = Directory.CreateDirectory(Path.Combine(_Dir, "Imp")).FullName
+        For Each strC As String In {"A", "B", "C"}
+            File.WriteAllText(Path.Combine(strImp, _Id & strC & ".nc"), "N10 G0 X0")
+        Next
+        Return strImp
+    End Function
 
     ''' <summary>
     ''' frmData_All's ImportFiles dialog on the import folder (setting ImpDirJob, filter *.*), its record template's

@@ -228,11 +228,40 @@ namespace Infragistics.Win.UltraWinGrid
                     // Escape out of the cells cancels the row's changes (a row its data source refused, a new row)
                     if (e.KeyCode == Keys.Escape && !editing && Grid?.ActiveRow != null && Grid.IsRowDirty(Grid.ActiveRow)) { Grid.CancelRowUpdate(Grid.ActiveRow); return true; }
                     if (editing && (e.KeyCode == Keys.Enter || e.KeyCode == Keys.Tab) && Grid?.BeforeEditEnds() == false) return true;
-                    return base.ProcessDataGridViewKey(e);
+                    return ProcessUpDownKey(e);
                 }
                 catch (DataException ex) when (Grid != null) { Grid.RowCommitFailed(ex); return true; }
                 // the grid keeps the focus when a key ends the cell edit (Mono hands it to the next control)
                 finally { _byUser = false; if (editing && !IsCurrentCellInEditMode && !ContainsFocus && CanFocus) Focus(); }
+            }
+
+            // Mono answers the data source's position that its own Up/Down move sets as another move: that selects the new row alone
+            // (Shift kept no rows) and, where no whole row is shown, scrolls down from row -1 (an ArgumentOutOfRangeException that closed
+            // the program's windows). The key's move goes alone (unscrolled there), and Shift+Up/Down from a selected row selects the
+            // rows from the one the keys started on.
+            private static readonly System.Reflection.MethodInfo ListPositionChanged = typeof(DataGridView).GetMethod("OnListPositionChanged", System.Reflection.BindingFlags.Instance | System.Reflection.BindingFlags.NonPublic);
+            private int _shiftFrom, _shiftAt = -1;
+            private bool ProcessUpDownKey(KeyEventArgs e)
+            {
+                CurrencyManager cm = (e.KeyCode == Keys.Up || e.KeyCode == Keys.Down) && ListPositionChanged != null ? Manager : null;
+                if (cm == null) return base.ProcessDataGridViewKey(e);
+                bool rows = e.Shift && MultiSelect && CurrentRow?.Selected == true;
+                int from = CurrentRow?.Index ?? -1;
+                EventHandler answer = (EventHandler)Delegate.CreateDelegate(typeof(EventHandler), this, ListPositionChanged);
+                cm.PositionChanged -= answer;
+                try { return base.ProcessDataGridViewKey(e); }
+                catch (ArgumentOutOfRangeException) when (DisplayedRowCount(false) == 0) { return true; }
+                finally
+                {
+                    cm.PositionChanged += answer;
+                    if (rows && CurrentRow != null && CurrentRow.Index != from)
+                    {
+                        if (_shiftAt != from) _shiftFrom = from;
+                        _shiftAt = CurrentRow.Index;
+                        ClearSelection();
+                        for (int i = Math.Min(_shiftFrom, _shiftAt); i <= Math.Max(_shiftFrom, _shiftAt); i++) Rows[i].Selected = true;
+                    }
+                }
             }
             internal UltraGridBase Grid;
 
