@@ -1,9 +1,11 @@
 Imports System.IO
 Imports System.Reflection
+Imports Infragistics.Win.UltraWinGrid
+Imports Infragistics.Win.UltraWinToolbars
 
 ''' <summary>
 ''' CAMMAN's configuration: the all-users settings of the settings dialog (Camman.exe, loaded from the
-''' app folder as in CammanStartTests) and CammanMaintenance's backup of the settings and layouts.
+''' app folder as in CammanStartTests), the add-in window and CammanMaintenance's backup of the settings and layouts.
 ''' </summary>
 Public Class CammanConfigTests
 
@@ -36,6 +38,52 @@ Public Class CammanConfigTests
         End While
         Return cond()
     End Function
+
+    Private Shared Sub ToolClick(ByVal frm As Form, ByVal key As String)
+        frm.GetType.GetMethod("UltraToolbarsManager1_ToolClick", BindingFlags.NonPublic Or BindingFlags.Instance).
+            Invoke(frm, New Object() {Nothing, New ToolClickEventArgs(New ButtonTool(key), Nothing)})
+    End Sub
+
+    ''' <summary>
+    ''' Config → Addins as CAMMAN opens it: Save with nothing changed asks nothing (the grid's cell edit, ended
+    ''' unchanged when the window was activated, marked its row changed); a typed caption is asked about and saved.
+    ''' </summary>
+    <Fact>
+    Public Sub AddinsWindowAsksToSaveOnlyAnEdit()
+        Dim asm As Assembly = Assembly.LoadFrom(Path.Combine(AppContext.BaseDirectory, "../../../../../bin/app/Camman.exe"))
+        System.Data.OleDb.Sqlite.AccessFactory.Register()
+        Using frm As Form = CType(Activator.CreateInstance(asm.GetType("Camman.frmMdi")), Form)
+            frm.Show()
+            Assert.True(PumpUntil(Function() frm.Text.Contains(EvteVik.EvteVik.DbStd()), 60000), frm.Text)
+            ToolClick(frm, "ToolAddins")
+            Dim child As Form = Nothing
+            Assert.True(PumpUntil(Function()
+                                      child = frm.MdiChildren.FirstOrDefault(Function(f) f.Name = "frmAddins")
+                                      Return child IsNot Nothing AndAlso child.Visible
+                                  End Function, 60000))
+            Dim asked As Integer = 0
+            Using t As New Timer With {.Interval = 200}
+                AddHandler t.Tick, Sub()
+                                       For Each f As Form In Application.OpenForms.Cast(Of Form).Where(Function(o) o.Modal).ToList
+                                           asked += 1
+                                           f.DialogResult = DialogResult.Yes
+                                       Next
+                                   End Sub
+                t.Start()
+                ToolClick(child, "ToolSave")
+                Assert.Equal(0, asked)
+
+                Dim grid As UltraGrid = CType(child.Controls.Find("UltraGrid1", True)(0), UltraGrid)
+                grid.ActiveCell = grid.Rows(0).Cells("Caption")
+                grid.PerformAction(UltraGridAction.EnterEditMode)
+                grid.ActiveCell.EditorResolved.Value = "Addin CT"
+                ToolClick(child, "ToolSave")
+                Assert.Equal(1, asked)
+            End Using
+            Assert.Contains("<Caption>Addin CT</Caption>", File.ReadAllText(Path.Combine(EvteVik.EvteVik.ComDocsAppDir(), "Addins.xml")))
+            frm.Close()
+        End Using
+    End Sub
 
     <Fact>
     Public Sub MaintenanceSaveThenRestoreBringsBackSettingsFile()

@@ -99,6 +99,7 @@ namespace Infragistics.Win.UltraWinGrid
                 n.Tag = column;
                 if (column.IsBound) n.DataPropertyName = column.Key;
                 if (n is DataGridViewComboBoxColumn combo) { combo.CellTemplate = new ValueListComboCell(); FillCombo(combo, column); }
+                else n.CellTemplate = new TextCell();
                 int index = dc != null ? dc.Index : Math.Min(column.Index, _childDgv.Columns.Count);
                 if (dc != null) _childDgv.Columns.Remove(dc);
                 _childDgv.Columns.Insert(Math.Max(0, Math.Min(index, _childDgv.Columns.Count)), n);

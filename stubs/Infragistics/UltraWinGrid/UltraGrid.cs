@@ -1276,6 +1276,7 @@ namespace Infragistics.Win.UltraWinGrid
                 if (n is DataGridViewComboBoxColumn combo) { combo.CellTemplate = new ValueListComboCell(); FillCombo(combo, column); }
                 if (n is DataGridViewButtonColumn btn) btn.UseColumnTextForButtonValue = false;
                 if (n is DataGridViewImageColumn img) img.ImageLayout = DataGridViewImageCellLayout.Zoom;
+                if (n.CellTemplate.GetType() == typeof(DataGridViewTextBoxCell)) n.CellTemplate = new TextCell();
                 if (n is DataGridViewTextBoxColumn tb && column.MaxLength > 0) tb.MaxInputLength = column.MaxLength;
                 if (column.WidthIfSet > 0) n.Width = column.WidthIfSet;
                 int index = dc != null ? dc.Index : Math.Min(column.Index, Dgv.Columns.Count);
@@ -1331,9 +1332,21 @@ namespace Infragistics.Win.UltraWinGrid
             public string DisplayText { get; set; }
         }
 
+        /// <summary>A text cell that writes its edit back only when the value changed, as .NET's grid writes only a dirty cell
+        /// (Mono's grid writes the edited value whenever the edit ends: an unchanged one still marked its row changed).</summary>
+        internal class TextCell : DataGridViewTextBoxCell
+        {
+            protected override bool SetValue(int rowIndex, object value) { return !Unchanged(this, value) && base.SetValue(rowIndex, value); }
+            internal static bool Unchanged(DataGridViewCell cell, object value)
+            {
+                return ReferenceEquals(cell.DataGridView?.CurrentCell, cell) && cell.DataGridView.IsCurrentCellInEditMode
+                    && Convert.ToString(cell.Value, CultureInfo.InvariantCulture) == Convert.ToString(value, CultureInfo.InvariantCulture);
+            }
+        }
+
         /// <summary>EditButton: a text cell with a button at its right end; a click on the button raises ClickCellButton.</summary>
         internal sealed class EditButtonColumn : DataGridViewTextBoxColumn { public EditButtonColumn() { CellTemplate = new EditButtonCell(); } }
-        internal sealed class EditButtonCell : DataGridViewTextBoxCell
+        internal sealed class EditButtonCell : TextCell
         {
             private const int ButtonWidth = 18;
             internal bool OnButton(int x) { return x >= Size.Width - ButtonWidth; }
@@ -1357,6 +1370,7 @@ namespace Infragistics.Win.UltraWinGrid
         /// item's value (Mono's cell shows the value itself, selects no item of a bound list and converts the text).</summary>
         private sealed class ValueListComboCell : DataGridViewComboBoxCell
         {
+            protected override bool SetValue(int rowIndex, object value) { return !TextCell.Unchanged(this, value) && base.SetValue(rowIndex, value); }
             private ComboItem ItemOf(object value)
             {
                 List<ComboItem> items = (DataSource ?? (OwningColumn as DataGridViewComboBoxColumn)?.DataSource) as List<ComboItem>;
