@@ -138,8 +138,8 @@ Public Class CamFiles
     ' das Objekt objCamFiles muss aber nach einer Requery immer noch identisch sein
     Public Sub New(objCamData As CamData, intDepth As Integer, intFileSearchMode As enumFileSearchMode, objTask As MyTask, pce As LorvotroProgressChangedEventArgs)
         Try
-            ' With no CamData every field stays unset and no search runs.
-            If objCamData Is Nothing Then Exit Sub
+            ' With no CamData, or one that a record without its machine left unset, every field stays unset and no search runs.
+            If objCamData Is Nothing OrElse objCamData.DirJobBase Is Nothing Then Exit Sub
             _Task = objTask
             _pce = pce
 

@@ -23,8 +23,8 @@ Public Class CammanDataTests
         Return cond()
     End Function
 
-    ''' <summary>Starts CAMMAN, gives the standard database a machine and opens frmData_Prt.</summary>
-    Private Shared Function OpenPartWindow(ByVal frm As Form, ByVal asm As Assembly) As Form
+    ''' <summary>Starts CAMMAN, gives the standard database a machine (and the rows of strSql) and opens frmData_Prt.</summary>
+    Private Shared Function OpenPartWindow(ByVal frm As Form, ByVal asm As Assembly, ParamArray strSql() As String) As Form
         frm.Show()
         Assert.True(PumpUntil(Function() frm.Text.Contains(EvteVik.EvteVik.DbStd()), 60000), frm.Text)
         Using cnn As DbConnection = DbProviderFactories.GetFactory("System.Data.OleDb").CreateConnection
@@ -37,6 +37,10 @@ Public Class CammanDataTests
             cmd.ExecuteNonQuery()
             cmd.CommandText = "INSERT INTO MACHINE (Machine, DirectoryType) VALUES ('CT_M', 0)"
             cmd.ExecuteNonQuery()
+            For Each strRow As String In strSql
+                cmd.CommandText = strRow
+                cmd.ExecuteNonQuery()
+            Next
         End Using
         asm.GetType("Camman.clsGlobal").GetProperty("DsNcDataMachine").SetValue(Nothing, Nothing)
         Dim child As Form = OpenChild(frm, "ToolfrmDataPrt", "frmData_Prt")
@@ -188,6 +192,27 @@ Public Class CammanDataTests
             Assert.Equal({"CT100", "CT200"}, {ws.Cell(2, col).GetString, ws.Cell(3, col).GetString})
         End Using
         Assert.StartsWith("%PDF", File.ReadAllText(strFn & ".pdf"))
+    End Sub
+
+    ''' <summary>
+    ''' A record whose machine is no longer in the database (renamed in the machine window) opens in frmData_Prt
+    ''' with its files pane and no error box: the files' search ran on the missing machine's unset folders.
+    ''' </summary>
+    <Fact>
+    Public Sub RecordWithoutItsMachineOpensWithoutAnErrorBox()
+        Dim asm As Assembly = Assembly.LoadFrom(AppExe)
+        System.Data.OleDb.Sqlite.AccessFactory.Register()
+        Dim boxes As Integer = 0
+        Using frm As Form = CType(Activator.CreateInstance(asm.GetType("Camman.frmMdi")), Form),
+              t As Timer = OnDialog(Function(f) f.GetType.Name.Contains("MessageBox"), Sub(m)
+                                                                                      boxes += 1
+                                                                                      m.DialogResult = DialogResult.OK
+                                                                                  End Sub)
+            Dim child As Form = OpenPartWindow(frm, asm, "INSERT INTO NCDATA (Filename, ProgramNumber, Machine, DataType) VALUES ('CT100', 'CT100', 'CT_R', 0)")
+            Assert.True(PumpUntil(Function() child.GetType.GetField("_objCamFiles", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(child) IsNot Nothing, 20000))
+            Assert.Equal(0, boxes)
+            frm.Close()
+        End Using
     End Sub
 
     ''' <summary>A key of the user to a grid, as its DataGridView gets it.</summary>
