@@ -589,8 +589,8 @@ Partial Public Class frmData
 
 			diaRes = dlgImpZip.ShowDialog()
 
-			' After a zip or database import the cached machine data is cleared before the rows
-			' are reloaded. A file import leaves it in place.
+			' After a zip, database or file import the cached machine data is cleared before the rows
+			' are reloaded: the records may name machines that came into the database since it was read.
 			If (diaRes = DialogResult.OK) Then
 				DsNcDataMachine = Nothing
 				DataRowsRefresh()
@@ -613,6 +613,7 @@ Partial Public Class frmData
 			diaRes = dlgImpFiles.ShowDialog()
 
 			If (diaRes = DialogResult.OK) Then
+				DsNcDataMachine = Nothing
 				DataRowsRefresh()
 			End If
 

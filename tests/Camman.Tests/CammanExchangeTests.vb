@@ -239,16 +239,31 @@ Public Class CammanExchangeTests
     ''' Machine chosen in the drop-down: a new machine whose job and NC folders lie in the test's folder.
     ''' </summary>
     Private Function ImportFilesDialog(ByVal strImp As String) As Form
+        Dim frmData As Form = ImportFilesWindow(strImp)
+        Dim dlg As Form = CType(Activator.CreateInstance(_Asm.GetType("Camman.dlgDataExchangeImpFiles"), frmData), Form)
+        dlg.Owner = frmData
+        dlg.Show()
+        ChooseMachine(dlg)
+        Return dlg
+    End Function
+
+    ''' <summary>The new machine and the import settings in the database, frmData_All open.</summary>
+    Private Function ImportFilesWindow(ByVal strImp As String) As Form
         Sql(DcOf(EvteVik.EvteVik.DbStd()), "INSERT INTO MACHINE (Machine, DirectoryType, PepsDirectory, NcDirectory, PepsFileExtension, NcFileExtension) VALUES (@p0, 1, @p1, @p2, 'dat', 'nc')", _Id, Path.Combine(_Dir, "Job"), Path.Combine(_Dir, "Nc"))
         Dim stU As Object = _Asm.GetType("Camman.clsGlobal").GetField("StU").GetValue(Nothing)
         stU.Item("ImpFiles_ImpDirJob") = strImp
         stU.Item("ImpFiles_ImpFilter") = "*.*"
-        _Frm.GetType.GetMethod("UltraToolbarsManager1_ToolClick", BindingFlags.NonPublic Or BindingFlags.Instance).
-            Invoke(_Frm, New Object() {Nothing, New ToolClickEventArgs(New ButtonTool("ToolfrmDataAll"), Nothing)})
-        Dim frmData As Form = _Frm.MdiChildren.Single(Function(f) f.Name = "frmData_All")
-        Dim dlg As Form = CType(Activator.CreateInstance(_Asm.GetType("Camman.dlgDataExchangeImpFiles"), frmData), Form)
-        dlg.Owner = frmData
-        dlg.Show()
+        ToolClick(_Frm, "ToolfrmDataAll")
+        Return _Frm.MdiChildren.Single(Function(f) f.Name = "frmData_All")
+    End Function
+
+    Private Shared Sub ToolClick(ByVal frm As Form, ByVal strKey As String)
+        frm.GetType.GetMethod("UltraToolbarsManager1_ToolClick", BindingFlags.NonPublic Or BindingFlags.Instance).
+            Invoke(frm, New Object() {Nothing, New ToolClickEventArgs(New ButtonTool(strKey), Nothing)})
+    End Sub
+
+    ''' <summary>The new machine chosen in the drop-down of the dialog's record template.</summary>
+    Private Sub ChooseMachine(ByVal dlg As Form)
         PumpUntil(Function() False, 1000)
         Dim ug As UltraGrid = CType(Member(Member(dlg, "CtlData1"), "UltraGrid1"), UltraGrid)
         ug.ActiveCell = ug.Rows(0).Cells("Machine")
@@ -257,8 +272,36 @@ Public Class CammanExchangeTests
         cb.DroppedDown = True
         cb.SelectedIndex = cb.FindStringExact(_Id)
         ug.PerformAction(UltraGridAction.ExitEditMode)
-        Return dlg
-    End Function
+    End Sub
+
+    ''' <summary>
+    ''' frmData_All's ImportFiles onto a machine that came into the database after the window opened (from the machine
+    ''' window or an add-in): the window reads its machines again, so the imported record shows without an error mark
+    ''' and its files pane lists the imported file.
+    ''' </summary>
+    <Fact>
+    Public Sub ImportFilesOntoAMachineNewerThanItsWindowShowsTheRecordsFile()
+        ToolClick(_Frm, "ToolfrmDataAll")
+        Dim frmData As Form = ImportFilesWindow(ImpDirOfThreeFiles())
+        Using tmr As New Timer With {.Interval = 200}
+            AddHandler tmr.Tick, Sub()
+                                     Dim dlg As Form = Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(f) f.Name = "dlgDataExchangeImpFiles" AndAlso f.Visible)
+                                     If dlg Is Nothing Then Return
+                                     tmr.Stop()
+                                     ChooseMachine(dlg)
+                                     CType(Member(dlg, "OK_Button"), Button).PerformClick()
+                                 End Sub
+            tmr.Start()
+            ToolClick(frmData, "ToolImportFiles")
+        End Using
+        Dim grid As UltraGrid = CType(Member(frmData, "UltraGrid1"), UltraGrid)
+        Dim row As UltraGridRow = grid.Rows.Cast(Of UltraGridRow).Single(Function(r) CStr(r.Cells("Filename").Value) = _Id & "A")
+        Assert.False(CType(row.ListObject, DataRowView).Row.HasErrors)
+        grid.ActiveRow = row
+        Dim fld As FieldInfo = frmData.GetType.GetField("_objCamFiles", BindingFlags.NonPublic Or BindingFlags.Instance)
+        Assert.True(PumpUntil(Function() fld.GetValue(frmData) IsNot Nothing, 20000))
+        Assert.Equal({_Id & "A.nc"}, CType(fld.GetValue(frmData), CamFiles).dicFile.Keys.Select(Function(f) Path.GetFileName(f)))
+    End Sub
 
     Private Shared Function Member(ByVal obj As Object, ByVal strName As String) As Object
         Return obj.GetType.GetProperty(strName, BindingFlags.NonPublic Or BindingFlags.Public Or BindingFlags.Instance).GetValue(obj)
