@@ -287,6 +287,42 @@ Public Class PriteRenExcelTests
         End Using
     End Sub
 
+    ''' <summary>
+    ''' The settings' DataLake columns dialog: the user types a name into Filename's DataLakeName cell and Return (the next
+    ''' row's cell opens), OK keeps that row alone in the file, with no error box (the grid wrote the open cell into a row
+    ''' that OK deletes).
+    ''' </summary>
+    <Fact>
+    Public Sub DataLakeColChooserSavesTheNamedColumnWithoutErrorBox()
+        clsGlobal.StA = New MelneNorSettings.MelneNorSettings(Path.Combine(_Dir, "StA.xml"))
+        clsGlobal.StU = New MelneNorSettings.MelneNorSettings(Path.Combine(_Dir, "StU.xml"))
+        clsGlobal.Rm = New MelneNorResources.MelneNorResourceManager("PluginExePriteRenExcel.Resources", _Dir, False)
+        Dim boxes As New List(Of String), xdo As Process = Nothing, ok As Boolean
+        Using dlg As New dlgDataLakeColChooser(Path.Combine(_Dir, "ColChooser.xml")), answer As New Timer With {.Interval = 200}
+            ' Keys reach the dialog through its own loop (Return needs it); a box over it is counted and closed.
+            AddHandler answer.Tick,
+                Sub()
+                    For Each f In Application.OpenForms.Cast(Of Form).Where(Function(b) b.Modal AndAlso b IsNot dlg).ToList
+                        boxes.Add(f.Text)
+                        f.Close()
+                    Next
+                    If xdo Is Nothing Then
+                        Dim dgv As DataGridView = CType(dlg.GetType.GetProperty("UltraGrid1", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(dlg), Control).Controls.OfType(Of DataGridView).First
+                        Dim rc As Rectangle = dgv.GetCellDisplayRectangle(dgv.Columns("DataLakeName").Index, 0, True)
+                        Dim pt As Point = dgv.PointToScreen(New Point(rc.X + rc.Width \ 2, rc.Y + rc.Height \ 2))
+                        xdo = Process.Start("xdotool", $"mousemove {pt.X} {pt.Y} click 1 sleep 0.5 key shift+p a r t Return sleep 0.5")
+                    ElseIf xdo.HasExited AndAlso Not ok Then
+                        ok = True
+                        dlg.BeginInvoke(New Action(AddressOf CType(dlg.GetType.GetProperty("OK_Button", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(dlg), Button).PerformClick))
+                    End If
+                End Sub
+            answer.Start()
+            dlg.ShowDialog()
+        End Using
+        Assert.Empty(boxes)
+        Assert.Equal({"Filename Part"}, XDocument.Load(Path.Combine(_Dir, "ColChooser.xml")).Root.Elements.Select(Function(e) e.@Key & " " & e.@DataLakeName))
+    End Sub
+
     ''' <summary>RedemptionX86.exe answers a send command in RedemptionCmd.xml: Return 1 and the mail in the outbox.</summary>
     <Fact>
     Public Sub RedemptionBridgeSendsMailIntoOutbox()

@@ -256,8 +256,11 @@ namespace Infragistics.Win.UltraWinGrid
                     from = -1;
                 }
                 // Mono's grid raises no RowValidating/RowValidated: a row left for another gets them here, once its cell edit
-                // has ended (a grid that updates on UpdateData only commits nothing then)
-                bool leave = _moving == 0 && from >= 0 && rowIndex >= 0 && rowIndex != from && Grid?.UpdateMode != UpdateMode.OnUpdate;
+                // has ended (a grid that updates on UpdateData only commits nothing then). A row whose data is gone (deleted
+                // from its list) is not left: its open cell is dropped, Mono's grid wrote it into no row ("Data Error" box)
+                bool gone = DataSource != null && from >= 0 && Rows[from].DataBoundItem == null;
+                if (gone && IsCurrentCellInEditMode) CancelEdit();
+                bool leave = _moving == 0 && from >= 0 && rowIndex >= 0 && rowIndex != from && Grid?.UpdateMode != UpdateMode.OnUpdate && !gone;
                 DataGridViewCellCancelEventArgs rv = new DataGridViewCellCancelEventArgs(CurrentCell?.ColumnIndex ?? -1, from);
                 if (leave && IsCurrentCellInEditMode && !EndEdit()) return false;
                 if (leave) OnRowValidating(rv);
