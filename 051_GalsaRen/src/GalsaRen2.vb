@@ -26,7 +26,7 @@ Public Class GalsaRen2
             Dim width As Integer = Owner.DisplayRectangle.Width
 
             ' Subtract the width of the overflow button if it is displayed. 
-            If Owner.OverflowButton.Visible Then
+            If Owner.OverflowButton.Visible AndAlso Not MonoPropertyGridView.IsMono Then
                 ' Example: display width 400, overflow button hidden, three other items 24 wide
                 ' with 2 px margins each: 400 - 3 * 26 = 322, minus this box's 2 px margin leaves
                 ' 320.
@@ -39,8 +39,11 @@ Public Class GalsaRen2
             Dim springBoxCount As Integer = 0
 
             For Each item As ToolStripItem In Owner.Items
-                ' Ignore items on the overflow menu.
-                If item.IsOnOverflow Then Continue For
+                ' Ignore items on the overflow menu. Mono asks for this size before it places the items anew, so an item that
+                ' stood in the overflow once was left out, the box took its room and the item stayed there until a refresh
+                ' added it again (the filter button's arrow then stood beside the overflow's): under Mono each shown item
+                ' counts, at the size the bar gives it, and the overflow button comes only where the box is at its least.
+                If If(MonoPropertyGridView.IsMono, Not item.Available, item.IsOnOverflow) Then Continue For
 
                 If TypeOf item Is ToolStripSpringTextBox Then
                     ' For ToolStripSpringTextBox items, increment the count and 
@@ -52,7 +55,7 @@ Public Class GalsaRen2
                 Else
                     ' For all other items, subtract the full width from the total
                     ' available width.
-                    width = width - item.Width - item.Margin.Horizontal
+                    width = width - If(MonoPropertyGridView.IsMono, item.GetPreferredSize(Drawing.Size.Empty).Width, item.Width) - item.Margin.Horizontal
                 End If
             Next item
 

@@ -457,7 +457,8 @@ Public Class CammanDataTests
         End Using
     End Sub
 
-    ''' <summary>Config -> Settings (GalsaRen under Mono): the grid keeps its find/filter box, its rows stand inside the grid, and its filter keeps the matching rows.</summary>
+    ''' <summary>Config -> Settings (GalsaRen under Mono): the grid keeps its find/filter box, its rows stand inside the grid, and its filter keeps the matching rows;
+    ''' after the filter the toolbar shows one drop-down arrow, the filter button's behind the box, not also the overflow's.</summary>
     <Fact>
     Public Sub SettingsDialogKeepsItsFilterBoxAndFitsTheGrid()
         Dim asm As Assembly = Assembly.LoadFrom(AppExe)
@@ -468,6 +469,7 @@ Public Class CammanDataTests
             Dim boxWidth As Integer? = Nothing
             Dim outside As Control() = Nothing
             Dim rows As String() = Nothing
+            Dim arrows As Integer = 0, splitLeft As Integer = 0
             Using OnDialog(Function(f) f.Name = "dlgSettings",
                            Sub(dlg)
                                Dim grid As PropertyGrid = CType(Member(dlg, "GalsaRen1"), PropertyGrid)
@@ -475,6 +477,10 @@ Public Class CammanDataTests
                                outside = grid.Controls.Cast(Of Control).SelectMany(Function(c) c.Controls.Cast(Of Control)).Where(Function(c) c.Right > c.Parent.ClientSize.Width).ToArray
                                ' "Save" and F2 (filter by DisplayName) keeps every setting whose name holds it.
                                rows = FilterRows(grid, "Save").Select(Function(r) r.Label).ToArray
+                               Dim tls As ToolStrip = grid.Controls.OfType(Of ToolStrip).First
+                               Dim split As ToolStripItem = tls.Items.OfType(Of ToolStripSplitButton).First
+                               arrows = If(split.Visible, 1, 0) + If(tls.OverflowButton.Visible, 1, 0)
+                               splitLeft = split.Bounds.Left - tls.Items("tsText").Bounds.Right
                                dlg.Close()
                            End Sub)
                 ToolClick(frm, "ToolSettings")
@@ -483,6 +489,8 @@ Public Class CammanDataTests
             Assert.Empty(outside)
             Assert.Contains("DataSaveMode", rows)
             Assert.Contains("LayoutSave", rows)
+            Assert.Equal(1, arrows)
+            Assert.True(splitLeft > 0, splitLeft.ToString)
             frm.Close()
         End Using
     End Sub
