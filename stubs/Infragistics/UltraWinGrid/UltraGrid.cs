@@ -1357,6 +1357,8 @@ namespace Infragistics.Win.UltraWinGrid
         /// item's value (Mono's cell shows the value itself, selects no item of a bound list and converts the text).</summary>
         private sealed class ValueListComboCell : DataGridViewComboBoxCell
         {
+            // A DropDown cell of text takes and shows a text that is no item of its list.
+            private bool FreeText { get { return OwningColumn?.Tag is UltraGridColumn uc && uc.StyleResolved == ColumnStyle.DropDown && uc.DataType == typeof(string); } }
             private ComboItem ItemOf(object value)
             {
                 List<ComboItem> items = (DataSource ?? (OwningColumn as DataGridViewComboBoxColumn)?.DataSource) as List<ComboItem>;
@@ -1376,7 +1378,11 @@ namespace Infragistics.Win.UltraWinGrid
                 if (DataGridView?.EditingControl is ComboBox cb && cb.DataSource is List<ComboItem> items)
                 {
                     ComboItem item = ItemOf(GetValue(rowIndex));
+                    // (Mono's editing control comes as a list, which empties a text that is no item: Mono's grid wrote that empty
+                    // text back into the row when Enter took the cell on into the add row)
+                    if (FreeText) cb.DropDownStyle = ComboBoxStyle.DropDown;
                     cb.SelectedIndex = item != null ? items.IndexOf(item) : -1;
+                    if (item == null && FreeText) cb.Text = initialFormattedValue as string;
                 }
             }
 
@@ -1387,7 +1393,7 @@ namespace Infragistics.Win.UltraWinGrid
                     foreach (ComboItem item in items)
                         if (string.Equals(item.DisplayText, text, StringComparison.CurrentCulture)) return item.DataValue ?? DBNull.Value;
                 if (string.IsNullOrEmpty(text)) return DBNull.Value;
-                if (OwningColumn?.Tag is UltraGridColumn uc && uc.StyleResolved == ColumnStyle.DropDown && uc.DataType == typeof(string)) return text;
+                if (FreeText) return text;
                 try { return base.ParseFormattedValue(formattedValue, cellStyle, formattedValueTypeConverter, valueTypeConverter); }
                 catch (FormatException) { return Value; }
                 catch (ArgumentException) { return Value; }
