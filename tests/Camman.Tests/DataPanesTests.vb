@@ -197,6 +197,54 @@ Public Class DataPanesTests
         End Using
     End Sub
 
+    Private Shared ReadOnly XplatUI As Type = GetType(Control).Assembly.GetType("System.Windows.Forms.XplatUI")
+
+    ''' <summary>The user's input as Mono's X11 driver posts it: the message goes through the message loop.</summary>
+    Private Shared Sub Post(ByVal hwnd As IntPtr, ByVal msg As Integer, ByVal wParam As Integer, ByVal lParam As Integer)
+        Dim msgType As Type = GetType(Control).Assembly.GetType("System.Windows.Forms.Msg")
+        XplatUI.GetMethod("PostMessage", BindingFlags.NonPublic Or BindingFlags.Static, Nothing, {GetType(IntPtr), msgType, GetType(IntPtr), GetType(IntPtr)}, Nothing).
+            Invoke(Nothing, {hwnd, [Enum].ToObject(msgType, msg), New IntPtr(wParam), New IntPtr(lParam)})
+        Application.DoEvents()
+    End Sub
+
+    ''' <summary>
+    ''' A left click at a point of the control, then the keys: each to the window that has the keyboard focus (none: it is
+    ''' lost), offered first to its control's PreProcessMessage (ProcessDialogKey) as the program's message loop does.
+    ''' </summary>
+    Private Shared Sub ClickAndType(ByVal c As Control, ByVal pt As Point, ParamArray keys() As Keys)
+        Post(c.Handle, &H201, 1, pt.Y << 16 Or pt.X)
+        Post(c.Handle, &H202, 0, pt.Y << 16 Or pt.X)
+        For Each k As Keys In keys
+            For Each msg As Integer In {&H100, &H101}
+                Dim focus As IntPtr = CType(XplatUI.GetMethod("GetFocus", BindingFlags.NonPublic Or BindingFlags.Static).Invoke(Nothing, Nothing), IntPtr)
+                Dim m As Message = Message.Create(focus, msg, New IntPtr(k), New IntPtr(1))
+                If focus <> IntPtr.Zero AndAlso Control.FromHandle(focus).PreProcessControlMessage(m) <> PreProcessControlState.MessageProcessed Then Post(focus, msg, k, 1)
+            Next
+        Next
+    End Sub
+
+    ''' <summary>
+    ''' In the part window's edit mode the user clicks a number cell of the 030 pane (a grid in a dock pane) and types
+    ''' a short number: the keys go to that grid, and 030 makes the typed key a full H number.
+    ''' </summary>
+    <Fact>
+    Public Sub PriteRenNumbersTakesANumberTypedIntoItsCell()
+        Using frm As Form = CType(Activator.CreateInstance(Assembly.LoadFrom(Path.Combine(AppDir, "Camman.exe")).GetType("Camman.frmMdi")), Form)
+            ' a window of the screen's size with the panes as a new user's come (not as the tests before left them)
+            File.Delete(Path.Combine(EvteVik.EvteVik.ComDocsAppUserDir, "frmData_Prt_UltraDockManager1.xml"))
+            AddHandler frm.Load, Sub() frm.Size = New Size(1200, 1000)
+            Dim child As Form = OpenPaneInPartWindow(frm, "PluginCtlPriteRenNumbers", "Memo01", "<DS><T1 U1=""H000001"" /></DS>", "DP350")
+            PrilaTixTests.ClickTool(frm, "ToolEdit")
+            Dim grid As Infragistics.Win.UltraWinGrid.UltraGrid = child.Controls.Find("PluginCtlPriteRenNumbers", True).Single.Controls.Find("UltraGrid1", True).Single
+            Dim dgv As DataGridView = grid.Controls.OfType(Of DataGridView).First
+            Dim cell As Rectangle = dgv.GetCellDisplayRectangle(dgv.Columns("U1").Index, 0, False)
+            Assert.True(cell.Height > 0, cell.ToString)
+            ClickAndType(dgv, New Point(cell.X + 5, cell.Y + cell.Height \ 2), Keys.D1, Keys.D2, Keys.Enter)
+            Assert.Equal("H000012", CStr(grid.Rows(0).Cells("U1").Value))
+            frm.Close()
+        End Using
+    End Sub
+
     ''' <summary>
     ''' The UID button of a number cell asks the code service that the setting UidBaseUri names (here its stand-in) with
     ''' the record's SAP number (Text06) and puts the UID it answers into the cell; the dialog is disposed after use.

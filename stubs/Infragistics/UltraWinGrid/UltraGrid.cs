@@ -9,6 +9,7 @@ using System.ComponentModel;
 using System.Data;
 using System.Drawing;
 using System.Globalization;
+using System.Linq;
 using System.Windows.Forms;
 
 namespace Infragistics.Win.UltraWinGrid
@@ -189,6 +190,10 @@ namespace Infragistics.Win.UltraWinGrid
                 _dragColumn = -1;
                 base.OnMouseUp(e);
                 _dragged = false;
+                // The click leaves the keyboard with the grid (see OnMouseDown): a container that makes the grid control itself
+                // its active control on the click (030's and 041's MouseUp) ends the cell's edit, whose focused editing control
+                // goes and leaves no window with the focus, or focuses that control, which hands no key on.
+                if (e.Button == MouseButtons.Left && !ContainsFocus && CanFocus && (Parent.Focused || !Application.OpenForms.Cast<Form>().Any(f => f.ContainsFocus))) Focus();
             }
             protected override void OnColumnHeaderMouseClick(DataGridViewCellMouseEventArgs e) { if (!_dragged) base.OnColumnHeaderMouseClick(e); }
 
@@ -217,8 +222,10 @@ namespace Infragistics.Win.UltraWinGrid
 
             // Only a click or a key of the user adds a row; the list's own changes (rows read in) move
             // the current cell too.
+            // A left click gives the grid the keyboard, as on Windows: Mono moves the focus only within forms that hold it
+            // (none does after a focused window has gone, such as a closed progress or message box).
             // A row that its data source refuses (a unique or not-null constraint) goes to the grid's data error route.
-            protected override void OnMouseDown(MouseEventArgs e) { HitTestInfo h = HitTest(e.X, e.Y); if (!EditMayEnd(h.ColumnIndex, h.RowIndex)) return; _byUser = true; try { base.OnMouseDown(e); } catch (DataException ex) when (Grid != null) { Grid.RowCommitFailed(ex); } finally { _byUser = false; } }
+            protected override void OnMouseDown(MouseEventArgs e) { if (e.Button == MouseButtons.Left && !ContainsFocus && CanFocus) Focus(); HitTestInfo h = HitTest(e.X, e.Y); if (!EditMayEnd(h.ColumnIndex, h.RowIndex)) return; _byUser = true; try { base.OnMouseDown(e); } catch (DataException ex) when (Grid != null) { Grid.RowCommitFailed(ex); } finally { _byUser = false; } }
             protected override bool ProcessDataGridViewKey(KeyEventArgs e)
             {
                 bool editing = IsCurrentCellInEditMode;
