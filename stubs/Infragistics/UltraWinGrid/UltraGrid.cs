@@ -9,6 +9,7 @@ using System.ComponentModel;
 using System.Data;
 using System.Drawing;
 using System.Globalization;
+using System.Linq;
 using System.Windows.Forms;
 
 namespace Infragistics.Win.UltraWinGrid
@@ -189,6 +190,10 @@ namespace Infragistics.Win.UltraWinGrid
                 _dragColumn = -1;
                 base.OnMouseUp(e);
                 _dragged = false;
+                // The click leaves the keyboard with the grid (see OnMouseDown): a container that makes the grid control itself
+                // its active control on the click (030's and 041's MouseUp) ends the cell's edit, whose focused editing control
+                // goes and leaves no window with the focus, or focuses that control, which hands no key on.
+                if (e.Button == MouseButtons.Left && !ContainsFocus && CanFocus && (Parent.Focused || !Application.OpenForms.Cast<Form>().Any(f => f.ContainsFocus))) Focus();
             }
             protected override void OnColumnHeaderMouseClick(DataGridViewCellMouseEventArgs e) { if (!_dragged) base.OnColumnHeaderMouseClick(e); }
 
@@ -217,8 +222,10 @@ namespace Infragistics.Win.UltraWinGrid
 
             // Only a click or a key of the user adds a row; the list's own changes (rows read in) move
             // the current cell too.
+            // A left click gives the grid the keyboard, as on Windows: Mono moves the focus only within forms that hold it
+            // (none does after a focused window has gone, such as a closed progress or message box).
             // A row that its data source refuses (a unique or not-null constraint) goes to the grid's data error route.
-            protected override void OnMouseDown(MouseEventArgs e) { HitTestInfo h = HitTest(e.X, e.Y); if (!EditMayEnd(h.ColumnIndex, h.RowIndex)) return; _byUser = true; try { base.OnMouseDown(e); } catch (DataException ex) when (Grid != null) { Grid.RowCommitFailed(ex); } finally { _byUser = false; } }
+            protected override void OnMouseDown(MouseEventArgs e) { if (e.Button == MouseButtons.Left && !ContainsFocus && CanFocus) Focus(); HitTestInfo h = HitTest(e.X, e.Y); if (!EditMayEnd(h.ColumnIndex, h.RowIndex)) return; _byUser = true; try { base.OnMouseDown(e); } catch (DataException ex) when (Grid != null) { Grid.RowCommitFailed(ex); } finally { _byUser = false; } }
             protected override bool ProcessDataGridViewKey(KeyEventArgs e)
             {
                 bool editing = IsCurrentCellInEditMode;
@@ -1403,6 +1410,8 @@ namespace Infragistics.Win.UltraWinGrid
         private sealed class ValueListComboCell : DataGridViewComboBoxCell
         {
             protected override bool SetValue(int rowIndex, object value) { return !TextCell.Unchanged(this, value) && base.SetValue(rowIndex, value); }
+            // A DropDown cell of text takes and shows a text that is no item of its list.
+            private bool FreeText { get { return OwningColumn?.Tag is UltraGridColumn uc && uc.StyleResolved == ColumnStyle.DropDown && uc.DataType == typeof(string); } }
             private ComboItem ItemOf(object value)
             {
                 List<ComboItem> items = (DataSource ?? (OwningColumn as DataGridViewComboBoxColumn)?.DataSource) as List<ComboItem>;
@@ -1422,7 +1431,11 @@ namespace Infragistics.Win.UltraWinGrid
                 if (DataGridView?.EditingControl is ComboBox cb && cb.DataSource is List<ComboItem> items)
                 {
                     ComboItem item = ItemOf(GetValue(rowIndex));
+                    // (Mono's editing control comes as a list, which empties a text that is no item: Mono's grid wrote that empty
+                    // text back into the row when Enter took the cell on into the add row)
+                    if (FreeText) cb.DropDownStyle = ComboBoxStyle.DropDown;
                     cb.SelectedIndex = item != null ? items.IndexOf(item) : -1;
+                    if (item == null && FreeText) cb.Text = initialFormattedValue as string;
                 }
             }
 
@@ -1433,7 +1446,7 @@ namespace Infragistics.Win.UltraWinGrid
                     foreach (ComboItem item in items)
                         if (string.Equals(item.DisplayText, text, StringComparison.CurrentCulture)) return item.DataValue ?? DBNull.Value;
                 if (string.IsNullOrEmpty(text)) return DBNull.Value;
-                if (OwningColumn?.Tag is UltraGridColumn uc && uc.StyleResolved == ColumnStyle.DropDown && uc.DataType == typeof(string)) return text;
+                if (FreeText) return text;
                 try { return base.ParseFormattedValue(formattedValue, cellStyle, formattedValueTypeConverter, valueTypeConverter); }
                 catch (FormatException) { return Value; }
                 catch (ArgumentException) { return Value; }
