@@ -260,17 +260,18 @@ Public Class CammanDataTests
             Dim grid As UltraGrid = CType(child.Controls.Find("UltraGrid1", True)(0), UltraGrid)
             Dim rows As Integer = grid.Rows.Count
 
-            ' Down from the last row enters the add row; the name is typed into its new row; Down leaves it.
-            grid.ActiveRow = grid.Rows(rows - 1)
-            GridKey(grid, Keys.Down)
-            Dim row As UltraGridRow = grid.ActiveRow
-            Assert.Equal(rows + 1, grid.Rows.Count)
-            grid.ActiveCell = row.Cells("Machine")
-            grid.PerformAction(UltraGridAction.EnterEditMode)
-            row.Cells("Machine").EditorResolved.Value = "CT_M"
-            GridKey(grid, Keys.Down)
-            Assert.Contains("CT_M", CType(row.ListObject, DataRowView).Row.RowError)
-            Assert.Same(row, grid.ActiveRow)
+            ' The user's keys (xdotool): a click on the last row's name, Down enters the add row, the name is typed into the new row,
+            ' Down leaves it: refused, the new row stays with the message.
+            Dim dgv As DataGridView = grid.Controls.OfType(Of DataGridView).First
+            Dim rc As Rectangle = dgv.GetCellDisplayRectangle(dgv.Columns("Machine").Index, rows - 1, True)
+            Dim pt As Point = dgv.PointToScreen(New Point(rc.X + rc.Width \ 2, rc.Y + rc.Height \ 2))
+            Process.Start("xdotool", $"mousemove {pt.X} {pt.Y} click 1 sleep 0.5 key Down sleep 0.5 key C T underscore M Down")
+            Dim row As UltraGridRow = Nothing
+            Assert.True(PumpUntil(Function()
+                                      row = grid.ActiveRow
+                                      Return row IsNot Nothing AndAlso CType(row.ListObject, DataRowView).Row.RowError.Contains("CT_M")
+                                  End Function, 10000))
+            Assert.Equal({rows, rows + 1}, {row.Index, grid.Rows.Count})
 
             ' Escape leaves the cell, a second one cancels the new row.
             GridKey(grid, Keys.Escape)

@@ -112,8 +112,9 @@ namespace Infragistics.Win.UltraWinGrid
                 if (cm == null) { base.OnUserAddedRow(e); return; }
                 if (_adding || !_byUser) return;
                 _adding = true;
-                // (AddNew commits the row before: one its data source refuses keeps the add row too)
-                try { AllowUserToAddRows = false; cm.AddNew(); }
+                // (AddNew commits the row before: one its data source refuses keeps the add row too). The cell goes onto the new
+                // row by Mono's answer to the position, also when an Up/Down key holds that back (see ProcessUpDownKey)
+                try { AllowUserToAddRows = false; cm.AddNew(); if (CurrentCell != null && CurrentCell.RowIndex != cm.Position) ListPositionChanged?.Invoke(this, new object[] { cm, EventArgs.Empty }); }
                 finally { AllowUserToAddRows = true; _adding = false; }
                 RowAdded?.Invoke(this, e);
                 _added = (cm.Current as DataRowView)?.Row;
