@@ -136,14 +136,17 @@ Public Class DataPanesTests
     ''' <summary>
     ''' 042 with two databases that both hold the record, both added to lstDcs in its settings dialog (Config → Plugins,
     ''' PluginProps) before the part window opens: its records and files grids lie in the pane's view
-    ''' (no drop-down list covers them), the files grid the user works in offers the zip, and the pane's delete tool
-    ''' moves the record of the second database to the recycle bin, the part window's one stays.
+    ''' (no drop-down list covers them), the files grid the user works in offers the zip, and the delete tool (switched on
+    ''' there too) of the menu that a right click on the second database's row opens moves its record to the recycle bin,
+    ''' the part window's one stays.
     ''' </summary>
     <Fact>
     Public Sub DataSetsJobsReachTheRecordInTwoDatabases()
         Using frm As Form = CType(Activator.CreateInstance(Assembly.LoadFrom(Path.Combine(AppDir, "Camman.exe")).GetType("Camman.frmMdi")), Form), answer As Timer = XlsxListPluginsTests.AnswerMessageBox(DialogResult.Yes)
+            File.Delete(Path.Combine(EvteVik.EvteVik.ComDocsAppUserDir, "frmData_Prt_UltraDockManager1.xml"))
+            AddHandler frm.Load, Sub() frm.Size = New Size(1200, 1000)
             Dim secondFile As String = Path.Combine(Path.GetTempPath, "DataPanesTests2.accdb")
-            DialogPluginsTests.AddDcsInPluginProps(frm, "PluginCtlDataSets", EvteVik.EvteVik.DbStd(), secondFile)
+            DialogPluginsTests.AddDcsInPluginProps(frm, "PluginCtlDataSets", "ToolDeleteFromDb", EvteVik.EvteVik.DbStd(), secondFile)
             ' The second database is there when the pane first reads both; it takes the record once that is made.
             File.Copy(EvteVik.EvteVik.DbStd(), secondFile, True)
             Dim child As Object = OpenPaneInPartWindow(frm, "PluginCtlDataSets", "Memo01", Nothing, "DP150")
@@ -167,9 +170,14 @@ Public Class DataPanesTests
             CType(pane, ContainerControl).ActiveControl = grids(1)
             grids(1).Selected.Rows.AddRange(grids(1).Rows.Cast(Of Infragistics.Win.UltraWinGrid.UltraGridRow).ToArray)
             Assert.True(CType(pane.GetType.GetProperty("UltraToolbarsManager1", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(pane), Infragistics.Win.UltraWinToolbars.UltraToolbarsManager).Tools("ToolZip").SharedProps.Visible)
-            CType(pane, ContainerControl).ActiveControl = grids(0)
-            grids(0).Rows.Cast(Of Infragistics.Win.UltraWinGrid.UltraGridRow).First(Function(r) CStr(r.Cells("Key").Value) = "DataPanesTests2.accdb").Selected = True
-            ToolClick(pane, "ToolDeleteFromDb")
+            ' The user clicks the row selector of the second database's record, right-clicks it and clicks its menu's first item (xdotool).
+            Dim dgv As DataGridView = grids(0).Controls.OfType(Of DataGridView).First
+            Dim rc As Rectangle = dgv.GetCellDisplayRectangle(-1, dgv.Rows.Cast(Of DataGridViewRow).First(Function(r) Equals(r.Cells("Key").Value, "DataPanesTests2.accdb")).Index, False)
+            Dim pt As Point = dgv.PointToScreen(New Point(rc.X + rc.Width \ 2, rc.Y + rc.Height \ 2))
+            For Each strAction As String In {$"mousemove {pt.X} {pt.Y} click 1", "click 3", "mousemove_relative 20 10 click 1"}
+                Process.Start("xdotool", strAction).WaitForExit()
+                PumpUntil(Function() False, 500)
+            Next
             Assert.Equal(0, CInt(Sql(second, "SELECT COUNT(*) FROM NCDATA WHERE Filename='DP150'")))
             Assert.Equal(1, CInt(Sql(CStr(child.dbDc.CnnStr), "SELECT COUNT(*) FROM NCDATA WHERE Filename='DP150'")))
             frm.Close()

@@ -228,10 +228,11 @@ Public Class DialogPluginsTests
 
     ''' <summary>
     ''' CAMMAN started, Config → Plugins, the row of key, PluginProps: in the plug-in's settings dialog the user selects lstDcs, opens it ("...")
-    ''' and adds the connection of each database file (Add, BrariTroDlg, OK), then closes the dialog and the Plugins window.
+    ''' and adds the connection of each database file (Add, BrariTroDlg, OK), double-clicks the row of the setting switchOn
+    ''' where one is named (a tool's False becomes True), then closes the dialog and the Plugins window.
     ''' The user's steps are taken from a timer, one a tick; other boxes (the question to save the plug-in list) are closed.
     ''' </summary>
-    Friend Shared Sub AddDcsInPluginProps(ByVal frm As Form, ByVal key As String, ParamArray dbFiles() As String)
+    Friend Shared Sub AddDcsInPluginProps(ByVal frm As Form, ByVal key As String, ByVal switchOn As String, ParamArray dbFiles() As String)
         Dim toolClick As Action(Of Form, String) = Sub(f, k) f.GetType.GetMethod("UltraToolbarsManager1_ToolClick", BindingFlags.NonPublic Or BindingFlags.Instance).
             Invoke(f, New Object() {Nothing, New ToolClickEventArgs(New ButtonTool(k), Nothing)})
         frm.Show()
@@ -257,12 +258,19 @@ Public Class DialogPluginsTests
                                            CType(f.GetType.GetField(nv(0), BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(f), Control).Text = nv(1)
                                        Next
                                        f.AcceptButton.PerformClick()
-                                   ElseIf pg IsNot Nothing AndAlso steps = 0 Then
-                                       ' The user clicks the row of lstDcs (in its category or, sorted by name, at the top level).
+                                   ElseIf pg IsNot Nothing AndAlso (steps = 0 OrElse steps = 2 AndAlso switchOn IsNot Nothing) Then
+                                       ' The user clicks the row of lstDcs or of switchOn (in its category or, sorted by name, at the top level).
                                        Dim root As GridItem = pg.SelectedGridItem
                                        While root.Parent IsNot Nothing : root = root.Parent : End While
-                                       steps = 1 : pg.SelectedGridItem = root.GridItems.Cast(Of GridItem).SelectMany(Function(c) {c}.Concat(c.GridItems.Cast(Of GridItem))).
-                                           First(Function(i) i.PropertyDescriptor IsNot Nothing AndAlso i.PropertyDescriptor.Name = "lstDcs")
+                                       pg.SelectedGridItem = root.GridItems.Cast(Of GridItem).SelectMany(Function(c) {c}.Concat(c.GridItems.Cast(Of GridItem))).
+                                           First(Function(i) i.PropertyDescriptor IsNot Nothing AndAlso i.PropertyDescriptor.Name = If(steps = 0, "lstDcs", switchOn))
+                                       If steps = 2 Then
+                                           ' and double-clicks its name, in the line of its value box
+                                           Dim view As Control = Descendants(pg).First(Function(c) c.GetType.Name = "PropertyGridView")
+                                           Dim pt As Point = view.PointToScreen(New Point(20, view.Controls.Cast(Of Control).First(Function(c) c.Visible).Top + 5))
+                                           Process.Start("xdotool", $"mousemove {pt.X} {pt.Y} click --repeat 2 1").WaitForExit()
+                                       End If
+                                       steps += 1
                                    ElseIf pg IsNot Nothing AndAlso steps = 1 Then
                                        ' The "..." of lstDcs, the selected row, lies inside the dialog (a dialog without it is closed).
                                        steps = 2 : click(Function(b) b.Visible AndAlso f.ClientRectangle.Contains(f.RectangleToClient(b.RectangleToScreen(b.ClientRectangle))))
@@ -291,7 +299,7 @@ Public Class DialogPluginsTests
             File.Copy(EvteVik.EvteVik.DbStd(), second, True)
             Sql("Provider=Microsoft.ACE.OLEDB.12.0;Data Source=" & second, "UPDATE NCDATA SET Machine='XRP2' WHERE Filename='XRP1'")
             File.Delete(Path.Combine(EvteVik.EvteVik.TmpDir, "Report.txt"))
-            AddDcsInPluginProps(frm, key, second)
+            AddDcsInPluginProps(frm, key, Nothing, second)
             ' The report's message boxes are closed.
             RunPlugin(child, key, Sub(f) f.Close())
             Assert.Contains("XRP2", File.ReadAllText(Path.Combine(EvteVik.EvteVik.TmpDir, "Report.txt")))

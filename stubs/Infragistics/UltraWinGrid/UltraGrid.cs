@@ -1609,7 +1609,9 @@ namespace Infragistics.Win.UltraWinGrid
             Dgv.KeyPress += (s, e) => OnKeyPress(e);
             Dgv.MouseDown += (s, e) => OnMouseDown(e);
             Dgv.MouseUp += (s, e) => OnMouseUp(e);
-            Dgv.MouseMove += (s, e) => OnMouseMove(e);
+            // the element under the mouse, also where Mono raises no cell enter (row selectors, headers, the empty area) or
+            // raises the cell's leave after the move
+            Dgv.MouseMove += (s, e) => { ((ControlUIElementBase)MainUIElement).LastElementEntered = MainUIElement.ElementFromPoint(e.Location); OnMouseMove(e); };
             Dgv.MouseClick += (s, e) => OnMouseClick(e);
             Dgv.MouseDoubleClick += (s, e) => OnMouseDoubleClick(e);
             Dgv.Click += (s, e) => OnClick(e);
@@ -1892,7 +1894,6 @@ namespace Infragistics.Win.UltraWinGrid
             if (_lastEntered == null) return;
             UIElement el = _lastEntered;
             _lastEntered = null;
-            ((ControlUIElementBase)MainUIElement).LastElementEntered = null;
             RaiseEvent(nameof(MouseLeaveElement), new UIElementEventArgs(el));
         }
 
