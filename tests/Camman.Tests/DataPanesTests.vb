@@ -208,7 +208,7 @@ Public Class DataPanesTests
     ''' A left click at a point of the control, then the keys: each to the window that has the keyboard focus (none: it is
     ''' lost), offered first to its control's PreProcessMessage (ProcessDialogKey) as the program's message loop does.
     ''' </summary>
-    Private Shared Sub ClickAndType(ByVal c As Control, ByVal pt As Point, ParamArray keys() As Keys)
+    Friend Shared Sub ClickAndType(ByVal c As Control, ByVal pt As Point, ParamArray keys() As Keys)
         Post(c.Handle, &H201, 1, pt.Y << 16 Or pt.X)
         Post(c.Handle, &H202, 0, pt.Y << 16 Or pt.X)
         For Each k As Keys In keys

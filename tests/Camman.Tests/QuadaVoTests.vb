@@ -101,4 +101,33 @@ Public Class QuadaVoTests
             Directory.Delete(dir, True)
         End Try
     End Sub
+
+    ''' <summary>
+    ''' Enter in the condition's Find cell goes on into the add row, which makes a row only when the user types into it
+    ''' (as the real grid's add row): a second find text typed there is saved, the add row left untouched is not, also
+    ''' when the user goes on to the host grid.
+    ''' </summary>
+    <Fact>
+    Public Sub OnlyAnAddRowTypedIntoIsSaved()
+        Dim dir As String = Path.Combine(Path.GetTempPath(), "QuadaVoTests_" & Guid.NewGuid.ToString("N"))
+        Directory.CreateDirectory(dir)
+        Try
+            Using owner As New Form With {.Size = New Size(800, 600)}
+                Dim ug As New UltraGrid With {.Dock = DockStyle.Fill, .DataSource = New DataTable("NCDATA")}
+                Dim ctl As New QuadaVo.QuadaVo With {.Name = "QuadaVo1", .Dock = DockStyle.Top}
+                owner.Controls.AddRange({ug, ctl})
+                owner.Show()
+                ctl.Init("frmData", dir, dir, ug, False)
+                ctl.LoadLayout()
+                Dim condition As DataGridView = ctl.Controls.OfType(Of UltraGrid).Single.Controls.OfType(Of DataGridView).Single
+                Dim cell As Rectangle = condition.GetCellDisplayRectangle(condition.Columns("Find").Index, 0, False)
+                DataPanesTests.ClickAndType(condition, New Point(cell.X + 5, cell.Y + cell.Height \ 2), Keys.D1, Keys.D2, Keys.Enter, Keys.D3, Keys.D4, Keys.Enter)
+                DataPanesTests.ClickAndType(ug.Controls.OfType(Of DataGridView).Single, New Point(50, 50))
+                ctl.SaveLayout()
+            End Using
+            Assert.Equal({"12", "34"}, XDocument.Load(Path.Combine(dir, "frmData_QuadaVo1_Data.xml")).Root.Elements("Condition").Select(Function(c) CStr(c.Element("Find"))))
+        Finally
+            Directory.Delete(dir, True)
+        End Try
+    End Sub
 End Class

@@ -123,7 +123,7 @@ namespace Infragistics.Win.UltraWinGrid
 
             // Mono adds the row as soon as the add row is entered: as the real grid's add row, a row left as it came
             // (its values after AddNew and AfterRowInsert, also when the code has ended its edit) is not kept
-            // (see SetCurrentCellAddressCore, RaiseCellButton)
+            // (see SetCurrentCellAddressCore, UpdateData, RaiseCellButton)
             private DataRow _added;
             private object[] _addedValues;
             internal bool NewRowAsAdded { get { return CurrentRow?.DataBoundItem is DataRowView v && v.Row == _added && (v.IsNew || _added.RowState == DataRowState.Added) && string.Join("\n", _addedValues) == string.Join("\n", _added.ItemArray); } }
@@ -423,6 +423,8 @@ namespace Infragistics.Win.UltraWinGrid
         {
             EndChildEdit();
             if (Dgv.IsCurrentCellInEditMode && BeforeEditEnds()) Dgv.EndEdit();
+            // a row added by entering the add row and left as it came is not committed (a save, a lost focus): it goes
+            if (!_committing && ((MonoDataGridView)Dgv).NewRowAsAdded) { CancelActiveRow(); return; }
             UltraGridRow row = _committing ? null : ActiveRow;
             bool changed = row != null && IsRowDirty(row);
             _committing = true;
