@@ -5,7 +5,7 @@ Imports Infragistics.Win.UltraWinToolbars
 
 ''' <summary>
 ''' CAMMAN's configuration: the all-users settings of the settings dialog (Camman.exe, loaded from the
-''' app folder as in CammanStartTests), the add-in window and CammanMaintenance's backup of the settings and layouts.
+''' app folder as in CammanStartTests), the add-in and plug-in windows and CammanMaintenance's backup of the settings and layouts.
 ''' </summary>
 Public Class CammanConfigTests
 
@@ -81,6 +81,33 @@ Public Class CammanConfigTests
                 Assert.Equal(1, asked)
             End Using
             Assert.Contains("<Caption>Addin CT</Caption>", File.ReadAllText(Path.Combine(EvteVik.EvteVik.ComDocsAppDir(), "Addins.xml")))
+            frm.Close()
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' Config → Plugins, clicked in CAMMAN's menu, merges the Plugins window's PluginProps tool into the menu; it goes when the window closes.
+    ''' </summary>
+    <Fact>
+    Public Sub PluginsWindowsToolLeavesTheMenuWithTheWindow()
+        Dim asm As Assembly = Assembly.LoadFrom(Path.Combine(AppContext.BaseDirectory, "../../../../../bin/app/Camman.exe"))
+        System.Data.OleDb.Sqlite.AccessFactory.Register()
+        Using frm As Form = CType(Activator.CreateInstance(asm.GetType("Camman.frmMdi")), Form)
+            frm.Show()
+            Assert.True(PumpUntil(Function() frm.Text.Contains(EvteVik.EvteVik.DbStd()), 60000), frm.Text)
+            Dim menuTool = Function(key As String) As ToolStripItem
+                               Dim items As New List(Of ToolStripItem)(frm.Controls.OfType(Of UltraToolbarsDockArea).SelectMany(Function(a) a.Controls.OfType(Of MenuStrip)).SelectMany(Function(m) m.Items.Cast(Of ToolStripItem)))
+                               For i As Integer = 0 To Integer.MaxValue
+                                   If i >= items.Count Then Return Nothing
+                                   If TypeOf items(i).Tag Is ToolBase AndAlso CType(items(i).Tag, ToolBase).Key = key Then Return items(i)
+                                   If TypeOf items(i) Is ToolStripMenuItem Then items.AddRange(CType(items(i), ToolStripMenuItem).DropDownItems.Cast(Of ToolStripItem))
+                               Next
+                               Return Nothing
+                           End Function
+            menuTool("ToolPlugins").PerformClick()
+            Assert.True(PumpUntil(Function() menuTool("ToolPluginProps") IsNot Nothing, 10000), "merged")
+            frm.MdiChildren.Single(Function(f) f.Name = "frmPlugins").Close()
+            Assert.True(PumpUntil(Function() menuTool("ToolPluginProps") Is Nothing, 10000))
             frm.Close()
         End Using
     End Sub

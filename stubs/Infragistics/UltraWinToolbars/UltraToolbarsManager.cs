@@ -99,7 +99,7 @@ namespace Infragistics.Win.UltraWinToolbars
         {
             var f = c as Form;
             var uc = c as UserControl;
-            if (f != null) { f.Load += ContainerLoad; f.MdiChildActivate += MdiChildActivate; }
+            if (f != null) { f.Load += ContainerLoad; f.MdiChildActivate += MdiChildActivate; f.FormClosed += ContainerClosed; }
             else if (uc != null) uc.Load += ContainerLoad;
             else c.HandleCreated += ContainerLoad;
         }
@@ -108,12 +108,15 @@ namespace Infragistics.Win.UltraWinToolbars
         {
             var f = c as Form;
             var uc = c as UserControl;
-            if (f != null) { f.Load -= ContainerLoad; f.MdiChildActivate -= MdiChildActivate; }
+            if (f != null) { f.Load -= ContainerLoad; f.MdiChildActivate -= MdiChildActivate; f.FormClosed -= ContainerClosed; }
             else if (uc != null) uc.Load -= ContainerLoad;
             else c.HandleCreated -= ContainerLoad;
         }
 
         private void ContainerLoad(object sender, EventArgs e) { Rebuild(); }
+
+        /// <summary>Mono raises no MdiChildActivate when the last MDI child closes: its merged tools leave the parent's menu.</summary>
+        private void ContainerClosed(object sender, FormClosedEventArgs e) { var p = MdiParentManager; if (p != null) p.Changed(); }
 
         private void MdiChildActivate(object sender, EventArgs e) { activeChildSet = false; Changed(); }
 
