@@ -330,6 +330,27 @@ Public Class DataPanesTests
         End Using
     End Sub
 
+    ''' <summary>
+    ''' In the part window's edit mode the user clicks the add row of the memo pane (a grid in a dock pane) and types a
+    ''' row: it is added below the memo's first row, which keeps its values.
+    ''' </summary>
+    <Fact>
+    Public Sub MemoUgViewTakesARowTypedIntoItsAddRow()
+        Using frm As Form = CType(Activator.CreateInstance(Assembly.LoadFrom(Path.Combine(AppDir, "Camman.exe")).GetType("Camman.frmMdi")), Form)
+            File.Delete(Path.Combine(EvteVik.EvteVik.ComDocsAppUserDir, "frmData_Prt_UltraDockManager1.xml"))
+            AddHandler frm.Load, Sub() frm.Size = New Size(1200, 1000)
+            Dim child As Form = OpenPaneInPartWindow(frm, "PluginCtlMemoUgView", "DataComment", "<NewDataSet><Memo><Pos>1</Pos><Note>first</Note></Memo></NewDataSet>", "DP430")
+            PrilaTixTests.ClickTool(frm, "ToolEdit")
+            Dim grid As Infragistics.Win.UltraWinGrid.UltraGrid = child.Controls.Find("PluginCtlMemoUgView", True).Single.Controls.Find("UltraGrid1", True).Single
+            Dim dgv As DataGridView = grid.Controls.OfType(Of DataGridView).First
+            Dim cell As Rectangle = dgv.GetCellDisplayRectangle(dgv.Columns("Pos").Index, 1, False)
+            Assert.True(cell.Height > 0, cell.ToString)
+            ClickAndType(dgv, New Point(cell.X + 5, cell.Y + cell.Height \ 2), Keys.D2, Keys.Tab, Keys.X, Keys.Enter)
+            Assert.Equal({"1 first", "2 x"}, grid.Rows.Cast(Of Infragistics.Win.UltraWinGrid.UltraGridRow).Select(Function(r) r.Cells("Pos").Value & " " & CStr(r.Cells("Note").Value).ToLower).ToArray)
+            frm.Close()
+        End Using
+    End Sub
+
     <Fact>
     Public Sub MemoViewsMenuFindsTheTextOfItsFindBox()
         Using frm As Form = CType(Activator.CreateInstance(Assembly.LoadFrom(Path.Combine(AppDir, "Camman.exe")).GetType("Camman.frmMdi")), Form)

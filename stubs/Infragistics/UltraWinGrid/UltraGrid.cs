@@ -159,6 +159,7 @@ namespace Infragistics.Win.UltraWinGrid
             // Mono's grid moves no column by its header: a header dragged onto another takes its place (and sorts nothing)
             private int _dragColumn = -1;
             private bool _dragged;
+            internal bool _clicking;
             public MonoDataGridView()
             {
                 MouseDown += (s, e) =>
@@ -189,7 +190,8 @@ namespace Infragistics.Win.UltraWinGrid
                     foreach (DataGridViewColumn c in Columns) (c.Tag as UltraGridColumn)?.Header.SetVisiblePosition(c.DisplayIndex, true);
                 }
                 _dragColumn = -1;
-                base.OnMouseUp(e);
+                _clicking = true;
+                try { base.OnMouseUp(e); } finally { _clicking = false; }
                 _dragged = false;
                 // The click leaves the keyboard with the grid (see OnMouseDown): a container that makes the grid control itself
                 // its active control on the click (030's and 041's MouseUp) ends the cell's edit, whose focused editing control
@@ -1941,7 +1943,10 @@ namespace Infragistics.Win.UltraWinGrid
         private void Dgv_Leave(object sender, EventArgs e)
         {
             OnLeave(e);
-            if (UpdateMode == UpdateMode.OnRowChangeOrLostFocus || UpdateMode == UpdateMode.OnCellChangeOrLostFocus) UpdateData();
+            // a click's handler that makes the grid control itself its active control (041's MouseUp) leaves the focus with the
+            // grid (see MonoDataGridView.OnMouseUp): only a grid that has lost it then updates (a new row as it came would go)
+            if (UpdateMode == UpdateMode.OnRowChangeOrLostFocus || UpdateMode == UpdateMode.OnCellChangeOrLostFocus)
+                if (((MonoDataGridView)Dgv)._clicking) BeginInvokeSafe(() => { if (!ContainsFocus) UpdateData(); }); else UpdateData();
         }
 
         public void DisplayLayoutChanged() { ApplyLayout(); }
