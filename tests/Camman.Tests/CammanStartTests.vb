@@ -4,7 +4,7 @@ Imports Infragistics.Win.UltraWinToolbars
 
 ''' <summary>
 ''' CAMMAN as its application framework starts it: the main window ends its licence check in demo
-''' mode, and the menu's ToolfrmDataPrt opens the part window on the standard database. Camman.exe
+''' mode, and the menu's ToolfrmDataPrt opens the part window on the standard database (its menu shows every tab). Camman.exe
 ''' is loaded from the app folder (a compile-time reference would put its Camman.clsGlobal in front
 ''' of the plug-ins' clsGlobal in this Camman.Tests namespace).
 ''' </summary>
@@ -39,6 +39,11 @@ Public Class CammanStartTests
                                       Return child IsNot Nothing AndAlso child.Visible
                                   End Function, 60000))
             Assert.Contains(EvteVik.EvteVik.DbStd(), CStr(CObj(child).dbDc.CnnStr))
+            ' the window's merged menu shows every tab, Plugins among them, at the window's first size
+            Assert.True(PumpUntil(Function() frm.MainMenuStrip.Items.ContainsKey("RibbonTabPlugins"), 10000))
+            PumpUntil(Function() False, 500)
+            Dim menu As MenuStrip = frm.MainMenuStrip
+            Assert.All(menu.Items.Cast(Of ToolStripItem), Sub(i) Assert.True(i.Placement = ToolStripItemPlacement.Main AndAlso i.Bounds.Right <= menu.Width AndAlso menu.Top + i.Bounds.Bottom <= menu.Parent.Height, i.Name))
             frm.Close()
         End Using
     End Sub

@@ -379,6 +379,8 @@ namespace Infragistics.Win.UltraWinToolbars
                     else
                     {
                         menu.AllowMerge = MdiMergeable;
+                        // the ribbon's tabs that a narrow window cannot show in one row go to the next
+                        menu.LayoutStyle = ToolStripLayoutStyle.Flow;
                         strips.Insert(0, new KeyValuePair<DockedPosition, ToolStrip>(DockedPosition.Top, menu));
                     }
                 }
@@ -405,6 +407,7 @@ namespace Infragistics.Win.UltraWinToolbars
                         shown.Add(these[i]);
                     }
                     SizeArea(area, these);
+                    if (these.Contains(menu)) { var sized = area; menu.Resize += (o, e) => SizeArea(sized, these); }
                 }
                 HookKeys();
                 dirty = false;
@@ -427,7 +430,7 @@ namespace Infragistics.Win.UltraWinToolbars
             if (area.DockedPosition == DockedPosition.Left || area.DockedPosition == DockedPosition.Right)
                 area.Width = strips.Sum(s => s.PreferredSize.Width);
             else
-                area.Height = strips.Sum(s => s.PreferredSize.Height);
+                area.Height = strips.Sum(s => s.GetPreferredSize(new System.Drawing.Size(area.Width, 0)).Height);
         }
 
         private void HookKeys()
