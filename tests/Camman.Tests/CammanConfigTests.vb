@@ -95,19 +95,10 @@ Public Class CammanConfigTests
         Using frm As Form = CType(Activator.CreateInstance(asm.GetType("Camman.frmMdi")), Form)
             frm.Show()
             Assert.True(PumpUntil(Function() frm.Text.Contains(EvteVik.EvteVik.DbStd()), 60000), frm.Text)
-            Dim menuTool = Function(key As String) As ToolStripItem
-                               Dim items As New List(Of ToolStripItem)(frm.Controls.OfType(Of UltraToolbarsDockArea).SelectMany(Function(a) a.Controls.OfType(Of MenuStrip)).SelectMany(Function(m) m.Items.Cast(Of ToolStripItem)))
-                               For i As Integer = 0 To Integer.MaxValue
-                                   If i >= items.Count Then Return Nothing
-                                   If TypeOf items(i).Tag Is ToolBase AndAlso CType(items(i).Tag, ToolBase).Key = key Then Return items(i)
-                                   If TypeOf items(i) Is ToolStripMenuItem Then items.AddRange(CType(items(i), ToolStripMenuItem).DropDownItems.Cast(Of ToolStripItem))
-                               Next
-                               Return Nothing
-                           End Function
-            menuTool("ToolPlugins").PerformClick()
-            Assert.True(PumpUntil(Function() menuTool("ToolPluginProps") IsNot Nothing, 10000), "merged")
+            PrilaTixTests.ClickTool(frm, "ToolPlugins")
+            Assert.True(PumpUntil(Function() PrilaTixTests.FindTool(frm, "ToolPluginProps") IsNot Nothing, 10000), "merged")
             frm.MdiChildren.Single(Function(f) f.Name = "frmPlugins").Close()
-            Assert.True(PumpUntil(Function() menuTool("ToolPluginProps") Is Nothing, 10000))
+            Assert.True(PumpUntil(Function() PrilaTixTests.FindTool(frm, "ToolPluginProps") Is Nothing, 10000))
             frm.Close()
         End Using
     End Sub

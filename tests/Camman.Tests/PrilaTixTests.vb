@@ -5,16 +5,21 @@ Imports Infragistics.Win.UltraWinToolbars
 Public Class PrilaTixTests
     ''' <summary>Clicks the button of a tool in the control's toolbars or menus, as a user does.</summary>
     Friend Shared Sub ClickTool(ctl As Control, key As String)
+        Dim item As ToolStripItem = FindTool(ctl, key)
+        If item Is Nothing Then Throw New InvalidOperationException("no tool " & key)
+        item.PerformClick()
+    End Sub
+
+    ''' <summary>The button of a tool in the control's toolbars or menus, or Nothing.</summary>
+    Friend Shared Function FindTool(ctl As Control, key As String) As ToolStripItem
         Dim items = ctl.Controls.OfType(Of UltraToolbarsDockArea).SelectMany(Function(a) a.Controls.OfType(Of ToolStrip)).SelectMany(Function(s) s.Items.Cast(Of ToolStripItem)).ToList
         For i As Integer = 0 To Integer.MaxValue
-            If i = items.Count Then Throw New InvalidOperationException("no tool " & key)
+            If i = items.Count Then Return Nothing
             If TypeOf items(i) Is ToolStripMenuItem Then items.AddRange(DirectCast(items(i), ToolStripMenuItem).DropDownItems.Cast(Of ToolStripItem))
-            If TypeOf items(i).Tag Is ToolBase AndAlso DirectCast(items(i).Tag, ToolBase).Key = key Then
-                items(i).PerformClick()
-                Return
-            End If
+            If TypeOf items(i).Tag Is ToolBase AndAlso DirectCast(items(i).Tag, ToolBase).Key = key Then Return items(i)
         Next
-    End Sub
+        Return Nothing
+    End Function
 
     ''' <summary>
     ''' frmData's grid and a PrilaTix beside it whose saved filter "Drawings" holds the given

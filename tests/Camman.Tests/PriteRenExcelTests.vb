@@ -28,6 +28,13 @@ Public Class PriteRenExcelTests
         Directory.Delete(_Dir, True)
     End Sub
 
+    ''' <summary>039's all-user and user settings and its resources, kept in the test folder.</summary>
+    Private Sub SettingsInTestFolder()
+        clsGlobal.StA = New MelneNorSettings.MelneNorSettings(Path.Combine(_Dir, "StA.xml"))
+        clsGlobal.StU = New MelneNorSettings.MelneNorSettings(Path.Combine(_Dir, "StU.xml"))
+        clsGlobal.Rm = New MelneNorResources.MelneNorResourceManager("PluginExePriteRenExcel.Resources", _Dir, False)
+    End Sub
+
     ''' <summary>A CamInfo.xml of two records of machine M1, whose NC folder is the test folder.</summary>
     Private Function CamInfo() As String
         Dim ds As New DataSet("CamInfo")
@@ -85,9 +92,7 @@ Public Class PriteRenExcelTests
 
     ''' <summary>dlgXls fills the template of the template folder and saves it as outFile (ExcelMode Save).</summary>
     Private Sub FillTemplate(name As String, outFile As String)
-        clsGlobal.StA = New MelneNorSettings.MelneNorSettings(Path.Combine(_Dir, "StA.xml"))
-        clsGlobal.StU = New MelneNorSettings.MelneNorSettings(Path.Combine(_Dir, "StU.xml"))
-        clsGlobal.Rm = New MelneNorResources.MelneNorResourceManager("PluginExePriteRenExcel.Resources", _Dir, False)
+        SettingsInTestFolder()
         clsGlobal.Settings = New clsAllUserSettings(clsGlobal.StA) With {.DirTpl = Path.Combine(_Dir, "Tpl"), .FileTpl = Path.Combine(_Dir, "CamExcelTpl.xml"), .FileUid = Path.Combine(_Dir, "Uid.xml")}
         Dim dtTpl = clsGlobal.GetDataTableSchemaTpl()
         dtTpl.Rows.Add(name, 0, DBNull.Value, clsAllUserSettings.enumExcelMode.Save, False, outFile, False)
@@ -104,9 +109,7 @@ Public Class PriteRenExcelTests
     <Fact>
     Public Sub SmtpMailsFirstRecordIntoOutbox()
         File.WriteAllText(Path.Combine(_Dir, "Order.htm"), "<html>$(ncdata_Filename) $(dialog_Guid)</html>")
-        clsGlobal.StA = New MelneNorSettings.MelneNorSettings(Path.Combine(_Dir, "StA.xml"))
-        clsGlobal.StU = New MelneNorSettings.MelneNorSettings(Path.Combine(_Dir, "StU.xml"))
-        clsGlobal.Rm = New MelneNorResources.MelneNorResourceManager("PluginExePriteRenExcel.Resources", _Dir, False)
+        SettingsInTestFolder()
         clsGlobal.Settings = New clsAllUserSettings(clsGlobal.StA) With {.SmtpDirTpl = _Dir, .SmtpEmailFrom = "cam@example.org", .SmtpEmailToCamFld = "ElecProgram",
             .SmtpOrderFromCamFld = "Filename", .SmtpOrdernumberFromCamFld = "Ordernumber", .SmtpSendMode = clsSmtp.clsOutlookEmail.enumSendMode.smEmailAddress}
         clsGlobal.IsOutlookX64 = Environment.Is64BitProcess
@@ -238,9 +241,7 @@ Public Class PriteRenExcelTests
     ''' <summary>The settings dialog's buttons (address-list file, templates, connections ...) stay on its grid's toolbar after a sort (Mono's grid rebuilt it on each Refresh).</summary>
     <Fact>
     Public Sub SettingsDialogKeepsItsToolbarButtons()
-        clsGlobal.StA = New MelneNorSettings.MelneNorSettings(Path.Combine(_Dir, "StA.xml"))
-        clsGlobal.StU = New MelneNorSettings.MelneNorSettings(Path.Combine(_Dir, "StU.xml"))
-        clsGlobal.Rm = New MelneNorResources.MelneNorResourceManager("PluginExePriteRenExcel.Resources", _Dir, False)
+        SettingsInTestFolder()
         Using dlg As New PluginExePriteRenExcel.dlgSettings
             dlg.Show()
             Application.DoEvents()
@@ -258,9 +259,7 @@ Public Class PriteRenExcelTests
     ''' </summary>
     <Fact>
     Public Sub SettingsDialogButtonsShowAndOpenTheirDialogs()
-        clsGlobal.StA = New MelneNorSettings.MelneNorSettings(Path.Combine(_Dir, "StA.xml"))
-        clsGlobal.StU = New MelneNorSettings.MelneNorSettings(Path.Combine(_Dir, "StU.xml"))
-        clsGlobal.Rm = New MelneNorResources.MelneNorResourceManager("PluginExePriteRenExcel.Resources", _Dir, False)
+        SettingsInTestFolder()
         Dim opened As New List(Of String)
         Using dlg As New PluginExePriteRenExcel.dlgSettings, answer As New Timer With {.Interval = 200}
             Dim tls As ToolStrip = dlg.Controls.OfType(Of GalsaRen.GalsaRen2).Single.Controls.OfType(Of ToolStrip).Single
@@ -294,9 +293,7 @@ Public Class PriteRenExcelTests
     ''' </summary>
     <Fact>
     Public Sub DataLakeColChooserSavesTheNamedColumnWithoutErrorBox()
-        clsGlobal.StA = New MelneNorSettings.MelneNorSettings(Path.Combine(_Dir, "StA.xml"))
-        clsGlobal.StU = New MelneNorSettings.MelneNorSettings(Path.Combine(_Dir, "StU.xml"))
-        clsGlobal.Rm = New MelneNorResources.MelneNorResourceManager("PluginExePriteRenExcel.Resources", _Dir, False)
+        SettingsInTestFolder()
         Dim boxes As New List(Of String), xdo As Process = Nothing, ok As Boolean
         Using dlg As New dlgDataLakeColChooser(Path.Combine(_Dir, "ColChooser.xml")), answer As New Timer With {.Interval = 200}
             ' Keys reach the dialog through its own loop (Return needs it); a box over it is counted and closed.
