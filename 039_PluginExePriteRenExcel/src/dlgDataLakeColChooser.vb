@@ -39,12 +39,14 @@ Public Class dlgDataLakeColChooser
   Private Sub OK_Button_Click(sender As Object, e As EventArgs) Handles OK_Button.Click
     Try
       UltraGrid1.UpdateData()
-      For Each dr As DataRow In _Ds.Tables("DataLakeCol").Select("DataLakeName IS NULL OR DataLakeName = ''")
+      ' From a copy: rows deleted from the grid's table move its cell, which wrote its text into the row slid under it.
+      Dim ds As DataSet = _Ds.Copy
+      For Each dr As DataRow In ds.Tables("DataLakeCol").Select("DataLakeName IS NULL OR DataLakeName = ''")
         dr.Delete()
       Next
-      _Ds.AcceptChanges()
+      ds.AcceptChanges()
       IO.Directory.CreateDirectory(IO.Path.GetDirectoryName(_XmlFile))
-      _Ds.WriteXml(_XmlFile)
+      ds.WriteXml(_XmlFile)
       DialogResult = DialogResult.OK
       Close()
     Catch ex As Exception

@@ -581,6 +581,7 @@ Public Class dlgUidOutlook
             End If
         Next
         dtUid.AcceptChanges()
+        IO.Directory.CreateDirectory(IO.Path.GetDirectoryName(_xmlFile))
         dtUid.WriteXml(_xmlFile)
     End Sub
 

@@ -28,8 +28,9 @@ Public Class PriteRenExcelTests
         Directory.Delete(_Dir, True)
     End Sub
 
-    ''' <summary>039's all-user and user settings and its resources, kept in the test folder.</summary>
+    ''' <summary>039's all-user and user settings, CAMMAN's and its resources, kept in the test folder.</summary>
     Private Sub SettingsInTestFolder()
+        clsGlobal.StACam = New MelneNorSettings.MelneNorSettings(Path.Combine(_Dir, "Camman.xml"))
         clsGlobal.StA = New MelneNorSettings.MelneNorSettings(Path.Combine(_Dir, "StA.xml"))
         clsGlobal.StU = New MelneNorSettings.MelneNorSettings(Path.Combine(_Dir, "StU.xml"))
         clsGlobal.Rm = New MelneNorResources.MelneNorResourceManager("PluginExePriteRenExcel.Resources", _Dir, False)
@@ -288,8 +289,8 @@ Public Class PriteRenExcelTests
 
     ''' <summary>
     ''' The settings' DataLake columns dialog: the user types a name into Filename's DataLakeName cell and Return (the next
-    ''' row's cell opens), OK keeps that row alone in the file, with no error box (the grid wrote the open cell into a row
-    ''' that OK deletes).
+    ''' row's cell opens), then one into DrawingNumber's: OK keeps these rows alone in the file, each with its name, and no
+    ''' error box (the grid wrote its cell into a row that OK deletes, or into the row that slid into that row's place).
     ''' </summary>
     <Fact>
     Public Sub DataLakeColChooserSavesTheNamedColumnWithoutErrorBox()
@@ -305,9 +306,12 @@ Public Class PriteRenExcelTests
                     Next
                     If xdo Is Nothing Then
                         Dim dgv As DataGridView = CType(dlg.GetType.GetProperty("UltraGrid1", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(dlg), Control).Controls.OfType(Of DataGridView).First
-                        Dim rc As Rectangle = dgv.GetCellDisplayRectangle(dgv.Columns("DataLakeName").Index, 0, True)
-                        Dim pt As Point = dgv.PointToScreen(New Point(rc.X + rc.Width \ 2, rc.Y + rc.Height \ 2))
-                        xdo = Process.Start("xdotool", $"mousemove {pt.X} {pt.Y} click 1 sleep 0.5 key shift+p a r t Return sleep 0.5")
+                        Dim at = Function(key As String)
+                                     Dim rc As Rectangle = dgv.GetCellDisplayRectangle(dgv.Columns("DataLakeName").Index, dgv.Rows.Cast(Of DataGridViewRow).First(Function(r) CStr(r.Cells("Key").Value) = key).Index, True)
+                                     Dim pt As Point = dgv.PointToScreen(New Point(rc.X + rc.Width \ 2, rc.Y + rc.Height \ 2))
+                                     Return $"mousemove {pt.X} {pt.Y} click 1 sleep 0.5"
+                                 End Function
+                        xdo = Process.Start("xdotool", $"{at("Filename")} key shift+p a r t Return sleep 0.5 {at("DrawingNumber")} key shift+z e i c h n u n g Return sleep 0.5")
                     ElseIf xdo.HasExited AndAlso Not ok Then
                         ok = True
                         dlg.BeginInvoke(New Action(AddressOf CType(dlg.GetType.GetProperty("OK_Button", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(dlg), Button).PerformClick))
@@ -317,7 +321,41 @@ Public Class PriteRenExcelTests
             dlg.ShowDialog()
         End Using
         Assert.Empty(boxes)
-        Assert.Equal({"Filename Part"}, XDocument.Load(Path.Combine(_Dir, "ColChooser.xml")).Root.Elements.Select(Function(e) e.@Key & " " & e.@DataLakeName))
+        Assert.Equal({"Filename Part", "DrawingNumber Zeichnung"}, XDocument.Load(Path.Combine(_Dir, "ColChooser.xml")).Root.Elements.Select(Function(e) e.@Key & " " & e.@DataLakeName))
+    End Sub
+
+    ''' <summary>
+    ''' Settings -> staff list (dlgUid) -> from Outlook (dlgUidOutlook), OK on a fresh install, whose staff list file lies in a
+    ''' folder not made yet (as FileUid's default): the list is saved with no error box.
+    ''' </summary>
+    <Fact>
+    Public Sub StaffListFromOutlookIsSavedIntoItsNewFolder()
+        SettingsInTestFolder()
+        Dim uid = Path.Combine(_Dir, "PluginExePriteRenExcel", "CamExcelUid.xml"), clicked As New List(Of String), boxes As New List(Of String)
+        clsGlobal.StA("FileUid") = uid
+        Using dlg As New PluginExePriteRenExcel.dlgSettings, answer As New Timer With {.Interval = 200}
+            ' The dialog on top gets its buttons clicked in turn through its loop (dlgUid: Outlook, then OK; dlgUidOutlook: OK);
+            ' one left open after them is closed, a box is counted and closed.
+            AddHandler answer.Tick,
+                Sub()
+                    Dim f = Application.OpenForms.Cast(Of Form).LastOrDefault(Function(b) b.Modal)
+                    If f Is Nothing Then Return
+                    Dim btn = {"btn_Update", "OK_Button"}.FirstOrDefault(Function(b) f.Name.StartsWith("dlgUid") AndAlso f.GetType.GetProperty(b, BindingFlags.Instance Or BindingFlags.NonPublic) IsNot Nothing AndAlso Not clicked.Contains(f.Name & b))
+                    If btn IsNot Nothing Then
+                        clicked.Add(f.Name & btn)
+                        f.BeginInvoke(New Action(AddressOf CType(f.GetType.GetProperty(btn, BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(f), Button).PerformClick))
+                        Return
+                    End If
+                    If Not f.Name.StartsWith("dlgUid") Then boxes.Add(f.Text)
+                    f.Close()
+                End Sub
+            answer.Start()
+            dlg.Show()
+            Application.DoEvents()
+            CType(dlg.GetType.GetProperty("btn_UidFile", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(dlg), ToolStripItem).PerformClick()
+        End Using
+        Assert.Empty(boxes)
+        Assert.True(File.Exists(uid))
     End Sub
 
     ''' <summary>RedemptionX86.exe answers a send command in RedemptionCmd.xml: Return 1 and the mail in the outbox.</summary>
