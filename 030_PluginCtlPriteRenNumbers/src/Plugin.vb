@@ -118,7 +118,7 @@ Public Class Plugin
     Public ReadOnly Property AllUserSettings() As SettingsIface.ISettings Implements IPlugin.AllUserSettings
         Get
             If _Settings Is Nothing Then
-                Dim st As New MelneNorSettings.MelneNorSettings(EvteVik.EvteVik.AllUserSettingsFile())
+                Dim st As MelneNorSettings.MelneNorSettings = If(clsGlobal.StA, New MelneNorSettings.MelneNorSettings(EvteVik.EvteVik.AllUserSettingsFile()))
                 clsAllUserSettings.SettingsDefault(st)
                 _Settings = New clsAllUserSettings(st)
             End If

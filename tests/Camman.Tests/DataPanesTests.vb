@@ -250,43 +250,112 @@ Public Class DataPanesTests
         End Using
     End Sub
 
+    ''' <summary>The code service's stand-in, started on a free port of 127.0.0.1: url is its address.</summary>
+    Private Shared Function UidService(ByRef url As String) As Process
+        Dim tcp As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
+        tcp.Start()
+        url = "http://127.0.0.1:" & CType(tcp.LocalEndpoint, Net.IPEndPoint).Port & "/GetCode"
+        tcp.Stop()
+        Dim service As Process = Process.Start(New ProcessStartInfo("mono", """" & Path.Combine(AppDir, "UidCodeService.exe") & """ " & url) With {.UseShellExecute = False, .RedirectStandardOutput = True})
+        service.StandardOutput.ReadLine()
+        Return service
+    End Function
+
+    ''' <summary>
+    ''' The user fills the record's SAP number (Text06), name and order number, which the dialog offers, and clicks the UID
+    ''' button of the first number cell; where the dialog shows the address url the user asks the service and takes its UID,
+    ''' else cancels. The cell's number comes back; the dialog is disposed after use.
+    ''' </summary>
+    Private Shared Function UidIntoCell(ByVal child As Object, ByVal url As String) As String
+        Dim dr As DataRowView = CType(child.DV, DataView)(0)
+        dr("Text06") = "1234567890123-045" : dr("Name") = "AB-Part" : dr("ProjectName") = "ORD-1"
+        child.pluginCtlServices.PluginCtlsDataReadOnly = False
+        Dim ctl As Control = CType(child, Form).Controls.Find("PluginCtlPriteRenNumbers", True).Single
+        Dim grid As Infragistics.Win.UltraWinGrid.UltraGrid = ctl.Controls.Find("UltraGrid1", True).Single
+        Dim dlg As Form = Nothing
+        Dim t As New Timer With {.Interval = 200}
+        AddHandler t.Tick, Sub()
+                               dlg = Application.OpenForms.OfType(Of Form).FirstOrDefault(Function(f) f.Name = "dlgUid")
+                               If dlg Is Nothing Then Exit Sub
+                               t.Stop()
+                               If dlg.Controls.Find("TextBox1", True).Single.Text = url Then CType(dlg.Controls.Find("Button2", True).Single, Button).PerformClick()
+                               CType(dlg.Controls.Find(If(CObj(dlg).Uid.Length > 0, "OK_Button", "Cancel_Button"), True).Single, Button).PerformClick()
+                           End Sub
+        t.Start()
+        ctl.GetType.GetMethod("UltraGrid1_ClickCellButton", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(ctl, New Object() {grid, New Infragistics.Win.UltraWinGrid.CellEventArgs(grid.Rows(0).Cells("U1"))})
+        Assert.True(dlg.IsDisposed)
+        Return CStr(grid.Rows(0).Cells("U1").Value)
+    End Function
+
     ''' <summary>
     ''' The UID button of a number cell asks the code service that the setting UidBaseUri names (here its stand-in) with
-    ''' the record's SAP number (Text06) and puts the UID it answers into the cell; the dialog is disposed after use.
+    ''' the record's SAP number (Text06) and puts the UID it answers into the cell.
     ''' </summary>
     <Fact>
     Public Sub PriteRenNumbersPutsTheUidOfTheCodeServiceIntoTheCell()
-        Dim tcp As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
-        tcp.Start()
-        Dim url As String = "http://127.0.0.1:" & CType(tcp.LocalEndpoint, Net.IPEndPoint).Port & "/GetCode"
-        tcp.Stop()
-        Dim st As New MelneNorSettings.MelneNorSettings(Path.Combine(EvteVik.EvteVik.ComDocsAppDir, "PluginCtlPriteRenNumbers.xml"))
-        st("UidBaseUri") = url
-        st.Save()
-        Using service As Process = Process.Start(New ProcessStartInfo("mono", """" & Path.Combine(AppDir, "UidCodeService.exe") & """ " & url) With {.UseShellExecute = False, .RedirectStandardOutput = True})
+        Dim url As String = Nothing
+        Using service As Process = UidService(url)
             Try
-                service.StandardOutput.ReadLine()
+                Dim st As New MelneNorSettings.MelneNorSettings(Path.Combine(EvteVik.EvteVik.ComDocsAppDir, "PluginCtlPriteRenNumbers.xml"))
+                st("UidBaseUri") = url
+                st.Save()
                 Using frm As Form = CType(Activator.CreateInstance(Assembly.LoadFrom(Path.Combine(AppDir, "Camman.exe")).GetType("Camman.frmMdi")), Form)
                     Dim child As Object = OpenPaneInPartWindow(frm, "PluginCtlPriteRenNumbers", "Memo01", "<DS><T1 U1=""H000001"" /></DS>", "DP500")
-                    ' The user fills the record's SAP number, name and order number, which the dialog offers.
-                    Dim dr As DataRowView = CType(child.DV, DataView)(0)
-                    dr("Text06") = "1234567890123-045" : dr("Name") = "AB-Part" : dr("ProjectName") = "ORD-1"
-                    child.pluginCtlServices.PluginCtlsDataReadOnly = False
-                    Dim ctl As Control = CType(child, Form).Controls.Find("PluginCtlPriteRenNumbers", True).Single
-                    Dim grid As Infragistics.Win.UltraWinGrid.UltraGrid = ctl.Controls.Find("UltraGrid1", True).Single
-                    Dim dlg As Form = Nothing
-                    Dim t As New Timer With {.Interval = 200}
-                    AddHandler t.Tick, Sub()
-                                           dlg = Application.OpenForms.OfType(Of Form).FirstOrDefault(Function(f) f.Name = "dlgUid")
-                                           If dlg Is Nothing Then Exit Sub
-                                           t.Stop()
-                                           CType(dlg.Controls.Find("Button2", True).Single, Button).PerformClick()
-                                           CType(dlg.Controls.Find(If(CObj(dlg).Uid.Length > 0, "OK_Button", "Cancel_Button"), True).Single, Button).PerformClick()
-                                       End Sub
-                    t.Start()
-                    ctl.GetType.GetMethod("UltraGrid1_ClickCellButton", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(ctl, New Object() {grid, New Infragistics.Win.UltraWinGrid.CellEventArgs(grid.Rows(0).Cells("U1"))})
-                    Assert.Equal("1234567890-04_0001", CStr(grid.Rows(0).Cells("U1").Value))
-                    Assert.True(dlg.IsDisposed)
+                    Assert.Equal("1234567890-04_0001", UidIntoCell(child, url))
+                    frm.Close()
+                End Using
+            Finally
+                service.Kill()
+            End Try
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' With the part window showing the 030 pane, the user sets UidBaseUri to the code service in Config → Plugins, the
+    ''' pane's row, PluginProps (clicks the setting's value box, types the address, Return) and closes the settings: the
+    ''' pane's UID dialog asks that service, not the address the pane opened with.
+    ''' </summary>
+    <Fact>
+    Public Sub PriteRenNumbersUidDialogTakesTheAddressSetInPluginProps()
+        Dim st As New MelneNorSettings.MelneNorSettings(Path.Combine(EvteVik.EvteVik.ComDocsAppDir, "PluginCtlPriteRenNumbers.xml"))
+        st("UidBaseUri") = "http://127.0.0.1:9/GetCode"
+        st.Save()
+        Dim url As String = Nothing
+        Using service As Process = UidService(url)
+            Try
+                Using frm As Form = CType(Activator.CreateInstance(Assembly.LoadFrom(Path.Combine(AppDir, "Camman.exe")).GetType("Camman.frmMdi")), Form)
+                    Dim child As Object = OpenPaneInPartWindow(frm, "PluginCtlPriteRenNumbers", "Memo01", "<DS><T1 U1=""H000001"" /></DS>", "DP510")
+                    PrilaTixTests.ClickTool(frm, "ToolPlugins")
+                    Dim plugins As Form = frm.MdiChildren.Single(Function(f) f.Name = "frmPlugins")
+                    Dim grid As Infragistics.Win.UltraWinGrid.UltraGrid = plugins.GetType.GetProperty("UltraGrid1", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(plugins)
+                    grid.ActiveRow = grid.Rows.Cast(Of Infragistics.Win.UltraWinGrid.UltraGridRow).Single(Function(r) CStr(r.Cells("Key").Value) = "PluginCtlPriteRenNumbers")
+                    Dim ticks As Integer = 0
+                    Using t As New Timer With {.Interval = 300}
+                        AddHandler t.Tick, Sub()
+                                               Dim pg As PropertyGrid = Application.OpenForms.OfType(Of Form).Where(Function(f) f.Modal).SelectMany(Function(f) f.Controls.OfType(Of PropertyGrid)).FirstOrDefault
+                                               If pg Is Nothing Then Exit Sub
+                                               ticks += 1
+                                               If ticks = 1 Then
+                                                   ' The user clicks the setting's value box, types the address and Return.
+                                                   Dim root As GridItem = pg.SelectedGridItem
+                                                   While root.Parent IsNot Nothing : root = root.Parent : End While
+                                                   pg.SelectedGridItem = root.GridItems.Cast(Of GridItem).SelectMany(Function(c) {c}.Concat(c.GridItems.Cast(Of GridItem))).
+                                                       First(Function(i) i.PropertyDescriptor IsNot Nothing AndAlso i.PropertyDescriptor.Name = "UidBaseUri")
+                                                   Dim view As Control = pg.Controls.Cast(Of Control).SelectMany(Function(c) c.Controls.Cast(Of Control)).First(Function(c) c.GetType.Name = "PropertyGridView")
+                                                   Dim box As Control = view.Controls.Cast(Of Control).First(Function(c) c.Visible)
+                                                   Dim pt As Point = box.PointToScreen(New Point(box.Width \ 2, box.Height \ 2))
+                                                   Process.Start("xdotool", $"mousemove {pt.X} {pt.Y} click 1 sleep 0.5 key ctrl+a type {url}").WaitForExit()
+                                                   Process.Start("xdotool", "key Return")
+                                               ElseIf CStr(pg.SelectedGridItem.Value) = url OrElse ticks > 30 Then
+                                                   pg.FindForm.Close()
+                                               End If
+                                           End Sub
+                        t.Start()
+                        Assert.True(PumpUntil(Function() PrilaTixTests.FindTool(frm, "ToolPluginProps") IsNot Nothing, 10000))
+                        PrilaTixTests.ClickTool(frm, "ToolPluginProps")
+                    End Using
+                    plugins.Close()
+                    Assert.Equal("1234567890-04_0001", UidIntoCell(child, url))
                     frm.Close()
                 End Using
             Finally
