@@ -12,8 +12,8 @@ Imports System.Xml.Serialization
 Public Class MelneNorSettings
 
   Private ReadOnly _Path As String
-  ' A value read from the file stays an XElement until its key is first read.
-  Private ReadOnly _Values As New Dictionary(Of String, Object)
+  ' A value read from the file stays an XElement until its key is first read. Keys ignore case.
+  Private ReadOnly _Values As New Dictionary(Of String, Object)(StringComparer.OrdinalIgnoreCase)
 
   Public Sub New(ByVal fileName As String)
     _Path = fileName

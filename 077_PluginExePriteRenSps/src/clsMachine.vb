@@ -158,7 +158,7 @@ Public Class clsMachine
   End Sub
 
   ''' <summary>
-  ''' Splits at the last backslash and last dot; Path gets no trailing backslash. "C:\Nc\Mill.mpf":
+  ''' Splits at the last backslash or slash and last dot; Path gets no trailing backslash. "C:\Nc\Mill.mpf":
   ''' P=6, E=11, so Path "C:\Nc", FileName "Mill", Extension "mpf". Empty or blank input returns
   ''' False with all three empty.
   ''' </summary>
@@ -172,7 +172,7 @@ Public Class clsMachine
         Extension = ""
         Return False
       End If
-      P = InStrRev(File, "\", L, CompareMethod.Text)
+      P = Math.Max(InStrRev(File, "\", L, CompareMethod.Text), InStrRev(File, "/", L, CompareMethod.Text))
       E = InStrRev(File, ".", L, CompareMethod.Text)
       ' A dot before the last backslash is not an extension: "C:\a.b\c" gives FileName "c" and no
       ' extension.

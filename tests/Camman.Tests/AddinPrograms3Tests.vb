@@ -27,12 +27,18 @@ Public Class AddinPrograms3Tests
         Directory.Delete(_Home, True)
     End Sub
 
-    Private Sub RunProgram(ByVal strExe As String, ByVal strArgs As String)
+    ''' <param name="strFileToOpen">A file name that the user types (xdotool on the test's display) into the program's Open dialog, then Return.</param>
+    Private Sub RunProgram(ByVal strExe As String, ByVal strArgs As String, Optional ByVal strFileToOpen As String = Nothing)
         Dim psi As New ProcessStartInfo("mono", """" & Path.Combine(_AppDir, strExe) & """ " & strArgs) With {.UseShellExecute = False}
         psi.EnvironmentVariables("HOME") = _Home
         psi.EnvironmentVariables("LANG") = "en_US.UTF-8"
         psi.EnvironmentVariables("MONO_IOMAP") = "all"
         Using p As Process = Process.Start(psi)
+            If strFileToOpen IsNot Nothing Then
+                Process.Start("timeout", "30 xdotool search --sync --name ^Open$").WaitForExit()
+                Process.Start("xdotool", "sleep 1 type " & strFileToOpen).WaitForExit()
+                Process.Start("xdotool", "key Return").WaitForExit()
+            End If
             Assert.True(p.WaitForExit(60000), strExe & " did not end")
         End Using
     End Sub
@@ -212,6 +218,26 @@ Public Class AddinPrograms3Tests
             ' Each new record has its document and its PDF; the results and the export have gone to the temp folder.
             Assert.Equal({"S1.doc", "S1.pdf", "S2.doc", "S2.pdf"}, Directory.GetFiles(strPeps).Select(Function(f) Path.GetFileName(f)).OrderBy(Function(f) f))
             Assert.Equal({"S1.txt", "S2.txt", "SPS.txt"}, Directory.GetFiles(strTmp).Select(Function(f) Path.GetFileName(f)).OrderBy(Function(f) f))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub PriteRenSpsMachineFromABankFileIsNamedAfterItAndTakesTheSettingsDefaults()
+        ' The standard database of CAMMAN's first start, and the settings its close writes.
+        Dim strDb As String = Path.Combine(ComDocsAppDir, "Db", "Camman.accdb")
+        Directory.CreateDirectory(Path.GetDirectoryName(strDb))
+        File.Copy(Path.Combine(AppContext.BaseDirectory, "Template", "NcData10.accdb"), strDb)
+        Dim strBanks As String = Path.Combine(_Home, "banks")
+        Directory.CreateDirectory(strBanks)
+        File.WriteAllText(Path.Combine(strBanks, "Bank1.xml"), "<Bank/>")
+        Using cnn As DbConnection = DbProviderFactories.GetFactory("System.Data.OleDb").CreateConnection()
+            cnn.ConnectionString = "Provider=Microsoft.ACE.OLEDB.12.0;Data Source=" & strDb
+            SaveSettings("Camman.xml", "DcCnn", "Camman.accdb|MicrosoftAccess|System.Data.OleDb|" & cnn.ConnectionString)
+            SaveSettings("PluginExePriteRenSps.xml", "MachineInitDir", strBanks, "MachineDefaultMachineExtra03", "Bench 3")
+            ' The user types the Bank file's name into the dialog's focused name box and presses Return.
+            RunProgram("PluginExePriteRenSps.exe", "/hwnd 0 /cmd m", "Bank1.xml")
+            cnn.Open()
+            Assert.Equal({"Bank1|Bench 3"}, Exec(cnn, "SELECT Machine, Machineextra03 FROM MACHINE"))
         End Using
     End Sub
 
