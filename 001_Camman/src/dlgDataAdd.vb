@@ -78,7 +78,7 @@ Public Class dlgDataAdd
     Dim drNew As DataRow = dt.NewRow
     If _DataMode = enumDataMode.Copy Then
       drNew.ItemArray = _drSrc.ItemArray
-    Else
+    ElseIf _frmData.objNcDataFormType <> enumCamDataType.All Then
       drNew("DataType") = _frmData.objNcDataFormType
     End If
     drNew("Filename") = strFilename

@@ -157,6 +157,41 @@ Public Class CammanDataTests
         End Using
     End Sub
 
+    ''' <summary>
+    ''' Two records added in frmData_All (Tool -> RowAdd, the names typed into dlgDataAdd) are saved with the column's default
+    ''' data type 0 and show in frmData_Prt.
+    ''' </summary>
+    <Fact>
+    Public Sub RowAddInTheAllViewSavesRecordsThatTheirTypedViewShows()
+        Dim asm As Assembly = Assembly.LoadFrom(AppExe)
+        System.Data.OleDb.Sqlite.AccessFactory.Register()
+        Using frm As Form = CType(Activator.CreateInstance(asm.GetType("Camman.frmMdi")), Form)
+            Dim prt As Form = OpenPartWindow(frm, asm)
+            PrilaTixTests.ClickTool(frm, "ToolfrmDataAll")
+            Dim all As Form = Nothing
+            Assert.True(PumpUntil(Function()
+                                      all = frm.ActiveMdiChild
+                                      Return all.Name = "frmData_All" AndAlso PrilaTixTests.FindTool(frm, "ToolRowAdd") IsNot Nothing
+                                  End Function, 60000))
+            For Each k As Keys In {Keys.D1, Keys.D2}
+                Using OnDialog(Function(f) f.Name = "dlgDataAdd" AndAlso f.Visible,
+                               Sub(dlg)
+                                   ' A click on the caption Filename; the name (CT1, CT2) replaces the proposed one, selected in the focused box.
+                                   DataPanesTests.ClickAndType(dlg.Controls.Find("TableLayoutPanel1", False)(0).Controls(0), New Point(5, 5), Keys.C, Keys.T, k, Keys.Enter)
+                               End Sub)
+                    PrilaTixTests.ClickTool(frm, "ToolRowAdd")
+                End Using
+            Next
+            Assert.Equal(2, NcDataCount(all, "Filename IN ('CT1', 'CT2') AND DataType = 0"))
+            CObj(prt).DataLoad()
+            Dim grid As UltraGrid = CType(Member(prt, "UltraGrid1"), UltraGrid)
+            Assert.Equal(2, grid.Rows.Cast(Of UltraGridRow).Count(Function(r) CStr(r.Cells("Filename").Value).StartsWith("CT")))
+            ' Not reopened by the next start of the other tests.
+            all.Close()
+            frm.Close()
+        End Using
+    End Sub
+
     ''' <summary>The report (dlgReport) of the selected records writes its grid as .xlsx (captions, then the rows) and as PDF.</summary>
     <Fact>
     Public Sub ReportWritesTheSelectedRecordsAsXlsxAndPdf()
