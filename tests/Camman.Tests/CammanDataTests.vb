@@ -483,6 +483,57 @@ Public Class CammanDataTests
         End Using
     End Sub
 
+    ''' <summary>
+    ''' Layout -> PropertyColumns opens the columns editor (Mono's collection form): Author is picked in its list, its Hidden row
+    ''' in the property grid, and the user's keys (xdotool) to the value's box drop its list down and take True; OK. The grid
+    ''' hides the column, and CAMMAN started again after File -> Close shows the part window without it.
+    ''' </summary>
+    <Fact>
+    Public Sub PropertyColumnsEditorHidesAColumnThatStaysHiddenAfterARestart()
+        Dim asm As Assembly = Assembly.LoadFrom(AppExe)
+        System.Data.OleDb.Sqlite.AccessFactory.Register()
+        Dim author = Function(child As Form) CType(Member(child, "UltraGrid1"), UltraGrid).DisplayLayout.Bands(0).Columns("Author")
+        Using frm As Form = CType(Activator.CreateInstance(asm.GetType("Camman.frmMdi")), Form)
+            Dim child As Form = OpenPartWindow(frm, asm, "INSERT INTO NCDATA (Filename, Machine, DataType) VALUES ('CT500', 'CT_M', 0)")
+            Assert.False(author(child).Hidden)
+            Dim shown As String = Nothing
+            Using OnDialog(Function(f) f.GetType.Name = "ConcreteCollectionForm" OrElse f.GetType.Name.Contains("MessageBox"),
+                           Sub(dlg)
+                               shown = dlg.GetType.Name
+                               Dim list As ListBox = dlg.Controls.OfType(Of ListBox).FirstOrDefault
+                               If list IsNot Nothing Then
+                                   list.SelectedIndex = list.FindStringExact("Author")
+                                   Dim pg As PropertyGrid = dlg.Controls.OfType(Of PropertyGrid).Single
+                                   Dim root As GridItem = pg.SelectedGridItem
+                                   While root.Parent IsNot Nothing : root = root.Parent : End While
+                                   pg.SelectedGridItem = root.GridItems.Cast(Of GridItem).SelectMany(Function(c) c.GridItems.Cast(Of GridItem)).Single(Function(g) g.Label = "Hidden")
+                                   Dim box As Control = DialogPluginsTests.Descendants(pg).First(Function(c) c.GetType.Name = "PGTextBox" AndAlso c.Visible)
+                                   Dim pt As Point = box.PointToScreen(New Point(5, box.Height \ 2))
+                                   Process.Start("xdotool", $"mousemove {pt.X} {pt.Y} click 1 sleep 0.5 key alt+Down sleep 0.5 key Up Return")
+                                   PumpUntil(Function() author(child).Hidden, 10000)
+                                   dlg.Controls.OfType(Of Button).Single(Function(b) b.Text = "OK").PerformClick()
+                               Else
+                                   dlg.Close()
+                               End If
+                           End Sub)
+                ToolClick(child, "ToolPropertyColumns")
+            End Using
+            Assert.Equal("ConcreteCollectionForm", shown)
+            Assert.True(author(child).Hidden)
+            ToolClick(frm, "ToolClose")
+        End Using
+        Using frm As Form = CType(Activator.CreateInstance(asm.GetType("Camman.frmMdi")), Form)
+            frm.Show()
+            Dim child As Form = Nothing
+            Assert.True(PumpUntil(Function()
+                                      child = frm.MdiChildren.FirstOrDefault(Function(f) f.Name = "frmData_Prt")
+                                      Return child IsNot Nothing AndAlso child.Visible AndAlso CType(Member(child, "UltraGrid1"), UltraGrid).Rows.Count > 0
+                                  End Function, 60000))
+            Assert.True(author(child).Hidden)
+            frm.Close()
+        End Using
+    End Sub
+
     ''' <summary>Config -> Settings (GalsaRen under Mono): the grid keeps its find/filter box, its rows stand inside the grid, and its filter keeps the matching rows;
     ''' after the filter the toolbar shows one drop-down arrow, the filter button's behind the box, not also the overflow's.</summary>
     <Fact>

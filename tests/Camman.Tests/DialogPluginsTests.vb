@@ -222,7 +222,7 @@ Public Class DialogPluginsTests
             regBase.DeleteSubKeyTree("Software\CNC Software, Inc.")
         End Try
     End Sub
-    Private Shared Function Descendants(ByVal c As Control) As IEnumerable(Of Control)
+    Friend Shared Function Descendants(ByVal c As Control) As IEnumerable(Of Control)
         Return c.Controls.Cast(Of Control).SelectMany(Function(x) {x}.Concat(Descendants(x)))
     End Function
 

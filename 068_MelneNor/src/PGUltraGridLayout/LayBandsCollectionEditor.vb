@@ -24,10 +24,10 @@ Public Class LayBandsCollectionEditor
 
         Dim collectionForm As CollectionForm = MyBase.CreateCollectionForm()
 
-        ' Finds the Add/Remove button panel by the framework's internal control names. If the
-        ' outer panel name is not found, Controls returns Nothing and the loop throws.
-        For Each co As Control In collectionForm.Controls("overArchingTableLayoutPanel").Controls
-            If co.GetType().Name = "TableLayoutPanel" AndAlso co.Name = "addRemoveTableLayoutPanel" Then
+        ' Hides the Add/Remove buttons, found by the framework's internal names: .NET's button panel
+        ' in its outer panel, or, where the form has no such panel (Mono's), the buttons by their texts.
+        For Each co As Control In If(collectionForm.Controls("overArchingTableLayoutPanel"), collectionForm).Controls
+            If co.GetType().Name = "TableLayoutPanel" AndAlso co.Name = "addRemoveTableLayoutPanel" OrElse TypeOf co Is Button AndAlso (co.Text = "Add" OrElse co.Text = "Remove") Then
                 co.Visible = False
             End If
         Next

@@ -23,10 +23,10 @@ Public Class LayColumnsCollectionEditor
 
         Dim collectionForm As CollectionForm = MyBase.CreateCollectionForm()
 
-        ' Same lookup as in the band editor. It depends on the framework's internal control names
-        ' and throws if the outer panel is not found.
-        For Each co As Control In collectionForm.Controls("overArchingTableLayoutPanel").Controls
-            If co.GetType().Name = "TableLayoutPanel" AndAlso co.Name = "addRemoveTableLayoutPanel" Then
+        ' Hides the Add/Remove buttons, found by the framework's internal names: .NET's button panel
+        ' in its outer panel, or, where the form has no such panel (Mono's), the buttons by their texts.
+        For Each co As Control In If(collectionForm.Controls("overArchingTableLayoutPanel"), collectionForm).Controls
+            If co.GetType().Name = "TableLayoutPanel" AndAlso co.Name = "addRemoveTableLayoutPanel" OrElse TypeOf co Is Button AndAlso (co.Text = "Add" OrElse co.Text = "Remove") Then
                 co.Visible = False
             End If
         Next
