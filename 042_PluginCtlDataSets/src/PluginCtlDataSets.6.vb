@@ -443,6 +443,9 @@ Partial Public Class PluginCtlDataSets
                     ' Paired with EndUpdate in Finally, so the grid redraws even when the task
                     ' throws.
                     .BeginUpdate()
+                    ' The task deletes rows of the tables both grids show: they let go of them until it has ended.
+                    .SuspendRowSynchronization()
+                    UltraGrid2.SuspendRowSynchronization()
                     Dim strMsg As String = clsGlobal.AssemblyResourceManager.GetString("msg_Delete", "Datensätze löschen")
                     _objTask = New SolmeFen.MyTask(_pluginParent, SolmeFen.MyTask.enumMyTask.mtForm, strMsg)
 
@@ -466,6 +469,8 @@ Partial Public Class PluginCtlDataSets
         Finally
             _InActionDelete = False
             _objDs.AcceptChanges()
+            UltraGrid1.ResumeRowSynchronization()
+            UltraGrid2.ResumeRowSynchronization()
             UltraGrid1.EndUpdate()
             UltraGrid1.Rows.Refresh(RefreshRow.ReloadData)
 

@@ -405,14 +405,14 @@ namespace Infragistics.Win.UltraWinGrid
         public void BeginUpdate() { if (_updateLevel++ == 0) SuspendLayout(); }
         public void EndUpdate() { EndUpdate(true); }
         public void EndUpdate(bool invalidate) { if (_updateLevel > 0 && --_updateLevel == 0) { ResumeLayout(); if (invalidate) Dgv.Invalidate(); } }
-        /// <summary>The rows stop following the data source while another thread fills it: the DataGridView lets go
-        /// of its list (it must take no list change off its own thread) until ResumeRowSynchronization reads it in again.</summary>
+        /// <summary>The rows stop following the data source while another thread fills it: the DataGridView (and the child
+        /// band's view) lets go of its list (it must take no list change off its own thread) until ResumeRowSynchronization reads it in again.</summary>
         public void SuspendRowSynchronization()
         {
             if (_rowSyncSuspended++ > 0 || Dgv.DataSource == null) return;
             UnhookList();
             _building = true;
-            try { Dgv.DataSource = null; } finally { _building = false; }
+            try { Dgv.DataSource = null; if (_childDgv != null) { _childDgv.DataSource = null; _childParent = null; } } finally { _building = false; }
         }
         public void ResumeRowSynchronization()
         {
@@ -1572,7 +1572,8 @@ namespace Infragistics.Win.UltraWinGrid
             Dgv.CurrentCellChanged += Dgv_CurrentCellChanged;
             Dgv.CellValueChanged += Dgv_CellValueChanged;
             Dgv.CurrentCellDirtyStateChanged += Dgv_CurrentCellDirtyStateChanged;
-            Dgv.SelectionChanged += (s, e) => RaiseEvent(nameof(AfterSelectChange), new AfterSelectChangeEventArgs(typeof(UltraGridRow)));
+            // (not for the rows that a binding brings)
+            Dgv.SelectionChanged += (s, e) => { if (!_building) RaiseEvent(nameof(AfterSelectChange), new AfterSelectChangeEventArgs(typeof(UltraGridRow))); };
             Dgv.CellBeginEdit += Dgv_CellBeginEdit;
             Dgv.EditingControlShowing += Dgv_EditingControlShowing;
             Dgv.CellValidating += Dgv_CellValidating;
