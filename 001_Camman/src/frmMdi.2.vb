@@ -430,6 +430,9 @@ Partial Public Class frmMdi
         If strKeyfrm = "frmNstCfg" AndAlso Not clsNst.GetNstMode Then Continue For
         If strKeyfrm = "frmData_Elc" AndAlso Not GetElcMode() Then Continue For
         If CBool(clsGlobal.StU(Name & "." & strKeyfrm, False)) Then MdiChildShow(strKeyfrm)
+        ' The window takes its last resizes before the next one opens, as between the user's View clicks: the next window
+        ' shrinks it behind itself, and under Mono a resize that arrives after that leaves its grid's window unmapped.
+        Application.DoEvents()
       Next
       _bolMdiChildShow = True
     Catch ex As Exception

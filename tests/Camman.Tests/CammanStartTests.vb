@@ -48,11 +48,6 @@ Public Class CammanStartTests
         End Using
     End Sub
 
-    Private Shared Sub ToolClick(ByVal frm As Form, ByVal key As String)
-        frm.GetType.GetMethod("UltraToolbarsManager1_ToolClick", BindingFlags.NonPublic Or BindingFlags.Instance).
-            Invoke(frm, New Object() {Nothing, New ToolClickEventArgs(New ButtonTool(key), Nothing)})
-    End Sub
-
     ''' <summary>
     ''' A first CAMMAN opens the windows of the View tools (records of every data type on one machine, so that each
     ''' window has an active record and loads its Files pane) and is closed through its menu; CAMMAN is started again and handed to
@@ -90,6 +85,8 @@ Public Class CammanStartTests
                     Next
                 End Using
                 asm.GetType("Camman.clsGlobal").GetProperty("DsNcDataMachine").SetValue(Nothing, Nothing)
+                ' The size of CAMMAN maximized on a desktop (Xvfb has no window manager to maximize it).
+                frm.Size = New Size(1200, 900)
                 ' A window's record loads its files 1 ms after the window, i.e. while the next window loads.
                 asm.GetType("Camman.clsGlobal").GetField("StA").GetValue(Nothing).Item("DataTimerUpdateInterval") = 1
                 ' The windows of an earlier test close first.
@@ -97,10 +94,10 @@ Public Class CammanStartTests
                     child.Close()
                 Next
                 For Each strTool As String In tools
-                    ToolClick(frm, strTool)
+                    PrilaTixTests.ClickTool(frm, strTool)
                     Assert.True(PumpUntil(Function() frm.ActiveMdiChild IsNot Nothing AndAlso frm.ActiveMdiChild.Visible, 60000), strTool)
                 Next
-                ToolClick(frm, "ToolClose")
+                PrilaTixTests.ClickTool(frm, "ToolClose")
             End Using
             ' As in a new process, the loads of the start show their task dialogs at once (the time-outs are read
             ' after the windows are reopened).
@@ -116,14 +113,30 @@ Public Class CammanStartTests
         End Using
     End Sub
 
+    ''' <summary>Whether the screen shows white grid cells or grid background within the control, once it is painted again.</summary>
+    Private Shared Function ShownOnScreen(ByVal ctl As Control) As Boolean
+        ctl.Refresh()
+        Dim r As Rectangle = ctl.RectangleToScreen(ctl.ClientRectangle)
+        Using bmp As New Bitmap(r.Width, r.Height)
+            Using g As Graphics = Graphics.FromImage(bmp)
+                g.CopyFromScreen(r.Location, Point.Empty, r.Size)
+            End Using
+            Return Enumerable.Range(0, r.Width \ 8).Any(Function(x) Enumerable.Range(0, r.Height \ 8).Any(Function(y) bmp.GetPixel(x * 8, y * 8).ToArgb = SystemColors.Window.ToArgb))
+        End Using
+    End Function
+
     <Fact>
     Public Sub RestartReopensEveryDataWindowThatWasOpenWithItsRecords()
         Dim keys() As String = {"All", "Prt", "Asm", "Ord", "Sht", "Prg"}
         Restart(keys.Select(Function(k) "ToolfrmData" & k).ToArray,
                 Sub(asm, frm)
                     For Each k As String In keys
-                        Dim child As Object = frm.MdiChildren.Single(Function(f) f.Name = "frmData_" & k)
-                        Assert.True(PumpUntil(Function() CType(child.objUltraGrid, Infragistics.Win.UltraWinGrid.UltraGrid).Rows.Count > 0, 30000), k)
+                        Dim child As Form = frm.MdiChildren.Single(Function(f) f.Name = "frmData_" & k)
+                        Dim ug As Infragistics.Win.UltraWinGrid.UltraGrid = CObj(child).objUltraGrid
+                        Assert.True(PumpUntil(Function() ug.Rows.Count > 0, 30000), k)
+                        ' Brought to the front as a click on its tab does, the window shows its grid.
+                        child.Activate()
+                        Assert.True(PumpUntil(Function() ShownOnScreen(ug), 10000), k)
                     Next
                 End Sub)
     End Sub
