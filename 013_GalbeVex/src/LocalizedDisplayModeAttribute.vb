@@ -22,8 +22,9 @@ Public Class LocalizedDisplayModeAttribute
     ' The semicolon wrapping forces whole-entry matches: "A" matches "A;B" but not "AB".
     Dim opts As String = ";" & Me.mode & ";"
     Dim attOpts As String = ";" & attrib.mode & ";"
-    ' .NET asks the property's attribute to match the filter, Mono asks the filter: there the two swap.
-    If Type.GetType("Mono.Runtime") IsNot Nothing Then opts = attOpts : attOpts = ";" & Me.mode & ";"
+    ' .NET asks the property's attribute to match the filter, Mono asks the filter: GalsaRen's filter lists modes (a property's
+    ' within it), GalsaRen2's is one mode (within a property's list), so under Mono either way matches.
+    If Type.GetType("Mono.Runtime") IsNot Nothing AndAlso opts.IndexOf(attOpts) > -1 Then Return True
 
     If attOpts.IndexOf(opts) = -1 Then
       Return False

@@ -505,15 +505,21 @@ Public Class CammanDataTests
         Using frm As Form = CType(Activator.CreateInstance(asm.GetType("Camman.frmMdi")), Form)
             Dim child As Form = OpenPartWindow(frm, asm)
             Dim shown As String = Nothing
+            Dim rows As String() = {}
             ' An error would come as a message box: it is closed too, so the test ends either way.
             Using OnDialog(Function(f) f.GetType.Name = "dlgPropertyGrid" OrElse f.GetType.Name.Contains("MessageBox"),
                            Sub(dlg)
                                shown = dlg.GetType.Name
+                               ' The grid's rows, under their categories: an empty grid has no selected item.
+                               Dim gi As GridItem = If(shown = "dlgPropertyGrid", CType(Member(dlg, "GalsaRen1"), PropertyGrid).SelectedGridItem, Nothing)
+                               Do While gi?.Parent IsNot Nothing : gi = gi.Parent : Loop
+                               If gi IsNot Nothing Then rows = gi.GridItems.Cast(Of GridItem).SelectMany(Function(c) c.GridItems.Cast(Of GridItem)).Select(Function(r) r.Label).ToArray
                                dlg.Close()
                            End Sub)
                 ToolClick(child, "ToolPropertyGrid")
             End Using
             Assert.Equal("dlgPropertyGrid", shown)
+            Assert.Contains("Bands", rows)
             frm.Close()
         End Using
     End Sub
