@@ -167,16 +167,9 @@ Namespace Word
 
     ''' <summary>Lines of text as a PDF, one after the other over the pages (also Excel's export).</summary>
     Friend Shared Sub WriteTextPdf(OutputFileName As String, lines As IEnumerable(Of String))
-      ' The PDF library asks for the region of the culture, which Mono has not for a neutral one ("en"): a specific one meanwhile.
-      Dim ci = Threading.Thread.CurrentThread.CurrentCulture
-      If ci.IsNeutralCulture Then Threading.Thread.CurrentThread.CurrentCulture = Globalization.CultureInfo.CreateSpecificCulture(ci.Name)
-      Try
-        Dim pdf As New iText.Layout.Document(New iText.Kernel.Pdf.PdfDocument(New iText.Kernel.Pdf.PdfWriter(OutputFileName)))
-        pdf.Add(New iText.Layout.Element.Paragraph(String.Join(vbLf, lines)))
-        pdf.Close()
-      Finally
-        Threading.Thread.CurrentThread.CurrentCulture = ci
-      End Try
+      Dim pdf As New iText.Layout.Document(New iText.Kernel.Pdf.PdfDocument(New iText.Kernel.Pdf.PdfWriter(OutputFileName)))
+      pdf.Add(New iText.Layout.Element.Paragraph(String.Join(vbLf, lines)))
+      pdf.Close()
     End Sub
 
     ''' <summary>The main text story; headers and footers are not searched.</summary>
@@ -185,6 +178,10 @@ Namespace Word
         Return {New Range(Me, Nothing, Nothing, Body)}
       End Get
     End Property
+
+    Public Sub Save()
+      SaveAs(FullName)
+    End Sub
 
     Public Sub SaveAs(FileName As Object, Optional FileFormat As Object = Nothing)
       X.Save()
@@ -421,14 +418,16 @@ Namespace Word
     End Property
   End Class
 
-  ''' <summary>The inline pictures of the document or of a range.</summary>
+  ''' <summary>The inline pictures of the document or of a range; a selection's are the document's.</summary>
   Public Class InlineShapes
     Private ReadOnly _Doc As Document
     Private ReadOnly _Range As Range
+    Private ReadOnly _Sel As Selection
 
-    Friend Sub New(doc As Document, range As Range)
+    Friend Sub New(doc As Document, range As Range, Optional sel As Selection = Nothing)
       _Doc = doc
       _Range = range
+      _Sel = sel
     End Sub
 
     Private Function List() As List(Of DW.Inline)
@@ -448,14 +447,15 @@ Namespace Word
       End Get
     End Property
 
-    ''' <summary>Embeds the picture at the start of the range, at its own size (96 dpi).</summary>
+    ''' <summary>Embeds the picture at the start of the range or at the selection's cursor, at its own size (96 dpi).</summary>
     Public Function AddPicture(FileName As String, Optional LinkToFile As Object = Nothing, Optional SaveWithDocument As Object = Nothing) As InlineShape
       Dim part = _Doc.X.MainDocumentPart.AddImagePart(If(FileName.EndsWith(".png", StringComparison.OrdinalIgnoreCase), "image/png", If(FileName.EndsWith(".bmp", StringComparison.OrdinalIgnoreCase), "image/bmp", "image/jpeg")))
       Dim cx, cy As Long
-      Using img = System.Drawing.Image.FromFile(FileName)
-        cx = img.Width * 9525L : cy = img.Height * 9525L
-      End Using
       Using fs = IO.File.OpenRead(FileName)
+        Using img = System.Drawing.Image.FromStream(fs)
+          cx = img.Width * 9525L : cy = img.Height * 9525L
+        End Using
+        fs.Position = 0
         part.FeedData(fs)
       End Using
       Dim id = CUInt(_Doc.Body.Descendants(Of DW.DocProperties).Count + 1)
@@ -464,7 +464,7 @@ Namespace Word
           New PIC.NonVisualPictureProperties(New PIC.NonVisualDrawingProperties With {.Id = id, .Name = Path.GetFileName(FileName)}, New PIC.NonVisualPictureDrawingProperties),
           New PIC.BlipFill(New A.Blip With {.Embed = _Doc.X.MainDocumentPart.GetIdOfPart(part)}, New A.Stretch(New A.FillRectangle)),
           New PIC.ShapeProperties(New A.Transform2D(New A.Offset With {.X = 0, .Y = 0}, New A.Extents With {.Cx = cx, .Cy = cy}), New A.PresetGeometry With {.Preset = A.ShapeTypeValues.Rectangle}))) With {.Uri = "http://schemas.openxmlformats.org/drawingml/2006/picture"}))
-      _Range.StartMark.InsertAfterSelf(New W.Run(New W.Drawing(inl)))
+      If _Sel IsNot Nothing Then _Sel.Add(New W.Drawing(inl)) Else _Range.StartMark.InsertAfterSelf(New W.Run(New W.Drawing(inl)))
       Return New InlineShape(_Doc, inl)
     End Function
   End Class

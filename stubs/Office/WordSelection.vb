@@ -1,5 +1,5 @@
 ' Stand-in for Microsoft Word's typing cursor (Window.Selection) and the PDF export of a document (part of the Word
-' stand-in in Word.vb): text typed goes at the cursor, which is the end of the document unless GoTo put it before a
+' stand-in in Word.vb): text typed and pictures added go at the cursor, which is the end of the document unless GoTo put it before a
 ' bookmark; tab stops are not kept; the page count is the number of page breaks + 1. The PDF export writes the
 ' paragraphs' text through the iText stand-in.
 Imports W = DocumentFormat.OpenXml.Wordprocessing
@@ -47,7 +47,7 @@ Namespace Word
       Return If(p, _Before.InsertBeforeSelf(New W.Paragraph))
     End Function
 
-    Private Sub Add(el As DocumentFormat.OpenXml.OpenXmlElement)
+    Friend Sub Add(el As DocumentFormat.OpenXml.OpenXmlElement)
       Dim r As New W.Run()
       If Font.Bold <> 0 Then r.AppendChild(New W.RunProperties(New W.Bold))
       r.AppendChild(el)
@@ -107,7 +107,7 @@ Namespace Word
 
     Public ReadOnly Property InlineShapes As InlineShapes
       Get
-        Return _Doc.InlineShapes
+        Return New InlineShapes(_Doc, Nothing, Me)
       End Get
     End Property
   End Class

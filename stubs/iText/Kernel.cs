@@ -122,7 +122,17 @@ namespace iText.Kernel.Pdf
         /// <summary>The page, counted from 1.</summary>
         public PdfPage GetPage(int pageNumber) { return new PdfPage(Document.Pages[pageNumber - 1]) { Owner = this, Number = pageNumber }; }
 
-        internal PdfPage AddNewPage() { return new PdfPage(Document.AddPage()); }
+        internal PdfPage AddNewPage() { return new PdfPage(AddPage()); }
+
+        /// <summary>A new page, or a copy of another document's page. PDFsharp sizes a new page by the region of the
+        /// culture, which Mono has not for a neutral one (the programs' "en"): a specific one meanwhile.</summary>
+        internal PdfSharp.Pdf.PdfPage AddPage(PdfSharp.Pdf.PdfPage from = null)
+        {
+            var ci = System.Threading.Thread.CurrentThread.CurrentCulture;
+            if (ci.IsNeutralCulture) System.Threading.Thread.CurrentThread.CurrentCulture = System.Globalization.CultureInfo.CreateSpecificCulture(ci.Name);
+            try { return from == null ? Document.AddPage() : Document.AddPage(from); }
+            finally { System.Threading.Thread.CurrentThread.CurrentCulture = ci; }
+        }
 
         public bool IsClosed() { return _closed; }
 
@@ -133,7 +143,7 @@ namespace iText.Kernel.Pdf
             if (_writer != null)
             {
                 // A document without pages can't be saved; an empty text file gives one blank page.
-                if (Document.PageCount == 0) Document.AddPage();
+                if (Document.PageCount == 0) AddPage();
                 _writer.Write(Document);
             }
         }
@@ -161,7 +171,7 @@ namespace iText.Kernel.Utils
         public PdfMerger Merge(PdfDocument from, int fromPage, int toPage)
         {
             for (int i = fromPage; i <= toPage; i++)
-                _destination.Document.AddPage(from.Document.Pages[i - 1]);
+                _destination.AddPage(from.Document.Pages[i - 1]);
             if (_closeSourceDocuments) from.Close();
             return this;
         }

@@ -11,6 +11,8 @@ Public Class AddinPrograms3Tests
 
     Private ReadOnly _Home As String = Path.Combine(Path.GetTempPath(), "AddinPrograms3Tests_" & Guid.NewGuid.ToString("N"))
     Private ReadOnly _AppDir As String = Path.GetFullPath(Path.Combine(AppContext.BaseDirectory, "../../../../../bin/app"))
+    ' 077's folders: the NC and PEPS folders of its machine, the temp folder of its import.
+    Private ReadOnly _Nc As String = Path.Combine(_Home, "nc"), _Peps As String = Path.Combine(_Home, "peps"), _Tmp As String = Path.Combine(_Home, "tmp")
 
     Public Sub New()
         System.Data.OleDb.Sqlite.AccessFactory.Register()
@@ -176,42 +178,134 @@ Public Class AddinPrograms3Tests
         st.Save()
     End Sub
 
+    ''' <summary>CAMMAN's database in Camman.xml's DcCnn, open: a copy of the standard one or an empty one; and LayCols.xml.</summary>
+    Private Function CammanDb(ByVal bolStandard As Boolean) As DbConnection
+        Dim strDb As String = Path.Combine(ComDocsAppDir, "Camman.accdb")
+        If bolStandard Then File.Copy(Path.Combine(_AppDir, "Template", "NcData10.accdb"), strDb) Else File.WriteAllBytes(strDb, New Byte() {})
+        Dim cnn As DbConnection = DbProviderFactories.GetFactory("System.Data.OleDb").CreateConnection()
+        cnn.ConnectionString = "Provider=Microsoft.ACE.OLEDB.12.0;Data Source=" & strDb
+        cnn.Open()
+        Call New XElement("LayCols", New XElement("LayCol", New XElement("Key", "Filename"), New XElement("Caption", "Filename"))).Save(Path.Combine(ComDocsAppDir, "LayCols.xml"))
+        SaveSettings("Camman.xml", "DcCnn", "Camman.accdb|MicrosoftAccess|System.Data.OleDb|" & cnn.ConnectionString)
+        Return cnn
+    End Function
+
+    ''' <summary>077's import: the split database with the reference record REF of machine Bench, whose NC folder holds
+    ''' the test bench's results S1.txt and S2.txt of the export SPS.txt.</summary>
+    Private Function SpsImport() As DbConnection
+        Dim cnn As DbConnection = CammanDb(False)
+        Exec(cnn, "CREATE TABLE NCDATA (Filename VARCHAR(225) PRIMARY KEY, Machine VARCHAR(100), MachineSet VARCHAR(10), DrawingNumber VARCHAR(100));" &
+                  "CREATE TABLE MACHINE (Machine VARCHAR(100) PRIMARY KEY, DncCall VARCHAR(255), NcDirectory VARCHAR(255), PepsDirectory VARCHAR(255), NcFileExtension VARCHAR(10));" &
+                  "CREATE TABLE DATA (Filename VARCHAR(225) PRIMARY KEY, ProgramNumber VARCHAR(225), DataComment VARCHAR(255), Thickness DOUBLE);" &
+                  "CREATE TABLE ELECTRODE (Filename VARCHAR(225) PRIMARY KEY, ElecId VARCHAR(50));" &
+                  "CREATE TABLE NEST (Filename VARCHAR(225) PRIMARY KEY, NestId VARCHAR(50));" &
+                  "CREATE TABLE EXTRA (Filename VARCHAR(225) PRIMARY KEY, Integer01 SMALLINT);" &
+                  "INSERT INTO NCDATA VALUES ('REF', 'Bench', '0', 'Z-1');" &
+                  "INSERT INTO MACHINE VALUES ('Bench', '', '" & _Nc & "', '" & _Peps & "', 'NC');" &
+                  "INSERT INTO DATA VALUES ('REF', 'REF', 'reference', 1.5);" &
+                  "INSERT INTO ELECTRODE VALUES ('REF', 'E-REF'); INSERT INTO NEST VALUES ('REF', 'N-REF'); INSERT INTO EXTRA VALUES ('REF', 7)")
+        For Each strDir As String In {_Nc, _Peps, _Tmp}
+            Directory.CreateDirectory(strDir)
+        Next
+        ' The test bench's results of the two new records.
+        File.WriteAllText(Path.Combine(_Nc, "S1.txt"), "XX")
+        File.WriteAllText(Path.Combine(_Nc, "S2.txt"), "XX")
+        ' The export: a new name, its reference record and a value of its own per entry.
+        Dim strSps As String = Path.Combine(_Home, "SPS.txt")
+        File.WriteAllLines(strSps, {"[1]", "Filename=S1", "Referenzdatensatz=REF", "DataComment=first", "[2]", "Filename=S2", "Referenzdatensatz=REF"})
+        SaveSettings("PluginExePriteRenSps.xml", "WordSpsFile", strSps, "WordTemplate", "", "WordTempFolder", _Tmp)
+        Return cnn
+    End Function
+
     <Fact>
     Public Sub PriteRenSpsCopiesTheReferenceRecordForEachEntryOfTheExport()
-        Dim strDb As String = Path.Combine(ComDocsAppDir, "Camman.accdb")
-        File.WriteAllBytes(strDb, New Byte() {})
-        Using cnn As DbConnection = DbProviderFactories.GetFactory("System.Data.OleDb").CreateConnection()
-            cnn.ConnectionString = "Provider=Microsoft.ACE.OLEDB.12.0;Data Source=" & strDb
-            cnn.Open()
-            Dim strNc As String = Path.Combine(_Home, "nc"), strPeps As String = Path.Combine(_Home, "peps"), strTmp As String = Path.Combine(_Home, "tmp")
-            Exec(cnn, "CREATE TABLE NCDATA (Filename VARCHAR(225) PRIMARY KEY, Machine VARCHAR(100), MachineSet VARCHAR(10), DrawingNumber VARCHAR(100));" &
-                      "CREATE TABLE MACHINE (Machine VARCHAR(100) PRIMARY KEY, DncCall VARCHAR(255), NcDirectory VARCHAR(255), PepsDirectory VARCHAR(255), NcFileExtension VARCHAR(10));" &
-                      "CREATE TABLE DATA (Filename VARCHAR(225) PRIMARY KEY, ProgramNumber VARCHAR(225), DataComment VARCHAR(255), Thickness DOUBLE);" &
-                      "CREATE TABLE ELECTRODE (Filename VARCHAR(225) PRIMARY KEY, ElecId VARCHAR(50));" &
-                      "CREATE TABLE NEST (Filename VARCHAR(225) PRIMARY KEY, NestId VARCHAR(50));" &
-                      "CREATE TABLE EXTRA (Filename VARCHAR(225) PRIMARY KEY, Integer01 SMALLINT);" &
-                      "INSERT INTO NCDATA VALUES ('REF', 'Bench', '0', 'Z-1');" &
-                      "INSERT INTO MACHINE VALUES ('Bench', '', '" & strNc & "', '" & strPeps & "', 'NC');" &
-                      "INSERT INTO DATA VALUES ('REF', 'REF', 'reference', 1.5);" &
-                      "INSERT INTO ELECTRODE VALUES ('REF', 'E-REF'); INSERT INTO NEST VALUES ('REF', 'N-REF'); INSERT INTO EXTRA VALUES ('REF', 7)")
-            For Each strDir As String In {strNc, strPeps, strTmp}
-                Directory.CreateDirectory(strDir)
-            Next
-            ' The test bench's results of the two new records.
-            File.WriteAllText(Path.Combine(strNc, "S1.txt"), "XX")
-            File.WriteAllText(Path.Combine(strNc, "S2.txt"), "XX")
-            ' The export: a new name, its reference record and a value of its own per entry.
-            Dim strSps As String = Path.Combine(_Home, "SPS.txt")
-            File.WriteAllLines(strSps, {"[1]", "Filename=S1", "Referenzdatensatz=REF", "DataComment=first", "[2]", "Filename=S2", "Referenzdatensatz=REF"})
-            Call New XElement("LayCols", New XElement("LayCol", New XElement("Key", "Filename"), New XElement("Caption", "Filename"))).Save(Path.Combine(ComDocsAppDir, "LayCols.xml"))
-            SaveSettings("Camman.xml", "DcCnn", "Camman.accdb|MicrosoftAccess|System.Data.OleDb|" & cnn.ConnectionString)
-            SaveSettings("PluginExePriteRenSps.xml", "WordSpsFile", strSps, "WordTemplate", "", "WordTempFolder", strTmp)
+        Using cnn As DbConnection = SpsImport()
             RunProgram("PluginExePriteRenSps.exe", "/hwnd 0")
             Assert.Equal({"REF|REF|reference|1.5", "S1|S1|first|1.5", "S2|S2|reference|1.5"}, Exec(cnn, "SELECT * FROM DATA ORDER BY Filename"))
             Assert.Equal({"REF|7", "S1|7", "S2|7"}, Exec(cnn, "SELECT * FROM EXTRA ORDER BY Filename"))
             ' Each new record has its document and its PDF; the results and the export have gone to the temp folder.
-            Assert.Equal({"S1.doc", "S1.pdf", "S2.doc", "S2.pdf"}, Directory.GetFiles(strPeps).Select(Function(f) Path.GetFileName(f)).OrderBy(Function(f) f))
-            Assert.Equal({"S1.txt", "S2.txt", "SPS.txt"}, Directory.GetFiles(strTmp).Select(Function(f) Path.GetFileName(f)).OrderBy(Function(f) f))
+            Assert.Equal({"S1.doc", "S1.pdf", "S2.doc", "S2.pdf"}, Directory.GetFiles(_Peps).Select(Function(f) Path.GetFileName(f)).OrderBy(Function(f) f))
+            Assert.Equal({"S1.txt", "S2.txt", "SPS.txt"}, Directory.GetFiles(_Tmp).Select(Function(f) Path.GetFileName(f)).OrderBy(Function(f) f))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub PriteRenSpsPutsTheCurvePictureOfAResultIntoItsDocument()
+        Using SpsImport()
+            ' S1's result: a curve comparison whose picture the test bench left beside it.
+            File.WriteAllText(Path.Combine(_Nc, "S1.txt"), "SG;1;Kurve X1;1;M.mst;M;10;5;3;;2;K1.pcu/.bmp")
+            Using bmp As New Bitmap(4, 3)
+                bmp.Save(Path.Combine(_Nc, "K1.bmp"), Imaging.ImageFormat.Bmp)
+            End Using
+            RunProgram("PluginExePriteRenSps.exe", "/hwnd 0")
+            ' The picture at its size in S1's document (96 dpi, in EMU); S2's document is made after it.
+            Using doc = DocumentFormat.OpenXml.Packaging.WordprocessingDocument.Open(Path.Combine(_Peps, "S1.doc"), False)
+                Assert.Equal({"38100x28575"}, doc.MainDocumentPart.Document.Descendants(Of DocumentFormat.OpenXml.Drawing.Wordprocessing.Extent).Select(Function(e) e.Cx.ToString & "x" & e.Cy.ToString))
+            End Using
+            Assert.True(File.Exists(Path.Combine(_Peps, "S2.doc")))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub PriteRenSpsPrintsTheRecordsOfTheFilesInTheExportFolder()
+        Dim strExp As String = Path.Combine(_Home, "export"), strDoc As String = Path.Combine(_Home, "Print1.doc")
+        Using cnn As DbConnection = CammanDb(True)
+            Exec(cnn, "INSERT INTO NCDATA (Filename, Machine, DataComment) VALUES ('P1', 'Laser', 'first')")
+        End Using
+        Directory.CreateDirectory(strExp)
+        File.WriteAllText(Path.Combine(strExp, "P1.txt"), "")
+        SaveSettings("PluginExePriteRenSps.xml", "MachineDefaultMachineExtra03", strExp, "Print1File", strDoc, "Print1Template", "")
+        RunProgram("PluginExePriteRenSps.exe", "/hwnd 0 /cmd p1")
+        ' Print1.doc holds P1's fields, each caption followed by its value; the export folder's file is printed and gone.
+        Using doc = DocumentFormat.OpenXml.Packaging.WordprocessingDocument.Open(strDoc, False)
+            Dim texts As List(Of String) = doc.MainDocumentPart.Document.Body.Descendants(Of DocumentFormat.OpenXml.Wordprocessing.Text).Select(Function(t) t.Text).ToList
+            Assert.Equal({"Laser", "P1", "first"}, {"machine", "Filename", "DataComment"}.Select(Function(c) texts(texts.IndexOf(c) + 1)))
+        End Using
+        Assert.Empty(Directory.GetFiles(strExp))
+    End Sub
+
+    <Fact>
+    Public Sub PriteRenSpsMergesTheChosenPdfsIntoOne()
+        ' 077's /cmd v as its Main starts it: CAMMAN's ApplicationLanguage (unset: the neutral culture "en"), 077's settings and texts.
+        PluginExePriteRenSps.clsGlobal.StACam = New MelneNorSettings.MelneNorSettings(Path.Combine(ComDocsAppDir, "Camman.xml"))
+        PluginExePriteRenSps.clsGlobal.StA = New MelneNorSettings.MelneNorSettings(Path.Combine(ComDocsAppDir, "PluginExePriteRenSps.xml"))
+        PluginExePriteRenSps.clsGlobal.Rm = New MelneNorResources.MelneNorResourceManager("PluginExePriteRenSps.Resources", _Home, False)
+        PluginExePriteRenSps.clsAllUserSettings.SettingsDefault(PluginExePriteRenSps.clsGlobal.StA)
+        PluginExePriteRenSps.clsGlobal.Settings = New PluginExePriteRenSps.clsAllUserSettings(PluginExePriteRenSps.clsGlobal.StA)
+        Dim ci As Globalization.CultureInfo = Threading.Thread.CurrentThread.CurrentCulture, uci As Globalization.CultureInfo = Threading.Thread.CurrentThread.CurrentUICulture
+        GetType(PluginExePriteRenSps.clsMain).GetMethod("InitCulture", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static).Invoke(Nothing, Nothing)
+        ' The user adds the same PDF twice (+, the file dialog), clicks OK and names the merged file.
+        Dim strPdf As String = Path.Combine(AppContext.BaseDirectory, "Data", "ElraBexForm.pdf"), strAll As String = Path.Combine(_Home, "All.pdf")
+        Try
+            Using dlg As New PluginExePriteRenSps.dlgMergeDocs, tmr As New Timer With {.Interval = 500}
+                Dim btns As Button() = dlg.Controls.Cast(Of Control).SelectMany(Function(c) c.Controls.OfType(Of Button)).ToArray
+                AddHandler tmr.Tick, Sub()
+                                         For Each f As Form In Application.OpenForms.Cast(Of Form).Where(Function(x) x IsNot dlg).ToArray
+                                             Dim cbFile As ComboBox = f.Controls.OfType(Of ComboBox).FirstOrDefault(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown)
+                                             ' Another window is an error message: closed, so that the test ends.
+                                             If cbFile Is Nothing Then f.Close() : Continue For
+                                             Dim btn As Button = f.Controls.OfType(Of Button).First(Function(b) b.Text = "Open" OrElse b.Text = "Save")
+                                             cbFile.Text = If(btn.Text = "Open", strPdf, strAll)
+                                             btn.PerformClick()
+                                         Next
+                                     End Sub
+                ' Mono's file dialog opens in the folder of the last one (an earlier test's, gone), else on the desktop.
+                Directory.CreateDirectory(Environment.GetFolderPath(Environment.SpecialFolder.DesktopDirectory))
+                tmr.Start()
+                dlg.Show()
+                Application.DoEvents()
+                btns.First(Function(b) b.Text = "+").PerformClick()
+                btns.First(Function(b) b.Text = "+").PerformClick()
+                btns.First(Function(b) b.Text = "OK").PerformClick()
+            End Using
+        Finally
+            Globalization.CultureInfo.DefaultThreadCurrentCulture = Nothing
+            Globalization.CultureInfo.DefaultThreadCurrentUICulture = Nothing
+            Application.CurrentCulture = ci
+            Threading.Thread.CurrentThread.CurrentUICulture = uci
+        End Try
+        Using src = UglyToad.PdfPig.PdfDocument.Open(strPdf), all = UglyToad.PdfPig.PdfDocument.Open(strAll)
+            Assert.Equal(2 * src.NumberOfPages, all.NumberOfPages)
         End Using
     End Sub
 
