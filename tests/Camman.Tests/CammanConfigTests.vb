@@ -104,6 +104,45 @@ Public Class CammanConfigTests
     End Sub
 
     <Fact>
+    Public Sub MenuLeftWithEscapeStaysUsableWhenTheWindowCloses()
+        Dim asm As Assembly = Assembly.LoadFrom(Path.Combine(AppContext.BaseDirectory, "../../../../../bin/app/Camman.exe"))
+        System.Data.OleDb.Sqlite.AccessFactory.Register()
+        Using frm As Form = CType(Activator.CreateInstance(asm.GetType("Camman.frmMdi")), Form)
+            frm.Show()
+            Assert.True(PumpUntil(Function() frm.Text.Contains(EvteVik.EvteVik.DbStd()), 60000), frm.Text)
+            PrilaTixTests.ClickTool(frm, "ToolPlugins")
+            Assert.True(PumpUntil(Function() PrilaTixTests.FindTool(frm, "ToolPluginProps") IsNot Nothing, 10000), "merged")
+            ' In the program's message loop the user clicks File (xdotool) and leaves it with Escape, the Plugins window
+            ' closes, the user clicks Config: its menu drops down.
+            Dim tab = Function(key As String) CType(frm.Controls.OfType(Of UltraToolbarsDockArea).SelectMany(Function(a) a.Controls.OfType(Of MenuStrip)).Single.Items(key), ToolStripMenuItem)
+            Dim click = Sub(it As ToolStripItem)
+                            Dim pt As Point = it.Owner.PointToScreen(New Point(it.Bounds.X + it.Bounds.Width \ 2, it.Bounds.Y + it.Bounds.Height \ 2))
+                            Process.Start("xdotool", $"mousemove {pt.X} {pt.Y} click 1")
+                        End Sub
+            Dim ctx As New ApplicationContext
+            Dim intStep As Integer = 0, bolShown As Boolean = False
+            Using tmr As New Timer With {.Interval = 1500}
+                AddHandler tmr.Tick, Sub()
+                                         Select Case intStep
+                                             Case 0 : click(tab("RibbonTabFile"))
+                                             Case 1 : Process.Start("xdotool", "key Escape")
+                                             Case 2 : frm.MdiChildren.Single(Function(f) f.Name = "frmPlugins").Close()
+                                             Case 3 : click(tab("RibbonTabConfig"))
+                                             Case Else
+                                                 bolShown = tab("RibbonTabConfig").DropDown.Visible
+                                                 ctx.ExitThread()
+                                         End Select
+                                         intStep += 1
+                                     End Sub
+                tmr.Start()
+                Application.Run(ctx)
+            End Using
+            Assert.True(bolShown)
+            frm.Close()
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub MaintenanceSaveThenRestoreBringsBackSettingsFile()
         ' dlgStLaySave refuses when the CAMMAN program is not beside it.
         Dim strCammanFile As String = Path.Combine(EvteVik.EvteVik.AppDir(), "Camman.exe")

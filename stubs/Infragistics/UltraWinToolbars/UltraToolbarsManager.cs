@@ -323,7 +323,7 @@ namespace Infragistics.Win.UltraWinToolbars
                 MenuStrip menu = null;
                 if (Ribbon.Visible)
                 {
-                    menu = new MenuStrip();
+                    menu = new MenuBar();
                     var am = Ribbon.ApplicationMenu;
                     if (Ribbon.FileMenuStyle != FileMenuStyle.None && (am.ToolAreaLeft.Tools.Count + am.ToolAreaRight.Tools.Count + am.FooterToolbar.Tools.Count) > 0)
                     {
@@ -363,7 +363,7 @@ namespace Infragistics.Win.UltraWinToolbars
                     if (!tb.Visible) continue;
                     if (tb.IsMainMenuBar)
                     {
-                        if (menu == null) menu = new MenuStrip();
+                        if (menu == null) menu = new MenuBar();
                         AppendTools(menu.Items, tb.Tools, true);
                         continue;
                     }
@@ -418,6 +418,17 @@ namespace Infragistics.Win.UltraWinToolbars
             {
                 building = false;
                 container.ResumeLayout(true);
+            }
+        }
+
+        /// <summary>Mono keeps a menu left in menu mode (its dropdown closed by Escape) as the keyboard capture after the
+        /// menu is disposed, and the next mouse click fails on it: the menu leaves menu mode first.</summary>
+        private class MenuBar : MenuStrip
+        {
+            protected override void Dispose(bool disposing)
+            {
+                if (disposing) ProcessDialogKey(Keys.Escape);
+                base.Dispose(disposing);
             }
         }
 
