@@ -40,6 +40,7 @@ Public Class dlgEdt
             ' an edit. The check must come before AcceptChanges, which clears the changes.
             If Not IsNothing(_dt.GetChanges) Then
                 _dt.AcceptChanges()
+                IO.Directory.CreateDirectory(IO.Path.GetDirectoryName(_xmlFile))
                 _dt.WriteXml(_xmlFile)
             End If
 

@@ -40,6 +40,7 @@ Public Class dlgTpl
                 If IsNothing(_dt.GetChanges) Then
                 Else
                     _dt.AcceptChanges()
+                    IO.Directory.CreateDirectory(IO.Path.GetDirectoryName(_xmlFile))
                     _dt.WriteXml(_xmlFile)
                 End If
             End With

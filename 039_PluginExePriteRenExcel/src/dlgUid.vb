@@ -128,6 +128,7 @@ Public Class dlgUid
 
         If Not IsNothing(_dt.GetChanges) Then
             _dt.AcceptChanges()
+            IO.Directory.CreateDirectory(IO.Path.GetDirectoryName(_xmlFile))
             _dt.WriteXml(_xmlFile)
         End If
     End Sub
