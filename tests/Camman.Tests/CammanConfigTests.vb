@@ -85,18 +85,24 @@ Public Class CammanConfigTests
         End Using
     End Sub
 
+    ''' <summary>CAMMAN started and Config → Plugins clicked in its menu: the Plugins window's PluginProps tool is merged into the menu.</summary>
+    Private Shared Function StartWithPluginsWindow() As Form
+        Dim asm As Assembly = Assembly.LoadFrom(Path.Combine(AppContext.BaseDirectory, "../../../../../bin/app/Camman.exe"))
+        System.Data.OleDb.Sqlite.AccessFactory.Register()
+        Dim frm As Form = CType(Activator.CreateInstance(asm.GetType("Camman.frmMdi")), Form)
+        frm.Show()
+        Assert.True(PumpUntil(Function() frm.Text.Contains(EvteVik.EvteVik.DbStd()), 60000), frm.Text)
+        PrilaTixTests.ClickTool(frm, "ToolPlugins")
+        Assert.True(PumpUntil(Function() PrilaTixTests.FindTool(frm, "ToolPluginProps") IsNot Nothing, 10000), "merged")
+        Return frm
+    End Function
+
     ''' <summary>
     ''' Config → Plugins, clicked in CAMMAN's menu, merges the Plugins window's PluginProps tool into the menu; it goes when the window closes.
     ''' </summary>
     <Fact>
     Public Sub PluginsWindowsToolLeavesTheMenuWithTheWindow()
-        Dim asm As Assembly = Assembly.LoadFrom(Path.Combine(AppContext.BaseDirectory, "../../../../../bin/app/Camman.exe"))
-        System.Data.OleDb.Sqlite.AccessFactory.Register()
-        Using frm As Form = CType(Activator.CreateInstance(asm.GetType("Camman.frmMdi")), Form)
-            frm.Show()
-            Assert.True(PumpUntil(Function() frm.Text.Contains(EvteVik.EvteVik.DbStd()), 60000), frm.Text)
-            PrilaTixTests.ClickTool(frm, "ToolPlugins")
-            Assert.True(PumpUntil(Function() PrilaTixTests.FindTool(frm, "ToolPluginProps") IsNot Nothing, 10000), "merged")
+        Using frm As Form = StartWithPluginsWindow()
             frm.MdiChildren.Single(Function(f) f.Name = "frmPlugins").Close()
             Assert.True(PumpUntil(Function() PrilaTixTests.FindTool(frm, "ToolPluginProps") Is Nothing, 10000))
             frm.Close()
@@ -105,13 +111,7 @@ Public Class CammanConfigTests
 
     <Fact>
     Public Sub MenuLeftWithEscapeStaysUsableWhenTheWindowCloses()
-        Dim asm As Assembly = Assembly.LoadFrom(Path.Combine(AppContext.BaseDirectory, "../../../../../bin/app/Camman.exe"))
-        System.Data.OleDb.Sqlite.AccessFactory.Register()
-        Using frm As Form = CType(Activator.CreateInstance(asm.GetType("Camman.frmMdi")), Form)
-            frm.Show()
-            Assert.True(PumpUntil(Function() frm.Text.Contains(EvteVik.EvteVik.DbStd()), 60000), frm.Text)
-            PrilaTixTests.ClickTool(frm, "ToolPlugins")
-            Assert.True(PumpUntil(Function() PrilaTixTests.FindTool(frm, "ToolPluginProps") IsNot Nothing, 10000), "merged")
+        Using frm As Form = StartWithPluginsWindow()
             ' In the program's message loop the user clicks File (xdotool) and leaves it with Escape, the Plugins window
             ' closes, the user clicks Config: its menu drops down.
             Dim tab = Function(key As String) CType(frm.Controls.OfType(Of UltraToolbarsDockArea).SelectMany(Function(a) a.Controls.OfType(Of MenuStrip)).Single.Items(key), ToolStripMenuItem)

@@ -250,16 +250,31 @@ Public Class DataPanesTests
         End Using
     End Sub
 
-    ''' <summary>The code service's stand-in, started on a free port of 127.0.0.1: url is its address.</summary>
-    Private Shared Function UidService(ByRef url As String) As Process
+    ''' <summary>
+    ''' The code service's stand-in runs on a free port of 127.0.0.1 (url its address) while CAMMAN shows the 030 pane in the
+    ''' part window of the record strFilename; the setting UidBaseUri is set to strUri before, or to url where strUri is Nothing.
+    ''' body gets CAMMAN, the part window and url.
+    ''' </summary>
+    Private Shared Sub WithUidServiceAndPane(ByVal strUri As String, ByVal strFilename As String, ByVal body As Action(Of Form, Object, String))
         Dim tcp As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
         tcp.Start()
-        url = "http://127.0.0.1:" & CType(tcp.LocalEndpoint, Net.IPEndPoint).Port & "/GetCode"
+        Dim url As String = "http://127.0.0.1:" & CType(tcp.LocalEndpoint, Net.IPEndPoint).Port & "/GetCode"
         tcp.Stop()
-        Dim service As Process = Process.Start(New ProcessStartInfo("mono", """" & Path.Combine(AppDir, "UidCodeService.exe") & """ " & url) With {.UseShellExecute = False, .RedirectStandardOutput = True})
-        service.StandardOutput.ReadLine()
-        Return service
-    End Function
+        Dim st As New MelneNorSettings.MelneNorSettings(Path.Combine(EvteVik.EvteVik.ComDocsAppDir, "PluginCtlPriteRenNumbers.xml"))
+        st("UidBaseUri") = If(strUri, url)
+        st.Save()
+        Using service As Process = Process.Start(New ProcessStartInfo("mono", """" & Path.Combine(AppDir, "UidCodeService.exe") & """ " & url) With {.UseShellExecute = False, .RedirectStandardOutput = True})
+            service.StandardOutput.ReadLine()
+            Try
+                Using frm As Form = CType(Activator.CreateInstance(Assembly.LoadFrom(Path.Combine(AppDir, "Camman.exe")).GetType("Camman.frmMdi")), Form)
+                    body(frm, OpenPaneInPartWindow(frm, "PluginCtlPriteRenNumbers", "Memo01", "<DS><T1 U1=""H000001"" /></DS>", strFilename), url)
+                    frm.Close()
+                End Using
+            Finally
+                service.Kill()
+            End Try
+        End Using
+    End Sub
 
     ''' <summary>
     ''' The user fills the record's SAP number (Text06), name and order number, which the dialog offers, and clicks the UID
@@ -293,21 +308,7 @@ Public Class DataPanesTests
     ''' </summary>
     <Fact>
     Public Sub PriteRenNumbersPutsTheUidOfTheCodeServiceIntoTheCell()
-        Dim url As String = Nothing
-        Using service As Process = UidService(url)
-            Try
-                Dim st As New MelneNorSettings.MelneNorSettings(Path.Combine(EvteVik.EvteVik.ComDocsAppDir, "PluginCtlPriteRenNumbers.xml"))
-                st("UidBaseUri") = url
-                st.Save()
-                Using frm As Form = CType(Activator.CreateInstance(Assembly.LoadFrom(Path.Combine(AppDir, "Camman.exe")).GetType("Camman.frmMdi")), Form)
-                    Dim child As Object = OpenPaneInPartWindow(frm, "PluginCtlPriteRenNumbers", "Memo01", "<DS><T1 U1=""H000001"" /></DS>", "DP500")
-                    Assert.Equal("1234567890-04_0001", UidIntoCell(child, url))
-                    frm.Close()
-                End Using
-            Finally
-                service.Kill()
-            End Try
-        End Using
+        WithUidServiceAndPane(Nothing, "DP500", Sub(frm, child, url) Assert.Equal("1234567890-04_0001", UidIntoCell(child, url)))
     End Sub
 
     ''' <summary>
@@ -317,51 +318,40 @@ Public Class DataPanesTests
     ''' </summary>
     <Fact>
     Public Sub PriteRenNumbersUidDialogTakesTheAddressSetInPluginProps()
-        Dim st As New MelneNorSettings.MelneNorSettings(Path.Combine(EvteVik.EvteVik.ComDocsAppDir, "PluginCtlPriteRenNumbers.xml"))
-        st("UidBaseUri") = "http://127.0.0.1:9/GetCode"
-        st.Save()
-        Dim url As String = Nothing
-        Using service As Process = UidService(url)
-            Try
-                Using frm As Form = CType(Activator.CreateInstance(Assembly.LoadFrom(Path.Combine(AppDir, "Camman.exe")).GetType("Camman.frmMdi")), Form)
-                    Dim child As Object = OpenPaneInPartWindow(frm, "PluginCtlPriteRenNumbers", "Memo01", "<DS><T1 U1=""H000001"" /></DS>", "DP510")
-                    PrilaTixTests.ClickTool(frm, "ToolPlugins")
-                    Dim plugins As Form = frm.MdiChildren.Single(Function(f) f.Name = "frmPlugins")
-                    Dim grid As Infragistics.Win.UltraWinGrid.UltraGrid = plugins.GetType.GetProperty("UltraGrid1", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(plugins)
-                    grid.ActiveRow = grid.Rows.Cast(Of Infragistics.Win.UltraWinGrid.UltraGridRow).Single(Function(r) CStr(r.Cells("Key").Value) = "PluginCtlPriteRenNumbers")
-                    Dim ticks As Integer = 0
-                    Using t As New Timer With {.Interval = 300}
-                        AddHandler t.Tick, Sub()
-                                               Dim pg As PropertyGrid = Application.OpenForms.OfType(Of Form).Where(Function(f) f.Modal).SelectMany(Function(f) f.Controls.OfType(Of PropertyGrid)).FirstOrDefault
-                                               If pg Is Nothing Then Exit Sub
-                                               ticks += 1
-                                               If ticks = 1 Then
-                                                   ' The user clicks the setting's value box, types the address and Return.
-                                                   Dim root As GridItem = pg.SelectedGridItem
-                                                   While root.Parent IsNot Nothing : root = root.Parent : End While
-                                                   pg.SelectedGridItem = root.GridItems.Cast(Of GridItem).SelectMany(Function(c) {c}.Concat(c.GridItems.Cast(Of GridItem))).
-                                                       First(Function(i) i.PropertyDescriptor IsNot Nothing AndAlso i.PropertyDescriptor.Name = "UidBaseUri")
-                                                   Dim view As Control = pg.Controls.Cast(Of Control).SelectMany(Function(c) c.Controls.Cast(Of Control)).First(Function(c) c.GetType.Name = "PropertyGridView")
-                                                   Dim box As Control = view.Controls.Cast(Of Control).First(Function(c) c.Visible)
-                                                   Dim pt As Point = box.PointToScreen(New Point(box.Width \ 2, box.Height \ 2))
-                                                   Process.Start("xdotool", $"mousemove {pt.X} {pt.Y} click 1 sleep 0.5 key ctrl+a type {url}").WaitForExit()
-                                                   Process.Start("xdotool", "key Return")
-                                               ElseIf CStr(pg.SelectedGridItem.Value) = url OrElse ticks > 30 Then
-                                                   pg.FindForm.Close()
-                                               End If
-                                           End Sub
-                        t.Start()
-                        Assert.True(PumpUntil(Function() PrilaTixTests.FindTool(frm, "ToolPluginProps") IsNot Nothing, 10000))
-                        PrilaTixTests.ClickTool(frm, "ToolPluginProps")
-                    End Using
-                    plugins.Close()
-                    Assert.Equal("1234567890-04_0001", UidIntoCell(child, url))
-                    frm.Close()
-                End Using
-            Finally
-                service.Kill()
-            End Try
-        End Using
+        WithUidServiceAndPane("http://127.0.0.1:9/GetCode", "DP510",
+                              Sub(frm, child, url)
+            PrilaTixTests.ClickTool(frm, "ToolPlugins")
+            Dim plugins As Form = frm.MdiChildren.Single(Function(f) f.Name = "frmPlugins")
+            Dim grid As Infragistics.Win.UltraWinGrid.UltraGrid = plugins.GetType.GetProperty("UltraGrid1", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(plugins)
+            grid.ActiveRow = grid.Rows.Cast(Of Infragistics.Win.UltraWinGrid.UltraGridRow).Single(Function(r) CStr(r.Cells("Key").Value) = "PluginCtlPriteRenNumbers")
+            Dim ticks As Integer = 0
+            Using t As New Timer With {.Interval = 300}
+                AddHandler t.Tick, Sub()
+                                       Dim pg As PropertyGrid = Application.OpenForms.OfType(Of Form).Where(Function(f) f.Modal).SelectMany(Function(f) f.Controls.OfType(Of PropertyGrid)).FirstOrDefault
+                                       If pg Is Nothing Then Exit Sub
+                                       ticks += 1
+                                       If ticks = 1 Then
+                                           ' The user clicks the setting's value box, types the address and Return.
+                                           Dim root As GridItem = pg.SelectedGridItem
+                                           While root.Parent IsNot Nothing : root = root.Parent : End While
+                                           pg.SelectedGridItem = root.GridItems.Cast(Of GridItem).SelectMany(Function(c) {c}.Concat(c.GridItems.Cast(Of GridItem))).
+                                               First(Function(i) i.PropertyDescriptor IsNot Nothing AndAlso i.PropertyDescriptor.Name = "UidBaseUri")
+                                           Dim view As Control = pg.Controls.Cast(Of Control).SelectMany(Function(c) c.Controls.Cast(Of Control)).First(Function(c) c.GetType.Name = "PropertyGridView")
+                                           Dim box As Control = view.Controls.Cast(Of Control).First(Function(c) c.Visible)
+                                           Dim pt As Point = box.PointToScreen(New Point(box.Width \ 2, box.Height \ 2))
+                                           Process.Start("xdotool", $"mousemove {pt.X} {pt.Y} click 1 sleep 0.5 key ctrl+a type {url}").WaitForExit()
+                                           Process.Start("xdotool", "key Return")
+                                       ElseIf CStr(pg.SelectedGridItem.Value) = url OrElse ticks > 30 Then
+                                           pg.FindForm.Close()
+                                       End If
+                                   End Sub
+                t.Start()
+                Assert.True(PumpUntil(Function() PrilaTixTests.FindTool(frm, "ToolPluginProps") IsNot Nothing, 10000))
+                PrilaTixTests.ClickTool(frm, "ToolPluginProps")
+            End Using
+            plugins.Close()
+            Assert.Equal("1234567890-04_0001", UidIntoCell(child, url))
+                              End Sub)
     End Sub
 
     ''' <summary>
