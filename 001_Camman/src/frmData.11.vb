@@ -28,7 +28,7 @@ Partial Public Class frmData
         dr = CType(_bm.Current, DataRowView).Row
         intDataType = 0
         If Not IsDBNull(dr("DataType")) Then intDataType = CInt(dr("DataType"))
-        Dim arrPrx() As String = {"Prt", "Asm", "Ord", "Prg", "Sht", "Elc"}
+        Dim arrPrx() As String = {"Prt", "Ord", "Asm", "Prg", "Sht", "Elc"}
         dr.BeginEdit()
 
         'remove whitespaces
@@ -68,7 +68,7 @@ Partial Public Class frmData
         For Each drLayCol As DataRow In DsLayCols.Tables("LayCol").Rows
             If dr.Table.Columns.Contains(drLayCol("Key")) Then
                 ' The required flag is read from a column named by the data type's prefix. For
-                ' example, DataType 2 reads "RequiredOrd". DataType must be 0–5 to index arrPrx.
+                ' example, DataType 2 reads "RequiredAsm". DataType must be 0–5 to index arrPrx.
                 If CBool(drLayCol("Required" & arrPrx(intDataType))) Then
                     ' Null and whitespace-only values both count as empty. The column error makes
                     ' dtau.HasErrors true, which blocks the save.
