@@ -4,7 +4,8 @@ Imports System.Text
 
 ''' <summary>
 ''' Reads and writes INI files ("[section]", "key=value", ";" comments) in managed code, the way the
-''' Windows profile functions do: names in any case, values trimmed, "" or 0 when missing.
+''' Windows profile functions do: names in any case, values trimmed, "" or 0 when missing, text in code page
+''' 1252 (the ANSI code page of the Western Windows they stand for; Encoding.Default is not that under Mono).
 ''' </summary>
 Public Module MelneNorIniFile
 
@@ -63,7 +64,7 @@ Public Module MelneNorIniFile
         Dim pos As Integer = trimmed.IndexOf("="c)
         If pos > 0 AndAlso String.Equals(trimmed.Substring(0, pos).Trim, key, StringComparison.OrdinalIgnoreCase) Then
           lines(i) = key & "=" & value
-          IO.File.WriteAllLines(file, lines, Encoding.Default)
+          IO.File.WriteAllLines(file, lines, Encoding.GetEncoding(1252))
           Exit Sub
         End If
         lastLine = i
@@ -75,12 +76,12 @@ Public Module MelneNorIniFile
     Else
       lines.Insert(lastLine + 1, key & "=" & value)
     End If
-    IO.File.WriteAllLines(file, lines, Encoding.Default)
+    IO.File.WriteAllLines(file, lines, Encoding.GetEncoding(1252))
   End Sub
 
   Private Function ReadLines(ByVal file As String) As String()
     If Not IO.File.Exists(file) Then Return New String() {}
-    Return IO.File.ReadAllLines(file, Encoding.Default)
+    Return IO.File.ReadAllLines(file, Encoding.GetEncoding(1252))
   End Function
 
   Private Function IsSectionLine(ByVal line As String) As Boolean

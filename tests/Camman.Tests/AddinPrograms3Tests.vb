@@ -216,9 +216,9 @@ Public Class AddinPrograms3Tests
         ' The test bench's results of the two new records.
         File.WriteAllText(Path.Combine(_Nc, "S1.txt"), "XX")
         File.WriteAllText(Path.Combine(_Nc, "S2.txt"), "XX")
-        ' The export: a new name, its reference record and a value of its own per entry.
+        ' The export, in the test bench's code page 1252: a new name, its reference record and a value of its own per entry.
         Dim strSps As String = Path.Combine(_Home, "SPS.txt")
-        File.WriteAllLines(strSps, {"[1]", "Filename=S1", "Referenzdatensatz=REF", "DataComment=first", "[2]", "Filename=S2", "Referenzdatensatz=REF"})
+        File.WriteAllLines(strSps, {"[1]", "Filename=S1", "Referenzdatensatz=REF", "DataComment=Prüfling A neu", "[2]", "Filename=S2", "Referenzdatensatz=REF"}, Text.Encoding.GetEncoding(1252))
         SaveSettings("PluginExePriteRenSps.xml", "WordSpsFile", strSps, "WordTemplate", "", "WordTempFolder", _Tmp)
         Return cnn
     End Function
@@ -227,7 +227,7 @@ Public Class AddinPrograms3Tests
     Public Sub PriteRenSpsCopiesTheReferenceRecordForEachEntryOfTheExport()
         Using cnn As DbConnection = SpsImport()
             RunProgram("PluginExePriteRenSps.exe", "/hwnd 0")
-            Assert.Equal({"REF|REF|reference|1.5", "S1|S1|first|1.5", "S2|S2|reference|1.5"}, Exec(cnn, "SELECT * FROM DATA ORDER BY Filename"))
+            Assert.Equal({"REF|REF|reference|1.5", "S1|S1|Prüfling A neu|1.5", "S2|S2|reference|1.5"}, Exec(cnn, "SELECT * FROM DATA ORDER BY Filename"))
             Assert.Equal({"REF|7", "S1|7", "S2|7"}, Exec(cnn, "SELECT * FROM EXTRA ORDER BY Filename"))
             ' Each new record has its document and its PDF; the results and the export have gone to the temp folder.
             Assert.Equal({"S1.doc", "S1.pdf", "S2.doc", "S2.pdf"}, Directory.GetFiles(_Peps).Select(Function(f) Path.GetFileName(f)).OrderBy(Function(f) f))
