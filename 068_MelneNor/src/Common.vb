@@ -83,7 +83,12 @@ Public Module CommonModule
     Public Function ProgramFile(p As Process) As String
         Dim strMonoProgram As String = MonoProgramFile(p)
         If strMonoProgram.Length > 0 Then Return strMonoProgram
-        Return p.MainModule.FileName
+        Try
+            Return p.MainModule.FileName
+        Catch ex As InvalidOperationException
+            ' The process has ended since the list was taken: it runs no program.
+            Return ""
+        End Try
     End Function
 
     ''' <summary>

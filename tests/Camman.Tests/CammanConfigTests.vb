@@ -189,6 +189,23 @@ Public Class CammanConfigTests
     End Sub
 
     <Fact>
+    Public Sub MaintenanceWaitsOnWhenAnotherCammanEnds()
+        ' Two CAMMANs of the folder; the one listed later (the higher process id) ends while the first is waited for.
+        Dim strAppDir As String = Path.GetFullPath(Path.Combine(AppContext.BaseDirectory, "../../../../../bin/app"))
+        Dim strCammanFile As String = Path.Combine(strAppDir, "Camman.exe")
+        Dim ps As Process() = Enumerable.Range(0, 2).Select(Function(i) Process.Start(New ProcessStartInfo("mono", "Camman.exe") With {.UseShellExecute = False, .WorkingDirectory = strAppDir})).OrderBy(Function(p) p.Id).ToArray
+        Try
+            Task.Delay(2000).ContinueWith(Sub(t) ps(1).Kill())
+            Task.Delay(4000).ContinueWith(Sub(t) ps(0).Kill())
+            Assert.False(CammanMaintenance.clsGlobal.CammanIsRunning(strCammanFile))
+        Finally
+            For Each p As Process In ps.Where(Function(o) Not o.HasExited)
+                p.Kill()
+            Next
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub PepsCamStatusOfTheDataWindowsLoadTasksWritesCammanCfgAtOnce()
         ' ToolDbDataLoad loads every data window in a task of its own, each setting the status; a failed registry or
         ' camman.cfg write ends in a message box on its task, which hung the load.
