@@ -115,7 +115,7 @@ Public Class frmMain
                 Dim dlg As New dlgCfg()
                 dlg.Text = strFile
                 dlg.UltraGridInit(Ds.Tables(0), 1)
-                If dlg.ShowDialog(Me) = Windows.Forms.DialogResult.OK Then Ds.WriteXml(strFile)
+                If dlg.ShowDialog(Me) = Windows.Forms.DialogResult.OK Then IO.Directory.CreateDirectory(IO.Path.GetDirectoryName(strFile)) : Ds.WriteXml(strFile)
                 Exit Sub
             ElseIf ArgsDic.ContainsKey("machine") Then
                 Dim DsFile As String = clsGlobal.CfgDsFile

@@ -656,4 +656,44 @@ Public Class CammanDataTests
             frm.Close()
         End Using
     End Sub
+
+    ''' <summary>
+    ''' Config -> LayCols with RequiredOrd ticked on DataComment only (LayCols.xml as it saves it): in frmData_Ord and then frmData_Asm
+    ''' (Edit on) the user types an author into the first record, Down to the next, Save. The order is refused with DataComment
+    ''' marked (the user cancels), the assembly is saved.
+    ''' </summary>
+    <Fact>
+    Public Sub RequiredFieldOfOrdersHoldsTheOrderAndNotTheAssembly()
+        Dim asm As Assembly = Assembly.LoadFrom(AppExe)
+        System.Data.OleDb.Sqlite.AccessFactory.Register()
+        File.WriteAllText(EvteVik.EvteVik.GetFileLayCols(), "<LayCols><LayCol Key=""DataComment"" Name=""DataComment"" Datatype=""String (2147483647)"" Caption=""DataComment"" System=""0"" MultiLine=""1"" CharacterCasing=""0"" SortAlphaNumeric=""false"" ActivationAdd=""0"" StyleAdd=""0"" ActivationEdit=""0"" StyleEdit=""0"" ActivationImp=""0"" StyleImp=""0"" RequiredPrt=""false"" RequiredElc=""false"" RequiredAsm=""false"" RequiredOrd=""true"" RequiredPrg=""false"" RequiredSht=""false"" ModeAdd=""0"" ModeCopy=""0"" /></LayCols>")
+        Dim row = Function(f As String, t As Integer) $"INSERT INTO NCDATA (Filename, ProgramNumber, Machine, DataType) VALUES ('{f}', '{f}', 'CT_M', {t})"
+        Dim boxes As New List(Of String)
+        Using frm As Form = CType(Activator.CreateInstance(asm.GetType("Camman.frmMdi")), Form)
+            Dim prt As Form = OpenPartWindow(frm, asm, row("CT1", 1), row("CT2", 1), row("CT3", 2), row("CT4", 2))
+            For Each view As String In {"Ord", "Asm"}
+                Dim child As Form = OpenChild(frm, "ToolfrmData" & view, "frmData_" & view)
+                Dim dgv As DataGridView = CType(Member(child, "UltraGrid1"), UltraGrid).Controls.OfType(Of DataGridView).First
+                ' Edit of this window's menu, merged into CAMMAN's once it is active.
+                Dim edit = Function() PrilaTixTests.FindTool(frm, "ToolEdit")
+                Assert.True(PumpUntil(Function() CType(edit()?.Tag, ToolBase)?.ToolbarsManager Is Member(child, "UltraToolbarsManager1"), 10000))
+                edit().PerformClick()
+                Dim rc As Rectangle = dgv.GetCellDisplayRectangle(dgv.Columns("Author").Index, 0, False)
+                Using OnDialog(Function(f) f.GetType.Name = "MessageBoxForm",
+                               Sub(m)
+                                   boxes.Add(CStr(m.GetType.GetField("msgbox_text", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(m)))
+                                   m.DialogResult = If(boxes.Last.Contains("Error"), DialogResult.Cancel, DialogResult.Yes)
+                               End Sub)
+                    DataPanesTests.ClickAndType(dgv, New Point(rc.X + 5, rc.Y + rc.Height \ 2), Keys.D1, Keys.D2, Keys.Down)
+                    ToolClick(child, "ToolSave")
+                End Using
+                ' Not reopened by the next start of the other tests.
+                child.Close()
+            Next
+            Assert.Contains(" - DataComment = Error", boxes.First)
+            Assert.Equal({1, 1}, {NcDataCount(prt, "Author = '12'"), NcDataCount(prt, "Author = '12' AND DataType = 2")})
+            frm.Close()
+        End Using
+        File.Delete(EvteVik.EvteVik.GetFileLayCols())
+    End Sub
 End Class

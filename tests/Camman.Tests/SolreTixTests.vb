@@ -88,4 +88,23 @@ Public Class SolreTixTests
         Assert.Equal({"M1", "/t"}, {ds.Tables("MACHINE").Rows(0)("ID"), ds.Tables("MACHINE").Rows(0)("DIRT")})
     End Sub
 
+    ''' <summary>
+    ''' /cfg on a fresh install (no settings folder yet): in its dialog (700x400, captioned with the file) the user clicks the
+    ''' first cell, tabs to CamProviderName, types the database there and in CamCnnStr and clicks OK (xdotool): the file holds them.
+    ''' </summary>
+    <Fact>
+    Public Sub CfgOkOnAFreshInstallSavesTheTypedSettings()
+        Dim psi As New ProcessStartInfo("mono", """" & Path.Combine(_AppDir, "SolreTix.exe") & """ /cfg") With {.UseShellExecute = False}
+        psi.EnvironmentVariables("HOME") = _Home
+        psi.EnvironmentVariables("MONO_IOMAP") = "all"
+        Using p As Process = Process.Start(psi)
+            Process.Start("timeout", "30 xdotool search --sync --name SolreTix_config.xml mousemove --window %1 90 33 click 1 sleep 0.5 key Tab Tab type System.Data.OleDb").WaitForExit()
+            Process.Start("xdotool", "key Tab type ""Data Source=/tmp/x.accdb""").WaitForExit()
+            Process.Start("xdotool", "search --name SolreTix_config.xml mousemove --window %1 556 379 click 1").WaitForExit()
+            Assert.True(p.WaitForExit(60000), "SolreTix did not end")
+        End Using
+        Dim cfg As XElement = XElement.Load(Path.Combine(_Home, "Documents", "app", "SolreTix_config.xml")).Element("Config")
+        Assert.Equal({"System.Data.OleDb", "Data Source=/tmp/x.accdb"}, {cfg.Element("CamProviderName").Value, cfg.Element("CamCnnStr").Value})
+    End Sub
+
 End Class
