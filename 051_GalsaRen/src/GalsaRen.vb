@@ -159,6 +159,11 @@ Public Class GalsaRen
         MyBase.OnLayout(e)
         If MonoPropertyGridView.IsMono Then FitView(Me)
     End Sub
+
+    Protected Overrides Sub Dispose(disposing As Boolean)
+        If disposing AndAlso MonoPropertyGridView.IsMono Then LeaveMenuMode(Me)
+        MyBase.Dispose(disposing)
+    End Sub
     Public Property BrowsableAttributesString() As String
         Get
             Return _BrowsableAttributesString

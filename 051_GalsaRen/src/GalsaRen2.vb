@@ -304,6 +304,11 @@ Public Class GalsaRen2
         If MonoPropertyGridView.IsMono Then FitView(Me)
     End Sub
 
+    Protected Overrides Sub Dispose(disposing As Boolean)
+        If disposing AndAlso MonoPropertyGridView.IsMono Then LeaveMenuMode(Me)
+        MyBase.Dispose(disposing)
+    End Sub
+
     Sub FilterApply()
         ' Each property is only assigned when it differs. Setting Checked raises CheckedChanged,
         ' which calls FilterApply again; the comparison stops that loop after one round.

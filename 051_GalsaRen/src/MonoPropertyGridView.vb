@@ -62,6 +62,16 @@ Friend Module MonoPropertyGridView
     End Sub
 
     ''' <summary>
+    ''' Mono keeps the grid's toolbar, left in menu mode (a drop-down of it closed by Escape), as the keyboard capture after
+    ''' the grid is disposed, and the next mouse click ended the program on it: the toolbar leaves menu mode first, as the
+    ''' toolbar stand-in's menus do.
+    ''' </summary>
+    Friend Sub LeaveMenuMode(pg As PropertyGrid)
+        Dim tls As ToolStrip = pg.Controls.OfType(Of ToolStrip).FirstOrDefault
+        If tls IsNot Nothing Then GetType(ToolStrip).GetMethod("ProcessDialogKey", Flags).Invoke(tls, {Keys.Escape})
+    End Sub
+
+    ''' <summary>
     ''' Mono's categorised view looks a property's category up among the property rows first (by their labels), so a
     ''' category bearing a property's name took that row as its category and its properties were shown nowhere. There
     ''' such a category gets a trailing space, which keeps it apart from the row and looks the same.

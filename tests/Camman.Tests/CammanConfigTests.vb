@@ -87,15 +87,32 @@ Public Class CammanConfigTests
 
     ''' <summary>CAMMAN started and Config → Plugins clicked in its menu: the Plugins window's PluginProps tool is merged into the menu.</summary>
     Private Shared Function StartWithPluginsWindow() As Form
+        Dim frm As Form = StartCamman()
+        PrilaTixTests.ClickTool(frm, "ToolPlugins")
+        Assert.True(PumpUntil(Function() PrilaTixTests.FindTool(frm, "ToolPluginProps") IsNot Nothing, 10000), "merged")
+        Return frm
+    End Function
+
+    ''' <summary>CAMMAN started from the app folder, its standard database open.</summary>
+    Private Shared Function StartCamman() As Form
         Dim asm As Assembly = Assembly.LoadFrom(Path.Combine(AppContext.BaseDirectory, "../../../../../bin/app/Camman.exe"))
         System.Data.OleDb.Sqlite.AccessFactory.Register()
         Dim frm As Form = CType(Activator.CreateInstance(asm.GetType("Camman.frmMdi")), Form)
         frm.Show()
         Assert.True(PumpUntil(Function() frm.Text.Contains(EvteVik.EvteVik.DbStd()), 60000), frm.Text)
-        PrilaTixTests.ClickTool(frm, "ToolPlugins")
-        Assert.True(PumpUntil(Function() PrilaTixTests.FindTool(frm, "ToolPluginProps") IsNot Nothing, 10000), "merged")
         Return frm
     End Function
+
+    ''' <summary>The tab of CAMMAN's main menu.</summary>
+    Private Shared Function MenuTab(frm As Form, key As String) As ToolStripMenuItem
+        Return CType(frm.Controls.OfType(Of UltraToolbarsDockArea).SelectMany(Function(a) a.Controls.OfType(Of MenuStrip)).Single.Items(key), ToolStripMenuItem)
+    End Function
+
+    ''' <summary>The user's click (xdotool) on the item's middle, or on its right end (a split button's arrow).</summary>
+    Private Shared Sub XClick(it As ToolStripItem, Optional bolRight As Boolean = False)
+        Dim pt As Point = it.Owner.PointToScreen(New Point(If(bolRight, it.Bounds.Right - 4, it.Bounds.X + it.Bounds.Width \ 2), it.Bounds.Y + it.Bounds.Height \ 2))
+        Process.Start("xdotool", $"mousemove {pt.X} {pt.Y} click 1")
+    End Sub
 
     ''' <summary>
     ''' Config → Plugins, clicked in CAMMAN's menu, merges the Plugins window's PluginProps tool into the menu; it goes when the window closes.
@@ -114,22 +131,17 @@ Public Class CammanConfigTests
         Using frm As Form = StartWithPluginsWindow()
             ' In the program's message loop the user clicks File (xdotool) and leaves it with Escape, the Plugins window
             ' closes, the user clicks Config: its menu drops down.
-            Dim tab = Function(key As String) CType(frm.Controls.OfType(Of UltraToolbarsDockArea).SelectMany(Function(a) a.Controls.OfType(Of MenuStrip)).Single.Items(key), ToolStripMenuItem)
-            Dim click = Sub(it As ToolStripItem)
-                            Dim pt As Point = it.Owner.PointToScreen(New Point(it.Bounds.X + it.Bounds.Width \ 2, it.Bounds.Y + it.Bounds.Height \ 2))
-                            Process.Start("xdotool", $"mousemove {pt.X} {pt.Y} click 1")
-                        End Sub
             Dim ctx As New ApplicationContext
             Dim intStep As Integer = 0, bolShown As Boolean = False
             Using tmr As New Timer With {.Interval = 1500}
                 AddHandler tmr.Tick, Sub()
                                          Select Case intStep
-                                             Case 0 : click(tab("RibbonTabFile"))
+                                             Case 0 : XClick(MenuTab(frm, "RibbonTabFile"))
                                              Case 1 : Process.Start("xdotool", "key Escape")
                                              Case 2 : frm.MdiChildren.Single(Function(f) f.Name = "frmPlugins").Close()
-                                             Case 3 : click(tab("RibbonTabConfig"))
+                                             Case 3 : XClick(MenuTab(frm, "RibbonTabConfig"))
                                              Case Else
-                                                 bolShown = tab("RibbonTabConfig").DropDown.Visible
+                                                 bolShown = MenuTab(frm, "RibbonTabConfig").DropDown.Visible
                                                  ctx.ExitThread()
                                          End Select
                                          intStep += 1
@@ -137,6 +149,42 @@ Public Class CammanConfigTests
                 tmr.Start()
                 Application.Run(ctx)
             End Using
+            Assert.True(bolShown)
+            frm.Close()
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' Config → Settings: the user opens the drop-down of the grid's filter split button, leaves it with Escape, the dialog
+    ''' closes, the user clicks Config: its menu drops down.
+    ''' </summary>
+    <Fact>
+    Public Sub SettingsFilterLeftWithEscapeLeavesTheMenuUsable()
+        Using frm As Form = StartCamman()
+            Dim dlg As Form = Nothing
+            Dim split = Function() CType(dlg.Controls.Find("GalsaRen1", False)(0).Controls.OfType(Of ToolStrip).Single.Items("ToolStripSplitButton1"), ToolStripSplitButton)
+            Dim ctx As New ApplicationContext
+            Dim intStep As Integer = 0, bolOpen As Boolean = False, bolShown As Boolean = False
+            Using tmr As New Timer With {.Interval = 1500}
+                AddHandler tmr.Tick, Sub()
+                                         Select Case intStep
+                                             Case 0 : XClick(MenuTab(frm, "RibbonTabConfig"))
+                                             Case 1 : XClick(PrilaTixTests.FindTool(frm, "ToolSettings"))
+                                             Case 2 : dlg = Application.OpenForms("dlgSettings") : XClick(split(), True)
+                                             Case 3 : bolOpen = split().DropDown.Visible : Process.Start("xdotool", "key Escape")
+                                             Case 4 : dlg.Close()
+                                             Case 5 : XClick(MenuTab(frm, "RibbonTabConfig"))
+                                             Case Else
+                                                 bolShown = MenuTab(frm, "RibbonTabConfig").DropDown.Visible
+                                                 MenuTab(frm, "RibbonTabConfig").HideDropDown()
+                                                 ctx.ExitThread()
+                                         End Select
+                                         intStep += 1
+                                     End Sub
+                tmr.Start()
+                Application.Run(ctx)
+            End Using
+            Assert.True(bolOpen)
             Assert.True(bolShown)
             frm.Close()
         End Using
