@@ -51,16 +51,16 @@ Public Class CammanStartTests
     ''' <summary>
     ''' A first CAMMAN opens the windows of the View tools (records of every data type on one machine, so that each
     ''' window has an active record and loads its Files pane) and is closed through its menu; CAMMAN is started again and handed to
-    ''' check once its start is over. A "Daten laden" task dialog that stays open for a minute is closed here
-    ''' and fails the test.
+    ''' check once its start is over; before gets the first CAMMAN before it is closed. A "Daten laden" task dialog or a
+    ''' message box that stays open for a minute is closed here and fails the test.
     ''' </summary>
-    Private Shared Sub Restart(ByVal tools() As String, ByVal check As Action(Of Assembly, Form))
+    Private Shared Sub Restart(ByVal tools() As String, ByVal check As Action(Of Assembly, Form), Optional ByVal before As Action(Of Form) = Nothing)
         Dim asm As Assembly = Assembly.LoadFrom(Path.Combine(AppContext.BaseDirectory, "../../../../../bin/app/Camman.exe"))
         System.Data.OleDb.Sqlite.AccessFactory.Register()
         Dim stuck As Boolean = False
         Using watch As New Timer With {.Interval = 60000}
             AddHandler watch.Tick, Sub()
-                                       For Each f As Form In Application.OpenForms.Cast(Of Form).Where(Function(o) o.GetType.Name = "LorvotroFrmTask").ToList
+                                       For Each f As Form In Application.OpenForms.Cast(Of Form).Where(Function(o) o.GetType.Name = "LorvotroFrmTask" OrElse o.GetType.Name = "MessageBoxForm").ToList
                                            stuck = True
                                            f.DialogResult = DialogResult.Cancel
                                        Next
@@ -97,6 +97,7 @@ Public Class CammanStartTests
                     PrilaTixTests.ClickTool(frm, strTool)
                     Assert.True(PumpUntil(Function() frm.ActiveMdiChild IsNot Nothing AndAlso frm.ActiveMdiChild.Visible, 60000), strTool)
                 Next
+                before?.Invoke(frm)
                 PrilaTixTests.ClickTool(frm, "ToolClose")
             End Using
             ' As in a new process, the loads of the start show their task dialogs at once (the time-outs are read
@@ -149,6 +150,28 @@ Public Class CammanStartTests
                     ' A saved dock layout of the part window gets no nesting pane either.
                     Dim ctrlCreate As MethodInfo = frm.MdiChildren(0).GetType.GetMethod("CtrlCreate", BindingFlags.NonPublic Or BindingFlags.Instance)
                     Assert.Null(ctrlCreate.Invoke(frm.MdiChildren(0), New Object() {"CtlNstOrd"}))
+                End Sub)
+    End Sub
+
+    ''' <summary>
+    ''' The user clicks the 5th of the 6 records in frmData_All and leaves CAMMAN so small that the grid shows no whole row
+    ''' (Mono's grid then scrolled the activated row down from row -1 at the restart's load: an ArgumentOutOfRangeException box).
+    ''' </summary>
+    <Fact>
+    Public Sub RestartWithNoWholeRowShownActivatesTheSavedRow()
+        Restart({"ToolfrmDataAll"},
+                Sub(asm, frm)
+                    Dim ug As Infragistics.Win.UltraWinGrid.UltraGrid = CObj(frm.MdiChildren.Single).objUltraGrid
+                    Assert.True(PumpUntil(Function() "RST4".Equals(ug.ActiveRow?.Cells("Filename").Value), 30000))
+                End Sub,
+                Sub(frm)
+                    Dim ug As Infragistics.Win.UltraWinGrid.UltraGrid = CObj(frm.ActiveMdiChild).objUltraGrid
+                    Assert.True(PumpUntil(Function() ug.Rows.Count = 6, 30000))
+                    Dim dgv As DataGridView = ug.Controls.OfType(Of DataGridView).First
+                    Dim r As Rectangle = dgv.RectangleToScreen(dgv.GetRowDisplayRectangle(4, False))
+                    Process.Start("xdotool", $"mousemove {r.X + 10} {r.Y + r.Height \ 2} click 1").WaitForExit()
+                    Assert.True(PumpUntil(Function() "RST4".Equals(ug.ActiveRow?.Cells("Filename").Value), 5000))
+                    frm.Size = New Size(738, 360)
                 End Sub)
     End Sub
 End Class

@@ -285,6 +285,9 @@ namespace Infragistics.Win.UltraWinGrid
             // above, or none when the list is bound anew); below it there is only the add row again, so it stays.
             protected override bool SetCurrentCellAddressCore(int columnIndex, int rowIndex, bool setAnchorCellAddress, bool validateCurrentCell, bool throughMouseClick)
             {
+                // Mono answers the position that a move sets with that move again, scrolled, which where no whole row is shown scrolls down
+                // from row -1 (an ArgumentOutOfRangeException amid the move, see ProcessUpDownKey): that answer moves nothing there (see MoveTo)
+                if (_moving > 0 && DisplayedRowCount(false) == 0) return false;
                 int from = CurrentCell?.RowIndex ?? -1;
                 if (!EditMayEnd(columnIndex, rowIndex)) return false;
                 bool typed = IsCurrentCellDirty || (IsCurrentCellInEditMode && EditingControl != null && EditingControl.Text != Convert.ToString(CurrentCell.FormattedValue));
@@ -927,6 +930,8 @@ namespace Infragistics.Win.UltraWinGrid
             if (!Dgv.Rows[rowIndex].Visible || !Dgv.Columns[colIndex].Visible) return false;
             try { Dgv.CurrentCell = Dgv.Rows[rowIndex].Cells[colIndex]; }
             catch (InvalidOperationException) { return false; }
+            // where no whole row is shown the move's own scroll fails so too (see SetCurrentCellAddressCore), after the cell has moved
+            catch (ArgumentOutOfRangeException) when (Dgv.DisplayedRowCount(false) == 0) { }
             return Dgv.CurrentCell != null && Dgv.CurrentCell.RowIndex == rowIndex;
         }
 
