@@ -114,6 +114,21 @@ Public Class CammanConfigTests
         Process.Start("xdotool", $"mousemove {pt.X} {pt.Y} click 1")
     End Sub
 
+    ''' <summary>The steps, one every 1.5 s, in the program's message loop (Application.Run), which ends after the last.</summary>
+    Private Shared Sub RunSteps(ParamArray steps() As Action)
+        Dim ctx As New ApplicationContext
+        Dim intStep As Integer = 0
+        Using tmr As New Timer With {.Interval = 1500}
+            AddHandler tmr.Tick, Sub()
+                                     steps(intStep)()
+                                     intStep += 1
+                                     If intStep = steps.Length Then ctx.ExitThread()
+                                 End Sub
+            tmr.Start()
+            Application.Run(ctx)
+        End Using
+    End Sub
+
     ''' <summary>
     ''' Config → Plugins, clicked in CAMMAN's menu, merges the Plugins window's PluginProps tool into the menu; it goes when the window closes.
     ''' </summary>
@@ -131,24 +146,12 @@ Public Class CammanConfigTests
         Using frm As Form = StartWithPluginsWindow()
             ' In the program's message loop the user clicks File (xdotool) and leaves it with Escape, the Plugins window
             ' closes, the user clicks Config: its menu drops down.
-            Dim ctx As New ApplicationContext
-            Dim intStep As Integer = 0, bolShown As Boolean = False
-            Using tmr As New Timer With {.Interval = 1500}
-                AddHandler tmr.Tick, Sub()
-                                         Select Case intStep
-                                             Case 0 : XClick(MenuTab(frm, "RibbonTabFile"))
-                                             Case 1 : Process.Start("xdotool", "key Escape")
-                                             Case 2 : frm.MdiChildren.Single(Function(f) f.Name = "frmPlugins").Close()
-                                             Case 3 : XClick(MenuTab(frm, "RibbonTabConfig"))
-                                             Case Else
-                                                 bolShown = MenuTab(frm, "RibbonTabConfig").DropDown.Visible
-                                                 ctx.ExitThread()
-                                         End Select
-                                         intStep += 1
-                                     End Sub
-                tmr.Start()
-                Application.Run(ctx)
-            End Using
+            Dim bolShown As Boolean = False
+            RunSteps(Sub() XClick(MenuTab(frm, "RibbonTabFile")),
+                     Sub() Process.Start("xdotool", "key Escape"),
+                     Sub() frm.MdiChildren.Single(Function(f) f.Name = "frmPlugins").Close(),
+                     Sub() XClick(MenuTab(frm, "RibbonTabConfig")),
+                     Sub() bolShown = MenuTab(frm, "RibbonTabConfig").DropDown.Visible)
             Assert.True(bolShown)
             frm.Close()
         End Using
@@ -163,27 +166,23 @@ Public Class CammanConfigTests
         Using frm As Form = StartCamman()
             Dim dlg As Form = Nothing
             Dim split = Function() CType(dlg.Controls.Find("GalsaRen1", False)(0).Controls.OfType(Of ToolStrip).Single.Items("ToolStripSplitButton1"), ToolStripSplitButton)
-            Dim ctx As New ApplicationContext
-            Dim intStep As Integer = 0, bolOpen As Boolean = False, bolShown As Boolean = False
-            Using tmr As New Timer With {.Interval = 1500}
-                AddHandler tmr.Tick, Sub()
-                                         Select Case intStep
-                                             Case 0 : XClick(MenuTab(frm, "RibbonTabConfig"))
-                                             Case 1 : XClick(PrilaTixTests.FindTool(frm, "ToolSettings"))
-                                             Case 2 : dlg = Application.OpenForms("dlgSettings") : XClick(split(), True)
-                                             Case 3 : bolOpen = split().DropDown.Visible : Process.Start("xdotool", "key Escape")
-                                             Case 4 : dlg.Close()
-                                             Case 5 : XClick(MenuTab(frm, "RibbonTabConfig"))
-                                             Case Else
-                                                 bolShown = MenuTab(frm, "RibbonTabConfig").DropDown.Visible
-                                                 MenuTab(frm, "RibbonTabConfig").HideDropDown()
-                                                 ctx.ExitThread()
-                                         End Select
-                                         intStep += 1
-                                     End Sub
-                tmr.Start()
-                Application.Run(ctx)
-            End Using
+            Dim bolOpen As Boolean = False, bolShown As Boolean = False
+            RunSteps(Sub() XClick(MenuTab(frm, "RibbonTabConfig")),
+                     Sub() XClick(PrilaTixTests.FindTool(frm, "ToolSettings")),
+                     Sub()
+                         dlg = Application.OpenForms("dlgSettings")
+                         XClick(split(), True)
+                     End Sub,
+                     Sub()
+                         bolOpen = split().DropDown.Visible
+                         Process.Start("xdotool", "key Escape")
+                     End Sub,
+                     Sub() dlg.Close(),
+                     Sub() XClick(MenuTab(frm, "RibbonTabConfig")),
+                     Sub()
+                         bolShown = MenuTab(frm, "RibbonTabConfig").DropDown.Visible
+                         MenuTab(frm, "RibbonTabConfig").HideDropDown()
+                     End Sub)
             Assert.True(bolOpen)
             Assert.True(bolShown)
             frm.Close()
