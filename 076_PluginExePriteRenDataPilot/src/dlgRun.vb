@@ -40,7 +40,7 @@ Public Class dlgRun
         _drM = _dsCamInfo.Tables("NcMachine").AsEnumerable.FirstOrDefault(Function(dr) dr("Machine").ToString = _drD("Machine").ToString)
       End If
       Text = clsGlobal.Rm.GetString(Name & "_Text", "CAMMAN -> DataPilot - [{0}]", _drD("Filename"))
-      TextBox1.Text = clsGlobal.ReplaceParamsDb(File.ReadAllText(Setting("Template"), System.Text.Encoding.Default), False, _drD, _drM)
+      TextBox1.Text = clsGlobal.ReplaceParamsDb(File.ReadAllText(Setting("Template"), System.Text.Encoding.GetEncoding(1252)), False, _drD, _drM)
     Catch ex As Exception
       MsgBox(ex.ToString, MsgBoxStyle.Critical)
     End Try
@@ -50,7 +50,7 @@ Public Class dlgRun
     Try
       Dim strDirDxf As String = Setting("DirDxf")
       Directory.CreateDirectory(strDirDxf)
-      File.WriteAllText(Path.Combine(strDirDxf, _drD("Filename").ToString & ".NC"), TextBox1.Text, System.Text.Encoding.Default)
+      File.WriteAllText(Path.Combine(strDirDxf, _drD("Filename").ToString & ".NC"), TextBox1.Text, System.Text.Encoding.GetEncoding(1252))
       If _dsCamInfo.Tables.Contains("NcFile") Then
         For Each dr As DataRow In _dsCamInfo.Tables("NcFile").Rows
           Dim strFile As String = dr("FullFile").ToString

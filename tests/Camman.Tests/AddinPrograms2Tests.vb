@@ -169,7 +169,7 @@ Public Class AddinPrograms2Tests
     <Fact>
     Public Sub PriteRenDataPilotFillsTheNcTemplateIntoTheMachinesDxfFolder()
         Dim strTpl As String = Path.Combine(_Home, "TEMPLATE.NC"), strDxf As String = Path.Combine(_Home, "cad", "P1.dxf")
-        File.WriteAllLines(strTpl, {"O$(ProgramNumber) ($(Filename))", "(MACHINE $(Machine) $(NcDirectory))", "M30"})
+        File.WriteAllLines(strTpl, {"O$(ProgramNumber) ($(Filename) $(Name))", "(MACHINE $(Machine) $(NcDirectory) GRÖßE)", "M30"}, Text.Encoding.GetEncoding(1252))
         Directory.CreateDirectory(Path.GetDirectoryName(strDxf))
         File.WriteAllText(strDxf, "0 SECTION")
         PluginExePriteRenDataPilot.clsGlobal.StA = New MelneNorSettings.MelneNorSettings(Path.Combine(_Home, "PluginExePriteRenDataPilot.xml"))
@@ -180,7 +180,7 @@ Public Class AddinPrograms2Tests
             .Item("Reg") = Path.Combine(_Home, "$(Machine).REG")
             .Item("Exe") = Path.Combine(_AppDir, "DPSTART.exe")
         End With
-        Dim strCamInfo As String = NewCamInfo(New XElement("NcData", New XElement("Filename", "P1"), New XElement("ProgramNumber", "4711"), New XElement("Machine", "TruPunch")),
+        Dim strCamInfo As String = NewCamInfo(New XElement("NcData", New XElement("Filename", "P1"), New XElement("ProgramNumber", "4711"), New XElement("Name", "Prüfling A neu"), New XElement("Machine", "TruPunch")),
                                               New XElement("NcFile", New XElement("FileName", "P1"), New XElement("FullFile", strDxf)),
                                               New XElement("NcMachine", New XElement("Machine", "TruPunch"), New XElement("NcDirectory", "/nc/punch")))
         Using dlg As New PluginExePriteRenDataPilot.dlgRun With {._CmdArgs = New Dictionary(Of String, String) From {{"caminfo", strCamInfo}}}
@@ -189,7 +189,7 @@ Public Class AddinPrograms2Tests
             dlg.AcceptButton.PerformClick()
         End Using
         Dim strDir As String = Path.Combine(_Home, "MASCH", "TruPunch", "DXF")
-        Assert.Equal({"O4711 (P1)", "(MACHINE TruPunch /nc/punch)", "M30"}, File.ReadAllLines(Path.Combine(strDir, "P1.NC")))
+        Assert.Equal({"O4711 (P1 Prüfling A neu)", "(MACHINE TruPunch /nc/punch GRÖßE)", "M30"}, File.ReadAllLines(Path.Combine(strDir, "P1.NC"), Text.Encoding.GetEncoding(1252)))
         Assert.True(File.Exists(Path.Combine(strDir, "P1.dxf")))
     End Sub
 
