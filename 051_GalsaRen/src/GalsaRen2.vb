@@ -317,12 +317,13 @@ Public Class GalsaRen2
 
         If _SelectedObject IsNot Nothing Then
             ' The wrapper reads every setting on each query, so all of them are pushed before
-            ' Refresh makes the grid ask for properties again.
+            ' the grid asks for properties again. Mono's grid puts the wrapped object in place of
+            ' the wrapper among its selected objects, so the wrapper is selected anew.
             _SelectedObject.PropertySortMode = Me.PropertySort
             _SelectedObject.BrowsablePropertiesMode = _BrowsablePropertiesMode
             _SelectedObject.BrowsableProperties = _BrowsableProperties
             _SelectedObject.FilterText = _FilterText
-            Me.Refresh()
+            KeepToolbarItems(Me, Sub() MyBase.SelectedObjects = {_SelectedObject})
         End If
     End Sub
 

@@ -151,7 +151,10 @@ Public Class CammanConfigTests
                      Sub() Process.Start("xdotool", "key Escape"),
                      Sub() frm.MdiChildren.Single(Function(f) f.Name = "frmPlugins").Close(),
                      Sub() XClick(MenuTab(frm, "RibbonTabConfig")),
-                     Sub() bolShown = MenuTab(frm, "RibbonTabConfig").DropDown.Visible)
+                     Sub()
+                         bolShown = MenuTab(frm, "RibbonTabConfig").DropDown.Visible
+                         MenuTab(frm, "RibbonTabConfig").HideDropDown()
+                     End Sub)
             Assert.True(bolShown)
             frm.Close()
         End Using
@@ -185,6 +188,46 @@ Public Class CammanConfigTests
                      End Sub)
             Assert.True(bolOpen)
             Assert.True(bolShown)
+            frm.Close()
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' Config → Plugins, 018's row, PluginProps: "Dcam" typed into the settings' filter box leaves the Dcam settings and not
+    ''' Inventor's; the box emptied shows Inventor's again.
+    ''' </summary>
+    <Fact>
+    Public Sub PluginPropsFilterBoxFiltersTheSettings()
+        Using frm As Form = StartWithPluginsWindow()
+            Dim plugins As Form = frm.MdiChildren.Single(Function(f) f.Name = "frmPlugins")
+            Dim grid As UltraGrid = plugins.GetType.GetProperty("UltraGrid1", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(plugins)
+            grid.ActiveRow = grid.Rows.Cast(Of UltraGridRow).Single(Function(r) CStr(r.Cells("Key").Value) = "PluginDllCadConverter_Solidworks")
+            Dim pg As PropertyGrid = Nothing
+            Dim shown = Function()
+                            Dim gi As GridItem = pg.SelectedGridItem
+                            While gi.Parent IsNot Nothing : gi = gi.Parent : End While
+                            Return gi.GridItems.Cast(Of GridItem).SelectMany(Function(c) c.GridItems.Cast(Of GridItem)).Select(Function(i) i.Label).ToArray
+                        End Function
+            Dim strFiltered As String() = Nothing, strAll As String() = Nothing
+            RunSteps(Sub() XClick(MenuTab(frm, "RibbonTabTool")),
+                     Sub() XClick(PrilaTixTests.FindTool(frm, "ToolPluginProps")),
+                     Sub()
+                         pg = Application.OpenForms.Cast(Of Form).Single(Function(f) f.Modal).Controls.OfType(Of PropertyGrid).Single
+                         XClick(pg.Controls.OfType(Of ToolStrip).Single.Items("tstbFilterText"))
+                     End Sub,
+                     Sub() Process.Start("xdotool", "type Dcam"),
+                     Sub()
+                         strFiltered = shown()
+                         Process.Start("xdotool", "key ctrl+a BackSpace")
+                     End Sub,
+                     Sub()
+                         strAll = shown()
+                         pg.FindForm.Close()
+                     End Sub,
+                     Sub() plugins.Close())
+            Assert.Contains("DcamArgs", strFiltered)
+            Assert.DoesNotContain("IvArgs", strFiltered)
+            Assert.Contains("IvArgs", strAll)
             frm.Close()
         End Using
     End Sub
