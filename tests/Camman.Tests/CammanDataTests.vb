@@ -696,4 +696,28 @@ Public Class CammanDataTests
         End Using
         File.Delete(EvteVik.EvteVik.GetFileLayCols())
     End Sub
+
+    ''' <summary>In a newly opened frmData_Asm (Edit on) the user types an author into the first record, Tab to the next cell, Save: the
+    ''' question comes (Yes) and the author is saved, without the row left first.</summary>
+    <Fact>
+    Public Sub FirstEditInANewWindowIsSavedWithoutLeavingItsRow()
+        Dim asm As Assembly = Assembly.LoadFrom(AppExe)
+        System.Data.OleDb.Sqlite.AccessFactory.Register()
+        Using frm As Form = CType(Activator.CreateInstance(asm.GetType("Camman.frmMdi")), Form)
+            Dim prt As Form = OpenPartWindow(frm, asm, "INSERT INTO NCDATA (Filename, ProgramNumber, Machine, DataType) VALUES ('CT1', 'CT1', 'CT_M', 2)")
+            Dim child As Form = OpenChild(frm, "ToolfrmDataAsm", "frmData_Asm")
+            Dim dgv As DataGridView = CType(Member(child, "UltraGrid1"), UltraGrid).Controls.OfType(Of DataGridView).First
+            Dim edit = Function() PrilaTixTests.FindTool(frm, "ToolEdit")
+            Assert.True(PumpUntil(Function() CType(edit()?.Tag, ToolBase)?.ToolbarsManager Is Member(child, "UltraToolbarsManager1"), 10000))
+            edit().PerformClick()
+            Dim rc As Rectangle = dgv.GetCellDisplayRectangle(dgv.Columns("Author").Index, 0, False)
+            Using OnDialog(Function(f) f.GetType.Name = "MessageBoxForm", Sub(m) m.DialogResult = DialogResult.Yes)
+                DataPanesTests.ClickAndType(dgv, New Point(rc.X + 5, rc.Y + rc.Height \ 2), Keys.D1, Keys.D2, Keys.Tab)
+                ToolClick(child, "ToolSave")
+            End Using
+            child.Close()
+            Assert.Equal(1, NcDataCount(prt, "Author = '12'"))
+            frm.Close()
+        End Using
+    End Sub
 End Class

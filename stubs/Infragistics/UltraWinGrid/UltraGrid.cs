@@ -708,6 +708,9 @@ namespace Infragistics.Win.UltraWinGrid
         private void HookList()
         {
             try { _cm = (Dgv.BindingContext ?? BindingContext)?[_dataSource, _dataMember] as CurrencyManager; } catch (Exception) { _cm = null; }
+            // Mono's manager begins an edit of the row it makes current when its list resets from empty (a fill while the rows were
+            // let go): no position change ends it, and the cells typed into that row stayed pending in it. That empty edit is ended.
+            if (_cm != null && _cm.Position >= 0 && _cm.Current is DataRowView v && v.IsEdit && !v.Row.HasVersion(DataRowVersion.Proposed)) _cm.EndCurrentEdit();
             _boundList = _cm?.List as IBindingList;
             if (_boundList != null) _boundList.ListChanged += OnListChanged;
             _boundTable = TableOf(_boundList, new PropertyDescriptor[0]);
