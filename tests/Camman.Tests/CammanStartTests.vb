@@ -49,7 +49,7 @@ Public Class CammanStartTests
     End Sub
 
     ''' <summary>
-    ''' A first CAMMAN opens the windows of the View tools (records of every data type on one machine, so that each
+    ''' A first CAMMAN opens the windows of the View tools (records of every data type on one machine and no others, so that each
     ''' window has an active record and loads its Files pane) and is closed through its menu; CAMMAN is started again and handed to
     ''' check once its start is over; before gets the first CAMMAN before it is closed. A "Daten laden" task dialog or a
     ''' message box that stays open for a minute is closed here and fails the test.
@@ -73,7 +73,7 @@ Public Class CammanStartTests
                     cnn.ConnectionString = "Provider=Microsoft.ACE.OLEDB.12.0;Data Source=" & EvteVik.EvteVik.DbStd()
                     cnn.Open()
                     Dim cmd As Data.Common.DbCommand = cnn.CreateCommand
-                    cmd.CommandText = "DELETE FROM NCDATA WHERE Machine = 'RST'"
+                    cmd.CommandText = "DELETE FROM NCDATA"
                     cmd.ExecuteNonQuery()
                     cmd.CommandText = "DELETE FROM MACHINE WHERE Machine = 'RST'"
                     cmd.ExecuteNonQuery()
@@ -172,6 +172,31 @@ Public Class CammanStartTests
                     Process.Start("xdotool", $"mousemove {r.X + 10} {r.Y + r.Height \ 2} click 1").WaitForExit()
                     Assert.True(PumpUntil(Function() "RST4".Equals(ug.ActiveRow?.Cells("Filename").Value), 5000))
                     frm.Size = New Size(738, 360)
+                End Sub)
+    End Sub
+
+    ''' <summary>
+    ''' The user clicks the last of the 6 records in frmData_All, leaves CAMMAN at the size it opens in (no whole row shown), starts it
+    ''' again and makes it larger (Mono's grid kept its first shown row, past the rows, when it grew to show them all: no row shown).
+    ''' </summary>
+    <Fact>
+    Public Sub RestartWithTheLastRowActiveShowsAllRowsOnceLarger()
+        Restart({"ToolfrmDataAll"},
+                Sub(asm, frm)
+                    Dim ug As Infragistics.Win.UltraWinGrid.UltraGrid = CObj(frm.MdiChildren.Single).objUltraGrid
+                    Assert.True(PumpUntil(Function() "RST5".Equals(ug.ActiveRow?.Cells("Filename").Value), 30000))
+                    frm.Size = New Size(1200, 900)
+                    Dim dgv As DataGridView = ug.Controls.OfType(Of DataGridView).First
+                    Assert.True(PumpUntil(Function() dgv.DisplayedRowCount(False) = 6, 5000))
+                End Sub,
+                Sub(frm)
+                    Dim ug As Infragistics.Win.UltraWinGrid.UltraGrid = CObj(frm.ActiveMdiChild).objUltraGrid
+                    Assert.True(PumpUntil(Function() ug.Rows.Count = 6, 30000))
+                    Dim dgv As DataGridView = ug.Controls.OfType(Of DataGridView).First
+                    Dim r As Rectangle = dgv.RectangleToScreen(dgv.GetRowDisplayRectangle(5, False))
+                    Process.Start("xdotool", $"mousemove {r.X + 10} {r.Y + r.Height \ 2} click 1").WaitForExit()
+                    Assert.True(PumpUntil(Function() "RST5".Equals(ug.ActiveRow?.Cells("Filename").Value), 5000))
+                    frm.Size = New Size(738, 488)
                 End Sub)
     End Sub
 End Class

@@ -217,6 +217,14 @@ namespace Infragistics.Win.UltraWinGrid
                     EditingControl.Text = CurrentCell.FormattedValue as string;
             }
 
+            // Mono keeps its first shown row when the grid grows to show all rows (its scroll bar goes), so the rows above stay out of
+            // view (past the rows where a move to the last row scrolled with no whole row shown): its OnResize scrolls to the bar's value, 0 then
+            protected override void OnResize(EventArgs e)
+            {
+                if (Rows.GetRowsHeight(DataGridViewElementStates.Visible) + (ColumnHeadersVisible ? ColumnHeadersHeight : 0) <= ClientSize.Height - (HorizontalScrollBar.Visible ? HorizontalScrollBar.Height : 0)) VerticalScrollBar.Value = 0;
+                base.OnResize(e);
+            }
+
             protected override void OnCellFormatting(DataGridViewCellFormattingEventArgs e)
             {
                 if (e.Value is DBNull && Columns[e.ColumnIndex] is DataGridViewImageColumn) { e.Value = null; e.FormattingApplied = true; }
