@@ -114,6 +114,12 @@ Public Class CammanConfigTests
         Process.Start("xdotool", $"mousemove {pt.X} {pt.Y} click 1")
     End Sub
 
+    ''' <summary>Whether the item's drop-down is shown; it is closed then, so the next test's first menu click finds no menu open.</summary>
+    Private Shared Function ShownThenHidden(it As ToolStripDropDownItem) As Boolean
+        ShownThenHidden = it.DropDown.Visible
+        it.HideDropDown()
+    End Function
+
     ''' <summary>The steps, one every 1.5 s, in the program's message loop (Application.Run), which ends after the last.</summary>
     Private Shared Sub RunSteps(ParamArray steps() As Action)
         Dim ctx As New ApplicationContext
@@ -151,10 +157,7 @@ Public Class CammanConfigTests
                      Sub() Process.Start("xdotool", "key Escape"),
                      Sub() frm.MdiChildren.Single(Function(f) f.Name = "frmPlugins").Close(),
                      Sub() XClick(MenuTab(frm, "RibbonTabConfig")),
-                     Sub()
-                         bolShown = MenuTab(frm, "RibbonTabConfig").DropDown.Visible
-                         MenuTab(frm, "RibbonTabConfig").HideDropDown()
-                     End Sub)
+                     Sub() bolShown = ShownThenHidden(MenuTab(frm, "RibbonTabConfig")))
             Assert.True(bolShown)
             frm.Close()
         End Using
@@ -182,10 +185,7 @@ Public Class CammanConfigTests
                      End Sub,
                      Sub() dlg.Close(),
                      Sub() XClick(MenuTab(frm, "RibbonTabConfig")),
-                     Sub()
-                         bolShown = MenuTab(frm, "RibbonTabConfig").DropDown.Visible
-                         MenuTab(frm, "RibbonTabConfig").HideDropDown()
-                     End Sub)
+                     Sub() bolShown = ShownThenHidden(MenuTab(frm, "RibbonTabConfig")))
             Assert.True(bolOpen)
             Assert.True(bolShown)
             frm.Close()

@@ -153,6 +153,20 @@ Public Class CammanStartTests
                 End Sub)
     End Sub
 
+    ''' <summary>The first CAMMAN's step of the grid restarts: the user clicks row intRow of the 6 records in frmData_All and leaves
+    ''' CAMMAN at sz.</summary>
+    Private Shared Function RowClickedAndSized(ByVal intRow As Integer, ByVal sz As Size) As Action(Of Form)
+        Return Sub(frm As Form)
+                   Dim ug As Infragistics.Win.UltraWinGrid.UltraGrid = CObj(frm.ActiveMdiChild).objUltraGrid
+                   Assert.True(PumpUntil(Function() ug.Rows.Count = 6, 30000))
+                   Dim dgv As DataGridView = ug.Controls.OfType(Of DataGridView).First
+                   Dim r As Rectangle = dgv.RectangleToScreen(dgv.GetRowDisplayRectangle(intRow, False))
+                   Process.Start("xdotool", $"mousemove {r.X + 10} {r.Y + r.Height \ 2} click 1").WaitForExit()
+                   Assert.True(PumpUntil(Function() ("RST" & intRow).Equals(ug.ActiveRow?.Cells("Filename").Value), 5000))
+                   frm.Size = sz
+               End Sub
+    End Function
+
     ''' <summary>
     ''' The user clicks the 5th of the 6 records in frmData_All and leaves CAMMAN so small that the grid shows no whole row
     ''' (Mono's grid then scrolled the activated row down from row -1 at the restart's load: an ArgumentOutOfRangeException box).
@@ -164,15 +178,7 @@ Public Class CammanStartTests
                     Dim ug As Infragistics.Win.UltraWinGrid.UltraGrid = CObj(frm.MdiChildren.Single).objUltraGrid
                     Assert.True(PumpUntil(Function() "RST4".Equals(ug.ActiveRow?.Cells("Filename").Value), 30000))
                 End Sub,
-                Sub(frm)
-                    Dim ug As Infragistics.Win.UltraWinGrid.UltraGrid = CObj(frm.ActiveMdiChild).objUltraGrid
-                    Assert.True(PumpUntil(Function() ug.Rows.Count = 6, 30000))
-                    Dim dgv As DataGridView = ug.Controls.OfType(Of DataGridView).First
-                    Dim r As Rectangle = dgv.RectangleToScreen(dgv.GetRowDisplayRectangle(4, False))
-                    Process.Start("xdotool", $"mousemove {r.X + 10} {r.Y + r.Height \ 2} click 1").WaitForExit()
-                    Assert.True(PumpUntil(Function() "RST4".Equals(ug.ActiveRow?.Cells("Filename").Value), 5000))
-                    frm.Size = New Size(738, 360)
-                End Sub)
+                RowClickedAndSized(4, New Size(738, 360)))
     End Sub
 
     ''' <summary>
@@ -189,14 +195,6 @@ Public Class CammanStartTests
                     Dim dgv As DataGridView = ug.Controls.OfType(Of DataGridView).First
                     Assert.True(PumpUntil(Function() dgv.DisplayedRowCount(False) = 6, 5000))
                 End Sub,
-                Sub(frm)
-                    Dim ug As Infragistics.Win.UltraWinGrid.UltraGrid = CObj(frm.ActiveMdiChild).objUltraGrid
-                    Assert.True(PumpUntil(Function() ug.Rows.Count = 6, 30000))
-                    Dim dgv As DataGridView = ug.Controls.OfType(Of DataGridView).First
-                    Dim r As Rectangle = dgv.RectangleToScreen(dgv.GetRowDisplayRectangle(5, False))
-                    Process.Start("xdotool", $"mousemove {r.X + 10} {r.Y + r.Height \ 2} click 1").WaitForExit()
-                    Assert.True(PumpUntil(Function() "RST5".Equals(ug.ActiveRow?.Cells("Filename").Value), 5000))
-                    frm.Size = New Size(738, 488)
-                End Sub)
+                RowClickedAndSized(5, New Size(738, 488)))
     End Sub
 End Class
