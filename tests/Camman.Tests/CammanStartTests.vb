@@ -197,4 +197,21 @@ Public Class CammanStartTests
                 End Sub,
                 RowClickedAndSized(5, New Size(738, 488)))
     End Sub
+
+    ''' <summary>
+    ''' As above, but CAMMAN is left where the grid shows no whole row and made only as large as shows some rows: the last rows show
+    ''' (Mono's grid kept its first shown row past the rows, its scroll bar at the bottom: no row shown).
+    ''' </summary>
+    <Fact>
+    Public Sub RestartWithTheLastRowActiveShowsTheLastRowsOnceSomewhatLarger()
+        Restart({"ToolfrmDataAll"},
+                Sub(asm, frm)
+                    Dim ug As Infragistics.Win.UltraWinGrid.UltraGrid = CObj(frm.MdiChildren.Single).objUltraGrid
+                    Assert.True(PumpUntil(Function() "RST5".Equals(ug.ActiveRow?.Cells("Filename").Value), 30000))
+                    frm.Size = New Size(738, 560)
+                    Dim dgv As DataGridView = ug.Controls.OfType(Of DataGridView).First
+                    Assert.True(PumpUntil(Function() dgv.GetRowDisplayRectangle(5, False).Height > 0 AndAlso dgv.GetRowDisplayRectangle(5, False).Bottom <= dgv.ClientSize.Height, 5000))
+                End Sub,
+                RowClickedAndSized(5, New Size(738, 500)))
+    End Sub
 End Class

@@ -218,10 +218,14 @@ namespace Infragistics.Win.UltraWinGrid
             }
 
             // Mono keeps its first shown row when the grid grows to show all rows (its scroll bar goes), so the rows above stay out of
-            // view (past the rows where a move to the last row scrolled with no whole row shown): its OnResize scrolls to the bar's value, 0 then
+            // view (past the rows where a move to the last row scrolled with no whole row shown): its OnResize scrolls to the bar's value, 0 then.
+            // A value past the rows (that move's) keeps it past the rows too where the grid grows less (no row shown): the value then lies in the
+            // first row from which the last rows fit whole
             protected override void OnResize(EventArgs e)
             {
-                if (Rows.GetRowsHeight(DataGridViewElementStates.Visible) + (ColumnHeadersVisible ? ColumnHeadersHeight : 0) <= ClientSize.Height - (HorizontalScrollBar.Visible ? HorizontalScrollBar.Height : 0)) VerticalScrollBar.Value = 0;
+                int rows = Rows.GetRowsHeight(DataGridViewElementStates.Visible), over = rows + (ColumnHeadersVisible ? ColumnHeadersHeight : 0) - ClientSize.Height + (HorizontalScrollBar.Visible ? HorizontalScrollBar.Height : 0);
+                if (over <= 0) VerticalScrollBar.Value = 0;
+                else if (VerticalScrollBar.Value >= rows) VerticalScrollBar.Value = Math.Min(VerticalScrollBar.Value, over + RowTemplate.Height - 1);
                 base.OnResize(e);
             }
 
