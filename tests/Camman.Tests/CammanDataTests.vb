@@ -720,4 +720,35 @@ Public Class CammanDataTests
             frm.Close()
         End Using
     End Sub
+
+    ''' <summary>In frmData_Prt (Edit on) the user types an author into the first record and clicks the second: the question comes
+    ''' before the row is left (Yes) and the author is saved.</summary>
+    <Fact>
+    Public Sub LeavingAnEditedRowAsksAndSaves()
+        Dim asm As Assembly = Assembly.LoadFrom(AppExe)
+        System.Data.OleDb.Sqlite.AccessFactory.Register()
+        Using frm As Form = CType(Activator.CreateInstance(asm.GetType("Camman.frmMdi")), Form)
+            Dim row = Function(f As String) $"INSERT INTO NCDATA (Filename, ProgramNumber, Machine, DataType) VALUES ('{f}', '{f}', 'CT_M', 0)"
+            Dim child As Form = OpenPartWindow(frm, asm, row("CT1"), row("CT2"))
+            Dim dgv As DataGridView = CType(Member(child, "UltraGrid1"), UltraGrid).Controls.OfType(Of DataGridView).First
+            Dim edit = Function() PrilaTixTests.FindTool(frm, "ToolEdit")
+            Assert.True(PumpUntil(Function() CType(edit()?.Tag, ToolBase)?.ToolbarsManager Is Member(child, "UltraToolbarsManager1"), 10000))
+            edit().PerformClick()
+            Assert.True(PumpUntil(Function() dgv.Rows.Count = 2, 10000))
+            Dim rc = Function(i As Integer) dgv.GetCellDisplayRectangle(dgv.Columns("Author").Index, i, False)
+            Dim box As String = Nothing
+            Using OnDialog(Function(f) f.GetType.Name = "MessageBoxForm",
+                           Sub(m)
+                               box = CStr(m.GetType.GetField("msgbox_text", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(m))
+                               m.DialogResult = DialogResult.Yes
+                           End Sub)
+                DataPanesTests.ClickAndType(dgv, New Point(rc(0).X + 5, rc(0).Y + rc(0).Height \ 2), Keys.D1, Keys.D2)
+                DataPanesTests.ClickAndType(dgv, New Point(rc(1).X + 5, rc(1).Y + rc(1).Height \ 2))
+                Assert.True(PumpUntil(Function() dgv.CurrentCell.RowIndex = 1, 5000))
+            End Using
+            Assert.Equal("Änderungen speichern?", box)
+            Assert.Equal(1, NcDataCount(child, "Author = '12'"))
+            frm.Close()
+        End Using
+    End Sub
 End Class

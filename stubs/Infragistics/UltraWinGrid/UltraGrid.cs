@@ -87,6 +87,16 @@ namespace Infragistics.Win.UltraWinGrid
 
         internal virtual bool BeforeEditEnds() { return true; }
 
+        // BeforeRowDeactivate before another row becomes active (a click, a key): its handler sees the row's changes committed, as the
+        // row change commits them; cancelled, the row stays active with them
+        private bool RowMayDeactivate()
+        {
+            _cm?.EndCurrentEdit();
+            CancelEventArgs e = new CancelEventArgs();
+            Raise(BeforeRowDeactivate, e, null);
+            return !e.Cancel;
+        }
+
         // Cancels the active row's changes (a new row goes); the cell goes to the row above instead of staying on the add row.
         private void CancelActiveRow()
         {
@@ -315,6 +325,8 @@ namespace Infragistics.Win.UltraWinGrid
                 if (leave && IsCurrentCellInEditMode && !EndEdit()) return false;
                 if (leave) OnRowValidating(rv);
                 if (rv.Cancel) return false;
+                // a row kept keeps the keyboard too (Mono gives it to no window when the handler's box closes)
+                if (leave && Grid?.RowMayDeactivate() == false) { if (!ContainsFocus && CanFocus) Focus(); return false; }
                 bool moved;
                 _moving++;
                 try { moved = base.SetCurrentCellAddressCore(columnIndex, rowIndex, setAnchorCellAddress, validateCurrentCell, throughMouseClick); }
