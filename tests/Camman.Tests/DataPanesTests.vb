@@ -92,10 +92,12 @@ Public Class DataPanesTests
         CType(CObj(child).objUltraGrid, Infragistics.Win.UltraWinGrid.UltraGrid).DisplayLayout.Bands(0).ColumnFilters.ClearAllFilters()
         CObj(child).FilterRowApply(True)
         CObj(child).FilenameSet(filenames(0))
+        ' The part window hands the record to its panes on its update timer: a test's own hand-over comes after it, and so
+        ' does the pane's opening (its own first load, which runs the message loop, then meets no tick).
+        Dim timer As Timer = CType(child.GetType.GetProperty("TimerUpdate", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(child), Timer)
+        Assert.True(PumpUntil(Function() Not timer.Enabled, 10000))
         ToolClick(child, key)
         Assert.True(PumpUntil(Function() child.Controls.Find(key, True).Length = 1, 10000))
-        ' The part window hands the record to its panes on its update timer: a test's own hand-over comes after it.
-        Dim timer As Timer = CType(child.GetType.GetProperty("TimerUpdate", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(child), Timer)
         Assert.True(PumpUntil(Function() Not timer.Enabled, 10000))
         Return child
     End Function
@@ -248,6 +250,45 @@ Public Class DataPanesTests
             Assert.Equal("H000012", CStr(grid.Rows(0).Cells("U1").Value))
             frm.Close()
         End Using
+    End Sub
+
+    ''' <summary>
+    ''' In the part window's edit mode the user drags the first of the 030 pane's two number rows onto the second (xdotool): it
+    ''' goes after the second, and the pane's save writes that order into the record's memo.
+    ''' </summary>
+    <Fact>
+    Public Sub PriteRenNumbersRowDraggedOntoAnotherGoesAfterItAndIsSavedSo()
+        Using frm As Form = CType(Activator.CreateInstance(Assembly.LoadFrom(Path.Combine(AppDir, "Camman.exe")).GetType("Camman.frmMdi")), Form)
+            File.Delete(Path.Combine(EvteVik.EvteVik.ComDocsAppUserDir, "frmData_Prt_UltraDockManager1.xml"))
+            AddHandler frm.Load, Sub() frm.Size = New Size(1200, 1000)
+            Dim child As Object = OpenPaneInPartWindow(frm, "PluginCtlPriteRenNumbers", "Memo01", "<DS><T1 U1=""H000001"" /><T1 U1=""H000002"" /></DS>", "DP370")
+            PrilaTixTests.ClickTool(frm, "ToolEdit")
+            Dim grid As Infragistics.Win.UltraWinGrid.UltraGrid = CType(child, Form).Controls.Find("PluginCtlPriteRenNumbers", True).Single.Controls.Find("UltraGrid1", True).Single
+            Dim dgv As DataGridView = grid.Controls.OfType(Of DataGridView).First
+            XDrag(dgv, dgv.GetCellDisplayRectangle(-1, 0, False), dgv.GetCellDisplayRectangle(-1, 1, False))
+            Assert.Equal({"H000002", "H000001"}, grid.Rows.Cast(Of Infragistics.Win.UltraWinGrid.UltraGridRow).Select(Function(r) CStr(r.Cells("U1").Value)).ToArray)
+            child.pluginCtlServices.PluginCtlsDataUpdate()
+            Dim memo As String = CStr(CType(child.DV, DataView)(0)("Memo01"))
+            Assert.True(memo.IndexOf("H000002") < memo.IndexOf("H000001"), memo)
+            frm.Close()
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' The user's drag (xdotool): a click in the middle of rc (it selects a row), the button pressed there and the mouse
+    ''' moved in steps to the middle of rcTo (Ctrl held from the second step on where ctrl), released; the message loop runs before
+    ''' (a window just shown is drawn) and meanwhile.
+    ''' </summary>
+    Friend Shared Sub XDrag(ByVal c As Control, ByVal rc As Rectangle, ByVal rcTo As Rectangle, Optional ByVal ctrl As Boolean = False)
+        Dim p0 As Point = c.PointToScreen(New Point(rc.X + rc.Width \ 2, rc.Y + rc.Height \ 2))
+        Dim p1 As Point = c.PointToScreen(New Point(rcTo.X + rcTo.Width \ 2, rcTo.Y + rcTo.Height \ 2))
+        Dim steps As List(Of String) = Enumerable.Range(1, 5).Select(Function(i) $"mousemove {p0.X + (p1.X - p0.X) * i \ 5} {p0.Y + (p1.Y - p0.Y) * i \ 5} sleep 0.2").ToList
+        If ctrl Then steps.Insert(1, "keydown ctrl")
+        PumpUntil(Function() False, 500)
+        Using xdo As Process = Process.Start("xdotool", $"mousemove {p0.X} {p0.Y} click 1 sleep 1 mousedown 1 sleep 0.3 {String.Join(" ", steps)} mouseup 1 sleep 0.5 keyup ctrl")
+            PumpUntil(Function() xdo.HasExited, 20000)
+        End Using
+        PumpUntil(Function() False, 500)
     End Sub
 
     ''' <summary>

@@ -22,10 +22,9 @@ Public Class PrilaTixTests
     End Function
 
     ''' <summary>
-    ''' frmData's grid and a PrilaTix beside it whose saved filter "Drawings" holds the given
-    ''' conditions; the user switches the filter on and the FilterApply arguments come back.
+    ''' frmData's grid and a PrilaTix beside it whose saved filters are the given ones; act gets the pane once it shows them.
     ''' </summary>
-    Private Shared Function FilterOn(conditions As XElement()) As PrilaTix.FilterApplyEventArgs
+    Private Shared Function WithFilters(Of T)(filters As XElement(), act As Func(Of PrilaTix.PrilaTix, T)) As T
         Dim dir As String = Path.Combine(Path.GetTempPath(), "PrilaTixTests_" & Guid.NewGuid.ToString("N"))
         Directory.CreateDirectory(dir)
         Try
@@ -37,23 +36,33 @@ Public Class PrilaTixTests
                 Dim ug As New UltraGrid With {.Dock = DockStyle.Fill, .DataSource = dt}
                 Dim ctl As New PrilaTix.PrilaTix With {.Name = "PrilaTix1", .Dock = DockStyle.Left}
                 owner.Controls.AddRange({ug, ctl})
-                Dim filterId As String = Guid.NewGuid.ToString
-                For Each c As XElement In conditions
-                    c.AddFirst(<FilterId><%= filterId %></FilterId>, <FilterId1><%= Guid.NewGuid %></FilterId1>)
-                Next
-                File.WriteAllText(Path.Combine(dir, "frmData_PrilaTix1_Data.xml"),
-                    <Filters><Filter><FilterId><%= filterId %></FilterId><FilterName>Drawings</FilterName><%= conditions %></Filter></Filters>.ToString)
+                File.WriteAllText(Path.Combine(dir, "frmData_PrilaTix1_Data.xml"), <Filters><%= filters %></Filters>.ToString)
                 owner.Show()
                 ctl.Init("frmData", dir, dir, ug, 0, False)
                 ctl.LoadLayout()
-                Dim applied As PrilaTix.FilterApplyEventArgs = Nothing
-                AddHandler ctl.FilterApply, Sub(s, e) applied = e
-                ClickTool(ctl, "ToolFilterFilterOn")
-                Return applied
+                Return act(ctl)
             End Using
         Finally
             Directory.Delete(dir, True)
         End Try
+    End Function
+
+    ''' <summary>
+    ''' The pane's saved filter "Drawings" holds the given conditions; the user switches the filter on and the FilterApply
+    ''' arguments come back.
+    ''' </summary>
+    Private Shared Function FilterOn(conditions As XElement()) As PrilaTix.FilterApplyEventArgs
+        Dim filterId As String = Guid.NewGuid.ToString
+        For Each c As XElement In conditions
+            c.AddFirst(<FilterId><%= filterId %></FilterId>, <FilterId1><%= Guid.NewGuid %></FilterId1>)
+        Next
+        Return WithFilters({<Filter><FilterId><%= filterId %></FilterId><FilterName>Drawings</FilterName><%= conditions %></Filter>},
+                           Function(ctl)
+                               Dim applied As PrilaTix.FilterApplyEventArgs = Nothing
+                               AddHandler ctl.FilterApply, Sub(s, e) applied = e
+                               ClickTool(ctl, "ToolFilterFilterOn")
+                               Return applied
+                           End Function)
     End Function
 
     <Fact>
@@ -75,5 +84,22 @@ Public Class PrilaTixTests
 
         Assert.Equal("INTEGER01 IS NULL", applied.FilterSql)
         Assert.Empty(applied.dicFilterPar)
+    End Sub
+
+    ''' <summary>
+    ''' With the saved filters First and Second in the pane, the user drags Second onto First with Ctrl held (xdotool): it
+    ''' goes before First.
+    ''' </summary>
+    <Fact>
+    Public Sub FilterDraggedOntoAnotherWithCtrlGoesBeforeIt()
+        Dim names = WithFilters({<Filter><FilterId><%= Guid.NewGuid %></FilterId><FilterName>First</FilterName></Filter>,
+                                 <Filter><FilterId><%= Guid.NewGuid %></FilterId><FilterName>Second</FilterName></Filter>},
+                                Function(ctl)
+                                    Dim grid As UltraGrid = ctl.Controls.Find("UltraGrid1", True).Single
+                                    Dim dgv As DataGridView = grid.Controls.OfType(Of DataGridView).First
+                                    DataPanesTests.XDrag(dgv, dgv.GetCellDisplayRectangle(-1, 1, False), dgv.GetCellDisplayRectangle(-1, 0, False), True)
+                                    Return grid.Rows.Cast(Of UltraGridRow).Select(Function(r) CStr(r.Cells("FilterName").Value)).ToArray
+                                End Function)
+        Assert.Equal({"Second", "First"}, names)
     End Sub
 End Class

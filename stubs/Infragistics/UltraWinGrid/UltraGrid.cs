@@ -107,6 +107,15 @@ namespace Infragistics.Win.UltraWinGrid
 
             private CurrencyManager Manager { get { return DataSource == null ? null : BindingContext?[DataSource, DataMember] as CurrencyManager; } }
 
+            // A row that has left its list (a DataRow deleted) moves the cell on before the grid drops the row: Mono's EditOnEnter
+            // opened the next cell there with the list's item one further (none: empty), and a reset wrote that into the row.
+            protected override void OnCellBeginEdit(DataGridViewCellCancelEventArgs e)
+            {
+                CurrencyManager cm = Manager;
+                if (cm != null && cm.Count < Rows.Count - (AllowUserToAddRows ? 1 : 0)) e.Cancel = true;
+                else base.OnCellBeginEdit(e);
+            }
+
             protected override void OnUserAddedRow(DataGridViewRowEventArgs e)
             {
                 CurrencyManager cm = Manager;
@@ -1582,6 +1591,7 @@ namespace Infragistics.Win.UltraWinGrid
     {
         private UltraGridRow _activeRowSeen;
         private UIElement _lastEntered;
+        private Rectangle _dragBox;
 
         public UltraGrid()
         {
@@ -1629,6 +1639,19 @@ namespace Infragistics.Win.UltraWinGrid
             Dgv.KeyUp += (s, e) => OnKeyUp(e);
             Dgv.KeyPress += (s, e) => OnKeyPress(e);
             Dgv.MouseDown += (s, e) => OnMouseDown(e);
+            // the mouse, pressed on a selected row, moves beyond the system's drag size: SelectionDrag (Mono's grid starts no drag)
+            Dgv.MouseDown += (s, e) =>
+            {
+                int i = Dgv.HitTest(e.X, e.Y).RowIndex;
+                Size d = SystemInformation.DragSize;
+                _dragBox = e.Button == MouseButtons.Left && i >= 0 && Dgv.Rows[i].Selected ? new Rectangle(e.X - d.Width / 2, e.Y - d.Height / 2, d.Width, d.Height) : Rectangle.Empty;
+            };
+            Dgv.MouseMove += (s, e) =>
+            {
+                if (_dragBox.IsEmpty || e.Button != MouseButtons.Left || _dragBox.Contains(e.Location)) return;
+                _dragBox = Rectangle.Empty;
+                RaiseEvent(nameof(SelectionDrag), new CancelEventArgs());
+            };
             Dgv.MouseUp += (s, e) => OnMouseUp(e);
             // the element under the mouse, also where Mono raises no cell enter (row selectors, headers, the empty area) or
             // raises the cell's leave after the move
@@ -1642,14 +1665,26 @@ namespace Infragistics.Win.UltraWinGrid
             Dgv.MouseHover += (s, e) => OnMouseHover(e);
             Dgv.MouseWheel += (s, e) => OnMouseWheel(e);
             Dgv.DragEnter += (s, e) => OnDragEnter(e);
-            Dgv.DragOver += (s, e) => OnDragOver(e);
-            Dgv.DragDrop += (s, e) => OnDragDrop(e);
+            Dgv.DragOver += (s, e) => RaiseDrag(e, OnDragOver);
+            Dgv.DragDrop += (s, e) => RaiseDrag(e, OnDragDrop);
             Dgv.DragLeave += (s, e) => OnDragLeave(e);
             Dgv.Enter += (s, e) => OnEnter(e);
             Dgv.Leave += Dgv_Leave;
             Dgv.GotFocus += (s, e) => OnGotFocus(e);
             Dgv.LostFocus += (s, e) => OnLostFocus(e);
             Dgv.PreviewKeyDown += (s, e) => OnPreviewKeyDown(e);
+        }
+
+        // Mono's X11 drag gives the grid no KeyState (always 0): the handlers get the keys and buttons held (Ctrl = 8 ...)
+        private void RaiseDrag(DragEventArgs e, Action<DragEventArgs> raise)
+        {
+            Keys k = ModifierKeys;
+            MouseButtons b = MouseButtons;
+            int state = ((b & MouseButtons.Left) != 0 ? 1 : 0) | ((b & MouseButtons.Right) != 0 ? 2 : 0) | ((k & Keys.Shift) != 0 ? 4 : 0)
+                | ((k & Keys.Control) != 0 ? 8 : 0) | ((b & MouseButtons.Middle) != 0 ? 16 : 0) | ((k & Keys.Alt) != 0 ? 32 : 0);
+            DragEventArgs a = new DragEventArgs(e.Data, state, e.X, e.Y, e.AllowedEffect, e.Effect);
+            raise(a);
+            e.Effect = a.Effect;
         }
 
         // events are raised through one helper so that the event manager can switch them off
