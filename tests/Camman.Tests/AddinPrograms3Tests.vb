@@ -35,15 +35,26 @@ Public Class AddinPrograms3Tests
         psi.EnvironmentVariables("HOME") = _Home
         psi.EnvironmentVariables("LANG") = "en_US.UTF-8"
         psi.EnvironmentVariables("MONO_IOMAP") = "all"
+        ' The Open dialogs that AppLink's test showed in this process stay mapped: the program's is an Open window not there before
+        Dim strSeen() As String = OpenWindows()
         Using p As Process = Process.Start(psi)
             If strFileToOpen IsNot Nothing Then
-                Process.Start("timeout", "30 xdotool search --sync --name ^Open$").WaitForExit()
+                For i As Integer = 1 To 300
+                    If OpenWindows().Except(strSeen).Any Then Exit For
+                    Threading.Thread.Sleep(100)
+                Next
                 Process.Start("xdotool", "sleep 1 type " & strFileToOpen).WaitForExit()
                 Process.Start("xdotool", "key Return").WaitForExit()
             End If
             Assert.True(p.WaitForExit(60000), strExe & " did not end")
         End Using
     End Sub
+
+    Private Shared Function OpenWindows() As String()
+        Using p As Process = Process.Start(New ProcessStartInfo("xdotool", "search --onlyvisible --name ^Open$") With {.UseShellExecute = False, .RedirectStandardOutput = True})
+            Return p.StandardOutput.ReadToEnd.Split({vbLf}, StringSplitOptions.RemoveEmptyEntries)
+        End Using
+    End Function
 
     <Fact>
     Public Sub AppLinkWritesTheRecordIntoTheNamedCellsOfTheWorkbook()
