@@ -98,7 +98,7 @@ Public Class SolreTixTests
         psi.EnvironmentVariables("HOME") = _Home
         psi.EnvironmentVariables("MONO_IOMAP") = "all"
         Using p As Process = Process.Start(psi)
-            Process.Start("timeout", "30 xdotool search --sync --name SolreTix_config.xml sleep 1 mousemove --window %1 90 33 click 1 sleep 0.5 key Tab Tab type System.Data.OleDb").WaitForExit()
+            Process.Start("timeout", "30 xdotool search --sync --name SolreTix_config.xml sleep 1 mousemove --window %1 90 33 click 1 sleep 0.5 key Tab Tab sleep 1 type System.Data.OleDb").WaitForExit()
             Process.Start("xdotool", "key Tab type ""Data Source=/tmp/x.accdb""").WaitForExit()
             Process.Start("xdotool", "search --name SolreTix_config.xml mousemove --window %1 556 379 click 1").WaitForExit()
             Assert.True(p.WaitForExit(60000), "SolreTix did not end")
