@@ -334,24 +334,40 @@ Public Class CammanDataTests
         End Using
     End Sub
 
+    ''' <summary>
+    ''' Of five records the user clicks the 2nd one's row selector and Ctrl+clicks the 5th one's, Tool -> DeleteFromDb, Yes: both
+    ''' leave NCDATA with their zips in the recycle bin folder (the 5th stayed when the 2nd one's delete left it unselected).
+    ''' </summary>
     <Fact>
     Public Sub DeleteFromDbMovesEverySelectedRecord()
         Dim asm As Assembly = Assembly.LoadFrom(AppExe)
         System.Data.OleDb.Sqlite.AccessFactory.Register()
         Using frm As Form = CType(Activator.CreateInstance(asm.GetType("Camman.frmMdi")), Form)
-            Dim child As Form = OpenPartWindow(frm, asm)
-            Dim grid As UltraGrid = CType(Member(child, "UltraGrid1"), UltraGrid)
-            AddRow(child, "ToolRowAdd", "CT300")
-            AddRow(child, "ToolRowAdd", "CT301")
-            grid.Selected.Rows.Clear()
-            For Each r As UltraGridRow In grid.Rows
-                If CStr(r.Cells("Filename").Value).StartsWith("CT30") Then r.Selected = True
-            Next
-            Assert.Equal(2, grid.Selected.Rows.Count)
+            Dim child As Form = OpenPartWindow(frm, asm, Enumerable.Range(1, 5).Select(Function(i) $"INSERT INTO NCDATA (Filename, ProgramNumber, Machine, DataType) VALUES ('CT30{i}', 'CT30{i}', 'CT_M', 0)").ToArray)
+            Dim dgv As DataGridView = CType(Member(child, "UltraGrid1"), UltraGrid).Controls.OfType(Of DataGridView).First
+            Assert.True(PumpUntil(Function() dgv.Rows.Count = 5, 10000))
+            Dim names As String() = {1, 4}.Select(Function(i) CStr(dgv.Rows(i).Cells("Filename").Value)).ToArray
+            ' The user's mouse and keys (xdotool), each action in turn (the program sees Ctrl held down before the click); a row
+            ' selector's place is read when it is clicked, as the window's layout settles after the first click.
+            Dim xdo = Sub(strAction As String)
+                          Process.Start("xdotool", strAction).WaitForExit()
+                          PumpUntil(Function() False, 300)
+                      End Sub
+            Dim clickRowSelector = Function(i As Integer)
+                                       Dim rc As Rectangle = dgv.RectangleToScreen(dgv.GetCellDisplayRectangle(-1, i, True))
+                                       Return $"mousemove {rc.X + 10} {rc.Y + rc.Height \ 2} click 1"
+                                   End Function
+            xdo(clickRowSelector(1))
+            xdo("keydown ctrl")
+            xdo(clickRowSelector(4))
+            xdo("keyup ctrl")
             Using OnDialog(Function(f) f.GetType.Name.Contains("MessageBox"), Sub(m) m.DialogResult = DialogResult.Yes)
-                ToolClick(child, "ToolDeleteFromDb")
+                PrilaTixTests.ClickTool(frm, "ToolDeleteFromDb")
             End Using
-            Assert.Equal(0, NcDataCount(child, "Filename LIKE 'CT30%'"))
+            Assert.Equal(3, NcDataCount(child, "Filename LIKE 'CT30%'"))
+            Assert.Equal(0, NcDataCount(child, $"Filename IN ('{names(0)}', '{names(1)}')"))
+            Dim bin As String = EvteVik.EvteVik.RecycleBinDirInitialize(CStr(CObj(asm.GetType("Camman.clsGlobal").GetField("StA").GetValue(Nothing)).Item("RecycleBinDir", "")))
+            Assert.All(names, Sub(n) Assert.NotEmpty(Directory.GetFiles(bin, n & "*.zip")))
             frm.Close()
         End Using
     End Sub

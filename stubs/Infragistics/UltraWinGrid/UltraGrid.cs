@@ -1058,6 +1058,9 @@ namespace Infragistics.Win.UltraWinGrid
                 string msg = string.Format(CultureInfo.CurrentCulture, "You have selected {0} row(s) for deletion. Choose Yes to delete the row(s) or No to exit.", rows.Length);
                 if (MessageBox.Show(FindForm(), msg, "Delete Rows", MessageBoxButtons.YesNo, MessageBoxIcon.Question) != DialogResult.Yes) return false;
             }
+            // Mono's grid clears the selection when the current row goes (it moves the current cell on with the selection): as the
+            // real grid, the other selected rows stay selected
+            List<UltraGridRow> kept = SelectedRowsList().FindAll(r => Array.IndexOf(rows, r) < 0);
             try
             {
                 if (Dgv.IsCurrentCellInEditMode) Dgv.CancelEdit();
@@ -1072,6 +1075,7 @@ namespace Infragistics.Win.UltraWinGrid
             }
             catch (Exception ex) { RaiseDataError(ex, null, null); return false; }
             finally { _deletingRows = false; }
+            foreach (UltraGridRow r in kept) SetRowSelected(r, true);
             Raise(AfterRowsDeleted, GridEventIds.AfterRowsDeleted);
             return true;
         }
