@@ -715,7 +715,8 @@ Imports SolmeFen.MyTask
     ''' Binds Text to the parent's DV column named by _DataMember, with formatting enabled. Adding
     ''' the binding reads the current record's memo into Text at once, which loads _objDs.
     ''' _EventsEnabled is False meanwhile so DataUpdate cannot write back during setup. Only the
-    ''' first call adds a binding.
+    ''' first call adds a binding. Only DataUpdate's WriteValue writes the column: Mono's binding would write the unchanged
+    ''' Text back whenever the pane loses the focus.
     ''' </summary>
     Private Sub SetDataBinding()
         If Me.DataBindings.Count = 0 Then
@@ -723,10 +724,10 @@ Imports SolmeFen.MyTask
             _EventsEnabled = False
             With _pluginParent
                 If Me.DataBindings.Count = 0 Then
-                    Me.DataBindings.Add("Text", .DV, _DataMember, True)
+                    Me.DataBindings.Add("Text", .DV, _DataMember, True, DataSourceUpdateMode.Never)
                 ElseIf Me.DataBindings(0).BindingMemberInfo.BindingMember <> _DataMember Then
                     Me.DataBindings.Clear()
-                    Me.DataBindings.Add("Text", .DV, _DataMember, True)
+                    Me.DataBindings.Add("Text", .DV, _DataMember, True, DataSourceUpdateMode.Never)
                 End If
             End With
             _EventsEnabled = True

@@ -761,7 +761,8 @@ Imports System.Reflection
     End Function
     Private Sub SetDataBinding()
         ' The binding is added only once. If the parent's view has no column named DataMember, no
-        ' binding is made and DataUpdate exits early.
+        ' binding is made and DataUpdate exits early. Only DataUpdate's WriteValue writes the column: Mono's binding would
+        ' write the unchanged Text back whenever the pane loses the focus.
         If Me.DataBindings.Count = 0 Then
             Me.DataBindings.Clear()
             ' Cleared so DataUpdate ignores events raised while the binding is added.
@@ -769,11 +770,11 @@ Imports System.Reflection
             With _pluginParent
                 If .DV.Table.Columns.Contains(_DataMember) Then
                     If Me.DataBindings.Count = 0 Then
-                        Me.DataBindings.Add("Text", .DV, _DataMember, True)
+                        Me.DataBindings.Add("Text", .DV, _DataMember, True, DataSourceUpdateMode.Never)
                     Else
                         If Me.DataBindings(0).BindingMemberInfo.BindingMember <> _DataMember Then
                             Me.DataBindings.Clear()
-                            Me.DataBindings.Add("Text", .DV, _DataMember, True)
+                            Me.DataBindings.Add("Text", .DV, _DataMember, True, DataSourceUpdateMode.Never)
                         End If
                     End If
                 End If

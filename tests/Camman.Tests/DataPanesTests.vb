@@ -75,7 +75,7 @@ Public Class DataPanesTests
         Sql(cnnStr, "DELETE FROM MACHINE WHERE Machine='DP_M'")
         Sql(cnnStr, "INSERT INTO MACHINE (Machine, DirectoryType) VALUES ('DP_M', 0)")
         For Each strFilename As String In filenames
-            Sql(cnnStr, "INSERT INTO NCDATA (Filename, Machine, DataType, " & memoCol & ") VALUES (@p0, 'DP_M', 0, @p1)", strFilename, If(memo Is Nothing, Nothing, String.Format(memo, strFilename)))
+            Sql(cnnStr, "INSERT INTO NCDATA (Filename, ProgramNumber, Machine, DataType, " & memoCol & ") VALUES (@p0, @p0, 'DP_M', 0, @p1)", strFilename, If(memo Is Nothing, Nothing, String.Format(memo, strFilename)))
         Next
         asm.GetType("Camman.clsGlobal").GetProperty("DsNcDataMachine").SetValue(Nothing, Nothing)
         Dim ds As DataSet = CType(Activator.CreateInstance(asm.GetType("Camman.clsDsPlugins")), DataSet)
@@ -449,6 +449,56 @@ Public Class DataPanesTests
             Assert.Equal({"1 first", "2 x"}, grid.Rows.Cast(Of Infragistics.Win.UltraWinGrid.UltraGridRow).Select(Function(r) r.Cells("Pos").Value & " " & CStr(r.Cells("Note").Value).ToLower).ToArray)
             frm.Close()
         End Using
+    End Sub
+
+    ''' <summary>
+    ''' With the 030 or the 041 pane in the part window and Edit on, the user clicks between two records (xdotool), also after
+    ''' a click into the pane's grid: nothing was typed, so no question comes and no record is written. A value typed into the
+    ''' pane's grid, then the other record clicked: the question comes (Yes) and the value is saved in the record's memo.
+    ''' </summary>
+    <Fact>
+    Public Sub ChangingTheRecordWithoutAnEditInThePaneAsksNothing()
+        For Each pane As String() In {({"PluginCtlPriteRenNumbers", "Memo01", "<DS><T1 U1=""H000001"" /></DS>", "U1", "key ctrl+a 1 2 Return", "H000012"}),
+                                      ({"PluginCtlMemoUgView", "DataComment", "<NewDataSet><Memo><Pos>1</Pos><Note>n</Note></Memo></NewDataSet>", "Note", "key ctrl+a z z Tab", ">zz<"})}
+            Using frm As Form = CType(Activator.CreateInstance(Assembly.LoadFrom(Path.Combine(AppDir, "Camman.exe")).GetType("Camman.frmMdi")), Form)
+                File.Delete(Path.Combine(EvteVik.EvteVik.ComDocsAppUserDir, "frmData_Prt_UltraDockManager1.xml"))
+                AddHandler frm.Load, Sub() frm.Size = New Size(1200, 1000)
+                Dim child As Form = OpenPaneInPartWindow(frm, pane(0), pane(1), pane(2), "DP500", "DP510")
+                PrilaTixTests.ClickTool(frm, "ToolEdit")
+                Dim main As DataGridView = CType(CObj(child).objUltraGrid, Infragistics.Win.UltraWinGrid.UltraGrid).Controls.OfType(Of DataGridView).First
+                Dim dgv As DataGridView = child.Controls.Find(pane(0), True).Single.Controls.Find("UltraGrid1", True).Single.Controls.OfType(Of DataGridView).First
+                Dim timer As Timer = CType(child.GetType.GetProperty("TimerUpdate", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(child), Timer)
+                Dim click = Sub(c As DataGridView, col As String, row As Integer, keys As String)
+                                Dim rc As Rectangle = c.GetCellDisplayRectangle(c.Columns(col).Index, row, False)
+                                Dim pt As Point = c.PointToScreen(New Point(rc.X + 5, rc.Y + rc.Height \ 2))
+                                Process.Start("xdotool", $"mousemove {pt.X} {pt.Y} click 1 sleep 1 {keys}").WaitForExit()
+                                PumpUntil(Function() False, 500)
+                                Assert.True(PumpUntil(Function() Not timer.Enabled, 10000))
+                            End Sub
+                Dim asked As Integer = 0
+                Using answer As New Timer With {.Interval = 200}
+                    AddHandler answer.Tick, Sub()
+                                                For Each m As Form In Application.OpenForms.Cast(Of Form).Where(Function(f) f.GetType.Name = "MessageBoxForm").ToList
+                                                    asked += 1
+                                                    m.DialogResult = DialogResult.Yes
+                                                Next
+                                            End Sub
+                    answer.Start()
+                    For i As Integer = 1 To 5
+                        click(main, "Filename", i Mod 2, "")
+                    Next
+                    click(dgv, pane(3), 0, "")
+                    click(main, "Filename", 0, "")
+                    Assert.Equal(0, asked)
+                    Assert.Equal(2, CInt(Sql(CStr(CObj(child).dbDc.CnnStr), "SELECT COUNT(*) FROM NCDATA WHERE Machine='DP_M' AND LastEditDate IS NULL")))
+                    click(dgv, pane(3), 0, pane(4))
+                    click(main, "Filename", 1, "")
+                    Assert.Equal(1, asked)
+                End Using
+                Assert.Equal(1, CInt(Sql(CStr(CObj(child).dbDc.CnnStr), $"SELECT COUNT(*) FROM NCDATA WHERE Machine='DP_M' AND {pane(1)} LIKE @p0", "%" & pane(5) & "%")))
+                frm.Close()
+            End Using
+        Next
     End Sub
 
     <Fact>
