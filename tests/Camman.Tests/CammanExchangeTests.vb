@@ -308,7 +308,7 @@ Public Class CammanExchangeTests
     End Function
 
     ''' <summary>The user's mouse and keys (xdotool on the test's display) in the middle of a part of a control, one after the other.</summary>
-    Private Shared Sub XClick(ByVal ctl As Control, ByVal rc As Rectangle, ParamArray strActions() As String)
+    Friend Shared Sub XClick(ByVal ctl As Control, ByVal rc As Rectangle, ParamArray strActions() As String)
         Dim pt As Point = ctl.PointToScreen(New Point(rc.X + rc.Width \ 2, rc.Y + rc.Height \ 2))
         For Each strAction As String In strActions.Prepend($"mousemove {pt.X} {pt.Y}")
             Process.Start("xdotool", strAction).WaitForExit()

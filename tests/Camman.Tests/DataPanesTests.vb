@@ -61,9 +61,9 @@ Public Class DataPanesTests
     End Sub
 
     ''' <summary>
-    ''' CAMMAN started with the pane of key shown in its part windows (Plugins.xml), records of machine DP_M in the
-    ''' standard database (column memoCol holding memo, where {0} stands for the record's name), frmData_Prt open on
-    ''' the first one and the pane opened by its tool as frmData opens it.
+    ''' CAMMAN started with the pane of key shown in its part windows (Plugins.xml), records of machine DP_M (NC folder
+    ''' DataPanesTestsNc in the temp folder) in the standard database (column memoCol holding memo, where {0} stands for
+    ''' the record's name), frmData_Prt open on the first one and the pane opened by its tool as frmData opens it.
     ''' </summary>
     Private Shared Function OpenPaneInPartWindow(ByVal frm As Form, ByVal key As String, ByVal memoCol As String, ByVal memo As String, ParamArray filenames() As String) As Form
         Dim asm As Assembly = Assembly.LoadFrom(Path.Combine(AppDir, "Camman.exe"))
@@ -73,7 +73,7 @@ Public Class DataPanesTests
         Dim cnnStr As String = "Provider=Microsoft.ACE.OLEDB.12.0;Data Source=" & EvteVik.EvteVik.DbStd()
         Sql(cnnStr, "DELETE FROM NCDATA WHERE Machine='DP_M'")
         Sql(cnnStr, "DELETE FROM MACHINE WHERE Machine='DP_M'")
-        Sql(cnnStr, "INSERT INTO MACHINE (Machine, DirectoryType) VALUES ('DP_M', 0)")
+        Sql(cnnStr, "INSERT INTO MACHINE (Machine, DirectoryType, NcDirectory) VALUES ('DP_M', 0, @p0)", Path.Combine(Path.GetTempPath, "DataPanesTestsNc"))
         For Each strFilename As String In filenames
             Sql(cnnStr, "INSERT INTO NCDATA (Filename, Machine, DataType, " & memoCol & ") VALUES (@p0, 'DP_M', 0, @p1)", strFilename, If(memo Is Nothing, Nothing, String.Format(memo, strFilename)))
         Next
@@ -182,6 +182,36 @@ Public Class DataPanesTests
             Next
             Assert.Equal(0, CInt(Sql(second, "SELECT COUNT(*) FROM NCDATA WHERE Filename='DP150'")))
             Assert.Equal(1, CInt(Sql(CStr(child.dbDc.CnnStr), "SELECT COUNT(*) FROM NCDATA WHERE Filename='DP150'")))
+            frm.Close()
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' 042's records grid lists the files of its active record below it (band 1): the user clicks the record's row selector,
+    ''' then the row selector of one file row and Ctrl+clicks the other's (xdotool); the pane offers Zip, FileRemove (switched
+    ''' on in its settings) and ClipboardCopy for them, and FileRemove, answered Yes, deletes both files.
+    ''' </summary>
+    <Fact>
+    Public Sub DataSetsFileRowsSelectedUnderARecordAreRemovedTogether()
+        Using frm As Form = CType(Activator.CreateInstance(Assembly.LoadFrom(Path.Combine(AppDir, "Camman.exe")).GetType("Camman.frmMdi")), Form), answer As Timer = XlsxListPluginsTests.AnswerMessageBox(DialogResult.Yes)
+            File.Delete(Path.Combine(EvteVik.EvteVik.ComDocsAppUserDir, "frmData_Prt_UltraDockManager1.xml"))
+            AddHandler frm.Load, Sub() frm.Size = New Size(1200, 1000)
+            DialogPluginsTests.AddDcsInPluginProps(frm, "PluginCtlDataSets", "ToolFileRemove", EvteVik.EvteVik.DbStd())
+            Dim ncDir As String = Directory.CreateDirectory(Path.Combine(Path.GetTempPath, "DataPanesTestsNc")).FullName
+            Dim files As String() = {"DP600.nc", "DP600.txt"}.Select(Function(f) Path.Combine(ncDir, f)).ToArray
+            For Each f As String In files : File.WriteAllText(f, "N10 M30") : Next
+            Dim child As Object = OpenPaneInPartWindow(frm, "PluginCtlDataSets", "Memo01", Nothing, "DP600")
+            Dim pane As Control = child.pluginCtlServices.PluginCtlGet("PluginCtlDataSets").Instance.MainInterface
+            ' the records and, below them, the files of the active record
+            Dim dgvs As DataGridView() = pane.Controls.Find("UltraGrid1", True).Single.Controls.OfType(Of DataGridView).ToArray
+            Assert.True(PumpUntil(Function() dgvs(1).Rows.Count >= 2, 10000))
+            CammanExchangeTests.XClick(dgvs(0), dgvs(0).GetCellDisplayRectangle(-1, 0, True), "click 1")
+            CammanExchangeTests.XClick(dgvs(1), dgvs(1).GetCellDisplayRectangle(-1, 0, True), "click 1")
+            CammanExchangeTests.XClick(dgvs(1), dgvs(1).GetCellDisplayRectangle(-1, 1, True), "keydown ctrl", "click 1", "keyup ctrl")
+            Dim tbm As Object = pane.GetType.GetProperty("UltraToolbarsManager1", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(pane)
+            Assert.All({"ToolZip", "ToolFileRemove", "ToolClipboardCopy"}, Sub(k) Assert.True(CBool(tbm.Tools(k).SharedProps.Visible), k))
+            ToolClick(pane, "ToolFileRemove")
+            Assert.DoesNotContain(files, AddressOf File.Exists)
             frm.Close()
         End Using
     End Sub

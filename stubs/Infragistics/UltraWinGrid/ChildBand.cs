@@ -1,7 +1,8 @@
 // Stand-in for Infragistics.Win.UltraWinGrid (see UltraGrid.cs): the rows of a multi-band grid's child band.
 // The real grid nests a band-1 row list under each expanded band-0 row; here a grid with ViewStyle MultiBand
 // shows the child rows of the active band-0 row in a second DataGridView below it, bound to the row's child view, and
-// raises the grid's own events (InitializeRow, AfterRowActivate, BeforeCellListDropDown, AfterCellUpdate) for them.
+// raises the grid's own events (InitializeRow, AfterRowActivate, BeforeCellListDropDown, AfterCellUpdate, AfterSelectChange,
+// SelectionDrag) for them.
 using System;
 using System.Collections.Generic;
 using System.ComponentModel;
@@ -33,6 +34,10 @@ namespace Infragistics.Win.UltraWinGrid
                 Controls.Add(new Splitter { Dock = DockStyle.Bottom });
                 Controls.Add(_childDgv);
                 _childDgv.DataBindingComplete += (s, e) => InitializeChildRows();
+                // the rows of one band are selected at a time; Selected.Rows holds the child view's too
+                _childDgv.SelectionChanged += (s, e) => { if (_childDgv.SelectedRows.Count > 0) Unselect(Dgv); };
+                Dgv.SelectionChanged += (s, e) => { if (Dgv.SelectedRows.Count > 0) Unselect(_childDgv); };
+                HookSelection(_childDgv);
                 Dgv.CurrentCellChanged += (s, e) => ShowChildRows();
                 _childDgv.CurrentCellChanged += (s, e) => ActivateChildRow();
                 _childDgv.Enter += (s, e) => ActivateChildRow();

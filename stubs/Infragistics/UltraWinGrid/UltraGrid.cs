@@ -86,6 +86,7 @@ namespace Infragistics.Win.UltraWinGrid
         }
 
         internal virtual bool BeforeEditEnds() { return true; }
+        internal virtual void HookSelection(DataGridView g) { }
 
         // BeforeRowDeactivate before another row becomes active (a click, a key): its handler sees the row's changes committed, as the
         // row change commits them; cancelled, the row stays active with them
@@ -1015,12 +1016,14 @@ namespace Infragistics.Win.UltraWinGrid
         {
             if (row.DgvRow != null && row.DgvRow.Index >= 0) row.DgvRow.Selected = selected;
         }
-        internal void ClearSelectedRows() { foreach (DataGridViewRow r in Dgv.SelectedRows) r.Selected = false; }
+        internal void ClearSelectedRows() { Unselect(Dgv); Unselect(_childDgv); }
+        private static void Unselect(DataGridView g) { if (g != null) foreach (DataGridViewRow r in g.SelectedRows) r.Selected = false; }
         internal List<UltraGridRow> SelectedRowsList()
         {
             List<UltraGridRow> rows = new List<UltraGridRow>();
             foreach (DataGridViewRow r in Dgv.SelectedRows) if (!r.IsNewRow) rows.Add(Wrap(r));
             rows.Sort((a, b) => a.DgvRow.Index.CompareTo(b.DgvRow.Index));
+            for (int i = 0; _childDgv != null && _childDgv.Visible && i < _childDgv.Rows.Count; i++) if (_childDgv.Rows[i].Selected && ChildRowOfDgvIndex(i) is UltraGridRow c) rows.Add(c);
             return rows;
         }
         internal bool IsCellSelected(UltraGridCell cell)
@@ -1614,8 +1617,6 @@ namespace Infragistics.Win.UltraWinGrid
             Dgv.CurrentCellChanged += Dgv_CurrentCellChanged;
             Dgv.CellValueChanged += Dgv_CellValueChanged;
             Dgv.CurrentCellDirtyStateChanged += Dgv_CurrentCellDirtyStateChanged;
-            // (not for the rows that a binding brings)
-            Dgv.SelectionChanged += (s, e) => { if (!_building) RaiseEvent(nameof(AfterSelectChange), new AfterSelectChangeEventArgs(typeof(UltraGridRow))); };
             Dgv.CellBeginEdit += Dgv_CellBeginEdit;
             Dgv.EditingControlShowing += Dgv_EditingControlShowing;
             Dgv.CellValidating += Dgv_CellValidating;
@@ -1655,19 +1656,7 @@ namespace Infragistics.Win.UltraWinGrid
             Dgv.KeyUp += (s, e) => OnKeyUp(e);
             Dgv.KeyPress += (s, e) => OnKeyPress(e);
             Dgv.MouseDown += (s, e) => OnMouseDown(e);
-            // the mouse, pressed on a selected row, moves beyond the system's drag size: SelectionDrag (Mono's grid starts no drag)
-            Dgv.MouseDown += (s, e) =>
-            {
-                int i = Dgv.HitTest(e.X, e.Y).RowIndex;
-                Size d = SystemInformation.DragSize;
-                _dragBox = e.Button == MouseButtons.Left && i >= 0 && Dgv.Rows[i].Selected ? new Rectangle(e.X - d.Width / 2, e.Y - d.Height / 2, d.Width, d.Height) : Rectangle.Empty;
-            };
-            Dgv.MouseMove += (s, e) =>
-            {
-                if (_dragBox.IsEmpty || e.Button != MouseButtons.Left || _dragBox.Contains(e.Location)) return;
-                _dragBox = Rectangle.Empty;
-                RaiseEvent(nameof(SelectionDrag), new CancelEventArgs());
-            };
+            HookSelection(Dgv);
             Dgv.MouseUp += (s, e) => OnMouseUp(e);
             // the element under the mouse, also where Mono raises no cell enter (row selectors, headers, the empty area) or
             // raises the cell's leave after the move
@@ -1689,6 +1678,30 @@ namespace Infragistics.Win.UltraWinGrid
             Dgv.GotFocus += (s, e) => OnGotFocus(e);
             Dgv.LostFocus += (s, e) => OnLostFocus(e);
             Dgv.PreviewKeyDown += (s, e) => OnPreviewKeyDown(e);
+        }
+
+        // a grid view's selection (band 0's, the child band's): AfterSelectChange, and SelectionDrag when the mouse, pressed on a
+        // selected row, moves beyond the system's drag size (Mono's grid starts no drag)
+        internal override void HookSelection(DataGridView g)
+        {
+            // (not for the rows that a binding brings)
+            g.SelectionChanged += (s, e) => { if (!_building) RaiseEvent(nameof(AfterSelectChange), new AfterSelectChangeEventArgs(typeof(UltraGridRow))); };
+            DataGridViewRow[] pressed = null;
+            g.MouseDown += (s, e) =>
+            {
+                int i = g.HitTest(e.X, e.Y).RowIndex;
+                Size d = SystemInformation.DragSize;
+                _dragBox = e.Button == MouseButtons.Left && i >= 0 && g.Rows[i].Selected ? new Rectangle(e.X - d.Width / 2, e.Y - d.Height / 2, d.Width, d.Height) : Rectangle.Empty;
+                pressed = g.SelectedRows.Cast<DataGridViewRow>().ToArray();
+            };
+            g.MouseMove += (s, e) =>
+            {
+                if (_dragBox.IsEmpty || e.Button != MouseButtons.Left || _dragBox.Contains(e.Location)) return;
+                _dragBox = Rectangle.Empty;
+                // the drag takes the rows selected when it was pressed (Mono's grid has selected the pressed row alone since)
+                foreach (DataGridViewRow r in pressed) r.Selected = true;
+                RaiseEvent(nameof(SelectionDrag), new CancelEventArgs());
+            };
         }
 
         // Mono's X11 drag gives the grid no KeyState (always 0): the handlers get the keys and buttons held (Ctrl = 8 ...)
