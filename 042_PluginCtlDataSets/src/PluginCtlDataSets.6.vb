@@ -264,14 +264,14 @@ Partial Public Class PluginCtlDataSets
             ' Clear current clipboard content
             Clipboard.Clear()
 
-            ' Create a StringCollection (clipboard format for file drops)
             Dim coll As New StringCollection()
             ' ... and add the paths of your files to be copied
             For Each ugr As UltraGridRow In arrRows2
                 coll.Add(ugr.Cells("Path").Value)
             Next
-            ' Set the list of files to the clipboard.
-            Clipboard.SetFileDropList(coll)
+            ' Set the list of files to the clipboard, as a string array: the form the Files pane's paste
+            ' reads (Mono's SetFileDropList keeps the StringCollection).
+            Clipboard.SetData(DataFormats.FileDrop, coll.Cast(Of String).ToArray)
 
         Catch ex As Exception
             MsgBox(ex.ToString, MsgBoxStyle.Critical)
@@ -287,7 +287,9 @@ Partial Public Class PluginCtlDataSets
             Next
 
             Dim dataObject As New DataObject()
-            dataObject.SetFileDropList(coll)
+            ' FileDrop is set as a string array, the form the Files pane's drop reads (Mono's
+            ' SetFileDropList keeps the StringCollection).
+            dataObject.SetData(DataFormats.FileDrop, coll.Cast(Of String).ToArray)
             ' Only Copy is offered as a drop effect, so a drop target cannot move the source
             ' files.
             Me.DoDragDrop(dataObject, DragDropEffects.Copy Or DragDropEffects.Scroll)

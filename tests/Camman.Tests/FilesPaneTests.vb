@@ -57,8 +57,8 @@ Public Class FilesPaneTests
             cmd.ExecuteNonQuery()
             cmd.CommandText = "DELETE FROM MACHINE WHERE Machine = 'FP_M'"
             cmd.ExecuteNonQuery()
-            cmd.CommandText = "INSERT INTO MACHINE (Machine, DirectoryType, PepsDirectory, PepsFileExtension, TemplateFile, PepsCall) VALUES ('FP_M', 1, @p0, 'job', @p1, @p2)"
-            For Each v As String In {Path.Combine(dir, "job"), Path.Combine(dir, "Part.job"), "/bin/sh " & Path.Combine(dir, "prg.sh") & " $(FullFileJob)"}
+            cmd.CommandText = "INSERT INTO MACHINE (Machine, DirectoryType, PepsDirectory, PepsFileExtension, TemplateFile, PepsCall, NcDirectory) VALUES ('FP_M', 1, @p0, 'job', @p1, @p2, @p3)"
+            For Each v As String In {Path.Combine(dir, "job"), Path.Combine(dir, "Part.job"), "/bin/sh " & Path.Combine(dir, "prg.sh") & " $(FullFileJob)", Path.Combine(dir, "nc")}
                 Dim p As DbParameter = cmd.CreateParameter
                 p.ParameterName = "@p" & cmd.Parameters.Count
                 p.Value = v
@@ -158,6 +158,89 @@ Public Class FilesPaneTests
         End Using
     End Sub
 
+    ''' <summary>
+    ''' OpenFilesPane with 042 beside the files pane: the standard database added to lstDcs in 042's settings dialog (Config → Plugins,
+    ''' PluginProps) and switchOn (AllowDragFile) switched on there, the pane opened by its tool (View → DataSets) after the part window's
+    ''' update timer, and the rows of FP1.job and FP1.txt (FP1's job folder) in its files grid selected by the user: a click on the
+    ''' first row's selector, a Ctrl click on the second's (xdotool). Returns the first one's point; tree's node nc is FP1's NC folder.
+    ''' </summary>
+    Private Shared Function SelectDataSetsFiles(ByVal frm As Form, ByVal dir As String, ByVal switchOn As String, ByRef tree As UltraTree, ByRef nc As TreeNode) As Point
+        File.WriteAllText(Path.Combine(dir, "job", "FP1", "FP1.txt"), "TXT")
+        Directory.CreateDirectory(Path.Combine(dir, "nc", "FP1"))
+        File.Delete(Path.Combine(EvteVik.EvteVik.ComDocsAppUserDir, "frmData_Prt_UltraDockManager1.xml"))
+        AddHandler frm.Load, Sub() frm.Size = New Size(1200, 1000)
+        DialogPluginsTests.AddDcsInPluginProps(frm, "PluginCtlDataSets", switchOn, EvteVik.EvteVik.DbStd())
+        OpenFilesPane(frm, dir, Path.Combine(dir, "nc", "FP1"), tree)
+        Dim child As Form = frm.MdiChildren.Single(Function(f) f.Name = "frmData_Prt")
+        Dim timer As Timer = CType(child.GetType.GetProperty("TimerUpdate", Flags).GetValue(child), Timer)
+        Assert.True(PumpUntil(Function() Not timer.Enabled, 10000))
+        ToolClick(child, "PluginCtlDataSets")
+        Dim grid As Infragistics.Win.UltraWinGrid.UltraGrid = Nothing
+        Assert.True(PumpUntil(Function()
+                                  grid = child.Controls.Find("UltraGrid2", True).OfType(Of Infragistics.Win.UltraWinGrid.UltraGrid).FirstOrDefault
+                                  Return grid IsNot Nothing AndAlso grid.Rows.Count >= 2
+                              End Function, 30000))
+        ' (the databases that other tests put into lstDcs list the files again)
+        Dim paths As List(Of String) = grid.Rows.Cast(Of Infragistics.Win.UltraWinGrid.UltraGridRow).Select(Function(r) CStr(r.Cells("Path").Value)).ToList
+        Dim dgv As DataGridView = grid.Controls.OfType(Of DataGridView).First
+        Dim pts = {"FP1.job", "FP1.txt"}.Select(Function(f) ScreenPoint(dgv, dgv.GetCellDisplayRectangle(-1, paths.IndexOf(Path.Combine(dir, "job", "FP1", f)), False))).ToArray
+        XDo($"mousemove {pts(0).X} {pts(0).Y} click 1 sleep 0.5 keydown ctrl mousemove {pts(1).X} {pts(1).Y} click 1 keyup ctrl")
+        nc = CType(tree, TreeView).Nodes.Find(Path.Combine(dir, "nc", "FP1"), True).Single
+        Return pts(0)
+    End Function
+
+    ''' <summary>A point of rc (client coordinates of c) on the screen: its middle, at most 20 pixels from its left.</summary>
+    Private Shared Function ScreenPoint(ByVal c As Control, ByVal rc As Rectangle) As Point
+        Return c.PointToScreen(New Point(rc.X + Math.Min(rc.Width \ 2, 20), rc.Y + rc.Height \ 2))
+    End Function
+
+    ''' <summary>The user's input (xdotool), the message loop running meanwhile and half a second before and after.</summary>
+    Private Shared Sub XDo(ByVal strCmd As String)
+        PumpUntil(Function() False, 500)
+        Using xdo As Process = Process.Start("xdotool", strCmd)
+            PumpUntil(Function() xdo.HasExited, 20000)
+        End Using
+        PumpUntil(Function() False, 500)
+    End Sub
+
+    ''' <summary>The user drags the two selected rows of 042's files grid onto the NC folder of the files pane: they are copied there.</summary>
+    <Fact>
+    Public Sub DataSetsFilesDraggedOntoTheNcFolderAreCopiedThere()
+        Dim dir As String = NewDir()
+        Using frm As Form = CType(Activator.CreateInstance(Assembly.LoadFrom(AppExe).GetType("Camman.frmMdi")), Form), answer As Timer = XlsxListPluginsTests.AnswerMessageBox(DialogResult.OK)
+            Dim tree As UltraTree = Nothing, nc As TreeNode = Nothing
+            Dim p0 As Point = SelectDataSetsFiles(frm, dir, "AllowDragFile", tree, nc), p1 As Point = ScreenPoint(tree, nc.Bounds)
+            ' The first row pressed and moved in steps onto the folder.
+            XDo($"mousemove {p0.X} {p0.Y} mousedown 1 sleep 0.3 " & String.Join(" ", Enumerable.Range(1, 5).Select(Function(i) $"mousemove {p0.X + (p1.X - p0.X) * i \ 5} {p0.Y + (p1.Y - p0.Y) * i \ 5} sleep 0.2")) & " mouseup 1")
+            Assert.Equal("JOB", File.ReadAllText(Path.Combine(dir, "nc", "FP1", "FP1.job")))
+            Assert.Equal("TXT", File.ReadAllText(Path.Combine(dir, "nc", "FP1", "FP1.txt")))
+            frm.Close()
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' The user copies the two selected rows of 042's files grid (its menu's ClipboardCopy), right-clicks the NC folder of the files
+    ''' pane and clicks ClipboardPaste in its menu: they are copied there.
+    ''' </summary>
+    <Fact>
+    Public Sub DataSetsFilesCopiedToTheClipboardArePastedOnTheNcFolder()
+        Dim dir As String = NewDir()
+        Using frm As Form = CType(Activator.CreateInstance(Assembly.LoadFrom(AppExe).GetType("Camman.frmMdi")), Form), answer As Timer = XlsxListPluginsTests.AnswerMessageBox(DialogResult.OK)
+            Dim tree As UltraTree = Nothing, nc As TreeNode = Nothing
+            SelectDataSetsFiles(frm, dir, Nothing, tree, nc)
+            PrilaTixTests.ClickTool(frm.MdiChildren.Single(Function(f) f.Name = "frmData_Prt").Controls.Find("PluginCtlDataSets", True).Single, "ToolClipboardCopy")
+            Dim p0 As Point = ScreenPoint(tree, nc.Bounds)
+            XDo($"mousemove {p0.X} {p0.Y} click 3")
+            Dim menu As ContextMenuStrip = CType(tree, Control).ContextMenuStrip
+            Dim paste As ToolStripItem = menu.Items.Cast(Of ToolStripItem).Single(Function(i) TypeOf i.Tag Is ToolBase AndAlso CType(i.Tag, ToolBase).Key = "ToolClipboardPaste")
+            Dim p1 As Point = ScreenPoint(menu, paste.Bounds)
+            XDo($"mousemove {p1.X} {p1.Y} click 1")
+            Assert.Equal("JOB", File.ReadAllText(Path.Combine(dir, "nc", "FP1", "FP1.job")))
+            Assert.Equal("TXT", File.ReadAllText(Path.Combine(dir, "nc", "FP1", "FP1.txt")))
+            frm.Close()
+        End Using
+    End Sub
+
     <Fact>
     Public Sub FilesFilterBoxTakesTheStripWidthAndItsTextFiltersTheTree()
         Dim dir As String = NewDir()
@@ -178,6 +261,9 @@ Public Class FilesPaneTests
             box.TextBox.Text = "*.job"
             CObj(filter).FilterApplyToTree()
             Assert.True(node.Visible)
+            ' Emptied again: the pane keeps its filter for the part window's next opening (the other tests').
+            box.TextBox.Text = ""
+            CObj(filter).FilterApplyToTree()
             frm.Close()
         End Using
     End Sub

@@ -1608,6 +1608,7 @@ namespace Infragistics.Win.UltraWinGrid
         private UltraGridRow _activeRowSeen;
         private UIElement _lastEntered;
         private Rectangle _dragBox;
+        private DataGridViewRow[] _dragRows;
 
         public UltraGrid()
         {
@@ -1655,17 +1656,21 @@ namespace Infragistics.Win.UltraWinGrid
             Dgv.KeyUp += (s, e) => OnKeyUp(e);
             Dgv.KeyPress += (s, e) => OnKeyPress(e);
             Dgv.MouseDown += (s, e) => OnMouseDown(e);
-            // the mouse, pressed on a selected row, moves beyond the system's drag size: SelectionDrag (Mono's grid starts no drag)
+            // the mouse, pressed on a selected row, moves beyond the system's drag size: SelectionDrag (Mono's grid starts no drag),
+            // with the rows selected at the press (Mono's grid selects the pressed row alone after the press's event; the real one
+            // keeps several selected rows for their drag)
             Dgv.MouseDown += (s, e) =>
             {
                 int i = Dgv.HitTest(e.X, e.Y).RowIndex;
                 Size d = SystemInformation.DragSize;
                 _dragBox = e.Button == MouseButtons.Left && i >= 0 && Dgv.Rows[i].Selected ? new Rectangle(e.X - d.Width / 2, e.Y - d.Height / 2, d.Width, d.Height) : Rectangle.Empty;
+                _dragRows = Dgv.SelectedRows.Cast<DataGridViewRow>().ToArray();
             };
             Dgv.MouseMove += (s, e) =>
             {
                 if (_dragBox.IsEmpty || e.Button != MouseButtons.Left || _dragBox.Contains(e.Location)) return;
                 _dragBox = Rectangle.Empty;
+                foreach (DataGridViewRow r in _dragRows) r.Selected = true;
                 RaiseEvent(nameof(SelectionDrag), new CancelEventArgs());
             };
             Dgv.MouseUp += (s, e) => OnMouseUp(e);
