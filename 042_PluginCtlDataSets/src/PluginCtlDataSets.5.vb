@@ -361,7 +361,8 @@ Partial Public Class PluginCtlDataSets
             Dim objCommand As IDbCommand = sqlCnn.CreateCommand()
             objCommand.CommandText = "SELECT * FROM MACHINE"
 
-            Me._objTask = New MyTask(_pluginParent, MyTask.enumMyTask.mtForm, clsGlobal.AppResourceManager.GetString("msg_DataLoad", "Daten laden"))
+            Dim objTask As New MyTask(_pluginParent, MyTask.enumMyTask.mtForm, clsGlobal.AppResourceManager.GetString("msg_DataLoad", "Daten laden"))
+            Me._objTask = objTask
             Dim objLstDs As List(Of DataSet) = New List(Of DataSet)()
 
             For Each dcLoop As BrariTroCls In objLstDcs
@@ -381,13 +382,16 @@ Partial Public Class PluginCtlDataSets
                 objLstDs.Add(ds)
                 ' Each iteration gets its own dcLoop and ds, so every task fills a separate clone
                 ' and no two tasks write to the same DataSet. The Task is created unstarted and
-                ' only runs once _objTask runs it.
-                _objTask.TaskAdd(New System.Threading.Tasks.Task(Sub() DataLoadAction(_objTask, dcLoop, strCommand, objCommand, ds, bolLoadFiles)))
+                ' only runs once objTask runs it.
+                objTask.TaskAdd(New System.Threading.Tasks.Task(Sub() DataLoadAction(objTask, dcLoop, strCommand, objCommand, ds, bolLoadFiles)))
             Next
-            _objTask.Run(New WindowWrapper(_pluginParent.FrmHandle), clsGlobal.TaskTimeoutDataLoad)
-            If _objTask.ErrMsg.Length > 0 Then
-                MsgBox(_objTask.ErrMsg)
+            objTask.Run(New WindowWrapper(_pluginParent.FrmHandle), clsGlobal.TaskTimeoutDataLoad)
+            If objTask.ErrMsg.Length > 0 Then
+                MsgBox(objTask.ErrMsg)
             End If
+            ' Run's dialog runs the message loop: a load started there (Filename set again, e.g. by the part window when
+            ' the files change) has replaced this one and filled _objDs, so this one's older rows are not merged.
+            If Me._objTask IsNot objTask Then Exit Sub
             Me._objTask = Nothing
 
             ' Merging happens only after all tasks have ended, on the calling thread. A task that

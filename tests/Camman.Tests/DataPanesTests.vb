@@ -189,11 +189,13 @@ Public Class DataPanesTests
     ''' <summary>
     ''' 042's records grid lists the files of its active record below it (band 1): the user clicks the record's row selector,
     ''' then the row selector of one file row and Ctrl+clicks the other's (xdotool); the pane offers Zip, FileRemove (switched
-    ''' on in its settings) and ClipboardCopy for them, and FileRemove, answered Yes, deletes both files.
+    ''' on in its settings) and ClipboardCopy for them, and FileRemove, answered Yes, deletes both files; the pane's reload
+    ''' that follows shows no error box.
     ''' </summary>
     <Fact>
     Public Sub DataSetsFileRowsSelectedUnderARecordAreRemovedTogether()
-        Using frm As Form = CType(Activator.CreateInstance(Assembly.LoadFrom(Path.Combine(AppDir, "Camman.exe")).GetType("Camman.frmMdi")), Form), answer As Timer = XlsxListPluginsTests.AnswerMessageBox(DialogResult.Yes)
+        Dim boxes As New List(Of String)
+        Using frm As Form = CType(Activator.CreateInstance(Assembly.LoadFrom(Path.Combine(AppDir, "Camman.exe")).GetType("Camman.frmMdi")), Form), answer As Timer = XlsxListPluginsTests.AnswerMessageBox(DialogResult.Yes, boxes)
             File.Delete(Path.Combine(EvteVik.EvteVik.ComDocsAppUserDir, "frmData_Prt_UltraDockManager1.xml"))
             AddHandler frm.Load, Sub() frm.Size = New Size(1200, 1000)
             DialogPluginsTests.AddDcsInPluginProps(frm, "PluginCtlDataSets", "ToolFileRemove", EvteVik.EvteVik.DbStd())
@@ -212,6 +214,9 @@ Public Class DataPanesTests
             Assert.All({"ToolZip", "ToolFileRemove", "ToolClipboardCopy"}, Sub(k) Assert.True(CBool(tbm.Tools(k).SharedProps.Visible), k))
             ToolClick(pane, "ToolFileRemove")
             Assert.DoesNotContain(files, AddressOf File.Exists)
+            ' the pane's reload after the files' removal shows no error box (the question's is the only one)
+            PumpUntil(Function() boxes.Count > 1, 3000)
+            Assert.Single(boxes)
             frm.Close()
         End Using
     End Sub

@@ -125,12 +125,14 @@ Public Class XlsxListPluginsTests
         End Using
     End Sub
 
-    ''' <summary>Answers the next message box with the given result.</summary>
-    Friend Shared Function AnswerMessageBox(ByVal result As DialogResult) As Timer
+    ''' <summary>Answers the next message box with the given result (its text added to texts, if given).</summary>
+    Friend Shared Function AnswerMessageBox(ByVal result As DialogResult, Optional ByVal texts As List(Of String) = Nothing) As Timer
         Dim t As New Timer With {.Interval = 200}
         AddHandler t.Tick, Sub()
                                For Each f As Form In Application.OpenForms.Cast(Of Form).ToList
-                                   If f.GetType.Name = "MessageBoxForm" Then f.DialogResult = result
+                                   If f.GetType.Name <> "MessageBoxForm" Then Continue For
+                                   texts?.Add(CStr(f.GetType.GetField("msgbox_text", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(f)))
+                                   f.DialogResult = result
                                Next
                            End Sub
         t.Start()
