@@ -510,25 +510,18 @@ Public Class DataPanesTests
                                 PumpUntil(Function() False, 500)
                                 Assert.True(PumpUntil(Function() Not timer.Enabled, 10000))
                             End Sub
-                Dim asked As Integer = 0
-                Using answer As New Timer With {.Interval = 200}
-                    AddHandler answer.Tick, Sub()
-                                                For Each m As Form In Application.OpenForms.Cast(Of Form).Where(Function(f) f.GetType.Name = "MessageBoxForm").ToList
-                                                    asked += 1
-                                                    m.DialogResult = DialogResult.Yes
-                                                Next
-                                            End Sub
-                    answer.Start()
+                Dim asked As New List(Of String)
+                Using answer As Timer = XlsxListPluginsTests.AnswerMessageBox(DialogResult.Yes, asked)
                     For i As Integer = 1 To 5
                         click(main, "Filename", i Mod 2, "")
                     Next
                     click(dgv, pane(3), 0, "")
                     click(main, "Filename", 0, "")
-                    Assert.Equal(0, asked)
+                    Assert.Empty(asked)
                     Assert.Equal(2, CInt(Sql(CStr(CObj(child).dbDc.CnnStr), "SELECT COUNT(*) FROM NCDATA WHERE Machine='DP_M' AND LastEditDate IS NULL")))
                     click(dgv, pane(3), 0, pane(4))
                     click(main, "Filename", 1, "")
-                    Assert.Equal(1, asked)
+                    Assert.Single(asked)
                 End Using
                 Assert.Equal(1, CInt(Sql(CStr(CObj(child).dbDc.CnnStr), $"SELECT COUNT(*) FROM NCDATA WHERE Machine='DP_M' AND {pane(1)} LIKE @p0", "%" & pane(5) & "%")))
                 frm.Close()
