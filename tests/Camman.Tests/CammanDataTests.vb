@@ -347,10 +347,20 @@ Public Class CammanDataTests
             Dim dgv As DataGridView = CType(Member(child, "UltraGrid1"), UltraGrid).Controls.OfType(Of DataGridView).First
             Assert.True(PumpUntil(Function() dgv.Rows.Count = 5, 10000))
             Dim names As String() = {1, 4}.Select(Function(i) CStr(dgv.Rows(i).Cells("Filename").Value)).ToArray
-            ' The user's mouse and keys (xdotool); a row selector's place is read when it is clicked, as the window's layout settles
-            ' after the first click.
-            CammanExchangeTests.XClick(dgv, dgv.GetCellDisplayRectangle(-1, 1, True), "click 1")
-            CammanExchangeTests.XClick(dgv, dgv.GetCellDisplayRectangle(-1, 4, True), "keydown ctrl", "click 1", "keyup ctrl")
+            ' The user's mouse and keys (xdotool), each action in turn (the program sees Ctrl held down before the click); a row
+            ' selector's place is read when it is clicked, as the window's layout settles after the first click.
+            Dim xdo = Sub(strAction As String)
+                          Process.Start("xdotool", strAction).WaitForExit()
+                          PumpUntil(Function() False, 300)
+                      End Sub
+            Dim clickRowSelector = Function(i As Integer)
+                                       Dim rc As Rectangle = dgv.RectangleToScreen(dgv.GetCellDisplayRectangle(-1, i, True))
+                                       Return $"mousemove {rc.X + 10} {rc.Y + rc.Height \ 2} click 1"
+                                   End Function
+            xdo(clickRowSelector(1))
+            xdo("keydown ctrl")
+            xdo(clickRowSelector(4))
+            xdo("keyup ctrl")
             Using OnDialog(Function(f) f.GetType.Name.Contains("MessageBox"), Sub(m) m.DialogResult = DialogResult.Yes)
                 PrilaTixTests.ClickTool(frm, "ToolDeleteFromDb")
             End Using
