@@ -241,6 +241,41 @@ Public Class FilesPaneTests
         End Using
     End Sub
 
+    ''' <summary>
+    ''' The user clicks FP1.job in the files pane, then presses on FP1.txt and drags it onto the CAD folder in one motion: FP1.txt alone
+    ''' is copied there. Then FP1.job Ctrl-clicked beside it, pressed and dragged onto the NC folder: both are copied there.
+    ''' </summary>
+    <Fact>
+    Public Sub AFilePressedAndDraggedOntoAFolderIsCopiedThereAndASelectedOneDragsTheSelection()
+        Dim dir As String = NewDir()
+        Dim strDir As String = Path.Combine(dir, "job", "FP1")
+        File.WriteAllText(Path.Combine(strDir, "FP1.txt"), "TXT")
+        Directory.CreateDirectory(Path.Combine(dir, "nc", "FP1"))
+        Using frm As Form = CType(Activator.CreateInstance(Assembly.LoadFrom(AppExe).GetType("Camman.frmMdi")), Form), answer As Timer = XlsxListPluginsTests.AnswerMessageBox(DialogResult.OK)
+            AddHandler frm.Load, Sub() frm.Size = New Size(1200, 1000)
+            Dim tree As UltraTree = Nothing
+            OpenFilesPane(frm, dir, Path.Combine(dir, "nc", "FP1"), tree)
+            ' (the pane's toolbar takes its second row after it is shown)
+            PumpUntil(Function() False, 1000)
+            Dim at = Function() {Path.Combine(strDir, "FP1.job"), Path.Combine(strDir, "FP1.txt"), Path.Combine(strDir, "CAD"), Path.Combine(dir, "nc", "FP1")}.
+                Select(Function(k) ScreenPoint(tree, CType(tree, TreeView).Nodes.Find(k, True).Single.Bounds)).ToArray
+            Dim pts As Point() = at()
+            Dim drag = Function(p0 As Point, p1 As Point) $"mousemove {p0.X} {p0.Y} mousedown 1 " & String.Join(" ", Enumerable.Range(1, 5).Select(Function(i) $"mousemove {p0.X + (p1.X - p0.X) * i \ 5} {p0.Y + (p1.Y - p0.Y) * i \ 5} sleep 0.2")) & " mouseup 1"
+            XDo($"mousemove {pts(0).X} {pts(0).Y} click 1")
+            XDo(drag(pts(1), pts(2)))
+            Assert.Equal("TXT", File.ReadAllText(Path.Combine(strDir, "CAD", "FP1.txt")))
+            Assert.False(File.Exists(Path.Combine(strDir, "CAD", "FP1.job")))
+            ' (the pane reads the folders again after the copy)
+            Assert.True(PumpUntil(Function() tree.GetNodeByKey(Path.Combine(strDir, "CAD", "FP1.txt")) IsNot Nothing, 10000))
+            pts = at()
+            XDo($"mousemove {pts(1).X} {pts(1).Y} click 1 keydown ctrl mousemove {pts(0).X} {pts(0).Y} click 1 keyup ctrl")
+            XDo(drag(pts(0), pts(3)))
+            Assert.Equal("JOB", File.ReadAllText(Path.Combine(dir, "nc", "FP1", "FP1.job")))
+            Assert.Equal("TXT", File.ReadAllText(Path.Combine(dir, "nc", "FP1", "FP1.txt")))
+            frm.Close()
+        End Using
+    End Sub
+
     <Fact>
     Public Sub FilesFilterBoxTakesTheStripWidthAndItsTextFiltersTheTree()
         Dim dir As String = NewDir()

@@ -388,7 +388,8 @@ namespace Infragistics.Win.UltraWinTree
         {
             base.OnAfterSelect(e);
             var n = UltraTreeNode.Of(e.Node);
-            bool extend = (ModifierKeys & Keys.Control) == Keys.Control && Override.SelectionType == SelectType.Extended;
+            // a tree that sets no selection type selects several nodes with Ctrl (trees meant to select one set Single)
+            bool extend = (ModifierKeys & Keys.Control) == Keys.Control && new[] { SelectType.Default, SelectType.Extended, SelectType.ExtendedAutoDrag }.Contains(Override.SelectionType);
             if (!extend) SelectedNodes.list.Clear();
             if (n != null && !SelectedNodes.list.Contains(n)) SelectedNodes.list.Add(n);
             if (AfterActivate != null) AfterActivate(this, new NodeEventArgs(n));
@@ -410,9 +411,22 @@ namespace Infragistics.Win.UltraWinTree
             if (AfterCheck != null) AfterCheck(this, new NodeEventArgs(UltraTreeNode.Of(e.Node)));
         }
 
+        private TreeNode pressedNode;
+
+        protected override void OnMouseDown(MouseEventArgs e)
+        {
+            pressedNode = GetNodeAt(e.Location);
+            base.OnMouseDown(e);
+        }
+
         protected override void OnItemDrag(ItemDragEventArgs e)
         {
             base.OnItemDrag(e);
+            // the pressed node is selected at the press (Mono's TreeView selects on the release only, and
+            // its ItemDrag names the node under the mouse once it has moved); a drag from a node already
+            // selected keeps the whole selection
+            var n = UltraTreeNode.Of(pressedNode);
+            if (n != null && !n.Selected) SelectedNode = pressedNode;
             if (SelectionDragStart != null) SelectionDragStart(this, EventArgs.Empty);
         }
 
