@@ -203,6 +203,11 @@ Public Class FilesPaneTests
         PumpUntil(Function() False, 500)
     End Sub
 
+    ''' <summary>xdotool's drag from p0 to p1: pressed, moved onto p1 in five steps, released.</summary>
+    Private Shared Function XDrag(ByVal p0 As Point, ByVal p1 As Point) As String
+        Return $"mousemove {p0.X} {p0.Y} mousedown 1 sleep 0.3 " & String.Join(" ", Enumerable.Range(1, 5).Select(Function(i) $"mousemove {p0.X + (p1.X - p0.X) * i \ 5} {p0.Y + (p1.Y - p0.Y) * i \ 5} sleep 0.2")) & " mouseup 1"
+    End Function
+
     ''' <summary>The user drags the two selected rows of 042's files grid onto the NC folder of the files pane: they are copied there.</summary>
     <Fact>
     Public Sub DataSetsFilesDraggedOntoTheNcFolderAreCopiedThere()
@@ -211,7 +216,7 @@ Public Class FilesPaneTests
             Dim tree As UltraTree = Nothing, nc As TreeNode = Nothing
             Dim p0 As Point = SelectDataSetsFiles(frm, dir, "AllowDragFile", tree, nc), p1 As Point = ScreenPoint(tree, nc.Bounds)
             ' The first row pressed and moved in steps onto the folder.
-            XDo($"mousemove {p0.X} {p0.Y} mousedown 1 sleep 0.3 " & String.Join(" ", Enumerable.Range(1, 5).Select(Function(i) $"mousemove {p0.X + (p1.X - p0.X) * i \ 5} {p0.Y + (p1.Y - p0.Y) * i \ 5} sleep 0.2")) & " mouseup 1")
+            XDo(XDrag(p0, p1))
             Assert.Equal("JOB", File.ReadAllText(Path.Combine(dir, "nc", "FP1", "FP1.job")))
             Assert.Equal("TXT", File.ReadAllText(Path.Combine(dir, "nc", "FP1", "FP1.txt")))
             frm.Close()
@@ -260,16 +265,15 @@ Public Class FilesPaneTests
             Dim at = Function() {Path.Combine(strDir, "FP1.job"), Path.Combine(strDir, "FP1.txt"), Path.Combine(strDir, "CAD"), Path.Combine(dir, "nc", "FP1")}.
                 Select(Function(k) ScreenPoint(tree, CType(tree, TreeView).Nodes.Find(k, True).Single.Bounds)).ToArray
             Dim pts As Point() = at()
-            Dim drag = Function(p0 As Point, p1 As Point) $"mousemove {p0.X} {p0.Y} mousedown 1 " & String.Join(" ", Enumerable.Range(1, 5).Select(Function(i) $"mousemove {p0.X + (p1.X - p0.X) * i \ 5} {p0.Y + (p1.Y - p0.Y) * i \ 5} sleep 0.2")) & " mouseup 1"
             XDo($"mousemove {pts(0).X} {pts(0).Y} click 1")
-            XDo(drag(pts(1), pts(2)))
+            XDo(XDrag(pts(1), pts(2)))
             Assert.Equal("TXT", File.ReadAllText(Path.Combine(strDir, "CAD", "FP1.txt")))
             Assert.False(File.Exists(Path.Combine(strDir, "CAD", "FP1.job")))
             ' (the pane reads the folders again after the copy)
             Assert.True(PumpUntil(Function() tree.GetNodeByKey(Path.Combine(strDir, "CAD", "FP1.txt")) IsNot Nothing, 10000))
             pts = at()
             XDo($"mousemove {pts(1).X} {pts(1).Y} click 1 keydown ctrl mousemove {pts(0).X} {pts(0).Y} click 1 keyup ctrl")
-            XDo(drag(pts(0), pts(3)))
+            XDo(XDrag(pts(0), pts(3)))
             Assert.Equal("JOB", File.ReadAllText(Path.Combine(dir, "nc", "FP1", "FP1.job")))
             Assert.Equal("TXT", File.ReadAllText(Path.Combine(dir, "nc", "FP1", "FP1.txt")))
             frm.Close()
