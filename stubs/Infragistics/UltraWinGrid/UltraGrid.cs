@@ -1614,7 +1614,6 @@ namespace Infragistics.Win.UltraWinGrid
     {
         private UltraGridRow _activeRowSeen;
         private UIElement _lastEntered;
-        private Rectangle _dragBox;
 
         public UltraGrid()
         {
@@ -1691,17 +1690,18 @@ namespace Infragistics.Win.UltraWinGrid
             // (not for the rows that a binding brings)
             g.SelectionChanged += (s, e) => { if (!_building) RaiseEvent(nameof(AfterSelectChange), new AfterSelectChangeEventArgs(typeof(UltraGridRow))); };
             DataGridViewRow[] pressed = null;
+            Rectangle dragBox = Rectangle.Empty;
             g.MouseDown += (s, e) =>
             {
                 int i = g.HitTest(e.X, e.Y).RowIndex;
                 Size d = SystemInformation.DragSize;
-                _dragBox = e.Button == MouseButtons.Left && i >= 0 && g.Rows[i].Selected ? new Rectangle(e.X - d.Width / 2, e.Y - d.Height / 2, d.Width, d.Height) : Rectangle.Empty;
+                dragBox = e.Button == MouseButtons.Left && i >= 0 && g.Rows[i].Selected ? new Rectangle(e.X - d.Width / 2, e.Y - d.Height / 2, d.Width, d.Height) : Rectangle.Empty;
                 pressed = g.SelectedRows.Cast<DataGridViewRow>().ToArray();
             };
             g.MouseMove += (s, e) =>
             {
-                if (_dragBox.IsEmpty || e.Button != MouseButtons.Left || _dragBox.Contains(e.Location)) return;
-                _dragBox = Rectangle.Empty;
+                if (dragBox.IsEmpty || e.Button != MouseButtons.Left || dragBox.Contains(e.Location)) return;
+                dragBox = Rectangle.Empty;
                 // the drag takes the rows selected when it was pressed (Mono's grid has selected the pressed row alone since)
                 foreach (DataGridViewRow r in pressed) r.Selected = true;
                 RaiseEvent(nameof(SelectionDrag), new CancelEventArgs());
