@@ -212,12 +212,12 @@ namespace RalriLia
         public virtual extern void SetFilletData([In] [MarshalAs(UnmanagedType.SafeArray, SafeArraySubType = VarEnum.VT_DISPATCH, SafeArrayUserDefinedSubType = typeof(ISmartId))] ref Array selected_ref, [In] ref Array selection_type, [In] ref Array radius_law, [In] ref Array collision_management);
 
         /// <summary>
-        /// Every parameter is [In] ref, the same shape as SetFilletData, so the caller must supply
-        /// arrays; this differs from the other Get methods, which use out.
+        /// Every parameter is [In, Out] ref, so the caller must supply arrays and gets them back
+        /// filled; this differs from the other Get methods, which use out.
         /// </summary>
         [MethodImpl(MethodImplOptions.InternalCall)]
         [DispId(2)]
-        public virtual extern void GetFilletData([In] [MarshalAs(UnmanagedType.SafeArray, SafeArraySubType = VarEnum.VT_DISPATCH, SafeArrayUserDefinedSubType = typeof(ISmartId))] ref Array selected_ref, [In] ref Array selection_type, [In] ref Array radius_law, [In] ref Array collision_management);
+        public virtual extern void GetFilletData([In] [Out] [MarshalAs(UnmanagedType.SafeArray, SafeArraySubType = VarEnum.VT_DISPATCH, SafeArrayUserDefinedSubType = typeof(ISmartId))] ref Array selected_ref, [In] [Out] ref Array selection_type, [In] [Out] ref Array radius_law, [In] [Out] ref Array collision_management);
     }
 
     [ComImport]

@@ -155,7 +155,7 @@ namespace RalriLia
 
         [System.Runtime.CompilerServices.MethodImplAttribute(System.Runtime.CompilerServices.MethodImplOptions.InternalCall)]
         [System.Runtime.InteropServices.DispId(2)]
-        void GetFilletData([System.Runtime.InteropServices.In()] [System.Runtime.InteropServices.MarshalAs(System.Runtime.InteropServices.UnmanagedType.SafeArray, SafeArraySubType=System.Runtime.InteropServices.VarEnum.VT_DISPATCH, SafeArrayUserDefinedSubType=typeof(RalriLia.ISmartId))] ref System.Array selected_ref, [System.Runtime.InteropServices.In()] ref System.Array selection_type, [System.Runtime.InteropServices.In()] ref System.Array radius_law, [System.Runtime.InteropServices.In()] ref System.Array collision_management);
+        void GetFilletData([System.Runtime.InteropServices.In()] [System.Runtime.InteropServices.Out()] [System.Runtime.InteropServices.MarshalAs(System.Runtime.InteropServices.UnmanagedType.SafeArray, SafeArraySubType=System.Runtime.InteropServices.VarEnum.VT_DISPATCH, SafeArrayUserDefinedSubType=typeof(RalriLia.ISmartId))] ref System.Array selected_ref, [System.Runtime.InteropServices.In()] [System.Runtime.InteropServices.Out()] ref System.Array selection_type, [System.Runtime.InteropServices.In()] [System.Runtime.InteropServices.Out()] ref System.Array radius_law, [System.Runtime.InteropServices.In()] [System.Runtime.InteropServices.Out()] ref System.Array collision_management);
     }
 
     [System.Runtime.InteropServices.ComImport()]
