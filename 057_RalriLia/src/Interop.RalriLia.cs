@@ -31,11 +31,26 @@ namespace RalriLia
 			m_ConnectionPointContainer = (IConnectionPointContainer)RCWConnectionContainer;
 		}
 
+		private void ReleaseConnectionPoint()
+		{
+			lock (this)
+			{
+				if (m_ConnectionPoint == null) return;
+				int iCount = m_aEventSinkHelpers.Count;
+				for (int i = 0; i < iCount; i++)
+				{
+					_IDocumentsEvents_SinkHelper eventSinkHelper = (_IDocumentsEvents_SinkHelper)m_aEventSinkHelpers[i];
+					m_ConnectionPoint.Unadvise(eventSinkHelper.m_dwCookie);
+				}
+				Marshal.ReleaseComObject(m_ConnectionPoint);
+				m_ConnectionPoint = null;
+				m_aEventSinkHelpers = null;
+			}
+		}
+
 		public void Dispose()
 		{
-			// Finalization is suppressed after running the finalizer here, so the teardown does
-			// not run twice.
-			this.Finalize();
+			this.ReleaseConnectionPoint();
 			GC.SuppressFinalize(this);
 		}
 	}
@@ -64,9 +79,26 @@ namespace RalriLia
 			m_ConnectionPointContainer = (IConnectionPointContainer)RCWConnectionContainer;
 		}
 
+		private void ReleaseConnectionPoint()
+		{
+			lock (this)
+			{
+				if (m_ConnectionPoint == null) return;
+				int iCount = m_aEventSinkHelpers.Count;
+				for (int i = 0; i < iCount; i++)
+				{
+					_IDocumentEvents_SinkHelper eventSinkHelper = (_IDocumentEvents_SinkHelper)m_aEventSinkHelpers[i];
+					m_ConnectionPoint.Unadvise(eventSinkHelper.m_dwCookie);
+				}
+				Marshal.ReleaseComObject(m_ConnectionPoint);
+				m_ConnectionPoint = null;
+				m_aEventSinkHelpers = null;
+			}
+		}
+
 		public void Dispose()
 		{
-			this.Finalize();
+			this.ReleaseConnectionPoint();
 			GC.SuppressFinalize(this);
 		}
 	}
@@ -186,9 +218,26 @@ namespace RalriLia
 			m_ConnectionPointContainer = (IConnectionPointContainer)RCWConnectionContainer;
 		}
 
+		private void ReleaseConnectionPoint()
+		{
+			lock (this)
+			{
+				if (m_ConnectionPoint == null) return;
+				int iCount = m_aEventSinkHelpers.Count;
+				for (int i = 0; i < iCount; i++)
+				{
+					_IApplicationEvents_SinkHelper eventSinkHelper = (_IApplicationEvents_SinkHelper)m_aEventSinkHelpers[i];
+					m_ConnectionPoint.Unadvise(eventSinkHelper.m_dwCookie);
+				}
+				Marshal.ReleaseComObject(m_ConnectionPoint);
+				m_ConnectionPoint = null;
+				m_aEventSinkHelpers = null;
+			}
+		}
+
 		public void Dispose()
 		{
-			this.Finalize();
+			this.ReleaseConnectionPoint();
 			GC.SuppressFinalize(this);
 		}
 	}
