@@ -155,10 +155,16 @@ namespace Infragistics.Portable
         {
             var frames = this.Frames;
 
-            // With zero or one frame, a single offset of 0 is returned. This keeps index 0 valid,
-            // and avoids a division by zero in the spacing step.
+            // With zero or one frame, a single offset is returned: the frame's own offset, 1 for a
+            // lone frame without one, or 0 with no frames. This keeps index 0 valid, and avoids a
+            // division by zero in the spacing step.
             if ( frames.Length <= 1 )
             {
+                if ( frames.Length == 1 )
+                {
+                    return new double[] { double.IsNaN( frames[ 0 ].Offset ) ? 1.0 : frames[ 0 ].Offset };
+                }
+
                 return new double[1];
             }
 
