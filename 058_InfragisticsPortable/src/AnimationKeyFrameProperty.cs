@@ -78,11 +78,11 @@ namespace Infragistics.Portable
             {
                 var group = (TransformGroup)value;
 
-                // Children are combined from last to first, each new child multiplied on the right
+                // Children are combined from first to last, each new child multiplied on the right
                 // of the running result.
-                var mat = this.CoerceToMatrix(group.Children[group.Children.Count - 1]);
+                var mat = this.CoerceToMatrix(group.Children[0]);
 
-                for ( int i = group.Children.Count - 2; i >= 0; i-- )
+                for ( int i = 1; i < group.Children.Count; i++ )
                 {
                     var m2 = this.CoerceToMatrix( group.Children[ i ] );
                     mat = TransformMatrixHelpler.AffineMultiply( mat, m2 );
