@@ -30,16 +30,16 @@ namespace Infragistics.Portable
 
         public static Matrix AffineMultiply(Matrix m1, Matrix m2)
         {
-            // Offsets are combined without adding the translations, so translation carried by m1
-            // is dropped from the product.
+            // m1 is applied first: its translation is transformed by m2, and m2's translation is
+            // added.
             return new Matrix()
             {
                 M11 = m1.M11 * m2.M11 + m1.M12 * m2.M21,
                 M12 = m1.M11 * m2.M12 + m1.M12 * m2.M22,
-                OffsetX = m1.M11 * m2.OffsetX + m1.M12 * m2.OffsetY,
+                OffsetX = m1.OffsetX * m2.M11 + m1.OffsetY * m2.M21 + m2.OffsetX,
                 M21 = m1.M21 * m2.M11 + m1.M22 * m2.M21,
                 M22 = m1.M21 * m2.M12 + m1.M22 * m2.M22,
-                OffsetY = m1.M21 * m2.OffsetX + m1.M22 * m2.OffsetY
+                OffsetY = m1.OffsetX * m2.M12 + m1.OffsetY * m2.M22 + m2.OffsetY
             };
         }
 
