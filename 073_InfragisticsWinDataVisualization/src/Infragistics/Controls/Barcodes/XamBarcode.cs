@@ -496,7 +496,8 @@ namespace Infragistics.Controls.Barcodes
 			this.IsValid = true;
 
 			TextBlock errorTextBlock = this.View.GetErrorTextBlock();
-			errorTextBlock.Visibility = Infragistics.Portable.Components.UI.Visibility.Collapsed;
+			if (errorTextBlock != null)
+				errorTextBlock.Visibility = Infragistics.Portable.Components.UI.Visibility.Collapsed;
 		}
 
 		/// <summary>
