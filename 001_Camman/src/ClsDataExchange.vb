@@ -2395,7 +2395,7 @@ Public Class ClsDataExchange
                     If strColDst.Equals("Filename", StringComparison.CurrentCultureIgnoreCase) Or strColDst.Equals("ProgramNumber", StringComparison.CurrentCultureIgnoreCase) Then
                         If strColSrc.Equals("CreateDate", StringComparison.CurrentCultureIgnoreCase) Or strColSrc.Equals("LastEditDate", StringComparison.CurrentCultureIgnoreCase) Then
                             Dim datMy As DateTime = CType(dtSrcD.Rows(0).Item(strColSrc), DateTime)
-                            If _intPrimaryKeyMode = 4 Then
+                            If _intPrimaryKeyMode = clsPGAllUsersSettings.enumPrimaryKeyMode.DateShortTime Then
                                 dtSrcDDst.Rows(0).Item(strColDst) = datMy.ToString("yyMMddHHmmss")
                             Else
                                 dtSrcDDst.Rows(0).Item(strColDst) = datMy.ToString("yyyyMMdd_HHmmss")

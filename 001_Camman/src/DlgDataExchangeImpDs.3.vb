@@ -50,7 +50,7 @@ Partial Public Class dlgDataExchangeImpDs
 
             If bolImpDbSaveToXml Then
                 If objProgressChangedEventArgs IsNot Nothing Then
-                    objProgressChangedEventArgs.ProgressState = 1
+                    objProgressChangedEventArgs.ProgressState = LorvotroProgressChangedEventArgs.ProgressStateType.ProgressText
                     objProgressChangedEventArgs.ProgressText = "DsToXml: " & strImpDbSaveXml
                 End If
                 ' The XML is taken from _objDsSrc before the database is touched, so the file
@@ -73,7 +73,7 @@ Partial Public Class dlgDataExchangeImpDs
                 For Each strImpTable As String In arrImpTable.Reverse
                     If objMyTask IsNot Nothing Then
                         objMyTask.Po.CancellationToken.ThrowIfCancellationRequested()
-                        objProgressChangedEventArgs.ProgressState = 1
+                        objProgressChangedEventArgs.ProgressState = LorvotroProgressChangedEventArgs.ProgressStateType.ProgressText
                         objProgressChangedEventArgs.ProgressText = "DsUpdate Delete :" & strImpTable
                     End If
 

@@ -27,7 +27,7 @@ Public Class FileGroupDescriptor
             Dim fgd = DirectCast(data.GetData(FileGroupDescriptorW), MemoryStream)
 
             Dim bytes(CInt(fgd.Length - 1)) As Byte
-            Call fgd.Read(bytes, 0, CInt(bytes.Length))
+            Call fgd.Read(bytes, 0, bytes.Length)
             Call fgd.Close()
 
             Dim is64bit As Boolean = Is64BitApp()
@@ -134,7 +134,7 @@ Public Class FileGroupDescriptor
             Dim fgd = DirectCast(data.GetData(FileGroupDescriptorA), MemoryStream)
 
             Dim bytes(CInt(fgd.Length - 1)) As Byte
-            Call fgd.Read(bytes, 0, CInt(bytes.Length))
+            Call fgd.Read(bytes, 0, bytes.Length)
             Call fgd.Close()
 
             Dim is64bit As Boolean = Is64BitApp()

@@ -53,7 +53,7 @@ Partial Public Class frmMdi
             TaskTimeoutTask = CInt(StA("TaskTimeoutTask", 0))
             ' 20240915
             MelneNor.UGrid.KeyDownReturnFilterMode = CInt(StA("KeyDownReturnFilterMode", clsPGAllUsersSettings.enumKeyDownReturnFilterMode.ReturnStandard))
-            MelneNor.UGrid.KeyDownReturnMode = CInt(StA("KeyDownReturnMode", clsPGAllUsersSettings.enumKeyDownReturnFilterMode.ReturnStandard))
+            MelneNor.UGrid.KeyDownReturnMode = CInt(StA("KeyDownReturnMode", clsPGAllUsersSettings.enumKeyDownReturnMode.ReturnStandard))
 
         Catch ex As Exception
             ' Settings read after a failing line keep their previous values.

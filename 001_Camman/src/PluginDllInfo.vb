@@ -15,7 +15,7 @@ Public Class PluginDllInfo
     ''' Stored as text and converted on every read of Show, so a non-numeric column value fails only
     ''' when Show is read.
     ''' </summary>
-    Private _Show As String = CStr(0)
+    Private _Show As String = "0"
     Property Show As Integer Implements PluginIface.IPluginDllInfo.Show
         Get
             Return CInt(_Show)

@@ -15,7 +15,7 @@ Public Class PluginExeInfo
     ''' Kept as text and converted with CShort on read, so a value outside -32768..32767 fails there
     ''' rather than at load.
     ''' </summary>
-    Private _Show As String = CStr(0)
+    Private _Show As String = "0"
     Property Show As Short Implements PluginIface.IPluginExeInfo.Show
         Get
             Return CShort(_Show)

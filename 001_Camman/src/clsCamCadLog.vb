@@ -109,7 +109,7 @@ Public Class clsCamCadLog
 
 			Dim lf As List(Of String) = Nothing
 			' Mode 0 takes the first file by extension without searching or asking.
-			If (intPepsCamCadMode = 0) Then
+			If (intPepsCamCadMode = clsPGAllUsersSettings.enumPepsCamCadMode.CamCadStd) Then
 				strImpFile = clsGlobal.GetFirstFileWithExt(strFullFile, exts)
 				Return True
 

@@ -100,17 +100,17 @@ Public Class clsCamInfo
               ' Booleans use -1 for true and 0 for false.
               xmlTxtWrt.WriteString(CStr(-1))
             Else
-              xmlTxtWrt.WriteString(CStr(0))
+              xmlTxtWrt.WriteString("0")
             End If
             xmlTxtWrt.WriteEndElement()
             xmlTxtWrt.WriteStartElement("IsSelected")
             ' Without a selection list every file is marked 0; names compare case-insensitively.
             If lstSelFiles Is Nothing Then
-              xmlTxtWrt.WriteString(CStr(0))
+              xmlTxtWrt.WriteString("0")
             ElseIf lstSelFiles.Contains(camFile.Value.FullName, StringComparer.CurrentCultureIgnoreCase) Then
               xmlTxtWrt.WriteString(CStr(-1))
             Else
-              xmlTxtWrt.WriteString(CStr(0))
+              xmlTxtWrt.WriteString("0")
             End If
             xmlTxtWrt.WriteEndElement()
             xmlTxtWrt.WriteEndElement()

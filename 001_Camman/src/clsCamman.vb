@@ -27,7 +27,7 @@ Public Class clsCamman
   ''' </summary>
   Public Shared Function GetUgKeyFromStruc(ByRef strucUgKey As strucUgKeyStructure, ByVal camDataType As JalleLia.enumCamDataType) As String
 
-    If camDataType = -1 Then
+    If camDataType = enumCamDataType.All Then
       Return strucUgKey.All
     ElseIf camDataType = enumCamDataType.Prt Then
       Return strucUgKey.Prt
@@ -52,7 +52,7 @@ Public Class clsCamman
   ''' </summary>
   Public Shared Sub SetUgKeyFromStruc(ByRef strucUgKey As strucUgKeyStructure, ByVal camDataType As JalleLia.enumCamDataType, ByVal strUgKey As String)
 
-    If camDataType = -1 Then
+    If camDataType = enumCamDataType.All Then
       strucUgKey.All = strUgKey
     ElseIf camDataType = enumCamDataType.Prt Then
       strucUgKey.Prt = strUgKey

@@ -14,14 +14,14 @@ Public Class clsIcon
          If path.StartsWith(".") Then
             ' For an extension such as ".txt" no file is read. iFlag, passed as dwFileAttributes,
             ' becomes FILE_ATTRIBUTE_NORMAL (128), and 273 adds SHGFI_USEFILEATTRIBUTES (16).
-            iFlag = 128
+            iFlag = NativeMethods.FILE_ATTRIBUTE_NORMAL
             attr = 273
          End If
 
          Dim fi As NativeMethods.SHFILEINFO
          fi = New NativeMethods.SHFILEINFO()
          ' These buffer lengths match the SizeConst values in SHFILEINFO, 260 (MAX_PATH) and 80.
-         fi.szDisplayName = New String(CChar(vbNullChar), 260)
+         fi.szDisplayName = New String(CChar(vbNullChar), NativeMethods.MAX_PATH)
          fi.szTypeName = New String(CChar(vbNullChar), 80)
 
 
@@ -41,15 +41,15 @@ Public Class clsIcon
          Dim iFlag As Integer = 0
          ' 256 is SHGFI_ICON alone, which with SHGFI_LARGEICON (0) asks for the large icon; 272
          ' adds SHGFI_USEFILEATTRIBUTES (16).
-         Dim attr As Integer = 256
+         Dim attr As Integer = NativeMethods.SHGFI_ICON
          If path.StartsWith(".") Then
-            iFlag = 128
+            iFlag = NativeMethods.FILE_ATTRIBUTE_NORMAL
             attr = 272
          End If
 
          Dim fi As NativeMethods.SHFILEINFO
          fi = New NativeMethods.SHFILEINFO()
-         fi.szDisplayName = New String(CChar(vbNullChar), 260)
+         fi.szDisplayName = New String(CChar(vbNullChar), NativeMethods.MAX_PATH)
          fi.szTypeName = New String(CChar(vbNullChar), 80)
 
          NativeMethods.SHGetFileInfo(path,

@@ -4,20 +4,16 @@ Public Class clsImage
   ''' </summary>
   Public Shared Function BitmapToByteArray(ByRef bmp As System.Drawing.Bitmap) As Byte()
     Dim converter As New System.Drawing.ImageConverter
-    Dim ary As Byte()
     ' ImageConverter writes the image in its own encoded form, and BitmapFromByteArray reverses
     ' it.
-    ary = CType(converter.ConvertTo(bmp, GetType(Byte())), Byte())
-    Return ary
+    Return CType(converter.ConvertTo(bmp, GetType(Byte())), Byte())
   End Function
   ''' <summary>
   ''' convert byte[] to bitmap
   ''' </summary>
   Public Shared Function BitmapFromByteArray(ByRef ary As Byte()) As Bitmap
     Dim converter As New System.Drawing.ImageConverter
-    Dim bmp As System.Drawing.Bitmap
     ' The bytes must hold an image that GDI+ can decode.
-    bmp = CType(converter.ConvertFrom(ary), Bitmap)
-    Return bmp
+    Return CType(converter.ConvertFrom(ary), Bitmap)
   End Function
 End Class

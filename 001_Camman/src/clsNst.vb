@@ -17,7 +17,7 @@ Public Class clsNst
         If LicenseNst = False Then
             GetNstMode = False
         Else
-            GetNstMode = StA("NstMode", CBool(False))
+            GetNstMode = StA("NstMode", False)
         End If
     End Function
 

@@ -102,12 +102,12 @@ Public Class clsOptiCam
             XmlAttrSet(xmlDoc, xmlNodeMACHINE, "path", "string", objCamData.DirNc, bolChange)
 
             'PP, MACHINE
-            If pgP2C_ALLOW_MACHINE_CHANGE = 0 Then
+            If pgP2C_ALLOW_MACHINE_CHANGE = clsPGAllUsersSettings.enumOptiCamTriStateBoolean.BooleanFalse Then
                 XmlAttrSet(xmlDoc, xmlNodeMACHINE, "P2C_ALLOW_MACHINE_CHANGE", "boolean", "FALSE", bolChange)
             ElseIf pgP2C_ALLOW_MACHINE_CHANGE = clsPGAllUsersSettings.enumOptiCamTriStateBoolean.BooleanTrue Then
                 XmlAttrSet(xmlDoc, xmlNodeMACHINE, "P2C_ALLOW_MACHINE_CHANGE", "boolean", "TRUE", bolChange)
             End If
-            If pgP2C_USE_DOC_FOLDER = 0 Then
+            If pgP2C_USE_DOC_FOLDER = clsPGAllUsersSettings.enumOptiCamTriStateBoolean.BooleanFalse Then
                 XmlAttrSet(xmlDoc, xmlNodeMACHINE, "P2C_USE_DOC_FOLDER", "boolean", "FALSE", bolChange)
             ElseIf pgP2C_USE_DOC_FOLDER = clsPGAllUsersSettings.enumOptiCamTriStateBoolean.BooleanTrue Then
                 XmlAttrSet(xmlDoc, xmlNodeMACHINE, "P2C_USE_DOC_FOLDER", "boolean", "TRUE", bolChange)

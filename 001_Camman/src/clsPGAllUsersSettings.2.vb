@@ -116,9 +116,7 @@ Partial Public Class clsPGAllUsersSettings
   <System.ComponentModel.TypeConverter(GetType(GalbeVex.LocalizedEnumConverter))> _
   Public Property DbCompactMode() As enumDbCompactMode
     Get
-      ' CType converts the stored value without checking that it is a defined enumDbCompactMode
-      ' member. The DB and DlgData enum getters below behave the same way.
-      Return CType(Me._DbCompactMode, enumDbCompactMode)
+      Return Me._DbCompactMode
     End Get
     Set(ByVal value As enumDbCompactMode)
       If Me._DbCompactMode <> value Then
@@ -137,7 +135,7 @@ Partial Public Class clsPGAllUsersSettings
   <System.ComponentModel.TypeConverter(GetType(GalbeVex.LocalizedEnumConverter))> _
   Public Property DbSaveMode() As enumDbSaveMode
     Get
-      Return CType(Me._DbSaveMode, enumDbSaveMode)
+      Return Me._DbSaveMode
     End Get
     Set(ByVal value As enumDbSaveMode)
       If Me._DbSaveMode <> value Then
@@ -156,7 +154,7 @@ Partial Public Class clsPGAllUsersSettings
   <System.ComponentModel.TypeConverter(GetType(GalbeVex.LocalizedEnumConverter))> _
   Public Property DbSaveFileMode() As enumDbSaveFileMode
     Get
-      Return CType(Me._DbSaveFileMode, enumDbSaveFileMode)
+      Return Me._DbSaveFileMode
     End Get
     Set(ByVal value As enumDbSaveFileMode)
       If Me._DbSaveFileMode <> value Then
@@ -445,7 +443,7 @@ Partial Public Class clsPGAllUsersSettings
   <System.ComponentModel.TypeConverter(GetType(GalbeVex.LocalizedEnumConverter))> _
   Public Property DlgData_FilterMode() As enumDlgData_FilterMode
     Get
-      Return CType(Me._DlgData_FilterMode, enumDlgData_FilterMode)
+      Return Me._DlgData_FilterMode
     End Get
     Set(ByVal value As enumDlgData_FilterMode)
       If Me._DlgData_FilterMode <> value Then
@@ -464,7 +462,7 @@ Partial Public Class clsPGAllUsersSettings
   <System.ComponentModel.TypeConverter(GetType(GalbeVex.LocalizedEnumConverter))> _
   Public Property DlgData_FilterMode_Add() As enumDlgData_FilterMode
     Get
-      Return CType(Me._DlgData_FilterMode_Add, enumDlgData_FilterMode)
+      Return Me._DlgData_FilterMode_Add
     End Get
     Set(ByVal value As enumDlgData_FilterMode)
       If Me._DlgData_FilterMode_Add <> value Then
@@ -567,7 +565,7 @@ Partial Public Class clsPGAllUsersSettings
   <System.ComponentModel.TypeConverter(GetType(GalbeVex.LocalizedEnumConverter))> _
   Public Property PreFilterMode() As enumPreFilter
     Get
-      Return CType(Me._PreFilterMode, enumPreFilter)
+      Return Me._PreFilterMode
     End Get
     Set(ByVal value As enumPreFilter)
       If Me._PreFilterMode <> value Then
@@ -704,7 +702,7 @@ Partial Public Class clsPGAllUsersSettings
   <System.ComponentModel.TypeConverter(GetType(GalbeVex.LocalizedEnumConverter))> _
   Public Property FileSearchMode() As EvteVik.enumFileSearchMode
     Get
-      Return CType(Me._FileSearchMode, EvteVik.enumFileSearchMode)
+      Return Me._FileSearchMode
     End Get
     Set(ByVal value As EvteVik.enumFileSearchMode)
       If Me._FileSearchMode <> value Then

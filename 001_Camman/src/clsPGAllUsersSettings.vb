@@ -311,7 +311,7 @@ Partial Public Class clsPGAllUsersSettings
       Return _DcXml
     End Get
     Set(ByVal Value As String)
-      If _DcXml <> CType(Value, String) Then
+      If _DcXml <> Value Then
         _DcXml = Value
       End If
     End Set
@@ -327,7 +327,7 @@ Partial Public Class clsPGAllUsersSettings
       Return _DbDemo
     End Get
     Set(ByVal Value As String)
-      If _DbDemo <> CType(Value, String) Then
+      If _DbDemo <> Value Then
         _DbDemo = Value
       End If
     End Set
@@ -343,7 +343,7 @@ Partial Public Class clsPGAllUsersSettings
       Return _DbStd
     End Get
     Set(ByVal Value As String)
-      If _DbStd <> CType(Value, String) Then
+      If _DbStd <> Value Then
         _DbStd = Value
       End If
     End Set
@@ -360,7 +360,7 @@ Partial Public Class clsPGAllUsersSettings
     End Get
     Set(ByVal Value As Size)
       ' Size compares Width and Height together, so a change in either one counts as different.
-      If _DcFrmSize <> CType(Value, Size) Then
+      If _DcFrmSize <> Value Then
         _DcFrmSize = Value
       End If
     End Set
@@ -380,7 +380,7 @@ Partial Public Class clsPGAllUsersSettings
       ' Visual Basic string comparison treats Nothing and "" as equal, so switching between them
       ' neither stores the new value nor raises the flag. This holds for every String setter in
       ' the class.
-      If _ApplicationLanguage <> CType(Value, String) Then
+      If _ApplicationLanguage <> Value Then
         _ApplicationLanguage = Value
         _SettingsChanged = True
       End If
@@ -398,7 +398,7 @@ Partial Public Class clsPGAllUsersSettings
       Return _ApplicationNumberDecimalSeparator
     End Get
     Set(ByVal Value As enumNumberDecimalSeparator)
-      If _ApplicationNumberDecimalSeparator <> CType(Value, enumNumberDecimalSeparator) Then
+      If _ApplicationNumberDecimalSeparator <> Value Then
         _ApplicationNumberDecimalSeparator = Value
         _SettingsChanged = True
       End If
@@ -422,7 +422,7 @@ Partial Public Class clsPGAllUsersSettings
     Set(ByVal Value As String)
       ' Only the stored text is compared; a path that names the same folder in a different
       ' spelling counts as a change.
-      If _RecycleBinDir <> CType(Value, String) Then
+      If _RecycleBinDir <> Value Then
         _RecycleBinDir = Value
         _SettingsChanged = True
       End If
@@ -446,7 +446,7 @@ Partial Public Class clsPGAllUsersSettings
     Set(ByVal Value As enumLoginMode)
       ' The enum setters store any value of the underlying type, including values that are not
       ' defined members of the enum.
-      If _LoginMode <> CType(Value, enumLoginMode) Then
+      If _LoginMode <> Value Then
         _LoginMode = Value
         _SettingsChanged = True
       End If
@@ -463,7 +463,7 @@ Partial Public Class clsPGAllUsersSettings
       Return _LoginUser
     End Get
     Set(ByVal Value As String)
-      If _LoginUser <> CType(Value, String) Then
+      If _LoginUser <> Value Then
         _LoginUser = Value
         _SettingsChanged = True
       End If
@@ -481,7 +481,7 @@ Partial Public Class clsPGAllUsersSettings
       Return _LoginUsers
     End Get
     Set(ByVal Value As String)
-      If _LoginUsers <> CType(Value, String) Then
+      If _LoginUsers <> Value Then
         _LoginUsers = Value
         _SettingsChanged = True
       End If
@@ -502,7 +502,7 @@ Partial Public Class clsPGAllUsersSettings
       Return _MdiTimerLockClearUserInterval
     End Get
     Set(ByVal Value As Integer)
-      If _MdiTimerLockClearUserInterval <> CType(Value, Integer) Then
+      If _MdiTimerLockClearUserInterval <> Value Then
         _MdiTimerLockClearUserInterval = Value
         _SettingsChanged = True
       End If
@@ -524,7 +524,7 @@ Partial Public Class clsPGAllUsersSettings
       Return _DataEditMode
     End Get
     Set(ByVal Value As enumDataEditMode)
-      If _DataEditMode <> CType(Value, enumDataEditMode) Then
+      If _DataEditMode <> Value Then
         _DataEditMode = Value
         _SettingsChanged = True
       End If
@@ -542,7 +542,7 @@ Partial Public Class clsPGAllUsersSettings
       Return _DataSaveMode
     End Get
     Set(ByVal Value As enumDataSaveMode)
-      If _DataSaveMode <> CType(Value, enumDataSaveMode) Then
+      If _DataSaveMode <> Value Then
         _DataSaveMode = Value
         _SettingsChanged = True
       End If
@@ -564,7 +564,7 @@ Partial Public Class clsPGAllUsersSettings
     Set(ByVal Value As Integer)
       ' The range 1 to Integer.MaxValue is enforced only by the grid editor; this setter stores
       ' any Integer, including 0 or negative values.
-      If _DataTimerUpdateInterval <> CType(Value, Integer) Then
+      If _DataTimerUpdateInterval <> Value Then
         _DataTimerUpdateInterval = Value
         _SettingsChanged = True
       End If
@@ -587,7 +587,7 @@ Partial Public Class clsPGAllUsersSettings
       Return _DataFileInfo
     End Get
     Set(ByVal Value As String)
-      If _DataFileInfo <> CType(Value, String) Then
+      If _DataFileInfo <> Value Then
         _DataFileInfo = Value
         _SettingsChanged = True
       End If
@@ -606,7 +606,7 @@ Partial Public Class clsPGAllUsersSettings
     Set(ByVal Value As Integer)
       ' Any Integer is accepted, because no range attribute or check applies here, unlike the
       ' interval properties above.
-      If _DataFileInfoEn <> CType(Value, Integer) Then
+      If _DataFileInfoEn <> Value Then
         _DataFileInfoEn = Value
         _SettingsChanged = True
       End If
@@ -624,7 +624,7 @@ Partial Public Class clsPGAllUsersSettings
       Return _DataFileInfoMode
     End Get
     Set(ByVal Value As enumDataFile)
-      If _DataFileInfoMode <> CType(Value, enumDataFile) Then
+      If _DataFileInfoMode <> Value Then
         _DataFileInfoMode = Value
         _SettingsChanged = True
       End If
@@ -642,7 +642,7 @@ Partial Public Class clsPGAllUsersSettings
       Return _DataReleased
     End Get
     Set(ByVal Value As Boolean)
-      If _DataReleased <> CType(Value, Boolean) Then
+      If _DataReleased <> Value Then
         _DataReleased = Value
         _SettingsChanged = True
       End If
@@ -660,7 +660,7 @@ Partial Public Class clsPGAllUsersSettings
       Return _DataArchive
     End Get
     Set(ByVal Value As Boolean)
-      If _DataArchive <> CType(Value, Boolean) Then
+      If _DataArchive <> Value Then
         _DataArchive = Value
         _SettingsChanged = True
       End If
@@ -678,7 +678,7 @@ Partial Public Class clsPGAllUsersSettings
       Return _DataLastEdit
     End Get
     Set(ByVal Value As enumDataLastEdit)
-      If _DataLastEdit <> CType(Value, enumDataLastEdit) Then
+      If _DataLastEdit <> Value Then
         _DataLastEdit = Value
         _SettingsChanged = True
       End If
@@ -700,7 +700,7 @@ Partial Public Class clsPGAllUsersSettings
     Set(ByVal Value As Integer)
       ' The lower bound here is 0, not 1 as for DataTimerUpdateInterval. The bound lives only in
       ' the grid editor; this setter accepts any Integer.
-      If _DataVisibleRowsRefreshTimerInterval <> CType(Value, Integer) Then
+      If _DataVisibleRowsRefreshTimerInterval <> Value Then
         _DataVisibleRowsRefreshTimerInterval = Value
         _SettingsChanged = True
       End If
@@ -718,7 +718,7 @@ Partial Public Class clsPGAllUsersSettings
       Return _DataLeftMouseClickEdit
     End Get
     Set(ByVal Value As Boolean)
-      If _DataLeftMouseClickEdit <> CType(Value, Boolean) Then
+      If _DataLeftMouseClickEdit <> Value Then
         _DataLeftMouseClickEdit = Value
         _SettingsChanged = True
       End If
@@ -740,7 +740,7 @@ Partial Public Class clsPGAllUsersSettings
       Return _PepsMode
     End Get
     Set(ByVal Value As enumPepsMode)
-      If _PepsMode <> CType(Value, enumPepsMode) Then
+      If _PepsMode <> Value Then
         _PepsMode = Value
         _SettingsChanged = True
       End If
@@ -757,7 +757,7 @@ Partial Public Class clsPGAllUsersSettings
       Return _PepsCountry
     End Get
     Set(ByVal Value As String)
-      If _PepsCountry <> CType(Value, String) Then
+      If _PepsCountry <> Value Then
         _PepsCountry = Value
         _SettingsChanged = True
       End If
@@ -774,7 +774,7 @@ Partial Public Class clsPGAllUsersSettings
       Return _PepsCmdArgs
     End Get
     Set(ByVal Value As String)
-      If _PepsCmdArgs <> CType(Value, String) Then
+      If _PepsCmdArgs <> Value Then
         _PepsCmdArgs = Value
         _SettingsChanged = True
       End If
@@ -792,7 +792,7 @@ Partial Public Class clsPGAllUsersSettings
       Return _PepsIniSetDirNc
     End Get
     Set(ByVal Value As Boolean)
-      If _PepsIniSetDirNc <> CType(Value, Boolean) Then
+      If _PepsIniSetDirNc <> Value Then
         _PepsIniSetDirNc = Value
         _SettingsChanged = True
       End If
@@ -810,7 +810,7 @@ Partial Public Class clsPGAllUsersSettings
       Return _PepsExes
     End Get
     Set(ByVal Value As String)
-      If _PepsExes <> CType(Value, String) Then
+      If _PepsExes <> Value Then
         _PepsExes = Value
         _SettingsChanged = True
       End If
@@ -827,7 +827,7 @@ Partial Public Class clsPGAllUsersSettings
       Return _PepsMacroFigIns
     End Get
     Set(ByVal Value As String)
-      If _PepsMacroFigIns <> CType(Value, String) Then
+      If _PepsMacroFigIns <> Value Then
         _PepsMacroFigIns = Value
         _SettingsChanged = True
       End If
@@ -845,7 +845,7 @@ Partial Public Class clsPGAllUsersSettings
       Return _PepsMacroFigInsExts
     End Get
     Set(ByVal Value As String)
-      If _PepsMacroFigInsExts <> CType(Value, String) Then
+      If _PepsMacroFigInsExts <> Value Then
         _PepsMacroFigInsExts = Value
         _SettingsChanged = True
       End If
@@ -863,7 +863,7 @@ Partial Public Class clsPGAllUsersSettings
       Return _PepsMacroFileImportKbf
     End Get
     Set(ByVal Value As Boolean)
-      If _PepsMacroFileImportKbf <> CType(Value, Boolean) Then
+      If _PepsMacroFileImportKbf <> Value Then
         _PepsMacroFileImportKbf = Value
         _SettingsChanged = True
       End If
@@ -880,7 +880,7 @@ Partial Public Class clsPGAllUsersSettings
       Return _PepsMacroFileImport
     End Get
     Set(ByVal Value As String)
-      If _PepsMacroFileImport <> CType(Value, String) Then
+      If _PepsMacroFileImport <> Value Then
         _PepsMacroFileImport = Value
         _SettingsChanged = True
       End If
@@ -898,7 +898,7 @@ Partial Public Class clsPGAllUsersSettings
       Return _PepsFileImportExts
     End Get
     Set(ByVal Value As String)
-      If _PepsFileImportExts <> CType(Value, String) Then
+      If _PepsFileImportExts <> Value Then
         _PepsFileImportExts = Value
         _SettingsChanged = True
       End If
@@ -916,7 +916,7 @@ Partial Public Class clsPGAllUsersSettings
       Return _PepsCamCadMode
     End Get
     Set(ByVal Value As enumPepsCamCadMode)
-      If _PepsCamCadMode <> CType(Value, enumPepsCamCadMode) Then
+      If _PepsCamCadMode <> Value Then
         _PepsCamCadMode = Value
         _SettingsChanged = True
       End If
@@ -934,7 +934,7 @@ Partial Public Class clsPGAllUsersSettings
       Return _PepsMacroSheetOpenKbf
     End Get
     Set(ByVal Value As Boolean)
-      If _PepsMacroSheetOpenKbf <> CType(Value, Boolean) Then
+      If _PepsMacroSheetOpenKbf <> Value Then
         _PepsMacroSheetOpenKbf = Value
         _SettingsChanged = True
       End If
@@ -951,7 +951,7 @@ Partial Public Class clsPGAllUsersSettings
       Return _PepsMacroSheetOpen
     End Get
     Set(ByVal Value As String)
-      If _PepsMacroSheetOpen <> CType(Value, String) Then
+      If _PepsMacroSheetOpen <> Value Then
         _PepsMacroSheetOpen = Value
         _SettingsChanged = True
       End If
@@ -969,7 +969,7 @@ Partial Public Class clsPGAllUsersSettings
       Return _PepsPrgCallDirNcCreate
     End Get
     Set(ByVal Value As Boolean)
-      If _PepsPrgCallDirNcCreate <> CType(Value, Boolean) Then
+      If _PepsPrgCallDirNcCreate <> Value Then
         _PepsPrgCallDirNcCreate = Value
         _SettingsChanged = True
       End If
@@ -991,7 +991,7 @@ Partial Public Class clsPGAllUsersSettings
       Return _OptiCamMode
     End Get
     Set(ByVal Value As Boolean)
-      If _OptiCamMode <> CType(Value, Boolean) Then
+      If _OptiCamMode <> Value Then
         _OptiCamMode = Value
         _SettingsChanged = True
       End If
@@ -1009,7 +1009,7 @@ Partial Public Class clsPGAllUsersSettings
       Return _OptiCam_P2C_ALLOW_MACHINE_CHANGE
     End Get
     Set(ByVal Value As enumOptiCamTriStateBoolean)
-      If _OptiCam_P2C_ALLOW_MACHINE_CHANGE <> CType(Value, enumOptiCamTriStateBoolean) Then
+      If _OptiCam_P2C_ALLOW_MACHINE_CHANGE <> Value Then
         _OptiCam_P2C_ALLOW_MACHINE_CHANGE = Value
         _SettingsChanged = True
       End If
@@ -1027,7 +1027,7 @@ Partial Public Class clsPGAllUsersSettings
       Return _OptiCam_P2C_USE_DOC_FOLDER
     End Get
     Set(ByVal Value As enumOptiCamTriStateBoolean)
-      If _OptiCam_P2C_USE_DOC_FOLDER <> CType(Value, enumOptiCamTriStateBoolean) Then
+      If _OptiCam_P2C_USE_DOC_FOLDER <> Value Then
         _OptiCam_P2C_USE_DOC_FOLDER = Value
         _SettingsChanged = True
       End If
@@ -1049,7 +1049,7 @@ Partial Public Class clsPGAllUsersSettings
       Return _PrimaryKeySynchron
     End Get
     Set(ByVal Value As Boolean)
-      If _PrimaryKeySynchron <> CType(Value, Boolean) Then
+      If _PrimaryKeySynchron <> Value Then
         _PrimaryKeySynchron = Value
         _SettingsChanged = True
       End If
@@ -1067,7 +1067,7 @@ Partial Public Class clsPGAllUsersSettings
       Return _PrimaryKeyMode
     End Get
     Set(ByVal Value As enumPrimaryKeyMode)
-      If _PrimaryKeyMode <> CType(Value, enumPrimaryKeyMode) Then
+      If _PrimaryKeyMode <> Value Then
         _PrimaryKeyMode = Value
         _SettingsChanged = True
       End If
@@ -1084,7 +1084,7 @@ Partial Public Class clsPGAllUsersSettings
       Return _PrimaryKeyMaxLength
     End Get
     Set(ByVal Value As Integer)
-      If _PrimaryKeyMaxLength <> CType(Value, Integer) Then
+      If _PrimaryKeyMaxLength <> Value Then
         _PrimaryKeyMaxLength = Value
         _SettingsChanged = True
       End If
@@ -1101,7 +1101,7 @@ Partial Public Class clsPGAllUsersSettings
       Return _PrimaryKeyNumLength
     End Get
     Set(ByVal Value As Integer)
-      If _PrimaryKeyNumLength <> CType(Value, Integer) Then
+      If _PrimaryKeyNumLength <> Value Then
         _PrimaryKeyNumLength = Value
         _SettingsChanged = True
       End If
@@ -1118,7 +1118,7 @@ Partial Public Class clsPGAllUsersSettings
       Return _PrimaryKeyNumStep
     End Get
     Set(ByVal Value As Integer)
-      If _PrimaryKeyNumStep <> CType(Value, Integer) Then
+      If _PrimaryKeyNumStep <> Value Then
         _PrimaryKeyNumStep = Value
         _SettingsChanged = True
       End If
@@ -1136,7 +1136,7 @@ Partial Public Class clsPGAllUsersSettings
       Return _PrimaryKeyCharacterCasing
     End Get
     Set(ByVal Value As CharacterCasing)
-      If _PrimaryKeyCharacterCasing <> CType(Value, CharacterCasing) Then
+      If _PrimaryKeyCharacterCasing <> Value Then
         _PrimaryKeyCharacterCasing = Value
         _SettingsChanged = True
       End If
@@ -1154,7 +1154,7 @@ Partial Public Class clsPGAllUsersSettings
       Return _PartNumberUnique
     End Get
     Set(ByVal Value As Boolean)
-      If _PartNumberUnique <> CType(Value, Boolean) Then
+      If _PartNumberUnique <> Value Then
         _PartNumberUnique = Value
         _SettingsChanged = True
       End If
@@ -1176,7 +1176,7 @@ Partial Public Class clsPGAllUsersSettings
       Return _WebBrowserExts
     End Get
     Set(ByVal Value As String)
-      If _WebBrowserExts <> CType(Value, String) Then
+      If _WebBrowserExts <> Value Then
         _WebBrowserExts = Value
         _SettingsChanged = True
       End If
@@ -1193,7 +1193,7 @@ Partial Public Class clsPGAllUsersSettings
       Return _WebBrowserTimerInterval
     End Get
     Set(ByVal Value As Integer)
-      If _WebBrowserTimerInterval <> CType(Value, Integer) Then
+      If _WebBrowserTimerInterval <> Value Then
         _WebBrowserTimerInterval = Value
         _SettingsChanged = True
       End If
@@ -1210,7 +1210,7 @@ Partial Public Class clsPGAllUsersSettings
       Return _WebBrowserFileCopyTimeout
     End Get
     Set(ByVal Value As Integer)
-      If _WebBrowserFileCopyTimeout <> CType(Value, Integer) Then
+      If _WebBrowserFileCopyTimeout <> Value Then
         _WebBrowserFileCopyTimeout = Value
         _SettingsChanged = True
       End If
@@ -1232,7 +1232,7 @@ Partial Public Class clsPGAllUsersSettings
       Return _ElcMode
     End Get
     Set(ByVal Value As Boolean)
-      If _ElcMode <> CType(Value, Boolean) Then
+      If _ElcMode <> Value Then
         _ElcMode = Value
         _SettingsChanged = True
       End If
@@ -1254,7 +1254,7 @@ Partial Public Class clsPGAllUsersSettings
       Return _NstMode
     End Get
     Set(ByVal Value As Boolean)
-      If _NstMode <> CType(Value, Boolean) Then
+      If _NstMode <> Value Then
         _NstMode = Value
         _SettingsChanged = True
       End If
@@ -1271,7 +1271,7 @@ Partial Public Class clsPGAllUsersSettings
       Return _NstWaitTime
     End Get
     Set(ByVal Value As Integer)
-      If _NstWaitTime <> CType(Value, Integer) Then
+      If _NstWaitTime <> Value Then
         _NstWaitTime = Value
         _SettingsChanged = True
       End If
@@ -1288,7 +1288,7 @@ Partial Public Class clsPGAllUsersSettings
       Return _NstPrgName
     End Get
     Set(ByVal Value As String)
-      If _NstPrgName <> CType(Value, String) Then
+      If _NstPrgName <> Value Then
         _NstPrgName = Value
         _SettingsChanged = True
       End If
@@ -1305,7 +1305,7 @@ Partial Public Class clsPGAllUsersSettings
       Return _NstShtOpenMacro
     End Get
     Set(ByVal Value As String)
-      If _NstShtOpenMacro <> CType(Value, String) Then
+      If _NstShtOpenMacro <> Value Then
         _NstShtOpenMacro = Value
         _SettingsChanged = True
       End If
@@ -1341,7 +1341,7 @@ Partial Public Class clsPGAllUsersSettings
       Return _NstSelFlagPrtAsm
     End Get
     Set(ByVal Value As enumNstMode)
-      If _NstSelFlagPrtAsm <> CType(Value, enumNstMode) Then
+      If _NstSelFlagPrtAsm <> Value Then
         _NstSelFlagPrtAsm = Value
         _SettingsChanged = True
       End If
@@ -1359,7 +1359,7 @@ Partial Public Class clsPGAllUsersSettings
       Return _NstSelFlagAsmPrt
     End Get
     Set(ByVal Value As enumNstMode)
-      If _NstSelFlagAsmPrt <> CType(Value, enumNstMode) Then
+      If _NstSelFlagAsmPrt <> Value Then
         _NstSelFlagAsmPrt = Value
         _SettingsChanged = True
       End If
@@ -1377,7 +1377,7 @@ Partial Public Class clsPGAllUsersSettings
       Return _NstSelFlagOrdPrt
     End Get
     Set(ByVal Value As enumNstMode)
-      If _NstSelFlagOrdPrt <> CType(Value, enumNstMode) Then
+      If _NstSelFlagOrdPrt <> Value Then
         _NstSelFlagOrdPrt = Value
         _SettingsChanged = True
       End If
@@ -1395,7 +1395,7 @@ Partial Public Class clsPGAllUsersSettings
       Return _NstSelFlagOrdAsm
     End Get
     Set(ByVal Value As enumNstMode)
-      If _NstSelFlagOrdAsm <> CType(Value, enumNstMode) Then
+      If _NstSelFlagOrdAsm <> Value Then
         _NstSelFlagOrdAsm = Value
         _SettingsChanged = True
       End If
@@ -1413,7 +1413,7 @@ Partial Public Class clsPGAllUsersSettings
       Return _NstSelFlagCfgOrd
     End Get
     Set(ByVal Value As enumNstMode)
-      If _NstSelFlagCfgOrd <> CType(Value, enumNstMode) Then
+      If _NstSelFlagCfgOrd <> Value Then
         _NstSelFlagCfgOrd = Value
         _SettingsChanged = True
       End If
@@ -1431,7 +1431,7 @@ Partial Public Class clsPGAllUsersSettings
       Return _NstSelFlagCfgPrt
     End Get
     Set(ByVal Value As enumNstMode)
-      If _NstSelFlagCfgPrt <> CType(Value, enumNstMode) Then
+      If _NstSelFlagCfgPrt <> Value Then
         _NstSelFlagCfgPrt = Value
         _SettingsChanged = True
       End If
@@ -1449,7 +1449,7 @@ Partial Public Class clsPGAllUsersSettings
       Return _NstSelFlagCfgSht
     End Get
     Set(ByVal Value As enumNstMode)
-      If _NstSelFlagCfgSht <> CType(Value, enumNstMode) Then
+      If _NstSelFlagCfgSht <> Value Then
         _NstSelFlagCfgSht = Value
         _SettingsChanged = True
       End If
@@ -1467,7 +1467,7 @@ Partial Public Class clsPGAllUsersSettings
       Return _NstCfgLockedMachine
     End Get
     Set(ByVal Value As enumNstMode)
-      If _NstCfgLockedMachine <> CType(Value, enumNstMode) Then
+      If _NstCfgLockedMachine <> Value Then
         _NstCfgLockedMachine = Value
         _SettingsChanged = True
       End If
@@ -1485,7 +1485,7 @@ Partial Public Class clsPGAllUsersSettings
       Return _NstCfgPrtNewMachine
     End Get
     Set(ByVal Value As enumNstMode)
-      If _NstCfgPrtNewMachine <> CType(Value, enumNstMode) Then
+      If _NstCfgPrtNewMachine <> Value Then
         _NstCfgPrtNewMachine = Value
         _SettingsChanged = True
       End If
@@ -1503,7 +1503,7 @@ Partial Public Class clsPGAllUsersSettings
       Return _NstCfgPrtSelMachine
     End Get
     Set(ByVal Value As enumNstMode)
-      If _NstCfgPrtSelMachine <> CType(Value, enumNstMode) Then
+      If _NstCfgPrtSelMachine <> Value Then
         _NstCfgPrtSelMachine = Value
         _SettingsChanged = True
       End If
@@ -1521,7 +1521,7 @@ Partial Public Class clsPGAllUsersSettings
       Return _NstCfgShtNewRel
     End Get
     Set(ByVal Value As enumNstMode)
-      If _NstCfgShtNewRel <> CType(Value, enumNstMode) Then
+      If _NstCfgShtNewRel <> Value Then
         _NstCfgShtNewRel = Value
         _SettingsChanged = True
       End If
@@ -1539,7 +1539,7 @@ Partial Public Class clsPGAllUsersSettings
       Return _NstRecordDeleteMode
     End Get
     Set(ByVal Value As enumNstMode)
-      If _NstRecordDeleteMode <> CType(Value, enumNstMode) Then
+      If _NstRecordDeleteMode <> Value Then
         _NstRecordDeleteMode = Value
         _SettingsChanged = True
       End If

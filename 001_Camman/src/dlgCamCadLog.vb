@@ -305,11 +305,11 @@ Public Class dlgCamCadLog
                 ' 3 gets the accept icon. A row with an empty CadStatus makes CInt throw and is
                 ' left without an icon.
                 Select Case CInt(DirectCast(ultraGridRow.ListObject, System.Data.DataRowView).Row("CadStatus"))
-                    Case 1
+                    Case clsCamCadLog.enumCamCadLog.unequal
                         ultraGridRow.RowSelectorAppearance.Image = Rm.GetBitmap("ToolInfo")
-                    Case 2
+                    Case clsCamCadLog.enumCamCadLog.missing
                         ultraGridRow.RowSelectorAppearance.Image = Rm.GetBitmap("ToolHelp")
-                    Case 3
+                    Case clsCamCadLog.enumCamCadLog.add
                         ultraGridRow.RowSelectorAppearance.Image = Rm.GetBitmap("ToolRowAdd")
                     Case Else
                         ultraGridRow.RowSelectorAppearance.Image = Rm.GetBitmap("ToolAccept")

@@ -407,7 +407,7 @@ Partial Public Class dlgData
     ' -1 ORs all six. A column missing from LayCol is never required.
     Dim drCol As DataRow = clsGlobal.DsLayCols.Tables("LayCol").Rows.Find(strColumnName)
     If drCol IsNot Nothing Then
-      If intDataType = -1 Then
+      If intDataType = enumCamDataType.All Then
         Return drCol("Required" & enumCamDataType.Prt.ToString) Or
           drCol("Required" & enumCamDataType.Elc.ToString) Or
           drCol("Required" & enumCamDataType.Asm.ToString) Or

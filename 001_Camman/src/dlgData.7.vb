@@ -497,7 +497,7 @@ Partial Public Class dlgData
       ElseIf e.KeyCode = Keys.Return Then
         Dim intConfirmReturn As Integer = UGrid.KeyDownReturn(sender, e)
 
-        If intConfirmReturn = 23 Then
+        If intConfirmReturn = clsPGAllUsersSettings.enumKeyDownReturnMode.ReturnSave Then
         End If
       ElseIf e.KeyCode = Keys.Escape Then
         _bolIsEscape = True

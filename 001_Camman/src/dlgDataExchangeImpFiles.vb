@@ -514,7 +514,7 @@ Public Class dlgDataExchangeImpFiles
         Dim objIoFile As New EvteVik.EvteVikFile
         Dim intSearchOption As Integer = -1
         ' An ImpSearchOption of 0 is passed on as 0, and any other value as -1.
-        If CInt(_objImpFiles.ImpSearchOption) = 0 Then intSearchOption = 0
+        If _objImpFiles.ImpSearchOption = IO.SearchOption.TopDirectoryOnly Then intSearchOption = 0
         objIoFile.GetFiles(objMyTask, strFileDirNc, intSearchOption, strFilterNc,
                            FileSearchMode, bolFileSearchMode, strFileFilterNc)
 

@@ -37,7 +37,7 @@ Public Class dlgNstCfgOrdSelNew
     ''' <summary>
     ''' A DateTime format string used for the name of a new nesting job.
     ''' </summary>
-    Private _NstPrgName As String = CStr(0)
+    Private _NstPrgName As String = "0"
     Private _NstFileName As String = ""
     Private _NstMachine As String = ""
     Private _NstMaterial As String = ""

@@ -739,7 +739,7 @@ Public Class dlgNstOrdSel
             Dim tspBase As ToolStripProgressBar = CType(StatusStrip1.Items("Progress"), ToolStripProgressBar)
             UltraGrid1.EventManager.AllEventsEnabled = False
             tspBase.Value = 0
-            tspBase.Minimum = CType(0, Integer)
+            tspBase.Minimum = 0
             ' The maximum is one more than the selected rows. Each row adds a step, and the final
             ' step after the loop fills the bar. For example, 4 rows give a maximum of 5.
             tspBase.Maximum = UltraGrid1.Selected.Rows.Count + 1

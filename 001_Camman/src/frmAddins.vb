@@ -963,7 +963,7 @@ Public Class frmAddins
         UGrid.SelectAll(UltraGrid1)
       ElseIf e.KeyCode = Keys.Return Then
         ' Only the return value 23 triggers saving.
-        If UGrid.KeyDownReturn(sender, e) = 23 Then
+        If UGrid.KeyDownReturn(sender, e) = clsPGAllUsersSettings.enumKeyDownReturnMode.ReturnSave Then
           DataSave()
         End If
       End If

@@ -377,7 +377,7 @@ Public Class frmCtlFileDirSettings
                 'Zum Verlassen des Gridsfokus ein SelectAll und Clear ausführen
                 iRet = MelneNor.UGrid.KeyDownReturn(sender, e)
                 ' Only this return value saves. Every other result leaves the data pending.
-                If iRet = 23 Then Call DataSave()
+                If iRet = clsPGAllUsersSettings.enumKeyDownReturnMode.ReturnSave Then Call DataSave()
             End If
         Catch ex As Exception
             MsgBox(ex.ToString, MsgBoxStyle.Critical)

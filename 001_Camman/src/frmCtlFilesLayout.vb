@@ -917,7 +917,7 @@ Public Class frmCtlFilesLayout
       If e.Control And e.KeyCode = Keys.A Then
         MelneNor.UGrid.SelectAll(Me.UltraGrid1)
       ElseIf e.KeyCode = Keys.Return Then
-        If MelneNor.UGrid.KeyDownReturn(sender, e) = 23 Then DataSave()
+        If MelneNor.UGrid.KeyDownReturn(sender, e) = clsPGAllUsersSettings.enumKeyDownReturnMode.ReturnSave Then DataSave()
       End If
 
     Catch ex As Exception

@@ -426,7 +426,7 @@ Partial Public Class frmData
         Dim rowLayCol As DataRow = clsGlobal.DsLayCols.Tables("LayCol").Rows.Find(strColumnName)
         If rowLayCol IsNot Nothing Then
             ' -1 means any data type: the column is required if any of the six types requires it.
-            If intDataType = -1 Then
+            If intDataType = enumCamDataType.All Then
                 ' Each LayCol row needs a Required column per type name, for example RequiredNc. A
                 ' DBNull there makes CBool throw.
                 Return _

@@ -202,10 +202,10 @@ Partial Public Class frmData
                 ' memo and steps back to the grid's previous cell. Mode 23 saves the record, or
                 ' acts like 22 when the data is read-only.
                 Select Case UGrid.KeyDownReturnMode
-                    Case 0
-                    Case 21
+                    Case clsPGAllUsersSettings.enumKeyDownReturnMode.ReturnStandard
+                    Case clsPGAllUsersSettings.enumKeyDownReturnMode.ReturnIgnor
                         e.SuppressKeyPress = True
-                    Case 22
+                    Case clsPGAllUsersSettings.enumKeyDownReturnMode.ReturnTab
                         e.SuppressKeyPress = True
                         _TbMemo.DataExitEditMode()
                         If _CtlData IsNot Nothing Then
@@ -219,7 +219,7 @@ Partial Public Class frmData
                         grid.Focus()
                         grid.PerformAction(UltraGridAction.ExitEditMode)
                         grid.PerformAction(UltraGridAction.PrevCellByTab)
-                    Case 23
+                    Case clsPGAllUsersSettings.enumKeyDownReturnMode.ReturnSave
                         e.SuppressKeyPress = True
                         _TbMemo.DataExitEditMode()
                         ' Lets queued messages from leaving edit mode run before DataUpdate is
@@ -251,7 +251,7 @@ Partial Public Class frmData
             ' When KeyDownReturn yields 23, Enter saves the record. On read-only data it only
             ' moves to the next row.
             Dim intRet As Integer = UGrid.KeyDownReturn(sender, e)
-            If intRet = 23 Then
+            If intRet = clsPGAllUsersSettings.enumKeyDownReturnMode.ReturnSave Then
                 Dim grid As UltraGrid = sender
                 If Not _dataReadOnly Then
                     DataUpdate()
@@ -275,7 +275,7 @@ Partial Public Class frmData
                 ' Same rule as in ctlData: a result of 23 saves, or on read-only data moves to the
                 ' next row.
                 Dim intRet As Integer = UGrid.KeyDownReturn(sender, e)
-                If intRet = 23 Then
+                If intRet = clsPGAllUsersSettings.enumKeyDownReturnMode.ReturnSave Then
                     Dim grid As UltraGrid = sender
                     If Not _dataReadOnly Then
                         DataUpdate()

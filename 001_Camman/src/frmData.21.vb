@@ -122,7 +122,7 @@ Partial Public Class frmData
             End If
 
             ' abfrage ob nc daten archiviert sind
-            If StA("DataArchive", False) AndAlso CInt(objCamData.GetVal("DataArchive", CInt(0))) Then
+            If StA("DataArchive", False) AndAlso CInt(objCamData.GetVal("DataArchive", 0)) Then
                 If MyMsgBox.Show(
                     rm.GetString("Msg_DataArchiveStatusEdit", "Der Datensatz ({1}) ist {2}!{0}Trotzdem bearbeiten?",
                                  New Object() {vbCrLf, objCamData.Filename, GetLayColCaption("DataArchive")}),
@@ -712,7 +712,7 @@ Partial Public Class frmData
                 Dim intStartTyp As Integer
 
                 ' The start type is read from MachineExtra02 and defaults to 1 when missing.
-                intStartTyp = objCamData.GetVal("MachineExtra02", CInt(1))
+                intStartTyp = objCamData.GetVal("MachineExtra02", 1)
 
                 If intStartTyp = clsProcess.StartType.NetShell Then
 

@@ -353,7 +353,7 @@ Partial Public Class frmData
           End If
           strKey = "TbBarElc"
           If .Toolbars.Exists(strKey) Then
-            .Toolbars(strKey).Visible = CBool(_objNcDataFormType = enumCamDataType.elc)
+            .Toolbars(strKey).Visible = (_objNcDataFormType = enumCamDataType.elc)
             .Toolbars(strKey).Reposition(DockedPosition.Left, 0, True)
           End If
           Dim bolNstMode As Boolean = clsNst.GetNstMode
@@ -463,8 +463,7 @@ Partial Public Class frmData
     End Try
   End Sub
   Private Function ResetLayoutUg2(showDlg As Boolean) As Boolean
-    Dim Value As Boolean = UGrid.DefaultLayoutLoad(_UgFilenameT, clsGlobal.StU, clsGlobal.LayoutSave, clsGlobal.StL, UltraGrid1, clsCamman.GetUgKeyFromStruc(_strucUgKeyT, _objNcDataFormType), New List(Of String)({"NcData"}), showDlg)
-    Return Value
+    Return UGrid.DefaultLayoutLoad(_UgFilenameT, clsGlobal.StU, clsGlobal.LayoutSave, clsGlobal.StL, UltraGrid1, clsCamman.GetUgKeyFromStruc(_strucUgKeyT, _objNcDataFormType), New List(Of String)({"NcData"}), showDlg)
   End Function
   Private Sub SaveLayoutUg()
     Try

@@ -252,7 +252,7 @@ Partial Public Class frmData
 
       Me._pf = Me._dbDc.Pf
       Me._cnnStr = Me._dbDc.CnnStr
-      Me._bolIsTable = CBool((_dbDc.NcDataIsTable))
+      Me._bolIsTable = _dbDc.NcDataIsTable
 
     Catch ex As Exception
       ' The exception is passed unchanged to the handler in frmData_Load.

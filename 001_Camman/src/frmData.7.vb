@@ -87,7 +87,7 @@ Partial Public Class frmData
                                                             Rm.GetString("Status_PreFilterMode_FirtsX",
                                                                          "Ersten {0}",
                                                                          _DemoCount))
-                ElseIf _PreFilterMode = 0 Then
+                ElseIf _PreFilterMode = clsPGAllUsersSettings.enumPreFilter.Off Then
                     ' A mode of 0 is shown as deactivated before the filter flags are checked.
                     .Items("PreFilter").Text = Rm.GetString("Status_PreFilterMode", "Vorfilter: {0}",
                                                             Rm.GetString("Status_PreFilterMode_Off",

@@ -1230,7 +1230,7 @@ Public Class frmLayCols
                 MelneNor.UGrid.SelectAll(UltraGrid1)
             ElseIf e.KeyCode = Keys.Enter Then
                 ' Any other return value leaves the data unsaved.
-                If MelneNor.UGrid.KeyDownReturn(sender, e) = 23 Then
+                If MelneNor.UGrid.KeyDownReturn(sender, e) = clsPGAllUsersSettings.enumKeyDownReturnMode.ReturnSave Then
                     DataSave()
                 End If
             End If

@@ -298,7 +298,7 @@ Partial Public Class frmMachine
             ElseIf e.KeyCode = Keys.Return Then
                 ' Only result 23 saves; any other result from KeyDownReturn does nothing here.
                 Select Case KeyDownReturn(sender, e)
-                    Case 23
+                    Case clsPGAllUsersSettings.enumKeyDownReturnMode.ReturnSave
                         DataSave()
                 End Select
             End If

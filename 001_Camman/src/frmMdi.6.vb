@@ -334,10 +334,10 @@ Partial Public Class frmMdi
       Dim fiTxtFile_Update As New FileInfo(strTxtUpdate_Update)
 
       'Versionnummer TeilversionMajor.Teilversion Minor
-      Dim strVersCam As Double = Double.Parse(
+      Dim dblVersCam As Double = Double.Parse(
         String.Format("{0}.{1}", fviAppFile.FileMajorPart, fviAppFile.FileMinorPart),
         System.Globalization.CultureInfo.InvariantCulture)
-      Dim strVersCam_Update As Double = Double.Parse(
+      Dim dblVersCam_Update As Double = Double.Parse(
         String.Format("{0}.{1}",
         fviAppFile_Update.FileMajorPart,
         fviAppFile_Update.FileMinorPart),
@@ -345,7 +345,7 @@ Partial Public Class frmMdi
 
       '2017_1008 Doppeltes Update vermeiden!
 
-      If strVersCam <> strVersCam_Update Then Exit Sub
+      If dblVersCam <> dblVersCam_Update Then Exit Sub
 
       '-----------------------------------
       '2018_0509

@@ -400,8 +400,8 @@ Partial Public Class frmNstCfg
     dbCmd.CommandText = strSqlCommand
 
     'Hinzufügen der Parameter
-    dbCmd.Parameters.Add(clsDbPf.CreateParameter(dbCmd, "@CfgOrdWsId", DbType.String, 50, CType(_WsId, String)))
-    dbCmd.Parameters.Add(clsDbPf.CreateParameter(dbCmd, "@CfgOrdUserId", DbType.String, 50, CType(_UserId, String)))
+    dbCmd.Parameters.Add(clsDbPf.CreateParameter(dbCmd, "@CfgOrdWsId", DbType.String, 50, _WsId))
+    dbCmd.Parameters.Add(clsDbPf.CreateParameter(dbCmd, "@CfgOrdUserId", DbType.String, 50, _UserId))
     dbCmd.Parameters.Add(clsDbPf.CreateParameter(dbCmd, "@FILENAME", DbType.String, 225, strFilename))
 
     Dim objValues As Object() = Nothing
