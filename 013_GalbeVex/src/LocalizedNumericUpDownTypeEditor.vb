@@ -25,7 +25,7 @@ Public Class LocalizedNumericUpDownTypeEditor : Inherits UITypeEditor
       ' Minimum to Maximum. Without the attribute the value is returned unchanged.
       If atrCustom IsNot Nothing Then
          'Vis en talboks
-        Dim numericUpDown As New NumericUpDown() With {.Size = New Size(60, 120), .Minimum = CType(atrCustom.Min, Decimal), .Maximum = CType(atrCustom.Max, Decimal), .Increment = atrCustom.Increment, .DecimalPlaces = atrCustom.DecimalPlaces, .Value = CType(atrCustom.PutInRange(value), Decimal)}
+        Dim numericUpDown As New NumericUpDown() With {.Size = New Size(60, 120), .Minimum = atrCustom.Min, .Maximum = atrCustom.Max, .Increment = atrCustom.Increment, .DecimalPlaces = atrCustom.DecimalPlaces, .Value = atrCustom.PutInRange(value)}
 
         'Vis dialog
         editorService.DropDownControl(numericUpDown) 'Markerade värden efter aktivitet returneras

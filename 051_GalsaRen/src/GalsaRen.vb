@@ -624,8 +624,7 @@ Public Class GalsaRen
         ' Reads the private "mode" field of the attribute by reflection. If that field does
         ' not exist, GetField returns Nothing and this line throws. Call it only after
         ' HasPropDesAttrDisplayMode returned True.
-        Dim str As String = attrDM.GetType().GetField("mode", BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.IgnoreCase).GetValue(attrDM).ToString()
-        Return str
+        Return attrDM.GetType().GetField("mode", BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.IgnoreCase).GetValue(attrDM).ToString()
     End Function
 
     ''' <summary>

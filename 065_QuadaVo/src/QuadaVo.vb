@@ -52,7 +52,7 @@ Public Class QuadaVo
             _rm = New MelneNorResourceManager(EvteVik.AsmName & ".Resources",
                                             EvteVik.ResDir(), False)
         Catch ex As Exception
-            MsgBox(ex.ToString, 16)
+            MsgBox(ex.ToString, MsgBoxStyle.Critical)
         End Try
     End Sub
 #End Region 'ResourceManagerInit
@@ -92,7 +92,7 @@ Public Class QuadaVo
 
             _UTbsMngEvent = New MelneNor.UTbsMngEvent(UltraToolbarsManager1)
         Catch ex As Exception
-            MsgBox(ex.ToString, 16)
+            MsgBox(ex.ToString, MsgBoxStyle.Critical)
         End Try
     End Sub
 #End Region 'UtbsMngInit()
@@ -143,7 +143,7 @@ Public Class QuadaVo
                     _bolFindCancel = True
             End Select
         Catch ex As Exception
-            MsgBox(ex.ToString, 16)
+            MsgBox(ex.ToString, MsgBoxStyle.Critical)
         End Try
     End Sub
 
@@ -269,7 +269,7 @@ Public Class QuadaVo
             FindOnToggle()
             FindCancelToggle(False)
         Catch ex As Exception
-            MsgBox(ex.ToString, 16)
+            MsgBox(ex.ToString, MsgBoxStyle.Critical)
         End Try
     End Sub
 #End Region
@@ -279,7 +279,7 @@ Public Class QuadaVo
         Try
             AfterDataUpdate()
         Catch ex As Exception
-            MsgBox(ex.ToString, 16)
+            MsgBox(ex.ToString, MsgBoxStyle.Critical)
         End Try
     End Sub
 #End Region
@@ -294,7 +294,7 @@ Public Class QuadaVo
                 UltraGrid1.UpdateData()
             End If
         Catch ex As Exception
-            MsgBox(ex.ToString, 16)
+            MsgBox(ex.ToString, MsgBoxStyle.Critical)
         End Try
     End Sub
 #End Region
@@ -345,7 +345,7 @@ Public Class QuadaVo
                 End If
             End With
         Catch ex As Exception
-            MsgBox(ex.ToString, 16)
+            MsgBox(ex.ToString, MsgBoxStyle.Critical)
         End Try
     End Sub
 #End Region
@@ -364,7 +364,7 @@ Public Class QuadaVo
             End With
             UltraGrid1.DisplayLayout.Bands(0).Columns("Replace").Hidden = Not bolFindOn
         Catch ex As Exception
-            MsgBox(ex.ToString, 16)
+            MsgBox(ex.ToString, MsgBoxStyle.Critical)
         End Try
     End Sub
 #End Region
@@ -374,7 +374,7 @@ Public Class QuadaVo
         Try
             UltraToolbarsManager1.Tools("ToolFindCancel").SharedProps.Enabled = bolEnabled
         Catch ex As Exception
-            MsgBox(ex.ToString, 16)
+            MsgBox(ex.ToString, MsgBoxStyle.Critical)
         End Try
     End Sub
 #End Region
@@ -398,7 +398,7 @@ Public Class QuadaVo
                 End If
             End With
         Catch ex As Exception
-            MsgBox(ex.ToString, 16)
+            MsgBox(ex.ToString, MsgBoxStyle.Critical)
         End Try
     End Sub
 #End Region
@@ -442,7 +442,7 @@ Public Class QuadaVo
             End If
 
         Catch ex As Exception
-            MsgBox(ex.ToString, 16)
+            MsgBox(ex.ToString, MsgBoxStyle.Critical)
         End Try
     End Sub
 #End Region
@@ -461,7 +461,7 @@ Public Class QuadaVo
             Call InitRow()
             Call AfterDataUpdate()
         Catch ex As Exception
-            MsgBox(ex.ToString, 16)
+            MsgBox(ex.ToString, MsgBoxStyle.Critical)
         End Try
     End Sub
 #End Region
@@ -471,7 +471,7 @@ Public Class QuadaVo
         Try
             _DataSet.WriteXml(fileName)
         Catch ex As Exception
-            MsgBox(ex.ToString, 16)
+            MsgBox(ex.ToString, MsgBoxStyle.Critical)
         End Try
     End Sub
 #End Region
@@ -490,7 +490,7 @@ Public Class QuadaVo
             _ComDocsAppUserDir = strComDocsAppUserDir
             clsGlobal.LayoutSave = bolLayoutSave
         Catch ex As Exception
-            MsgBox(ex.ToString, 16)
+            MsgBox(ex.ToString, MsgBoxStyle.Critical)
         End Try
     End Sub
 #End Region
@@ -522,7 +522,7 @@ Public Class QuadaVo
             ' Runs after ReadXml and resets the loaded FindIn scope to "Table".
             ValueListFindInFill()
         Catch ex As Exception
-            MsgBox(ex.ToString, 16)
+            MsgBox(ex.ToString, MsgBoxStyle.Critical)
         End Try
     End Sub
 #End Region
@@ -545,7 +545,7 @@ Public Class QuadaVo
                 UltraGrid1.DisplayLayout.SaveAsXml(XmlFileName)
             End If
         Catch ex As Exception
-            MsgBox(ex.ToString, 16)
+            MsgBox(ex.ToString, MsgBoxStyle.Critical)
         End Try
     End Sub
 #End Region
@@ -758,7 +758,7 @@ Public Class QuadaVo
             End With
 
         Catch ex As Exception
-            MsgBox(ex.ToString, 16)
+            MsgBox(ex.ToString, MsgBoxStyle.Critical)
         Finally
             ' Runs on every exit, including the Exit Sub statements, so the wait cursor and the
             ' Cancel tool are always reset.
@@ -980,7 +980,7 @@ Public Class QuadaVo
                 .PerformAction(UltraGridAction.EnterEditMode)
             End With
         Catch ex As Exception
-            MsgBox(ex.ToString, 16)
+            MsgBox(ex.ToString, MsgBoxStyle.Critical)
         End Try
     End Sub
 #End Region
@@ -1001,7 +1001,7 @@ Public Class QuadaVo
             Next
             Return False
         Catch ex As Exception
-            MsgBox(ex.ToString, 16)
+            MsgBox(ex.ToString, MsgBoxStyle.Critical)
             Return False
         End Try
     End Function

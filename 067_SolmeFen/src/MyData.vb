@@ -18,9 +18,9 @@ Public Class MyData
                 End If
             Else
                 If dt.ExtendedProperties.ContainsKey(key) Then
-                    dt.ExtendedProperties.Item(key) = CType(value, String)
+                    dt.ExtendedProperties.Item(key) = value
                 Else
-                    dt.ExtendedProperties.Add(key, CType(value, String))
+                    dt.ExtendedProperties.Add(key, value)
                 End If
             End If
         End Set
@@ -44,9 +44,9 @@ Public Class MyData
                 End If
             Else
                 If ds.ExtendedProperties.ContainsKey(key) Then
-                    ds.ExtendedProperties.Item(key) = CType(value, String)
+                    ds.ExtendedProperties.Item(key) = value
                 Else
-                    ds.ExtendedProperties.Add(key, CType(value, String))
+                    ds.ExtendedProperties.Add(key, value)
                 End If
             End If
         End Set

@@ -121,11 +121,10 @@ Public Class SolmeFenStatus
         Return (n >> 16) And 65535
     End Function
     Protected Overrides Sub WndProc(ByRef m As System.Windows.Forms.Message)
-        ' 8465 is WM_REFLECT + WM_COMMAND (0x2000 + 0x111), and 7 matches CBN_DROPDOWN. This
-        ' reflected notification opens the list without passing the message on to the base
+        ' This reflected notification opens the list without passing the message on to the base
         ' handler.
-        If m.Msg = 8465 Then
-            If HIWORD(CInt(m.WParam)) = 7 Then
+        If m.Msg = WM_REFLECT + WM_COMMAND Then
+            If HIWORD(CInt(m.WParam)) = CBN_DROPDOWN Then
                 clsGlobal.DebugPrint("WndProc")
                 ShowDropDown()
                 Return

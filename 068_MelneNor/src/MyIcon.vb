@@ -65,9 +65,7 @@ Public Class MyIcon
             NativeMethods.SHGetFileInfo(path, dwAttr, shinfo, Marshal.SizeOf(shinfo), uFlags)
             ' The Icon wraps the native handle without owning it; releasing that handle takes
             ' DestroyIcon.
-            Dim icon As Icon = Icon.FromHandle(shinfo.hIcon)
-
-            Return icon
+            Return Icon.FromHandle(shinfo.hIcon)
 
         Catch ex As DllNotFoundException
             ' No shell on this platform: the plain application icon stands for every path.
@@ -90,9 +88,7 @@ Public Class MyIcon
             shinfo.szDisplayName = New String(ControlChars.NullChar, 260)
             shinfo.szTypeName = New String(ControlChars.NullChar, 80)
             NativeMethods.SHGetFileInfo(path, dwAttr, shinfo, Marshal.SizeOf(shinfo), uFlags)
-            Dim icon As Icon = Icon.FromHandle(shinfo.hIcon)
-
-            Return icon
+            Return Icon.FromHandle(shinfo.hIcon)
 
         Catch ex As DllNotFoundException
             ' No shell on this platform: the plain application icon stands for every path.

@@ -355,14 +355,12 @@ Public Class Text
     End Function
     Public Shared Function StrToBase64String(ByVal s As String) As String
         Dim bytes As Byte() = System.Text.Encoding.UTF8.GetBytes(s)
-        Dim result As String = System.Convert.ToBase64String(bytes)
-        Return result
+        Return System.Convert.ToBase64String(bytes)
     End Function
     Public Shared Function StrFromBase64String(ByVal s As String) As String
         ' Throws FormatException on text that is not valid Base64.
         Dim bytes() As Byte = System.Convert.FromBase64String(s)
-        Dim result As String = System.Text.Encoding.UTF8.GetString(bytes)
-        Return result
+        Return System.Text.Encoding.UTF8.GetString(bytes)
     End Function
     Public Shared Function StringToList(s As String) As List(Of String)
         StringToList = New List(Of String)

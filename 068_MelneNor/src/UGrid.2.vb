@@ -26,7 +26,7 @@ Partial Public Class UGrid
         ' CellSpacing becomes cell padding only when above zero; otherwise no padding is
         ' written and the browser default applies. For example, CellSpacing 2 gives "padding:
         ' 2px; ".
-        If CType(ug.DisplayLayout.Override.CellSpacing, Integer) > 0 Then
+        If ug.DisplayLayout.Override.CellSpacing > 0 Then
             sRes &= "padding: " & CType(ug.DisplayLayout.Override.CellSpacing, String) & "px; "
         End If
         ' The border colour is always black and does not depend on any appearance setting.
@@ -86,7 +86,7 @@ Partial Public Class UGrid
     ''' </summary>
     Private Shared Function GetRowStyle2(ByRef ug As UltraGrid) As String
         Dim sRes As String = "style=""" ' default
-        If CType(ug.DisplayLayout.Override.CellSpacing, Integer) > 0 Then
+        If ug.DisplayLayout.Override.CellSpacing > 0 Then
             sRes &= "padding: " & CType(ug.DisplayLayout.Override.CellSpacing, String) & "px; "
         End If
         sRes &= "border-color: " & ColorTranslator.ToHtml(Color.Black) & "; "

@@ -49,7 +49,7 @@ Partial Public Class UGrid
             'Otherwise problems will occur in a layout file.
 
 #Region "Reset RowColResize"
-            If iRowColResizeMode = 0 Then 'reset
+            If iRowColResizeMode = enumRowColResize.RowColSizeReset Then 'reset
                 ug.DisplayLayout.Override.RowSizing = RowSizing.Sychronized
                 ug.DisplayLayout.Override.DefaultRowHeight = 25
                 ug.Update()
@@ -77,11 +77,11 @@ Partial Public Class UGrid
             '        However, this can be slow if there are a very large number of rows.
             '        'https://help.infragistics.com/Help/Doc/UltraWinGrid/2017.2/EN/WinForms/{E2FC3F14-426B-4E32-9F48-257037735F1D}.htm#The_INF_WF_Performing_Automatic_Column_Sizing_Col
 
-            If (iRowColResizeMode And CInt(enumRowColResize.ColIncludeCells Or enumRowColResize.ColIncludeHeader)) = 3 Then
+            If (iRowColResizeMode And CInt(enumRowColResize.ColIncludeCells Or enumRowColResize.ColIncludeHeader)) = CInt(enumRowColResize.ColIncludeCells Or enumRowColResize.ColIncludeHeader) Then
                 ug.DisplayLayout.PerformAutoResizeColumns(False, PerformAutoSizeType.None, AutoResizeColumnWidthOptions.IncludeCells Or AutoResizeColumnWidthOptions.IncludeHeader Or AutoResizeColumnWidthOptions.IncludeSummaryRows)
-            ElseIf (iRowColResizeMode And CInt(enumRowColResize.ColIncludeCells)) = 1 Then
+            ElseIf (iRowColResizeMode And CInt(enumRowColResize.ColIncludeCells)) = CInt(enumRowColResize.ColIncludeCells) Then
                 ug.DisplayLayout.PerformAutoResizeColumns(False, PerformAutoSizeType.None, AutoResizeColumnWidthOptions.IncludeCells)
-            ElseIf (iRowColResizeMode And CInt(enumRowColResize.ColIncludeHeader)) = 2 Then
+            ElseIf (iRowColResizeMode And CInt(enumRowColResize.ColIncludeHeader)) = CInt(enumRowColResize.ColIncludeHeader) Then
                 ug.DisplayLayout.PerformAutoResizeColumns(False, PerformAutoSizeType.None, AutoResizeColumnWidthOptions.IncludeHeader)
             End If
             ' A nonzero Integer converts to True here, so any column bit triggers the update.
@@ -96,7 +96,7 @@ Partial Public Class UGrid
                 activerow = ug.ActiveRow
             End If
 #Region "Resize all rows in visible rows"
-            If (iRowColResizeMode And CInt(enumRowColResize.VisibleRows)) = 4 Then
+            If (iRowColResizeMode And CInt(enumRowColResize.VisibleRows)) = CInt(enumRowColResize.VisibleRows) Then
                 Dim regionRows As Object()
                 With ug.ActiveRowScrollRegion
                     regionRows = .VisibleRows.All
@@ -138,7 +138,7 @@ Partial Public Class UGrid
             End If
 #End Region
 #Region "Resize all rows in selected rows"
-            If (iRowColResizeMode And CInt(enumRowColResize.SelectedRows)) = 8 Then
+            If (iRowColResizeMode And CInt(enumRowColResize.SelectedRows)) = CInt(enumRowColResize.SelectedRows) Then
                 With ug.Selected.Rows.GetEnumerator()
                     Do While .MoveNext
                         Dim selectedRow As UltraGridRow = .Current
@@ -154,11 +154,11 @@ Partial Public Class UGrid
             If (iRowColResizeMode And (CInt(enumRowColResize.VisibleRows Or enumRowColResize.SelectedRows))) Then
                 'Deviation from help Infragistics 2009.2 page 493
                 ug.Update()
-                If (iRowColResizeMode And CInt(enumRowColResize.ColIncludeCells Or enumRowColResize.ColIncludeHeader)) = 3 Then
+                If (iRowColResizeMode And CInt(enumRowColResize.ColIncludeCells Or enumRowColResize.ColIncludeHeader)) = CInt(enumRowColResize.ColIncludeCells Or enumRowColResize.ColIncludeHeader) Then
                     ug.DisplayLayout.PerformAutoResizeColumns(False, PerformAutoSizeType.None, AutoResizeColumnWidthOptions.IncludeCells Or AutoResizeColumnWidthOptions.IncludeHeader Or AutoResizeColumnWidthOptions.IncludeSummaryRows)
-                ElseIf (iRowColResizeMode And CInt(enumRowColResize.ColIncludeCells)) = 1 Then
+                ElseIf (iRowColResizeMode And CInt(enumRowColResize.ColIncludeCells)) = CInt(enumRowColResize.ColIncludeCells) Then
                     ug.DisplayLayout.PerformAutoResizeColumns(False, PerformAutoSizeType.None, AutoResizeColumnWidthOptions.IncludeCells)
-                ElseIf (iRowColResizeMode And CInt(enumRowColResize.ColIncludeHeader)) = 2 Then
+                ElseIf (iRowColResizeMode And CInt(enumRowColResize.ColIncludeHeader)) = CInt(enumRowColResize.ColIncludeHeader) Then
                     ug.DisplayLayout.PerformAutoResizeColumns(False, PerformAutoSizeType.None, AutoResizeColumnWidthOptions.IncludeHeader)
                 End If
                 If (iRowColResizeMode And CInt(enumRowColResize.ColIncludeCells Or enumRowColResize.ColIncludeHeader)) Then

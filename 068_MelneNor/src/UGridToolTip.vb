@@ -18,8 +18,8 @@ Public Class UGridToolTip
         Try
             Dim settings As New MelneNorSettings.MelneNorSettings(EvteVik.EvteVik.AllUserSettingsFileCam())
             _ToolTipMode = settings("UgToolTipMode", False)
-            _ToolTipInitialDelay = settings("UgToolTipInitialDelay", CInt(300))
-            _ToolTipAutoPopDelay = settings("UgToolTipAutoPopDelay", CInt(5000))
+            _ToolTipInitialDelay = settings("UgToolTipInitialDelay", 300)
+            _ToolTipAutoPopDelay = settings("UgToolTipAutoPopDelay", 5000)
         Catch ex As Exception
 
         End Try

@@ -697,8 +697,7 @@ Public Class UTbsMng
         If (uRTG.Tools.Exists(uTKey)) Then
             Return uRTG.Tools(uTKey)
         Else
-            Dim uT1 As Infragistics.Win.UltraWinToolbars.ToolBase = uRTG.Tools.AddTool(uTKey)
-            Return uT1
+            Return uRTG.Tools.AddTool(uTKey)
         End If
     End Function
 

@@ -187,10 +187,10 @@ Public Class CamData
       ' DirType 1 puts every folder into its own $(Filename) subfolder. Any other value is read as
       ' bits: 2 = job, 4 = NC, 8 = option folder. Only the exact value 1 means "all", so 3 sets
       ' just the job bit and 6 sets job and NC.
-      If _DirJobBase.Length > 0 And (_DirType = 1 Or ((_DirType And 2) = 2)) Then
+      If _DirJobBase.Length > 0 And (_DirType = EnumCamDirType.dirAll Or ((_DirType And EnumCamDirType.dirJob) = EnumCamDirType.dirJob)) Then
         _DirJobBase = PathCombine(_DirJobBase, "$(Filename)")
       End If
-      If _DirNcBase.Length > 0 And (_DirType = 1 Or ((_DirType And 4) = 4)) Then
+      If _DirNcBase.Length > 0 And (_DirType = EnumCamDirType.dirAll Or ((_DirType And EnumCamDirType.dirNc) = EnumCamDirType.dirNc)) Then
         _DirNcBase = PathCombine(_DirNcBase, "$(Filename)")
       End If
 
@@ -254,7 +254,7 @@ Public Class CamData
         ' relative folders never get the $(Filename) level, even with bit 8.
         If _DirOpt.IndexOf(":", StringComparison.CurrentCultureIgnoreCase) = -1 And _DirOpt.IndexOf("\\", StringComparison.CurrentCultureIgnoreCase) = -1 Then
           _DirOpt = PathCombine(_DirNc, _DirOpt)
-        ElseIf _DirOpt.Length > 0 And (_DirType = 1 Or ((_DirType And 8) = 8)) Then
+        ElseIf _DirOpt.Length > 0 And (_DirType = EnumCamDirType.dirAll Or ((_DirType And EnumCamDirType.dirOpt) = EnumCamDirType.dirOpt)) Then
           _DirOpt = PathCombine(_DirOpt, "$(Filename)")
           ' _DirOpt was already expanded above, so the newly added $(Filename) needs a second
           ' pass.

@@ -156,17 +156,17 @@ Public Class CamFiles
             ' bit 2 (job), 4 (NC) and 8 (opt) decide each one. Example: 6 gives job and NC as
             ' directories and opt as file, while 3 gives only job as directory because the test
             ' for 1 is an equality.
-            If _DirType = 1 Or (_DirType And 2) = 2 Then
+            If _DirType = EnumCamDirType.dirAll Or (_DirType And EnumCamDirType.dirJob) = EnumCamDirType.dirJob Then
                 _DirTypeJob = EnumCamDirType.dirJob
             Else
                 _DirTypeJob = EnumCamDirType.file
             End If
-            If _DirType = 1 Or (_DirType And 4) = 4 Then
+            If _DirType = EnumCamDirType.dirAll Or (_DirType And EnumCamDirType.dirNc) = EnumCamDirType.dirNc Then
                 _DirTypeNc = EnumCamDirType.dirNc
             Else
                 _DirTypeNc = EnumCamDirType.file
             End If
-            If _DirType = 1 Or (_DirType And 8) = 8 Then
+            If _DirType = EnumCamDirType.dirAll Or (_DirType And EnumCamDirType.dirOpt) = EnumCamDirType.dirOpt Then
                 _DirTypeOpt = EnumCamDirType.dirOpt
             Else
                 _DirTypeOpt = EnumCamDirType.file
@@ -231,7 +231,7 @@ Public Class CamFiles
     End Sub
     Public Sub Requery(ByVal owner As IWin32Window, ByVal iTimeout As Integer, ByVal text As String)
         Try
-            _Task = New MyTask(owner, CType(1, MyTask.enumMyTask), text) '"Counter" lässt text fast gleich, vorher: CamData
+            _Task = New MyTask(owner, MyTask.enumMyTask.mtControl, text) '"Counter" lässt text fast gleich, vorher: CamData
             _Task.TaskAdd(New Task(AddressOf RequeryAction))
             _Task.Run(owner, iTimeout)
             _Task = Nothing
@@ -759,8 +759,7 @@ Public Class CamFiles
                 strFileNew = strFilename
             End If
             strFileNew &= strExtension
-            Dim intFileRet As String = EvteVik.EvteVik.PathCombine(strFileOut, strFileNew)
-            Return intFileRet
+            Return EvteVik.EvteVik.PathCombine(strFileOut, strFileNew)
         Catch ex As Exception
             Throw
         End Try
@@ -853,7 +852,7 @@ Public Class CamFiles
                         ' DirDatNc writes the full target path. Example: dat "z:\wz_nc\ip452.dat"
                         ' and "xxx.MPF" give the lines "xxx.MPF", "ip452\xxx.MPF" and
                         ' "z:\wz_nc\ip452\xxx.MPF".
-                        If intCamDatStructurMode = 0 Then
+                        If intCamDatStructurMode = enumCamDatStructurMode.Nc Then
                             ' sonst strFileDat = "z:\wz_nc\ip452\xxx.MPF"
                             strFileReplaceSub = IO.Path.GetFileName(strFileDat)
                             sbDat.AppendLine(strFileReplaceSub)
@@ -935,7 +934,7 @@ Public Class CamFiles
                     Dim sb As New StringBuilder
                     For Each strNc As String In de.Value.lstIsoFiles
                         strFileDat = EvteVik.EvteVik.PathCombine(strDirDst, dicFile(strNc).Filename)
-                        If intCamDatStructurMode = 0 Then
+                        If intCamDatStructurMode = enumCamDatStructurMode.Nc Then
                             ' sonst strFileDat = "z:\wz_nc\ip452\xxx.MPF"
                             strFileReplaceSub = IO.Path.GetFileName(strFileDat)
                             sb.AppendLine(strFileReplaceSub)
@@ -1087,7 +1086,7 @@ Public Class CamFiles
                             ' renames in this class.
                             strFileDat = EvteVik.EvteVik.PathCombine(strDirDst, MelneNor.Text.Vb6Replace(dicFile(strNc).Filename, _Filename, objCamDataDst.Filename, 1, -1, StringComparison.CurrentCulture))
                         End If
-                        If intCamDatStructurMode = 0 Then
+                        If intCamDatStructurMode = enumCamDatStructurMode.Nc Then
                             ' sonst strFileDat = "z:\wz_nc\ip452\xxx.MPF"
                             strFileReplaceSub = IO.Path.GetFileName(strFileDat)
                             sb.AppendLine(strFileReplaceSub)
@@ -1159,23 +1158,23 @@ Public Class CamFiles
             _DirNc = objCamData.DirNc
             _DirOpt = objCamData.DirOpt
             _DirType = objCamData.DirType()
-            If _DirType = 1 Or (_DirType And 2) = 2 Then
+            If _DirType = EnumCamDirType.dirAll Or (_DirType And EnumCamDirType.dirJob) = EnumCamDirType.dirJob Then
                 _DirTypeJob = EnumCamDirType.dirJob
             Else
                 _DirTypeJob = EnumCamDirType.file
             End If
-            If _DirType = 1 Or (_DirType And 4) = 4 Then
+            If _DirType = EnumCamDirType.dirAll Or (_DirType And EnumCamDirType.dirNc) = EnumCamDirType.dirNc Then
                 _DirTypeNc = EnumCamDirType.dirNc
             Else
                 _DirTypeNc = EnumCamDirType.file
             End If
-            If _DirType = 1 Or (_DirType And 8) = 8 Then
+            If _DirType = EnumCamDirType.dirAll Or (_DirType And EnumCamDirType.dirOpt) = EnumCamDirType.dirOpt Then
                 _DirTypeOpt = EnumCamDirType.dirOpt
             Else
                 _DirTypeOpt = EnumCamDirType.file
             End If
             _Depth = -1
-            _FileSearchMode = 0
+            _FileSearchMode = enumFileSearchMode.Normal
 
             _ExtsNc = New List(Of String)
             _ExtDat = objCamData.ExtDat
