@@ -1434,8 +1434,8 @@ Imports SolmeFen.MyTask
             Dim strBandKey As String = ugrCollection(0).Band.Key
 
             Dim bInsertAfter As Boolean = True
-            ' 8 is the same Ctrl bit as _CTRL: Ctrl held means insert before.
-            If (e.KeyState And 8) = 8 Then
+            ' Ctrl held means insert before.
+            If (e.KeyState And _CTRL) = _CTRL Then
                 bInsertAfter = False
             End If
 

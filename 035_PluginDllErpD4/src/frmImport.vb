@@ -430,9 +430,9 @@ Public Class frmImport
                 CmdUpdateXErp.Parameters.Add(clsDbPf.CreateParameter(CmdUpdateX, "@Filename", DbType.String, 225, DBNull.Value))
                 clsDbPf.CommandFix(CmdUpdateXErp)
 
-                ' bUpdate means 0 for no write (equal), 1 for a DATA and EXTRA update, and 2 for a
+                ' intUpdateMode means 0 for no write (equal), 1 for a DATA and EXTRA update, and 2 for a
                 ' history-only update of EXTRA.Memo01.
-                Dim bUpdate As Integer = 0
+                Dim intUpdateMode As Integer = 0
 
                 For Each dr As DataRow In ErpDt.Rows
 
@@ -566,7 +566,7 @@ Public Class frmImport
                         ' name.
                         AdditionalData.DsFromString(DbMemo01)
 
-                        bUpdate = 0
+                        intUpdateMode = 0
                         ' The new history entry gets the next number. With 3 stored entries it
                         ' gets 4.
                         iRow = AdditionalData.Tables(0).Rows.Count + 1
@@ -581,7 +581,7 @@ Public Class frmImport
                             AdditionalData.Tables(0).Rows.Add(iRow, DatNow, clsErp.DbNullDateTime(CreateDate), OrderNumber, Adresstext, QuantityTarget, CurName, F6, FarbenNr, ElektrodenNr, clsErp.DbNullDateTime(AdditiveTo), ProjectNumber, DataName, DrawingNumber, PartNumber, Text01)
                             AdditionalData.AcceptChanges()
                             DataComment = AdditionalData.DsToString()
-                            bUpdate = 1
+                            intUpdateMode = 1
                         ElseIf AdditionalData.Tables(0).Select(String.Format("F1{0} AND F2='{1}' AND F3='{2}' AND F4='{3}' AND F5='{4}' AND F6='{5}' AND F7='{6}' AND F8='{7}' AND F9{8} AND F6_1='{9}' AND F6_2='{10}' AND F6_3='{11}' AND F6_4='{12}' AND F6_5='{13}'", clsErp.DbNullDateTime2(CreateDate).ToString, OrderNumber, Adresstext, QuantityTarget, CurName, F6, FarbenNr, ElektrodenNr, clsErp.DbNullDateTime2(AdditiveTo).ToString, ProjectNumber, DataName, DrawingNumber, PartNumber, Text01)).Count = 0 Then
                             '--------------------------------------------------
                             ' Update
@@ -597,13 +597,13 @@ Public Class frmImport
                             DrawingNumber = DbDrawingNumber And _
                             PartNumber = DbPartNumber Then
                                 DataType = CShort(drD("Integer01"))
-                                bUpdate = 1 'Update
+                                intUpdateMode = 1 'Update
                             Else
-                                bUpdate = 2 'Update Erp
+                                intUpdateMode = 2 'Update Erp
                             End If
                         End If
 
-                        If bUpdate = 1 Then
+                        If intUpdateMode = 1 Then
                             '----------------------------------------------
                             ' Update
                             '----------------------------------------------
@@ -641,7 +641,7 @@ Public Class frmImport
                                 Throw
                             End Try
 
-                        ElseIf bUpdate = 2 Then
+                        ElseIf intUpdateMode = 2 Then
                             '----------------------------------------------
                             ' Update Erp
                             '----------------------------------------------

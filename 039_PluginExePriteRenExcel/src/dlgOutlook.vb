@@ -301,8 +301,7 @@ Public Class dlgOutlook 'visibilty friend macht das Control für Codeübernahme 
         ds.AcceptChanges()
 
         ' Returns Nothing when the file has no ncdata table.
-        Dim dt As DataTable = ds.Tables("ncdata")
-        Return dt
+        Return ds.Tables("ncdata")
     End Function
     
     Private Sub DataLoadOutlook()
@@ -898,7 +897,6 @@ Public Class dlgOutlook 'visibilty friend macht das Control für Codeübernahme 
 #End Region
 
 #Region "ErrorProvider"
-    '#162
     'Infragistics Don't Show automatic Tooltip for Error in Cells
     '
     '- Tooltip ein und aus schalten

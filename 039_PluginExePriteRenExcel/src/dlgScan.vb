@@ -360,7 +360,7 @@ Public Class dlgScan
 
             ' In mode 0, a single scan with a target is moved at once and the dialog closes
             ' without a click.
-            If _ScanDlgMode = 0 Then
+            If _ScanDlgMode = enumScanDlgMode.scNoDialog Then
                 If ListView1.Items.Count = 1 Then
                     If ListView1.SelectedItems.Count = 1 Then
                         If ListView2.Items.Count > 0 Then

@@ -29,13 +29,13 @@ Public Class dlgSettings
 
   Private Sub dlgSettings_FormClosing(sender As Object, e As System.Windows.Forms.FormClosingEventArgs) Handles MyBase.FormClosing
     Try
-      Dim key As MelneNorSettings.MelneNorSettings = clsGlobal.StU
+      Dim userSettings As MelneNorSettings.MelneNorSettings = clsGlobal.StU
       ' The label width is stored only when layout saving is enabled. The window size is handled
       ' separately below.
       If clsGlobal.LayoutSave Then
-        key.Item(Me.Name & ".LabelWidth") = GalsaRen1.LabelWidth
+        userSettings.Item(Me.Name & ".LabelWidth") = GalsaRen1.LabelWidth
       End If
-      key = Nothing
+      userSettings = Nothing
 
       LayoutSaveSize(Me, clsGlobal.StU, clsGlobal.LayoutSave)
       ' Cancel and closing the window never save, so any edits not saved by OK are dropped here.
@@ -66,14 +66,14 @@ Public Class dlgSettings
       LayoutLoadSize(Me, clsGlobal.StU)
       CursorPosition(Me)
 
-      Dim key As MelneNorSettings.MelneNorSettings = clsGlobal.StU
+      Dim userSettings As MelneNorSettings.MelneNorSettings = clsGlobal.StU
       ' A stored width is read only when one exists. Otherwise the designer width of 177 stays.
       ' The fallback of 40 % of the grid width, for example 412 * 0.4 = 164.8, which CInt rounds
       ' to 165, applies only inside this branch.
-      If Not key.Item(Me.Name & ".LabelWidth") Is Nothing Then
-        GalsaRen1.LabelWidth = CInt(key.Item(Me.Name & ".LabelWidth", CInt(GalsaRen1.Width * 0.4)))
+      If Not userSettings.Item(Me.Name & ".LabelWidth") Is Nothing Then
+        GalsaRen1.LabelWidth = CInt(userSettings.Item(Me.Name & ".LabelWidth", CInt(GalsaRen1.Width * 0.4)))
       End If
-      key = Nothing
+      userSettings = Nothing
 
       ' Assigning these WithEvents fields hooks up their Handles clauses. The buttons are
       ' created here rather than in the designer, so they can be added to the grid's own

@@ -183,7 +183,7 @@ Partial Public Class PluginCtlDataSets
             ' -1 is passed as the form type. The partnumber, elecreffilename and elecfamily
             ' branches only apply when it equals enumCamDataType.Elc.
             UltraGridColInit2(objCol, drx, _
-                              CType(-1, enumCamDataType))
+                              enumCamDataType.All)
           Else
             ' Columns that are not dropdowns lose any earlier value list.
             objCol.ValueList = Nothing

@@ -538,7 +538,7 @@ Public Class clsExcel
                         End If
                     ElseIf drData.Table.Columns.Contains(pName) Then
                         '   von der Datenbank
-                        Dim rtValue As String = CStr(drData.Item(pName).ToString)
+                        Dim rtValue As String = drData.Item(pName).ToString
                         Dim value As String = ""
                         'value,text immer string
                         If p.RefersToRange.Value IsNot Nothing Then
@@ -556,12 +556,12 @@ Public Class clsExcel
                             ElseIf pName.IndexOf("double") > -1 Or pName = "materialthickness" Or pName = "elecstartplane" Or pName = "elecendplane" Or pName = "elecstartendheight" Or pName = "nestoffset" Or pName = "nestpartdistance" AndAlso rtValue.Length > 0 Then
                                 rtValue = rtValue.Replace(",", ".")
                                 If Double.TryParse(rtValue, System.Globalization.NumberStyles.AllowDecimalPoint, System.Globalization.CultureInfo.InvariantCulture, dbValue) Then
-                                    p.RefersToRange.Value = CDbl(dbValue)
+                                    p.RefersToRange.Value = dbValue
                                 Else
-                                    p.RefersToRange.Value = CStr(drData.Item(pName).ToString)
+                                    p.RefersToRange.Value = drData.Item(pName).ToString
                                 End If
                             Else
-                                p.RefersToRange.Value = CStr(drData.Item(pName).ToString)
+                                p.RefersToRange.Value = drData.Item(pName).ToString
                             End If
                         End If
 

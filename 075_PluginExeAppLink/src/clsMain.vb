@@ -48,14 +48,14 @@ Public Class clsMain
                 _Hwnd = CType(CLng(cmdArgs("hwnd")), IntPtr)
             End If
             If cmdArgs.ContainsKey("cmd") = True Then
-                _Cmd = CStr(cmdArgs("cmd"))
+                _Cmd = cmdArgs("cmd")
             End If
             If cmdArgs.ContainsKey("xml") = True Then
                 ' Quotes are stripped because paths arrive quoted on the command line.
-                _xml = CStr(cmdArgs("xml")).Replace("""", "")
+                _xml = cmdArgs("xml").Replace("""", "")
             End If
             If cmdArgs.ContainsKey("file") = True Then
-                strFile = CStr(cmdArgs("file")).Replace("""", "")
+                strFile = cmdArgs("file").Replace("""", "")
             End If
 
             ' The cmd value is compared in lower case. A missing or unknown cmd runs no action,
@@ -69,14 +69,14 @@ Public Class clsMain
                 ' These switches set shared fields that clsExcel.Open reads, so they must all be
                 ' set before Open is called.
                 If cmdArgs.ContainsKey("xlaccessmode") = True Then
-                    Dim strXlAccessMode As String = CStr(cmdArgs("xlaccessmode")).Replace("""", "")
+                    Dim strXlAccessMode As String = cmdArgs("xlaccessmode").Replace("""", "")
                     clsExcel.SetXlAccessMode(strXlAccessMode)
                 End If
                 If cmdArgs.ContainsKey("ZipFile") = True Then
-                    clsExcel._ZipFile = CStr(cmdArgs("ZipFile")).Replace("""", "")
+                    clsExcel._ZipFile = cmdArgs("ZipFile").Replace("""", "")
                 End If
                 If cmdArgs.ContainsKey("TplFile") = True Then
-                    clsExcel._TplFile = CStr(cmdArgs("TplFile")).Replace("""", "")
+                    clsExcel._TplFile = cmdArgs("TplFile").Replace("""", "")
                 End If
                 If cmdArgs.ContainsKey("Mode") = True Then
                     ' Val returns 0 for a missing or non-numeric number, so a bad Mode silently
@@ -84,7 +84,7 @@ Public Class clsMain
                     clsExcel._Mode = Val(cmdArgs("Mode").Replace("""", ""))
                 End If
                 If cmdArgs.ContainsKey("Printer") = True Then
-                    clsExcel._Printer = CStr(cmdArgs("Printer")).Replace("""", "")
+                    clsExcel._Printer = cmdArgs("Printer").Replace("""", "")
                 End If
                 ' Only the presence of Close counts; its value is ignored.
                 If cmdArgs.ContainsKey("Close") = True Then
@@ -115,7 +115,7 @@ Public Class clsMain
                 If strFile.EndsWith(".pdf", StringComparison.CurrentCultureIgnoreCase) = True Then
                     Dim strPdfTemplate As String = String.Empty
                     If cmdArgs.ContainsKey("tpl") = True Then
-                        strPdfTemplate = CStr(cmdArgs("tpl")).Replace("""", "")
+                        strPdfTemplate = cmdArgs("tpl").Replace("""", "")
                     End If
                     clsPdf.Open(strPdfTemplate, strFile, _Hwnd, cmdArgs.ContainsKey("cfg"))
                 Else

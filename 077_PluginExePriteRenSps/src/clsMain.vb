@@ -38,7 +38,7 @@ Public Class clsMain
       Dim DicArgs As Dictionary(Of String, String) = MelneNor.Common.GetCommandLineArgs(_Command)
       ' The parent window handle arrives as a number; without it _Hwnd stays zero.
       If DicArgs.ContainsKey("hwnd") Then _Hwnd = CType(CType(DicArgs("hwnd"), Long), IntPtr)
-      If DicArgs.ContainsKey("cmd") Then _Cmd = CStr(DicArgs("cmd"))
+      If DicArgs.ContainsKey("cmd") Then _Cmd = DicArgs("cmd")
 
       ' The settings dialog gets the values as stored; placeholders are expanded only for the
       ' other jobs.

@@ -403,8 +403,7 @@ Public Class clsWord
 
         pDoc.ActiveWindow.Activate()
         oSel = pDoc.ActiveWindow.Selection
-        ' 7 is wdPageBreak.
-        If NewPage Then oSel.InsertBreak(Type:=7)
+        If NewPage Then oSel.InsertBreak(Type:=wdPageBreak)
 
         oSel.ParagraphFormat.TabStops.ClearAll()
         pDoc.DefaultTabStop = pWordApp.CentimetersToPoints(1.25)

@@ -509,7 +509,7 @@ Public Class dlgRun
       'wenn kein Dokument geöffnet ist oder es keine App (Prozess) gibt ...
       If Not bHmDocIsOpen Then
         hmApp = GetHmApp(hmAc)
-      ElseIf _SolidSetProperties = 0 Then
+      ElseIf _SolidSetProperties = clsAllUserSettings.enumSolidSetProperties.hmSspNo Then
         Exit Sub
       End If
 
@@ -547,7 +547,7 @@ Public Class dlgRun
       If _ProjectDir.Length > 0 AndAlso Not IO.Directory.Exists(_ProjectDir) Then IO.Directory.CreateDirectory(_ProjectDir)
 
       'eigentliche MessageMode ist erst einmal aufbewahren
-      If _hmMessageMode = -1 Then
+      If _hmMessageMode = clsAllUserSettings.enumHmMessageMode.hmMsgModeDefault Then
         _MessageMode = hmApp.GetProperty("*MESSAGEMODE")
       Else
         _MessageMode = _hmMessageMode
@@ -730,7 +730,7 @@ Public Class dlgRun
       hmAppSetProperty(hmApp, "*MESSAGEMODE", _MessageMode)
 
       'show protocol
-      If _ShowProtocol = 1 AndAlso _sb.Length > 0 Then
+      If _ShowProtocol = clsAllUserSettings.enumShowProtocol.hmSpYes AndAlso _sb.Length > 0 Then
         Dim dlg As New Form
         dlg.Icon = My.Resources.icPlugin
         dlg.Text = "Protokoll - [" & hmFilename & "]"

@@ -14,10 +14,8 @@ Public Class cbItem
     End Sub
 
     Public Overrides Function ToString() As String
-        Dim res As String
         ' Names over 22 characters are not cut, so their extension shifts right.
-        res = FileTypeName.PadRight(22, " "c) & "; " & FileExtension
-        Return res
+        Return FileTypeName.PadRight(22, " "c) & "; " & FileExtension
     End Function
 
 End Class

@@ -60,13 +60,11 @@ Public Class clsDsTsPara
     End Sub
 
     Private Function CreateDataColumn(ByVal columnName As String, ByVal dataType As Type, ByVal type As MappingType, ByVal maxLength As Integer) As DataColumn
-        Dim dc = New DataColumn(columnName, dataType) With {.ColumnMapping = type, .MaxLength = maxLength}
-        Return dc
+        Return New DataColumn(columnName, dataType) With {.ColumnMapping = type, .MaxLength = maxLength}
     End Function
 
     Private Function CreateDataColumn(ByVal columnName As String, ByVal dataType As Type, ByVal type As MappingType) As DataColumn
-        Dim dc = New DataColumn(columnName, dataType) With {.ColumnMapping = type}
-        Return dc
+        Return New DataColumn(columnName, dataType) With {.ColumnMapping = type}
     End Function
 
     Public Sub Localize()

@@ -102,17 +102,17 @@ Public Class clsFrm
         pos.Y -= CInt(frm.Size.Height / 5)
         ' The right and bottom edges are clamped before the left and top. If the form is larger
         ' than the working area, its top-left edge stays visible.
-        If (pos.X + frm.Size.Width) > (scr.WorkingArea.X + scr.WorkingArea.Width) Then pos.X = CInt((scr.WorkingArea.X + scr.WorkingArea.Width) - frm.Size.Width)
+        If (pos.X + frm.Size.Width) > (scr.WorkingArea.X + scr.WorkingArea.Width) Then pos.X = (scr.WorkingArea.X + scr.WorkingArea.Width) - frm.Size.Width
         If pos.X < scr.WorkingArea.X Then pos.X = scr.WorkingArea.X
-        If (pos.Y + frm.Size.Height) > (scr.WorkingArea.Y + scr.WorkingArea.Height) Then pos.Y = CInt((scr.WorkingArea.Y + scr.WorkingArea.Height) - frm.Size.Height)
+        If (pos.Y + frm.Size.Height) > (scr.WorkingArea.Y + scr.WorkingArea.Height) Then pos.Y = (scr.WorkingArea.Y + scr.WorkingArea.Height) - frm.Size.Height
         If pos.Y < scr.WorkingArea.Y Then pos.Y = scr.WorkingArea.Y
         ' Location is only assigned when it actually changes.
         If pos.X <> frm.Location.X Or pos.Y <> frm.Location.Y Then
             If Not (scr.WorkingArea.Left <= pos.X And pos.X <= (scr.WorkingArea.Left + scr.WorkingArea.Width)) Then
-                pos.X = CInt(scr.WorkingArea.Left)
+                pos.X = scr.WorkingArea.Left
             End If
             If Not (scr.WorkingArea.Top <= pos.Y And pos.Y <= (scr.WorkingArea.Top + scr.WorkingArea.Height)) Then
-                pos.Y = CInt(scr.WorkingArea.Top)
+                pos.Y = scr.WorkingArea.Top
             End If
             frm.Location = pos
         End If

@@ -109,22 +109,21 @@ Partial Public Class PluginMSolidCam
 
                 If StrComp(_fileExtension, ".sldprt", vbTextCompare) = 0 Or _
                     StrComp(_fileExtension, ".prtdot", vbTextCompare) = 0 Then
-                    ' Document types: 1 is part, 2 is assembly, 3 is drawing.
-                    swDoc = _sdApp.OpenDoc6(_filePath, 1, 0, "", outConfigurationErrors, outDocumentError)
+                    swDoc = _sdApp.OpenDoc6(_filePath, CInt(swDocumentTypes_e.swDocPART), 0, "", outConfigurationErrors, outDocumentError)
                     SwSetProps(swDoc)
                     SdDocShow()
                     Exit Sub
 
                 ElseIf StrComp(_fileExtension, ".sldasm", vbTextCompare) = 0 Or _
                     StrComp(_fileExtension, ".asmdot", vbTextCompare) = 0 Then
-                    swDoc = _sdApp.OpenDoc6(_filePath, 2, 0, "", outConfigurationErrors, outDocumentError)
+                    swDoc = _sdApp.OpenDoc6(_filePath, CInt(swDocumentTypes_e.swDocASSEMBLY), 0, "", outConfigurationErrors, outDocumentError)
                     SwSetProps(swDoc)
                     SdDocShow()
                     Exit Sub
 
                 ElseIf StrComp(_fileExtension, ".slddrw", vbTextCompare) = 0 Or _
                     StrComp(_fileExtension, ".drwdot", vbTextCompare) = 0 Then
-                    swDoc = _sdApp.OpenDoc6(_filePath, 3, 0, "", outConfigurationErrors, outDocumentError)
+                    swDoc = _sdApp.OpenDoc6(_filePath, CInt(swDocumentTypes_e.swDocDRAWING), 0, "", outConfigurationErrors, outDocumentError)
                     SwSetProps(swDoc)
                     SdDocShow()
                     Exit Sub
@@ -152,7 +151,7 @@ Partial Public Class PluginMSolidCam
 
                 ' A part converted earlier is reused instead of importing the source again.
                 If File.Exists(_filePath) Then
-                    swDoc = _sdApp.OpenDoc6(_filePath, 1, 0, "", outConfigurationErrors, outDocumentError)
+                    swDoc = _sdApp.OpenDoc6(_filePath, CInt(swDocumentTypes_e.swDocPART), 0, "", outConfigurationErrors, outDocumentError)
                     SwSetProps(swDoc)
                     SdDocShow()
                     Exit Sub

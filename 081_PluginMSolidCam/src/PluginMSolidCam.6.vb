@@ -91,22 +91,21 @@ Partial Public Class PluginMSolidCam
           swDoc = swDoc.GetNext()
         End While
 
-        ' Templates open with the same document type as their documents: 1 part, 2 assembly, 3
-        ' drawing.
+        ' Templates open with the same document type as their documents.
         If (StrComp(_fileExtension, ".sldprt", CompareMethod.Text) = 0) Or (StrComp(_fileExtension, ".prtdot", CompareMethod.Text) = 0) Then
-          swDoc = _swApp.OpenDoc6(_filePath, 1, 0, "", longErrors, longStatus)
+          swDoc = _swApp.OpenDoc6(_filePath, CInt(swDocumentTypes_e.swDocPART), 0, "", longErrors, longStatus)
           SwSetProps(swDoc)
           SwDocShow()
 
           Return
         ElseIf (StrComp(_fileExtension, ".sldasm", CompareMethod.Text) = 0) Or (StrComp(_fileExtension, ".asmdot", CompareMethod.Text) = 0) Then
-          swDoc = _swApp.OpenDoc6(_filePath, 2, 0, "", longErrors, longStatus)
+          swDoc = _swApp.OpenDoc6(_filePath, CInt(swDocumentTypes_e.swDocASSEMBLY), 0, "", longErrors, longStatus)
           SwSetProps(swDoc)
           SwDocShow()
 
           Return
         ElseIf (StrComp(_fileExtension, ".slddrw", CompareMethod.Text) = 0) Or (StrComp(_fileExtension, ".drwdot", CompareMethod.Text) = 0) Then
-          swDoc = _swApp.OpenDoc6(_filePath, 3, 0, "", longErrors, longStatus)
+          swDoc = _swApp.OpenDoc6(_filePath, CInt(swDocumentTypes_e.swDocDRAWING), 0, "", longErrors, longStatus)
           SwSetProps(swDoc)
           SwDocShow()
 
@@ -131,7 +130,7 @@ Partial Public Class PluginMSolidCam
         End While
 
         If File.Exists(_filePath) Then
-          swDoc = _swApp.OpenDoc6(_filePath, 1, 0, "", longErrors, longStatus)
+          swDoc = _swApp.OpenDoc6(_filePath, CInt(swDocumentTypes_e.swDocPART), 0, "", longErrors, longStatus)
           SwSetProps(swDoc)
           SwDocShow()
 

@@ -225,20 +225,20 @@ Partial Public Class PluginMSolidCam
   End Sub
 
   ''' <summary>
-  ''' The codes match the custom property types noted beside them; any other value type, Single or
-  ''' Decimal included, gives 0.
+  ''' The codes are the custom property types of SwEnumFieldType; any other value type, Single or
+  ''' Decimal included, gives swCustomInfoUnknow.
   ''' </summary>
   Private Shared Function swGetFieldType(ByVal value As Object) As Integer
     If TypeOf value Is Boolean Then
-      Return 11 ' swCustomInfoYesOrNo
+      Return SwEnumFieldType.swCustomInfoYesOrNo
     ElseIf TypeOf value Is DateTime Then
-      Return 64 ' swCustomInfoDate
+      Return SwEnumFieldType.SwCustomInfoDate
     ElseIf TypeOf value Is Short OrElse TypeOf value Is Integer OrElse TypeOf value Is Long OrElse TypeOf value Is Double Then
-      Return 3 ' swCustomInfoNumber
+      Return SwEnumFieldType.swCustomInfoNumber
     ElseIf TypeOf value Is String Then
-      Return 30 ' swCustomInfoText
+      Return SwEnumFieldType.swCustomInfoText
     Else
-      Return 0
+      Return SwEnumFieldType.swCustomInfoUnknow
     End If
   End Function
 
@@ -282,7 +282,7 @@ Partial Public Class PluginMSolidCam
       If IsNothing(value) = True Then
         swModelDoc2.DeleteCustomInfo2(config, name)
       ElseIf swModelDoc2.GetCustomInfoType3(config, name) = swGetFieldType(value) Then
-        If swGetFieldType(value) = 3 Then
+        If swGetFieldType(value) = SwEnumFieldType.swCustomInfoNumber Then
           ' Turns the stored "." back into the culture's separator so CDbl can parse it; a stored
           ' text that is not numeric throws and reaches the Catch.
           If CDbl(val.Replace(".", GetDecimalSeparator())) <> CDbl(value) Then

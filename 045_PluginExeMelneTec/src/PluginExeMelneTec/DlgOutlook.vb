@@ -613,7 +613,6 @@ Public Class dlgOutlook
 
     Public Function GetFilterStrFromDataRow(ByRef dr As DataRow) As String
         '-----------------------------------------------------------------------------
-        Dim ret As String
         Dim strSMTPAddress As String = NZ(dr("SMTPAddress"), "")
         If strSMTPAddress.Length > 0 Then Return strSMTPAddress
 
@@ -654,8 +653,7 @@ Public Class dlgOutlook
 
         '----------------------------------------------------------
         If s = "0" Then s = ""
-        ret = s
-        Return ret
+        Return s
         '----------------------------------------------------------
     End Function
 

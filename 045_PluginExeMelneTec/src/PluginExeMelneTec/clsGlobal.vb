@@ -1437,9 +1437,7 @@ Public Class clsGlobal
         End If
 
         Dim strFile As String = strOrder & "_" & intEmail.ToString("00") & strExtension
-        Dim strPath = IO.Path.Combine(strDir, strFile)
-
-        Return strPath
+        Return IO.Path.Combine(strDir, strFile)
     End Function
     ''' <summary>
     ''' Empty entries are kept and nothing is trimmed, so "a;;b" gives {"a", "", "b"}. An empty
