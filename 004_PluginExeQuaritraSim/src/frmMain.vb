@@ -97,7 +97,7 @@ Public Class frmMain
             row("GruppeID") = System.Guid.NewGuid()
             ' PDMID is the first 14 hex digits of the group GUID in upper case. For example,
             ' 0f8fad5b-d9cb-469f-a165-70867728950e gives 0F8FAD5BD9CB46.
-            row("PDMID") = CType(row("GruppeID").ToString.Replace("-", "").ToUpper.Substring(0, 14), String)
+            row("PDMID") = row("GruppeID").ToString.Replace("-", "").ToUpper.Substring(0, 14)
 
             ' Version aufzählen
             Dim dr_temp As DataTable = dt.Copy

@@ -580,7 +580,7 @@ Public Class frmMain
         For Each strTemp In _Settings.lstReportColumns
             Dim col As New MyCol
             Dim parts() As String = strTemp.Split(New Char() {CType("=", Char)}) 'BEnennung=29;124
-            col.Name = CType(parts(0), String) 'Bennenung
+            col.Name = parts(0) 'Bennenung
             If Me.myPlugin.Parent.objUltraGrid.DisplayLayout.Bands(0).Columns.Exists(col.Name) Then
                 Try
                     col.Caption = Me.myPlugin.Parent.objUltraGrid.DisplayLayout.Bands(0).Columns(col.Name).Header.Caption

@@ -525,12 +525,12 @@ Public Class PluginCtlPepsView
             End If
 
             Dim strPepsKey As String
-            Dim strPepsExeVer As Boolean = False
+            Dim bolIsX64 As Boolean = False
             ' The registry is read twice, with False and then True. The second result is taken
             ' as the 64-bit path.
-            strPepsKey = EvteVik.MelneNorPeps.GetPepsExeFromRegistry(strPepsExeVer)
-            strPepsExeVer = True
-            Dim strPepsKey64 As String = EvteVik.MelneNorPeps.GetPepsExeFromRegistry(strPepsExeVer)
+            strPepsKey = EvteVik.MelneNorPeps.GetPepsExeFromRegistry(bolIsX64)
+            bolIsX64 = True
+            Dim strPepsKey64 As String = EvteVik.MelneNorPeps.GetPepsExeFromRegistry(bolIsX64)
 
             Dim OtherVer As String = String.Empty
             Dim strPepsKeyLongPath As String = WinApi.GetLongPath(strPepsKey)

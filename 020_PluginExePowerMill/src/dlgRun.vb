@@ -60,8 +60,7 @@ Public Class dlgRun
 
         Friend Shared Function IsWindowMinimized(ByVal hwnd As IntPtr) As Boolean
             ' IsIconic returns nonzero for a minimized window.
-            Dim ret As Boolean = IsIconic(hwnd) <> 0
-            Return ret
+            Return IsIconic(hwnd) <> 0
         End Function
         Friend Shared Function ForceForeground(hWnd As Integer) As Boolean
             Dim ret As Boolean

@@ -170,7 +170,7 @@ Public Class frmMain
         Try
             ' ProgressPercentage carries an EnumProgressMode code (0 to 4), not a percentage.
             Me._ProgressMode = CType(e.ProgressPercentage, EnumProgressMode)
-            If e.ProgressPercentage = 0 Then
+            If e.ProgressPercentage = EnumProgressMode.ProgressMarquee Then
                 'ProgressMarquee
                 Me.ToolStripStatusLabel1.Text = e.UserState.ToString()
                 If Me.ProgressBar1.Style <> ProgressBarStyle.Marquee Then
@@ -182,7 +182,7 @@ Public Class frmMain
                 Me.ToolStripStatusLabel2.Text = ""
                 Me._ProgressValue = 0
                 Me._ProgressText2 = ""
-            ElseIf e.ProgressPercentage = 1 Then
+            ElseIf e.ProgressPercentage = EnumProgressMode.ProgressContinuous Then
                 'ProgressContinuous, Maximum
                 Dim d = CInt(Val(e.UserState))
                 ' Keeps the bar's Maximum at 1 or more when a stage has no rows.
@@ -198,17 +198,17 @@ Public Class frmMain
                 Me.ToolStripStatusLabel2.Text = ""
                 Me._ProgressValue = 0
                 Me._ProgressText2 = ""
-            ElseIf e.ProgressPercentage = 2 Then
+            ElseIf e.ProgressPercentage = EnumProgressMode.ProgressText Then
                 'ProgressText
                 Me.ToolStripStatusLabel1.Text = e.UserState.ToString()
                 Me.ToolStripStatusLabel2.Text = ""
-            ElseIf e.ProgressPercentage = 3 Then
+            ElseIf e.ProgressPercentage = EnumProgressMode.ProgressNext Then
                 ' ProgressNext, Fortschritt erhöhen
                 If Me.ProgressBar1.Value < Me.ProgressBar1.Maximum Then
                     Me._ProgressValue += 1
                 End If
                 Me._ProgressText2 = e.UserState.ToString()
-            ElseIf e.ProgressPercentage = 4 Then
+            ElseIf e.ProgressPercentage = EnumProgressMode.ProgressLast Then
                 ' ProgressLast, Fortschritt = 100%
                 Me.ProgressBar1.Value = Me.ProgressBar1.Maximum
                 Me.ToolStripStatusLabel2.Text = e.UserState.ToString()
@@ -294,7 +294,7 @@ Public Class frmMain
             Dim dt As DataTable = Nothing
             Dim csvFile = CStr(clsGlobal.StA("CsvFile", ""))
             csvFile = EvteVik.EvteVik.PathReplacePlaceholder(csvFile)
-            Me.BackgroundWorker1.ReportProgress(0, My.Resources.Msg_CsvRead & " " & csvFile)
+            Me.BackgroundWorker1.ReportProgress(EnumProgressMode.ProgressMarquee, My.Resources.Msg_CsvRead & " " & csvFile)
             Dim dtCsv As DataTable = ReadCsvToDataTable(csvFile)
             '--------------------------------------------------------
             Me.CheckAction()
@@ -321,7 +321,7 @@ Public Class frmMain
                 cnn.Open()
             End If
 
-            Me.BackgroundWorker1.ReportProgress(0, My.Resources.Msg_CsvRead & " " & dc.DataSourceFile)
+            Me.BackgroundWorker1.ReportProgress(EnumProgressMode.ProgressMarquee, My.Resources.Msg_CsvRead & " " & dc.DataSourceFile)
 
             ' ======================================================
             ' Daten vorbereiten
@@ -341,8 +341,8 @@ Public Class frmMain
             If Me._Action = 2 Then Return False
             '--------------------------------------------------------
 
-            Me.BackgroundWorker1.ReportProgress(1, dtCsv.Rows.Count)
-            Me.BackgroundWorker1.ReportProgress(2, My.Resources.Msg_CsvPrepare & " " & csvFile)
+            Me.BackgroundWorker1.ReportProgress(EnumProgressMode.ProgressContinuous, dtCsv.Rows.Count)
+            Me.BackgroundWorker1.ReportProgress(EnumProgressMode.ProgressText, My.Resources.Msg_CsvPrepare & " " & csvFile)
             ' Clone copies the columns, types and primary key but no rows, so the CSV rows are
             ' compared with the same schema.
             dt = drOldDt.Clone
@@ -381,7 +381,7 @@ Public Class frmMain
                     End If
 
                 Next
-                Me.BackgroundWorker1.ReportProgress(3, machine)
+                Me.BackgroundWorker1.ReportProgress(EnumProgressMode.ProgressNext, machine)
                 ' Values are placed by position, so they follow the column order of the SELECT:
                 ' Filename, DrawingNumber, Text04, Name, DataComment. Reordering that SELECT
                 ' changes what lands where. Empty strings become DBNull so that they match NULL
@@ -394,7 +394,7 @@ Public Class frmMain
 
             dt.AcceptChanges()
             ' ======================================================
-            Me.BackgroundWorker1.ReportProgress(4, "")
+            Me.BackgroundWorker1.ReportProgress(EnumProgressMode.ProgressLast, "")
 
             ' Every inserted DATA row uses this fixed machine, so the Machine row must exist
             ' before the inserts below run.
@@ -423,7 +423,7 @@ Public Class frmMain
                 command.ExecuteNonQuery()
             End If
             ' --------------------------------------------------
-            Me.BackgroundWorker1.ReportProgress(0, "Daten vergleichen " & csvFile)
+            Me.BackgroundWorker1.ReportProgress(EnumProgressMode.ProgressMarquee, "Daten vergleichen " & csvFile)
             ' Insert into Data and Extra
             Dim drInsert = (From drNew In dt.AsEnumerable() Group Join drOld In drOldDt.AsEnumerable() On drNew.Field(Of String)("Filename") Equals drOld.Field(Of String)("Filename") Into match = Group
                 Where (Not match.Any)
@@ -495,8 +495,8 @@ Public Class frmMain
                 BrariTro.clsDbPf.CommandFix(cmdExtraInsert)
                 BrariTro.clsDbPf.CommandFix(cmdNestInsert)
 
-                Me.BackgroundWorker1.ReportProgress(1, dtInsert.Rows.Count)
-                Me.BackgroundWorker1.ReportProgress(2, My.Resources.Msg_CamAdd & " " & dc.DataSourceFile)
+                Me.BackgroundWorker1.ReportProgress(EnumProgressMode.ProgressContinuous, dtInsert.Rows.Count)
+                Me.BackgroundWorker1.ReportProgress(EnumProgressMode.ProgressText, My.Resources.Msg_CamAdd & " " & dc.DataSourceFile)
                 For Each dr As DataRow In dtInsert.Rows
                     fieldText = dr(0).ToString
                     ' Adresstext is the first three characters of the key, trimmed. For example
@@ -506,7 +506,7 @@ Public Class frmMain
                     Else
                         dataComment = fieldText
                     End If
-                    Me.BackgroundWorker1.ReportProgress(3, fieldText)
+                    Me.BackgroundWorker1.ReportProgress(EnumProgressMode.ProgressNext, fieldText)
                     comment.Clear()
                     ' The memo is built from the time, the user, the key and CSV columns 1 to 3,
                     ' separated by ", ". DBNull cells print as empty text.
@@ -561,7 +561,7 @@ Public Class frmMain
                     Me.CheckAction()
                     If Me._Action = 2 Then Return False
                 Next
-                Me.BackgroundWorker1.ReportProgress(4, "")
+                Me.BackgroundWorker1.ReportProgress(EnumProgressMode.ProgressLast, "")
             End If
             '-------------------------------------------------------------
             If dtUpdate IsNot Nothing Then
@@ -584,8 +584,8 @@ Public Class frmMain
                 BrariTro.clsDbPf.CommandFix(cmdDataUpdate)
                 BrariTro.clsDbPf.CommandFix(cmdExtraUpdate)
                 ' ---------------------------------------------------------------
-                Me.BackgroundWorker1.ReportProgress(1, dtUpdate.Rows.Count)
-                Me.BackgroundWorker1.ReportProgress(2, My.Resources.Msg_CamUpd & " " & dc.DataSourceFile)
+                Me.BackgroundWorker1.ReportProgress(EnumProgressMode.ProgressContinuous, dtUpdate.Rows.Count)
+                Me.BackgroundWorker1.ReportProgress(EnumProgressMode.ProgressText, My.Resources.Msg_CamUpd & " " & dc.DataSourceFile)
                 For Each dr As DataRow In dtUpdate.Rows
                     fieldText = dr(0).ToString
                     If fieldText.Length >= 3 Then
@@ -593,7 +593,7 @@ Public Class frmMain
                     Else
                         dataComment = fieldText
                     End If
-                    Me.BackgroundWorker1.ReportProgress(3, fieldText)
+                    Me.BackgroundWorker1.ReportProgress(EnumProgressMode.ProgressNext, fieldText)
 
                     comment.Clear()
                     comment.Append(Now.ToShortDateString & " " & Now.ToShortTimeString & ", ")
@@ -630,7 +630,7 @@ Public Class frmMain
                     Me.CheckAction()
                     If Me._Action = 2 Then Return False
                 Next
-                Me.BackgroundWorker1.ReportProgress(4, "")
+                Me.BackgroundWorker1.ReportProgress(EnumProgressMode.ProgressLast, "")
             End If
             '-------------------------------------------------------------
             If dtDelete IsNot Nothing Then
@@ -642,11 +642,11 @@ Public Class frmMain
                 cmdDataDelete.Parameters.Add(BrariTro.clsDbPf.CreateParameter(cmdDataDelete, "@Filename", DbType.String, DBNull.Value))
                 BrariTro.clsDbPf.CommandFix(cmdDataDelete)
 
-                Me.BackgroundWorker1.ReportProgress(1, dtDelete.Rows.Count)
-                Me.BackgroundWorker1.ReportProgress(2, My.Resources.Msg_CamDel & " " & dc.DataSourceFile)
+                Me.BackgroundWorker1.ReportProgress(EnumProgressMode.ProgressContinuous, dtDelete.Rows.Count)
+                Me.BackgroundWorker1.ReportProgress(EnumProgressMode.ProgressText, My.Resources.Msg_CamDel & " " & dc.DataSourceFile)
                 For Each dr As DataRow In dtDelete.Rows
                     fieldText = dr(0).ToString
-                    Me.BackgroundWorker1.ReportProgress(3, fieldText)
+                    Me.BackgroundWorker1.ReportProgress(EnumProgressMode.ProgressNext, fieldText)
                     cmdDataDelete.Parameters(0).Value = fieldText
                     Dim transaction As System.Data.Common.DbTransaction = cnn.BeginTransaction()
                     Try
@@ -663,7 +663,7 @@ Public Class frmMain
                     Me.CheckAction()
                     If Me._Action = 2 Then Return False
                 Next
-                Me.BackgroundWorker1.ReportProgress(4, "")
+                Me.BackgroundWorker1.ReportProgress(EnumProgressMode.ProgressLast, "")
             End If
             ' ======================================================
             If cnn.State = System.Data.ConnectionState.Open Then cnn.Close()
@@ -681,7 +681,7 @@ Public Class frmMain
                 cnnCam.Open()
             End If
             ' --------------------------------------------------
-            Me.BackgroundWorker1.ReportProgress(0, "Daten vergleichen " & dcCam.DataSourceFile)
+            Me.BackgroundWorker1.ReportProgress(EnumProgressMode.ProgressMarquee, "Daten vergleichen " & dcCam.DataSourceFile)
             Dim cmdExtraSelect As System.Data.Common.DbCommand = cnnCam.CreateCommand()
             cmdExtraSelect.CommandText = "SELECT Filename, Text02, Text04, Memo01 FROM Extra WHERE Text02 IS NOT NULL"
             Dim drExtraDt As New DataTable
@@ -707,13 +707,13 @@ Public Class frmMain
 
                     BrariTro.clsDbPf.CommandFix(cmdExtraUpdateCam)
 
-                    Me.BackgroundWorker1.ReportProgress(1, drUpdateCam.Count)
-                    Me.BackgroundWorker1.ReportProgress(2, My.Resources.Msg_CamUpd & " " & dcCam.DataSourceFile)
+                    Me.BackgroundWorker1.ReportProgress(EnumProgressMode.ProgressContinuous, drUpdateCam.Count)
+                    Me.BackgroundWorker1.ReportProgress(EnumProgressMode.ProgressText, My.Resources.Msg_CamUpd & " " & dcCam.DataSourceFile)
                     ' CheckAction is not called in this loop, so Stop and Cancel are only seen
                     ' before and after it.
                     For Each fieldsValue In drUpdateCam
                         fieldText = fieldsValue(0)
-                        Me.BackgroundWorker1.ReportProgress(3, fieldText)
+                        Me.BackgroundWorker1.ReportProgress(EnumProgressMode.ProgressNext, fieldText)
                         comment.Clear()
                         ' The old memo is kept, and one new line is appended each time this row's
                         ' Text04 is rewritten, so Memo01 grows over runs.
@@ -752,13 +752,13 @@ Public Class frmMain
                             TxtFile.LogWrite(clsGlobal.LogFile, strError)
                         End Try
                     Next
-                    Me.BackgroundWorker1.ReportProgress(4, "")
+                    Me.BackgroundWorker1.ReportProgress(EnumProgressMode.ProgressLast, "")
                 End If
             End If
             ' ======================================================
             If cnnCam.State = ConnectionState.Open Then cnnCam.Close()
             '--------------------------------------------------------
-            Me.BackgroundWorker1.ReportProgress(0, My.Resources.Msg_Finish)
+            Me.BackgroundWorker1.ReportProgress(EnumProgressMode.ProgressMarquee, My.Resources.Msg_Finish)
             Return True
         Catch ex As Exception
             TxtFile.LogWrite(clsGlobal.LogFile, $"Error Method: {clsGlobal.GetMethod()}{vbNewLine}{ex.ToString}{vbNewLine}")

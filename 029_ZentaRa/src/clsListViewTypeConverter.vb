@@ -138,12 +138,12 @@ Public Class MyPropertyDescriptor
                 Dim attrib As BrowsableAttribute = pd.Attributes(GetType(BrowsableAttribute))
                 ' The attribute exposes Browsable read-only, so its field is set through
                 ' reflection. If no such field is found, the property keeps its flag.
-                Dim isBrowsable As System.Reflection.FieldInfo = attrib.GetType.GetField("Browsable", System.Reflection.BindingFlags.Static _
+                Dim fiBrowsable As System.Reflection.FieldInfo = attrib.GetType.GetField("Browsable", System.Reflection.BindingFlags.Static _
                         Or System.Reflection.BindingFlags.Instance Or System.Reflection.BindingFlags.Public _
                         Or System.Reflection.BindingFlags.NonPublic Or System.Reflection.BindingFlags.IgnoreCase)
 
-                If Not isBrowsable Is Nothing Then
-                    isBrowsable.SetValue(attrib, value)
+                If Not fiBrowsable Is Nothing Then
+                    fiBrowsable.SetValue(attrib, value)
                 End If
 
             Next pd

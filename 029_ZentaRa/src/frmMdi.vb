@@ -127,7 +127,7 @@ Public Class frmMdi
     Private Sub frmMdi_Shown(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Shown
         Try
             ' Remove Layout (if Ctrl Key is down):
-            If ModifierKeys = CType(Keys.Control, Keys) Then
+            If ModifierKeys = Keys.Control Then
                 Dim strLayoutDir As String = EvteVik.EvteVik.ComDocsAppUserDir()
                 Dim oRes As MsgBoxResult = MelneNor.MyMsgBox.Show(Rm.GetString("QueryUserSettingsRemove", "Benutzereinstellungen im Verzeichnis'{0}' löschen?", strLayoutDir), _
                                                                 MsgBoxStyle.Question + MsgBoxStyle.YesNo, Nothing)

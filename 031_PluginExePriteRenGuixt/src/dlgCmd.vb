@@ -67,7 +67,7 @@ Public Class dlgCmd
         .ValueMember = "Key"
       End With
       ' A stored index that is -1 or past the end of the list falls back to the first entry.
-      Dim Selected As Integer = CInt(StU.Value(Name & ".ListBox1.SelectedIndex", CObj(-1)))
+      Dim Selected As Integer = CInt(StU.Value(Name & ".ListBox1.SelectedIndex", -1))
       If Selected = -1 OrElse Selected >= ListBox1.Items.Count Then Selected = 0
       ' SelectedIndex is set only when the list has entries, because 0 is not valid for an empty
       ' list.
@@ -94,14 +94,14 @@ Public Class dlgCmd
       End If
       ' Code page CsvEn, 1252 by default, is used to read both templates and to write both output
       ' files.
-      Dim Enc As Encoding = Encoding.GetEncoding(StA.Value("CsvEn", CObj(1252)))
+      Dim Enc As Encoding = Encoding.GetEncoding(StA.Value("CsvEn", 1252))
       ' shared Vorlage
-      Dim BatTpl As String = CStr(StA.Value("BatTpl", CObj("")))
-      Dim CsvTpl As String = CStr(StA.Value("CsvTpl", CObj("")))
+      Dim BatTpl As String = CStr(StA.Value("BatTpl", ""))
+      Dim CsvTpl As String = CStr(StA.Value("CsvTpl", ""))
       Dim Prg As String = CType(ListBox1.SelectedItem, DataRowView).Row("Prg").ToString
       Dim Args As String = CType(ListBox1.SelectedItem, DataRowView).Row("Args").ToString
       ' A null WinStyle becomes 0, which is ProcessWindowStyle.Normal.
-      Dim WinStyle As ProcessWindowStyle = CType(MelneNor.Common.NZ(CType(ListBox1.SelectedItem, DataRowView).Row("WinStyle"), CInt(0)), ProcessWindowStyle)
+      Dim WinStyle As ProcessWindowStyle = CType(MelneNor.Common.NZ(CType(ListBox1.SelectedItem, DataRowView).Row("WinStyle"), 0), ProcessWindowStyle)
       ' File names are fixed. Only their folders come from the selected command.
       Dim Bat As String = EvteVik.EvteVik.PathCombine(CType(ListBox1.SelectedItem, DataRowView).Row("BatDir").ToString, "CamGuixt.bat")
       Dim Csv As String = EvteVik.EvteVik.PathCombine(CType(ListBox1.SelectedItem, DataRowView).Row("CsvDir").ToString, "CamGuixt.csv")
@@ -157,7 +157,7 @@ Public Class dlgCmd
       If File.Exists(Csv) Then
         EvteVik.EvteVik.FileDelete(Csv, False)
       End If
-      Dim strDcCnn As String = CStr(StACam.Value("DcCnn", CObj("")))
+      Dim strDcCnn As String = CStr(StACam.Value("DcCnn", ""))
       Dim Dc As New BrariTroCls(strDcCnn)
       Dc.Init()
       ' Create Connection

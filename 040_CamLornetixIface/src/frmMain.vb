@@ -360,7 +360,7 @@ Public Class frmMain
       clsDbPf.CommandFix(cmd)
 
       ' COUNT zero means insert, otherwise compare and update.
-      If CInt(clsDbPf.NZ(cmd.ExecuteScalar(), CInt(0))) = 0 Then
+      If CInt(clsDbPf.NZ(cmd.ExecuteScalar(), 0)) = 0 Then
         cmd = _dbCnn.CreateCommand
         ' The columns and the placeholders come from the same dictionary, and the parameters are
         ' added in the same order. OleDb binds parameters by position, not by name, so these
@@ -456,7 +456,7 @@ Public Class frmMain
       cmd.Parameters.Add(clsDbPf.CreatePara(cmd, "@FILENAME", DbType.String, camFilename))
       clsDbPf.CommandFix(cmd)
 
-      If CInt(clsDbPf.NZ(cmd.ExecuteScalar(), CInt(0))) = 0 Then
+      If CInt(clsDbPf.NZ(cmd.ExecuteScalar(), 0)) = 0 Then
         cmd = _dbCnn.CreateCommand
         cmd.CommandText = "INSERT INTO NCDATA (FILENAME, PROGRAMNUMBER, MACHINE, DATATYPE, AUTHOR, CREATEDATE," &
                                               GetSqlFromDic(dic1, enumSqlStrType.sstSelect) & ", " &
@@ -582,7 +582,7 @@ Public Class frmMain
       For Each dr1 As DataRow In dt.Rows
         Dim strFilename As String = CStr(clsDbPf.NZ(dr1("FILENAME"), ""))
         ' A NULL INTEGER05 becomes -1, so it differs from both 0 and 1 and is always written once.
-        Dim intDisposition As Integer = CInt(clsDbPf.NZ(dr1("INTEGER05"), CInt(-1)))
+        Dim intDisposition As Integer = CInt(clsDbPf.NZ(dr1("INTEGER05"), -1))
 
         ' Contains compares case-sensitively, so a FILENAME that differs only in case counts as
         ' dropped.

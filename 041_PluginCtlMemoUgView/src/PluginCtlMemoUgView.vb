@@ -649,7 +649,7 @@ Imports System.Reflection
         End If
     End Sub
 
-    Private _dataEditMode As PluginIface.enumDataEditMode = 0
+    Private _dataEditMode As PluginIface.enumDataEditMode = PluginIface.enumDataEditMode.SingleEdit
     Private _dataLeftMouseClickEdit As Boolean = False
     Public Sub SettingUpdate()
         Try

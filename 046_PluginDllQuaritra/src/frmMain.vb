@@ -691,7 +691,7 @@ Public Class frmMain
         Try
             If Not e.Cell.IsDataCell Then Return
             ' When a cell returns to its original value, its error mark is cleared.
-            If e.Cell.DataChanged AndAlso CType(e.Cell.Value, Object).Equals(e.Cell.OriginalValue) Then
+            If e.Cell.DataChanged AndAlso e.Cell.Value.Equals(e.Cell.OriginalValue) Then
                 MelneNor.UGrid.SetUgError(e.Cell, "")
             End If
 
@@ -850,9 +850,9 @@ Public Class frmMain
                 Dim strMachine As String = CStr(dlgM.ComboBox1.SelectedItem)
                 ' When checked, all filtered rows are updated. Otherwise the selected rows are
                 ' updated, or the active row when nothing is selected.
-                Dim blnAllRows As String = CStr(dlgM.CheckBox1.Checked)
+                Dim blnAllRows As Boolean = dlgM.CheckBox1.Checked
                 With UltraGrid1
-                    If CBool(blnAllRows) Then
+                    If blnAllRows Then
                         'Alle gefilterten
                         For Each uRow As Infragistics.Win.UltraWinGrid.UltraGridRow In .Rows().GetFilteredInNonGroupByRows()
                             Dim dr As DataRow = CType(uRow.ListObject, DataRowView).Row
@@ -916,7 +916,7 @@ Public Class frmMain
             Me.StatusStrip1.Refresh()
 
             Dim dbConn As System.Data.Common.DbConnection = myPlugin.Parent.DbCnn
-            If dbConn.State = 0 Then dbConn.Open()
+            If dbConn.State = ConnectionState.Closed Then dbConn.Open()
             Dim dbCmd As System.Data.Common.DbCommand = dbConn.CreateCommand
 
             ' The selection is sorted and copied into an array first, because uRow.Delete removes
@@ -1031,7 +1031,7 @@ Public Class frmMain
                 Me.StatusStrip1.Refresh()
 
                 Dim dbConn As IDbConnection = myPlugin.Parent.DbCnn
-                If dbConn.State = 0 Then dbConn.Open()
+                If dbConn.State = ConnectionState.Closed Then dbConn.Open()
                 ' The maximum is read once per import and then counted up in memory. A number
                 ' inserted by someone else during the import is not seen here; only the duplicate
                 ' check in ErpImportRecord catches the collision.

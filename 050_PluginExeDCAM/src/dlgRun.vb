@@ -1341,7 +1341,7 @@ Public Class dlgRun
         Friend Shared Function ShowWindowAsync(ByVal hWnd As IntPtr, ByVal nCmdShow As Integer) As Boolean
         End Function
         Friend Shared Function IsWindowMinimized(ByVal hwnd As IntPtr) As Boolean
-            Return Not IsIconic(hwnd) = CType(0, IntPtr)
+            Return Not IsIconic(hwnd) = IntPtr.Zero
         End Function
         ' Workaround for Win NT / Win 2000 / Win 7
         Private Const KEYEVENTF_KEYUP As Integer = &H2

@@ -38,8 +38,7 @@ namespace JALBETRA.hyperMILL.API
                     var hm_AddInManager = hmAddInManager as IHmAddInManager as IHmAddInManagerROT;
                     if (hm_AddInManager != null)
                     {
-                        var result = hm_AddInManager.GetAPIApplication();
-                        resultApps.Add(result);
+                        resultApps.Add(hm_AddInManager.GetAPIApplication());
                     }
                 }
             }

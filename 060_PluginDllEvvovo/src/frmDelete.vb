@@ -474,28 +474,28 @@ Public Class frmDelete
             MyStatusItem.Name = "Select"
             MyStatusItem.TextAlign = System.Drawing.ContentAlignment.MiddleLeft
             MyStatusItem.Text = ""
-            MyStatusItem.BorderSides = CType((System.Windows.Forms.ToolStripStatusLabelBorderSides.Left), System.Windows.Forms.ToolStripStatusLabelBorderSides)
+            MyStatusItem.BorderSides = System.Windows.Forms.ToolStripStatusLabelBorderSides.Left
             StatusStrip1.Items.Add(MyStatusItem)
 
             MyStatusItem = New System.Windows.Forms.ToolStripStatusLabel()
             MyStatusItem.Name = "Filter"
             MyStatusItem.TextAlign = System.Drawing.ContentAlignment.MiddleLeft
             MyStatusItem.Text = ""
-            MyStatusItem.BorderSides = CType((System.Windows.Forms.ToolStripStatusLabelBorderSides.Left), System.Windows.Forms.ToolStripStatusLabelBorderSides)
+            MyStatusItem.BorderSides = System.Windows.Forms.ToolStripStatusLabelBorderSides.Left
             StatusStrip1.Items.Add(MyStatusItem)
 
             MyStatusItem = New System.Windows.Forms.ToolStripStatusLabel()
             MyStatusItem.Name = "Sort"
             MyStatusItem.TextAlign = System.Drawing.ContentAlignment.MiddleLeft
             MyStatusItem.Text = ""
-            MyStatusItem.BorderSides = CType((System.Windows.Forms.ToolStripStatusLabelBorderSides.Left), System.Windows.Forms.ToolStripStatusLabelBorderSides)
+            MyStatusItem.BorderSides = System.Windows.Forms.ToolStripStatusLabelBorderSides.Left
             StatusStrip1.Items.Add(MyStatusItem)
 
             MyStatusItem = New System.Windows.Forms.ToolStripStatusLabel()
             MyStatusItem.Name = "Space"
             MyStatusItem.TextAlign = System.Drawing.ContentAlignment.MiddleLeft
             MyStatusItem.Text = ""
-            MyStatusItem.BorderSides = CType((System.Windows.Forms.ToolStripStatusLabelBorderSides.Left), System.Windows.Forms.ToolStripStatusLabelBorderSides)
+            MyStatusItem.BorderSides = System.Windows.Forms.ToolStripStatusLabelBorderSides.Left
 
             MyStatusItem.AutoSize = False
             MyStatusItem.Width = 155

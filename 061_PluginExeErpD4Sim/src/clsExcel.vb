@@ -127,10 +127,10 @@ Public Class clsExcel
                 enu = Microsoft.Office.Interop.Excel.XlFileFormat.xlWorkbookNormal
             Else
                 Select Case .FileFormat
-                    Case 51
+                    Case Microsoft.Office.Interop.Excel.XlFileFormat.xlOpenXMLWorkbook
                         ext = ".xlsx"
                         enu = Microsoft.Office.Interop.Excel.XlFileFormat.xlOpenXMLWorkbook
-                    Case 52
+                    Case Microsoft.Office.Interop.Excel.XlFileFormat.xlOpenXMLWorkbookMacroEnabled
                         If .HasVBProject Then
                             ext = ".xlsm"
                             enu = Microsoft.Office.Interop.Excel.XlFileFormat.xlOpenXMLWorkbookMacroEnabled
@@ -138,7 +138,7 @@ Public Class clsExcel
                             ext = ".xlsx"
                             enu = Microsoft.Office.Interop.Excel.XlFileFormat.xlOpenXMLWorkbook
                         End If
-                    Case 56
+                    Case Microsoft.Office.Interop.Excel.XlFileFormat.xlExcel8
                         ext = ".xls"
                         enu = Microsoft.Office.Interop.Excel.XlFileFormat.xlExcel8
                     Case Else

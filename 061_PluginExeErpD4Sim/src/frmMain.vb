@@ -305,8 +305,7 @@ Public Class frmMain
         ' Keeps the first character and adds one to the rest, e.g. "U10000042" gives "U10000043"
         ' and "U100" gives "U101". Val ignores leading zeros, so "U0099" gives "U100", and a
         ' non-numeric rest counts as 0.
-        Dim sRv As String = sF.Substring(0, 1) & (Val(sF.Substring(1)) + 1).ToString
-        Return sRv
+        Return sF.Substring(0, 1) & (Val(sF.Substring(1)) + 1).ToString
     End Function
     ''' <summary>
     ''' A text split into its leading part and its trailing number.

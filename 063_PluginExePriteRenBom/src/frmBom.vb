@@ -546,8 +546,7 @@ Partial Public Class frmBom
             Dim ds As New DataSet
             ds.ReadXml(_CamInfo)
             ds.AcceptChanges()
-            Dim dt As DataTable = ds.Tables("ncdata")
-            Return dt
+            Return ds.Tables("ncdata")
         End If
 
         Return Nothing

@@ -50,8 +50,7 @@ Public Class clsGlobal
     ''' returns the filename for the dsDnc filename
     ''' </summary>
     Public Shared Function GetDsDncFile() As String
-        Dim dncFile As String = EvteVik.EvteVik.PathCombine(EvteVik.EvteVik.ComDocsAppDir, "Dnc.xml")
-        Return dncFile
+        Return EvteVik.EvteVik.PathCombine(EvteVik.EvteVik.ComDocsAppDir, "Dnc.xml")
     End Function
 
     Public Shared Function GetChmFile() As String

@@ -197,7 +197,7 @@ Imports System.Xml.Serialization
     <CategoryAttribute("HyperMill"), DisplayNameAttribute("hmSolidSetProperties"), [ReadOnly](False), LocalizedDisplayModeAttribute("205"), Browsable(True), DescriptionAttribute("hmSolidSetProperties"), TypeConverterAttribute(GetType(GalbeVex.LocalizedEnumConverter))> _
    Public Property hmSolidSetProperties() As enumSolidSetProperties
         Get
-            Return CType(_hmSolidSetProperties, enumSolidSetProperties)
+            Return _hmSolidSetProperties
         End Get
         Set(ByVal value As enumSolidSetProperties)
             If _hmSolidSetProperties <> value Then
@@ -210,7 +210,7 @@ Imports System.Xml.Serialization
     <CategoryAttribute("HyperMill"), DisplayNameAttribute("hmMessageMode"), DescriptionAttribute("hmMessageMode"), [ReadOnly](False), LocalizedDisplayModeAttribute("206"), Browsable(True), TypeConverterAttribute(GetType(GalbeVex.LocalizedEnumConverter))> _
     Public Property hmMessageMode() As enumHmMessageMode
         Get
-            Return CType(_hmMessageMode, enumHmMessageMode)
+            Return _hmMessageMode
         End Get
         Set(ByVal value As enumHmMessageMode)
             If _hmMessageMode <> value Then

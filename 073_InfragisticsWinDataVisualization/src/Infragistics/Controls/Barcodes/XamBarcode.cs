@@ -506,8 +506,7 @@ namespace Infragistics.Controls.Barcodes
 		/// </summary>
 		protected virtual bool ValidateData(string data)
 		{
-			bool isValid = !string.IsNullOrEmpty(data);
-			return isValid;
+			return !string.IsNullOrEmpty(data);
 		}
 
 		/// <summary>
