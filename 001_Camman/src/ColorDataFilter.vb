@@ -11,7 +11,7 @@ Public Class ColorDataFilter
                 ' structure expected by the editor.
                 args.Handled = True
                 If args.Value Is DBNull.Value Then
-                    Return 0
+                    Return Color.Empty
                 End If
                 Return Color.FromArgb(CInt(args.Value))
             Case ConversionDirection.EditorToOwner
