@@ -40,6 +40,7 @@ Partial Public Class dlgDataExchangeImpDs
     ''' the current table's transaction is rolled back and the exception is rethrown to the caller.
     ''' </summary>
     Public Sub ImportFromDsAction(ByVal objMyTask As MyTask, ByVal bolImpDbSaveToXml As Boolean, ByVal strImpDbSaveXml As String)
+        Dim cnn As DbConnection = Nothing
         Try
             ' Task.CurrentId has a value only inside a running task, so this method must run on
             ' one. The id selects this task's progress entry in objMyTask.
@@ -58,7 +59,7 @@ Partial Public Class dlgDataExchangeImpDs
                 _objDsSrc.WriteXml(strImpDbSaveXml)
             End If
 
-            Dim cnn As DbConnection = _dbDc.Pf.CreateConnection()
+            cnn = _dbDc.Pf.CreateConnection()
             cnn.ConnectionString = _dbDc.CnnStr
             Dim bolNcDataIsTable As Boolean = _dbDc.NcDataIsTable()
 
@@ -204,11 +205,11 @@ Partial Public Class dlgDataExchangeImpDs
                                         If dt.Columns.Contains(strCol) Then SqlBulkCopyInst.ColumnMappings.Add(strCol, strCol)
                                     Next
 
-                                    objProgressChangedEventArgs.ProgressText = "BulkCopy: " & SqlBulkCopyInst.DestinationTableName
+                                    If objProgressChangedEventArgs IsNot Nothing Then objProgressChangedEventArgs.ProgressText = "BulkCopy: " & SqlBulkCopyInst.DestinationTableName
                                     ' The maximum is the row count of the changes table. It is set
                                     ' again before each sub table copy, so every copy reports
                                     ' against the same total.
-                                    objProgressChangedEventArgs.ProgressMax = dt.Rows.Count
+                                    If objProgressChangedEventArgs IsNot Nothing Then objProgressChangedEventArgs.ProgressMax = dt.Rows.Count
                                     MyTask.SqlBulkCopyWriteToServer(objMyTask, SqlBulkCopyInst, dt)
                                 End Using
 
@@ -222,8 +223,8 @@ Partial Public Class dlgDataExchangeImpDs
                                         If dt.Columns.Contains(strCol) Then SqlBulkCopyInst.ColumnMappings.Add(strCol, strCol)
                                     Next
 
-                                    objProgressChangedEventArgs.ProgressText = "BulkCopy: " & SqlBulkCopyInst.DestinationTableName
-                                    objProgressChangedEventArgs.ProgressMax = dt.Rows.Count
+                                    If objProgressChangedEventArgs IsNot Nothing Then objProgressChangedEventArgs.ProgressText = "BulkCopy: " & SqlBulkCopyInst.DestinationTableName
+                                    If objProgressChangedEventArgs IsNot Nothing Then objProgressChangedEventArgs.ProgressMax = dt.Rows.Count
                                     MyTask.SqlBulkCopyWriteToServer(objMyTask, SqlBulkCopyInst, dt)
                                 End Using
 
@@ -237,8 +238,8 @@ Partial Public Class dlgDataExchangeImpDs
                                         If dt.Columns.Contains(strCol) Then SqlBulkCopyInst.ColumnMappings.Add(strCol, strCol)
                                     Next
 
-                                    objProgressChangedEventArgs.ProgressText = "BulkCopy: " & SqlBulkCopyInst.DestinationTableName
-                                    objProgressChangedEventArgs.ProgressMax = dt.Rows.Count
+                                    If objProgressChangedEventArgs IsNot Nothing Then objProgressChangedEventArgs.ProgressText = "BulkCopy: " & SqlBulkCopyInst.DestinationTableName
+                                    If objProgressChangedEventArgs IsNot Nothing Then objProgressChangedEventArgs.ProgressMax = dt.Rows.Count
                                     MyTask.SqlBulkCopyWriteToServer(objMyTask, SqlBulkCopyInst, dt)
                                 End Using
 
@@ -252,8 +253,8 @@ Partial Public Class dlgDataExchangeImpDs
                                         If dt.Columns.Contains(strCol) Then SqlBulkCopyInst.ColumnMappings.Add(strCol, strCol)
                                     Next
 
-                                    objProgressChangedEventArgs.ProgressText = "BulkCopy: " & SqlBulkCopyInst.DestinationTableName
-                                    objProgressChangedEventArgs.ProgressMax = dt.Rows.Count
+                                    If objProgressChangedEventArgs IsNot Nothing Then objProgressChangedEventArgs.ProgressText = "BulkCopy: " & SqlBulkCopyInst.DestinationTableName
+                                    If objProgressChangedEventArgs IsNot Nothing Then objProgressChangedEventArgs.ProgressMax = dt.Rows.Count
                                     MyTask.SqlBulkCopyWriteToServer(objMyTask, SqlBulkCopyInst, dt)
                                 End Using
 
@@ -276,8 +277,8 @@ Partial Public Class dlgDataExchangeImpDs
                                                           trans)
                                     SqlBulkCopyInst.BatchSize = 5000
                                     SqlBulkCopyInst.DestinationTableName = strTable
-                                    objProgressChangedEventArgs.ProgressText = "BulkCopy: " & SqlBulkCopyInst.DestinationTableName
-                                    objProgressChangedEventArgs.ProgressMax = dt.Rows.Count
+                                    If objProgressChangedEventArgs IsNot Nothing Then objProgressChangedEventArgs.ProgressText = "BulkCopy: " & SqlBulkCopyInst.DestinationTableName
+                                    If objProgressChangedEventArgs IsNot Nothing Then objProgressChangedEventArgs.ProgressMax = dt.Rows.Count
                                     MyTask.SqlBulkCopyWriteToServer(objMyTask, SqlBulkCopyInst, dt)
                                 End Using
                                 trans.Commit()
@@ -442,8 +443,8 @@ Partial Public Class dlgDataExchangeImpDs
 
                             If Not IsNothing(dt) Then
                                 If i = 0 Then
-                                    objProgressChangedEventArgs.ProgressText = "DataAdapterUpdate: Data"
-                                    objProgressChangedEventArgs.ProgressMax = dt.Rows.Count
+                                    If objProgressChangedEventArgs IsNot Nothing Then objProgressChangedEventArgs.ProgressText = "DataAdapterUpdate: Data"
+                                    If objProgressChangedEventArgs IsNot Nothing Then objProgressChangedEventArgs.ProgressMax = dt.Rows.Count
                                     ' Each adapter gets its own copy from GetChanges. After
                                     ' Update, a table's rows are accepted and become Unchanged, so
                                     ' passing dt itself would leave nothing for the next three
@@ -451,32 +452,32 @@ Partial Public Class dlgDataExchangeImpDs
                                     ' NcData row and writes only the columns its SELECT names.
                                     MyTask.DataAdapterUpdate(objMyTask, adpData, dt.GetChanges(DataRowState.Added))
 
-                                    objProgressChangedEventArgs.ProgressText = "DataAdapterUpdate: Electrode"
-                                    objProgressChangedEventArgs.ProgressMax = dt.Rows.Count
+                                    If objProgressChangedEventArgs IsNot Nothing Then objProgressChangedEventArgs.ProgressText = "DataAdapterUpdate: Electrode"
+                                    If objProgressChangedEventArgs IsNot Nothing Then objProgressChangedEventArgs.ProgressMax = dt.Rows.Count
                                     MyTask.DataAdapterUpdate(objMyTask, adpElectrode, dt.GetChanges(DataRowState.Added))
 
-                                    objProgressChangedEventArgs.ProgressText = "DataAdapterUpdate: Nest"
-                                    objProgressChangedEventArgs.ProgressMax = dt.Rows.Count
+                                    If objProgressChangedEventArgs IsNot Nothing Then objProgressChangedEventArgs.ProgressText = "DataAdapterUpdate: Nest"
+                                    If objProgressChangedEventArgs IsNot Nothing Then objProgressChangedEventArgs.ProgressMax = dt.Rows.Count
                                     MyTask.DataAdapterUpdate(objMyTask, adpNest, dt.GetChanges(DataRowState.Added))
 
-                                    objProgressChangedEventArgs.ProgressText = "DataAdapterUpdate: Extra"
-                                    objProgressChangedEventArgs.ProgressMax = dt.Rows.Count
+                                    If objProgressChangedEventArgs IsNot Nothing Then objProgressChangedEventArgs.ProgressText = "DataAdapterUpdate: Extra"
+                                    If objProgressChangedEventArgs IsNot Nothing Then objProgressChangedEventArgs.ProgressMax = dt.Rows.Count
                                     MyTask.DataAdapterUpdate(objMyTask, adpExtra, dt.GetChanges(DataRowState.Added))
                                 Else
-                                    objProgressChangedEventArgs.ProgressText = "DataAdapterUpdate: Data"
-                                    objProgressChangedEventArgs.ProgressMax = dt.Rows.Count
+                                    If objProgressChangedEventArgs IsNot Nothing Then objProgressChangedEventArgs.ProgressText = "DataAdapterUpdate: Data"
+                                    If objProgressChangedEventArgs IsNot Nothing Then objProgressChangedEventArgs.ProgressMax = dt.Rows.Count
                                     MyTask.DataAdapterUpdate(objMyTask, adpData, dt.GetChanges(DataRowState.Modified))
 
-                                    objProgressChangedEventArgs.ProgressText = "DataAdapterUpdate: Electrode"
-                                    objProgressChangedEventArgs.ProgressMax = dt.Rows.Count
+                                    If objProgressChangedEventArgs IsNot Nothing Then objProgressChangedEventArgs.ProgressText = "DataAdapterUpdate: Electrode"
+                                    If objProgressChangedEventArgs IsNot Nothing Then objProgressChangedEventArgs.ProgressMax = dt.Rows.Count
                                     MyTask.DataAdapterUpdate(objMyTask, adpElectrode, dt.GetChanges(DataRowState.Modified))
 
-                                    objProgressChangedEventArgs.ProgressText = "DataAdapterUpdate: Nest"
-                                    objProgressChangedEventArgs.ProgressMax = dt.Rows.Count
+                                    If objProgressChangedEventArgs IsNot Nothing Then objProgressChangedEventArgs.ProgressText = "DataAdapterUpdate: Nest"
+                                    If objProgressChangedEventArgs IsNot Nothing Then objProgressChangedEventArgs.ProgressMax = dt.Rows.Count
                                     MyTask.DataAdapterUpdate(objMyTask, adpNest, dt.GetChanges(DataRowState.Modified))
 
-                                    objProgressChangedEventArgs.ProgressText = "DataAdapterUpdate: Extra"
-                                    objProgressChangedEventArgs.ProgressMax = dt.Rows.Count
+                                    If objProgressChangedEventArgs IsNot Nothing Then objProgressChangedEventArgs.ProgressText = "DataAdapterUpdate: Extra"
+                                    If objProgressChangedEventArgs IsNot Nothing Then objProgressChangedEventArgs.ProgressMax = dt.Rows.Count
                                     MyTask.DataAdapterUpdate(objMyTask, adpExtra, dt.GetChanges(DataRowState.Modified))
                                 End If
                             End If
@@ -528,12 +529,12 @@ Partial Public Class dlgDataExchangeImpDs
 
                             If Not IsNothing(dt) Then
                                 If i = 0 Then
-                                    objProgressChangedEventArgs.ProgressText = "DataAdapterUpdate: " & strTable
-                                    objProgressChangedEventArgs.ProgressMax = dt.Rows.Count
+                                    If objProgressChangedEventArgs IsNot Nothing Then objProgressChangedEventArgs.ProgressText = "DataAdapterUpdate: " & strTable
+                                    If objProgressChangedEventArgs IsNot Nothing Then objProgressChangedEventArgs.ProgressMax = dt.Rows.Count
                                     MyTask.DataAdapterUpdate(objMyTask, adp, dt.GetChanges(DataRowState.Added))
                                 Else
-                                    objProgressChangedEventArgs.ProgressText = "DataAdapterUpdate: " & strTable
-                                    objProgressChangedEventArgs.ProgressMax = dt.Rows.Count
+                                    If objProgressChangedEventArgs IsNot Nothing Then objProgressChangedEventArgs.ProgressText = "DataAdapterUpdate: " & strTable
+                                    If objProgressChangedEventArgs IsNot Nothing Then objProgressChangedEventArgs.ProgressMax = dt.Rows.Count
                                     MyTask.DataAdapterUpdate(objMyTask, adp, dt.GetChanges(DataRowState.Modified))
                                 End If
                             End If
@@ -551,6 +552,7 @@ Partial Public Class dlgDataExchangeImpDs
                 cnn.Close()
             End If
         Catch ex As Exception
+            If cnn IsNot Nothing Then cnn.Close()
             Throw
         End Try
     End Sub
@@ -631,9 +633,8 @@ Partial Public Class dlgDataExchangeImpDs
     Private Sub StatusStripText()
         Try
             Dim intActualRow As Integer = 0
-            ' VisibleIndex is zero-based, and having no active row also gives 0, so the first row
-            ' and no row both show as 0.
-            If UltraGrid1.ActiveRow IsNot Nothing Then intActualRow = UltraGrid1.ActiveRow.VisibleIndex
+            ' VisibleIndex is zero-based, so one is added; having no active row shows as 0.
+            If UltraGrid1.ActiveRow IsNot Nothing Then intActualRow = UltraGrid1.ActiveRow.VisibleIndex + 1
 
             With StatusStrip1
                 .Items("Status").Text = clsGlobal.Rm.GetString("Status_Status", "Datensatz: {0} von {1}", intActualRow, UltraGrid1.Rows.FilteredInRowCount)
