@@ -37,13 +37,13 @@ Public Class FileGroupDescriptor
             Dim gd = DirectCast(Marshal.PtrToStructure(pFGD, GetType(NativeMethods.FILEGROUPDESCRIPTORW)), NativeMethods.FILEGROUPDESCRIPTORW)
 
             Dim files = New List(Of File)()
-            Dim pFD As IntPtr = New IntPtr(pFGD.ToInt64() + Marshal.SizeOf(pFGD))
+            Dim pFD As IntPtr = New IntPtr(pFGD.ToInt64() + Marshal.SizeOf(GetType(UInteger)))
             For i As Integer = 0 To CInt(gd.cItems) - 1
 
                 Dim filename As String = ""
                 If is64bit Then
                     filename = Marshal.PtrToStringUni(pFD, 260)
-                    filename = filename.Substring(34)
+                    filename = filename.Substring(36)
                     Dim index As Integer = filename.IndexOf(Convert.ToChar(0))
                     If index > -1 Then
                         filename = filename.Substring(0, index)
@@ -154,7 +154,7 @@ Public Class FileGroupDescriptor
             Dim gd = DirectCast(Marshal.PtrToStructure(pFGD, GetType(NativeMethods.FILEGROUPDESCRIPTORA)), NativeMethods.FILEGROUPDESCRIPTORA)
 
             Dim files = New List(Of File)()
-            Dim pFD As IntPtr = New IntPtr(pFGD.ToInt64() + Marshal.SizeOf(pFGD))
+            Dim pFD As IntPtr = New IntPtr(pFGD.ToInt64() + Marshal.SizeOf(GetType(UInteger)))
             For i As Integer = 0 To CInt(gd.cItems) - 1
                 Dim fd = DirectCast(Marshal.PtrToStructure(pFD, GetType(NativeMethods.FILEDESCRIPTORA)), NativeMethods.FILEDESCRIPTORA)
                 pFD = New IntPtr(pFD.ToInt64() + Marshal.SizeOf(fd))
@@ -561,14 +561,14 @@ Public Class FileGroupDescriptor
                 Throw New IOException("The file name '" & Name & "' points outside the target directory.")
             End If
 
-            Using target = System.IO.File.OpenWrite(fullPath)
+            Using target = System.IO.File.Create(fullPath)
                 CopyStream(Content, target)
             End Using
 
             Return fullPath
         End Function
         Public Function WriteAs(dest As String) As String
-            Using target = System.IO.File.OpenWrite(dest)
+            Using target = System.IO.File.Create(dest)
                 CopyStream(Content, target)
             End Using
 
