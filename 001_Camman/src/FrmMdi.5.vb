@@ -17,8 +17,11 @@ Partial Public Class frmMdi
                 ' Stopping first lets Init run again and restart the timer with a newly read
                 ' interval.
                 .Stop()
-                .Interval = CInt(StA("MdiTimerLockClearUserInterval", 0))
-                If .Interval > 0 Then .Start()
+                Dim intInterval As Integer = CInt(StA("MdiTimerLockClearUserInterval", 0))
+                If intInterval > 0 Then
+                    .Interval = intInterval
+                    .Start()
+                End If
             End With
 
             With _timerSave
@@ -66,32 +69,35 @@ Partial Public Class frmMdi
             If Not _dbDc.CheckCnnTables(True) Then Exit Sub
 
             Dim strZipDst As String = ""
-            Dim dlgFile As New SaveFileDialog
-            With dlgFile
-                .Title = Rm.GetString("SFD_Text", "{0}- Datei speichern", "ZIP")
-                .Filter = Rm.GetString("SFD_Filter", "Datei (*.{0})|*.{0}", "zip")
-                If .ShowDialog = Windows.Forms.DialogResult.Cancel Then
-                    Exit Sub
-                Else
-                    strZipDst = .FileName
-                End If
-            End With
-            dlgFile.Dispose()
+            Using dlgFile As New SaveFileDialog
+                With dlgFile
+                    .Title = Rm.GetString("SFD_Text", "{0}- Datei speichern", "ZIP")
+                    .Filter = Rm.GetString("SFD_Filter", "Datei (*.{0})|*.{0}", "zip")
+                    If .ShowDialog = Windows.Forms.DialogResult.Cancel Then
+                        Exit Sub
+                    Else
+                        strZipDst = .FileName
+                    End If
+                End With
+            End Using
 
             ' The target file is removed before the task starts, so the archive is written to a
             ' new file.
-            If IO.File.Exists(strZipDst) Then EvteVik.EvteVik.FileDelete(strZipDst, True)
+            If _objTask Is Nothing AndAlso IO.File.Exists(strZipDst) Then EvteVik.EvteVik.FileDelete(strZipDst, True)
             If _objTask Is Nothing Then
                 _objTask = New SolmeFen.MyTask(Me, SolmeFen.MyTask.enumMyTask.mtForm, Rm.GetString("msg_DsToZip", "Daten zippen"))
-                _objTask.TaskAdd(New Task(Sub() DsToZip(_objTask, strZipDst, True)))
-                _objTask.Run(Me, TaskTimeoutTask)
-                If _objTask.ErrMsg.Length = 0 Then
-                    MyMsgBox.Show(Rm.GetString("Msg_Ready", "Fertig"), MsgBoxStyle.Information, Nothing)
-                Else
-                    MyMsgBox.Show(_objTask.ErrMsg, MsgBoxStyle.Critical, Nothing)
-                End If
-                ' Cleared so the next export or import can start.
-                _objTask = Nothing
+                Try
+                    _objTask.TaskAdd(New Task(Sub() DsToZip(_objTask, strZipDst, True)))
+                    _objTask.Run(Me, TaskTimeoutTask)
+                    If _objTask.ErrMsg.Length = 0 Then
+                        MyMsgBox.Show(Rm.GetString("Msg_Ready", "Fertig"), MsgBoxStyle.Information, Nothing)
+                    Else
+                        MyMsgBox.Show(_objTask.ErrMsg, MsgBoxStyle.Critical, Nothing)
+                    End If
+                Finally
+                    ' Cleared, also when Run throws, so the next export, import or save can start.
+                    _objTask = Nothing
+                End Try
             End If
 
         Catch ex As Exception
@@ -204,30 +210,33 @@ Partial Public Class frmMdi
 
             ' MDF oder Zip auswählen
             Dim strZipSrc As String = ""
-            Dim dlgFile As New OpenFileDialog
-            With dlgFile
-                .Title = Rm.GetString("OFD_Text", "{0}- Datei wählen", "ZIP")
-                .Filter = Rm.GetString("OFD_Filter", "Datei (*.{0})|*.{0}", "zip")
-                .CheckFileExists = True
-                If .ShowDialog = Windows.Forms.DialogResult.Cancel Then
-                    Exit Sub
-                Else
-                    strZipSrc = .FileName
-                End If
-            End With
-            dlgFile.Dispose()
+            Using dlgFile As New OpenFileDialog
+                With dlgFile
+                    .Title = Rm.GetString("OFD_Text", "{0}- Datei wählen", "ZIP")
+                    .Filter = Rm.GetString("OFD_Filter", "Datei (*.{0})|*.{0}", "zip")
+                    .CheckFileExists = True
+                    If .ShowDialog = Windows.Forms.DialogResult.Cancel Then
+                        Exit Sub
+                    Else
+                        strZipSrc = .FileName
+                    End If
+                End With
+            End Using
 
             ' Zip in die DB übertragen
             If _objTask Is Nothing Then
                 _objTask = New MyTask(Me, MyTask.enumMyTask.mtForm, Rm.GetString("msg_DsFromZip", "DsFromZip"))
-                _objTask.TaskAdd(New Task(Sub() DsFromZip(_objTask, strZipSrc, False)))
-                _objTask.Run(Me, TaskTimeoutTask)
-                If _objTask.ErrMsg.Length = 0 Then
-                    MyMsgBox.Show(Rm.GetString("Msg_Ready", "Fertig"), MsgBoxStyle.Information, Nothing)
-                Else
-                    MyMsgBox.Show(_objTask.ErrMsg, MsgBoxStyle.Critical, Nothing)
-                End If
-                _objTask = Nothing
+                Try
+                    _objTask.TaskAdd(New Task(Sub() DsFromZip(_objTask, strZipSrc, False)))
+                    _objTask.Run(Me, TaskTimeoutTask)
+                    If _objTask.ErrMsg.Length = 0 Then
+                        MyMsgBox.Show(Rm.GetString("Msg_Ready", "Fertig"), MsgBoxStyle.Information, Nothing)
+                    Else
+                        MyMsgBox.Show(_objTask.ErrMsg, MsgBoxStyle.Critical, Nothing)
+                    End If
+                Finally
+                    _objTask = Nothing
+                End Try
             End If
 
             ' Runs after the import whether it failed or not, and also when another task was

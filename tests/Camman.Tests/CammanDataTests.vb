@@ -641,7 +641,10 @@ Public Class CammanDataTests
         Return If(gi?.GridItems.Cast(Of GridItem).SelectMany(Function(c) c.GridItems.Cast(Of GridItem)).ToArray, {})
     End Function
 
-    ''' <summary>Config -> Settings lists the primary-key settings that name a new record (059): a step typed there is saved.</summary>
+    ''' <summary>
+    ''' Config -> Settings lists the primary-key settings that name a new record (059): a step typed there is saved; an interval of
+    ''' 0 typed for the user-lock timer is taken without an error box.
+    ''' </summary>
     <Fact>
     Public Sub SettingsDialogSavesATypedPrimaryKeyNumStep()
         Dim asm As Assembly = Assembly.LoadFrom(AppExe)
@@ -649,28 +652,37 @@ Public Class CammanDataTests
         Using frm As Form = CType(Activator.CreateInstance(asm.GetType("Camman.frmMdi")), Form)
             frm.Show()
             Assert.True(PumpUntil(Function() frm.Text.Contains(EvteVik.EvteVik.DbStd()), 60000), frm.Text)
-            Using OnDialog(Function(f) f.Name = "dlgSettings",
-                           Sub(dlg)
-                               Dim grid As PropertyGrid = CType(Member(dlg, "GalsaRen1"), PropertyGrid)
-                               ' The user picks the setting's row, clicks its value box, types the step and closes the dialog.
-                               Dim row As GridItem = FilterRows(grid, "PrimaryKeyNumStep").FirstOrDefault(Function(r) r.Label = "PrimaryKeyNumStep")
-                               If row IsNot Nothing Then
-                                   grid.SelectedGridItem = row
-                                   Dim view As Control = grid.Controls.Cast(Of Control).SelectMany(Function(c) c.Controls.Cast(Of Control)).First(Function(c) c.GetType.Name = "PropertyGridView")
-                                   Dim box As Control = view.Controls.Cast(Of Control).First(Function(c) c.Visible)
-                                   Dim pt As Point = box.PointToScreen(New Point(box.Width \ 2, box.Height \ 2))
-                                   ' Keys reach the dialog through its own loop (Return and Escape need it), and Escape closes it.
-                                   Process.Start("xdotool", $"mousemove {pt.X} {pt.Y} click 1 sleep 0.5 key ctrl+a 1 Return sleep 0.5 key Escape")
-                               Else
-                                   dlg.Close()
-                               End If
-                           End Sub)
+            Using OnDialog(Function(f) f.Name = "dlgSettings", Sub(dlg) TypeSetting(dlg, "PrimaryKeyNumStep", "1"))
                 ToolClick(frm, "ToolSettings")
             End Using
             Dim st As MelneNorSettings.MelneNorSettings = asm.GetType("Camman.clsGlobal").GetField("StA").GetValue(Nothing)
             Assert.Equal(1, CInt(New MelneNorSettings.MelneNorSettings(st.Path).Item("PrimaryKeyNumStep")))
+
+            ' An interval of 0 leaves the user-lock timer off: CAMMAN takes the settings without an error box.
+            Dim boxes As New List(Of String)
+            Using answer As Timer = XlsxListPluginsTests.AnswerMessageBox(DialogResult.OK, boxes), settings As Timer = OnDialog(Function(f) f.Name = "dlgSettings", Sub(dlg) TypeSetting(dlg, "MdiTimerLockClearUserInterval", "0"))
+                ToolClick(frm, "ToolSettings")
+            End Using
+            Assert.Equal(0, CInt(New MelneNorSettings.MelneNorSettings(st.Path).Item("MdiTimerLockClearUserInterval")))
+            Assert.Empty(boxes)
             frm.Close()
         End Using
+    End Sub
+
+    ''' <summary>The user picks the setting's row in dlgSettings, clicks its value box, types the value and closes the dialog.</summary>
+    Private Shared Sub TypeSetting(ByVal dlg As Form, ByVal strName As String, ByVal strValue As String)
+        Dim grid As PropertyGrid = CType(Member(dlg, "GalsaRen1"), PropertyGrid)
+        Dim row As GridItem = FilterRows(grid, strName).FirstOrDefault(Function(r) r.Label = strName)
+        If row IsNot Nothing Then
+            grid.SelectedGridItem = row
+            Dim view As Control = grid.Controls.Cast(Of Control).SelectMany(Function(c) c.Controls.Cast(Of Control)).First(Function(c) c.GetType.Name = "PropertyGridView")
+            Dim box As Control = view.Controls.Cast(Of Control).First(Function(c) c.Visible)
+            Dim pt As Point = box.PointToScreen(New Point(box.Width \ 2, box.Height \ 2))
+            ' Keys reach the dialog through its own loop (Return and Escape need it), and Escape closes it.
+            Process.Start("xdotool", $"mousemove {pt.X} {pt.Y} click 1 sleep 0.5 key ctrl+a {strValue} Return sleep 0.5 key Escape")
+        Else
+            dlg.Close()
+        End If
     End Sub
 
     ''' <summary>
