@@ -25,6 +25,10 @@ Partial Public Class MyWaitForm
     ''' Closes the loading form.
     ''' </summary>
     Public Sub Close()
+        ' Waits until the loading thread has created the form and its handle, or has ended.
+        Do While loadthread IsNot Nothing AndAlso loadthread.IsAlive AndAlso (loadingForm Is Nothing OrElse Not loadingForm.IsHandleCreated)
+            Threading.Thread.Sleep(10)
+        Loop
         If loadingForm IsNot Nothing Then
             ' The form belongs to the loading thread, so closing is sent there with BeginInvoke
             ' rather than called directly.
@@ -56,6 +60,7 @@ Partial Public Class MyWaitForm
     Partial Friend Class WaitForm
 
         Private _sw As Stopwatch = Nothing
+        Private _closeRequested As Boolean = False
 
         Public Sub New()
             InitializeComponent()
@@ -78,6 +83,7 @@ Partial Public Class MyWaitForm
 
         Public Sub CloseLoadingForm()
             ' Setting DialogResult ends the ShowDialog loop running on the loading thread.
+            _closeRequested = True
             Me.DialogResult = System.Windows.Forms.DialogResult.OK
             Me.Close()
         End Sub
@@ -113,15 +119,16 @@ Partial Public Class MyWaitForm
 
         Private Sub WaitForm_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
             Try
+                ' Closes reported as UserClosing, other than the one from CloseLoadingForm, are
+                ' cancelled, so the user cannot dismiss the box.
+                If e.CloseReason = CloseReason.UserClosing AndAlso Not _closeRequested Then
+                    e.Cancel = True
+                    Exit Sub
+                End If
                 ' Fermo Timer
                 TimerStart.Stop()
                 TimerProgress.Stop()
                 _sw.Stop()
-                ' Closes reported as UserClosing are cancelled, so the user cannot dismiss the
-                ' box.
-                If e.CloseReason = CloseReason.UserClosing Then
-                    e.Cancel = True
-                End If
 
             Catch ex As Exception
                 MsgBox(ex.ToString, MsgBoxStyle.Critical)
