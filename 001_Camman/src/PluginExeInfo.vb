@@ -55,7 +55,9 @@ Public Class PluginExeInfo
             _Extensions = dr("Extensions")
         End If
         If Not IsDBNull(dr("Image")) Then
-            _Image = clsImage.BitmapFromByteArray(dr("Image"))
+            Dim img As Bitmap = clsImage.BitmapFromByteArray(dr("Image"))
+            If _Image IsNot Nothing Then _Image.Dispose()
+            _Image = img
         End If
         If Not IsDBNull(dr("Parameter")) Then
             _Parameter = dr("Parameter")

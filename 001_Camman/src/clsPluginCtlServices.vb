@@ -241,7 +241,11 @@ Public Class PluginCtlInfo
         If Not IsDBNull(dr.Item("Caption")) Then _Caption = dr.Item("Caption")
         If Not IsDBNull(dr.Item("Show")) Then _Show = dr.Item("Show")
         If Not IsDBNull(dr.Item("Extensions")) Then _Extensions = dr.Item("Extensions")
-        If Not IsDBNull(dr.Item("Image")) Then _Image = clsImage.BitmapFromByteArray(dr("Image"))
+        If Not IsDBNull(dr.Item("Image")) Then
+            Dim img As Bitmap = clsImage.BitmapFromByteArray(dr("Image"))
+            If _Image IsNot Nothing Then _Image.Dispose()
+            _Image = img
+        End If
         If Not IsDBNull(dr.Item("Parameter")) Then _Parameter = dr.Item("Parameter")
     End Sub
 
