@@ -262,8 +262,11 @@ Public Class clsCamCadLog
 							strImpFile = node.Key
 						Else
 							' A folder node has at least one child, because it is only made on
-							' the way to a file; its first child's key is taken.
-							strImpFile = node.Nodes(0).Key
+							' the way to a file; the first file down its first children is taken.
+							Do While (node.Tag <> 1)
+								node = node.Nodes(0)
+							Loop
+							strImpFile = node.Key
 						End If
 					End If
 					bRet = True
