@@ -16,17 +16,19 @@ Public Class clsCamInfo
   ''' deleted first. The selected rows are written, or the active row if none is selected.
   ''' </summary>
   Public Shared Sub Write(ByVal sProgramCall As String, ByRef ug As infra.UltraGrid, ByVal lstSelFiles As List(Of String), ByVal cnnStr As String)
+    Dim xmlTxtWrt As XmlTextWriter = Nothing
+    Dim sCamInfoPathfile As String = ""
     Try
       'Format: $(Camman)\CamInfo.xml
       If sProgramCall.IndexOf("CamInfo.xml", StringComparison.CurrentCultureIgnoreCase) = -1 Then Exit Sub
       Dim lstMachines As New List(Of String)
-      Dim sCamInfoPathfile As String = clsCamInfo.GetCamInfo(sProgramCall, "CamInfo.xml")
+      sCamInfoPathfile = clsCamInfo.GetCamInfo(sProgramCall, "CamInfo.xml")
       ' No such token means no file is written.
       If sCamInfoPathfile.Length = 0 Then Exit Sub
       If File.Exists(sCamInfoPathfile) Then FileDelete(sCamInfoPathfile, False)
       ' A plain UTF8Encoding writes no byte-order mark.
       Dim ut8 As New UTF8Encoding()
-      Dim xmlTxtWrt As XmlTextWriter = New XmlTextWriter(sCamInfoPathfile, ut8)
+      xmlTxtWrt = New XmlTextWriter(sCamInfoPathfile, ut8)
       xmlTxtWrt.Formatting = Formatting.Indented
       'Der XmlWriter nimmt automatisch noch den codierungstyp, hier UTF-8 (somit keine sonderzeichen fehler wenn Dateiname Grossklammern hat)
       xmlTxtWrt.WriteStartDocument()
@@ -119,11 +121,11 @@ Public Class clsCamInfo
         'NcFiles: Schleife ueber Tabelle NcFiles->End
         If sProgramCall.IndexOf("/Machine", StringComparison.CurrentCultureIgnoreCase) > -1 Then
           Dim parDrv As System.Data.DataRow = drv.GetParentRow("FK_NcData_Machine")
-          Dim strMachine As String = parDrv("Machine")
-          'Machine nur einmal ausgeben, auch wenn mehrere ausgaewaehlt:
-          If Not lstMachines.Contains(strMachine, StringComparer.CurrentCultureIgnoreCase) Then
-            lstMachines.Add(strMachine)
-            If Not parDrv Is Nothing Then
+          If Not parDrv Is Nothing Then
+            Dim strMachine As String = parDrv("Machine")
+            'Machine nur einmal ausgeben, auch wenn mehrere ausgaewaehlt:
+            If Not lstMachines.Contains(strMachine, StringComparer.CurrentCultureIgnoreCase) Then
+              lstMachines.Add(strMachine)
               xmlTxtWrt.WriteStartElement("NcMachine")
               For Each col As DataColumn In parDrv.Table.Columns
                 xmlTxtWrt.WriteStartElement(col.ColumnName)
@@ -142,6 +144,10 @@ Public Class clsCamInfo
       xmlTxtWrt.Close()
 
     Catch ex As Exception
+      If xmlTxtWrt IsNot Nothing Then
+        xmlTxtWrt.Close()
+        If File.Exists(sCamInfoPathfile) Then FileDelete(sCamInfoPathfile, False)
+      End If
       MsgBox(ex.ToString, MsgBoxStyle.Critical)
     End Try
 
