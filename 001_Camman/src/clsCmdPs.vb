@@ -15,10 +15,11 @@ Public Class clsCmdPs
       ' in the text.
       If strPars.IndexOf("$(Match(", StringComparison.CurrentCultureIgnoreCase) > -1 Then
         ' Alternatives are tried in order, so the named forms come before the last one, which
-        ' takes any $( up to the next ')'. A Match ends at the first ')))', the other named forms
-        ' at the first '))'.
+        ' takes any $( up to the next ')'. A Match ends at the first ')))', or at the first '))'
+        ' when no ')))' follows; the other named forms at the first '))'.
         Dim strMatchPattern As String =
           "(?=[/$][/(]Match[/(])(.*?)(?>[/)][/)][/)])|" &
+          "(?=[/$][/(]Match[/(])(.*?)(?>[/)][/)])|" &
           "(?=[/$][/(]Left[/(])(.*?)(?>[/)][/)])|" &
           "(?=[/$][/(]Right[/(])(.*?)(?>[/)][/)])|" &
           "(?=[/$][/(]Mid[/(])(.*?)(?>[/)][/)])|" &
