@@ -22,6 +22,7 @@ Public Class clsComboBox
                 width = newWidth
             End If
         Next
+        g.Dispose()
 
         senderComboBox.DropDownWidth = width
     End Sub
