@@ -1049,6 +1049,7 @@ Public Class ClsDataExchange
             End If
             If bolErr Then Return False
 
+            Dim strFilenameSrc As String = strFilename
             ' ### Adjust Character Casing
             If _intPrimaryKeyCharacterCasing = CharacterCasing.Lower Then
                 strSrcM = strSrcM.ToLower
@@ -1209,7 +1210,7 @@ Public Class ClsDataExchange
                 If _intExpMode = IClsDataExchange.enumExpMode.DataCopyFilesMove Then
                     If Not bolErr Then
                         SetCmdParaValue(_dbCmdSrcDUpdDataArchive, "DATAARCHIVE", True)
-                        SetCmdParaValue(_dbCmdSrcDUpdDataArchive, "FILENAME", strFilename)
+                        SetCmdParaValue(_dbCmdSrcDUpdDataArchive, "FILENAME", strFilenameSrc)
                         _dbCmdSrcDUpdDataArchive.Transaction = _DbCnnSrc.BeginTransaction
                         Try
                             _dbCmdSrcDUpdDataArchive.ExecuteNonQuery()
@@ -1223,8 +1224,7 @@ Public Class ClsDataExchange
                 End If
                 ' The comment is appended on a new line: an existing "A" plus strSrcDataComment
                 ' "B" gives "A", CRLF, "B". An empty existing comment is simply replaced.
-                ' strSrcDataComment must not be Nothing, because its Length is read here.
-                If (_intExpMode = IClsDataExchange.enumExpMode.DataCopyFilesCopy Or _intExpMode = IClsDataExchange.enumExpMode.DataCopyFilesMove) And (_strSrcDataComment.Length > 0) Then
+                If (_intExpMode = IClsDataExchange.enumExpMode.DataCopyFilesCopy Or _intExpMode = IClsDataExchange.enumExpMode.DataCopyFilesMove) And Not String.IsNullOrEmpty(_strSrcDataComment) Then
                     ' Update DataComment
                     If Not bolErr Then
                         If strDataComment.Length = 0 Then
@@ -1233,7 +1233,7 @@ Public Class ClsDataExchange
                             strDataComment = strDataComment & vbCrLf & _strSrcDataComment
                         End If
                         SetCmdParaValue(_dbCmdSrcDUpdDataCommand, "DataComment", strDataComment)
-                        SetCmdParaValue(_dbCmdSrcDUpdDataCommand, "FILENAME", strFilename)
+                        SetCmdParaValue(_dbCmdSrcDUpdDataCommand, "FILENAME", strFilenameSrc)
                         _dbCmdSrcDUpdDataCommand.Transaction = _DbCnnSrc.BeginTransaction
                         Try
                             _dbCmdSrcDUpdDataCommand.ExecuteNonQuery()
@@ -1250,7 +1250,7 @@ Public Class ClsDataExchange
                         ' DataMoveFilesMove removes the source record through clsNst, using the provider
                         ' factory and connection string rather than the command prepared on
                         ' _DbCnnSrc.
-                        clsNst.NstPrgDelete(_DbDcSrc.Pf, _DbDcSrc.CnnStr, strFilename, CamDataType)
+                        clsNst.NstPrgDelete(_DbDcSrc.Pf, _DbDcSrc.CnnStr, strFilenameSrc, CamDataType)
                         _bolDrSrcDel = True
                     End If
                 End If
@@ -1425,6 +1425,7 @@ Public Class ClsDataExchange
             If bolErr Then Return False
 
 
+            Dim strFilenameSrc As String = strFilename
             ' ### Adjust Character Casing
             If _intPrimaryKeyCharacterCasing = CharacterCasing.Lower Then
                 strSrcM = strSrcM.ToLower
@@ -1510,7 +1511,7 @@ Public Class ClsDataExchange
             ' DataCopyFilesMove does not set DATAARCHIVE in this method. Only the comment and the DataMoveFilesMove
             ' delete follow the zip.
             If Not bolErr Then
-                If (_intExpMode = IClsDataExchange.enumExpMode.DataCopyFilesCopy Or _intExpMode = IClsDataExchange.enumExpMode.DataCopyFilesMove) And (_strSrcDataComment.Length > 0) Then
+                If (_intExpMode = IClsDataExchange.enumExpMode.DataCopyFilesCopy Or _intExpMode = IClsDataExchange.enumExpMode.DataCopyFilesMove) And Not String.IsNullOrEmpty(_strSrcDataComment) Then
                     ' Update DataComment
                     If Not bolErr Then
                         If strDataComment.Length = 0 Then
@@ -1519,7 +1520,7 @@ Public Class ClsDataExchange
                             strDataComment = strDataComment & vbCrLf & _strSrcDataComment
                         End If
                         SetCmdParaValue(_dbCmdSrcDUpdDataCommand, "DataComment", strDataComment)
-                        SetCmdParaValue(_dbCmdSrcDUpdDataCommand, "FILENAME", strFilename)
+                        SetCmdParaValue(_dbCmdSrcDUpdDataCommand, "FILENAME", strFilenameSrc)
                         _dbCmdSrcDUpdDataCommand.Transaction = _DbCnnSrc.BeginTransaction
                         Try
                             _dbCmdSrcDUpdDataCommand.ExecuteNonQuery()
@@ -1533,7 +1534,7 @@ Public Class ClsDataExchange
                 End If
                 If (_intExpMode = IClsDataExchange.enumExpMode.DataMoveFilesMove) Then
                     If Not bolErr Then
-                        clsNst.NstPrgDelete(_DbDcSrc.Pf, _DbDcSrc.CnnStr, strFilename, CamDataType)
+                        clsNst.NstPrgDelete(_DbDcSrc.Pf, _DbDcSrc.CnnStr, strFilenameSrc, CamDataType)
                         _bolDrSrcDel = True
                     End If
                 End If
@@ -2575,7 +2576,7 @@ Public Class ClsDataExchange
                         End Try
                     End If
                 End If
-                If (_intExpMode = IClsDataExchange.enumExpMode.DataCopyFilesCopy Or _intExpMode = IClsDataExchange.enumExpMode.DataCopyFilesMove) And (_strSrcDataComment.Length > 0) Then
+                If (_intExpMode = IClsDataExchange.enumExpMode.DataCopyFilesCopy Or _intExpMode = IClsDataExchange.enumExpMode.DataCopyFilesMove) And Not String.IsNullOrEmpty(_strSrcDataComment) Then
                     ' Update DataComment
                     If Not bolErr Then
                         If strDataComment.Length = 0 Then

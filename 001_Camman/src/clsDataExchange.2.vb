@@ -947,7 +947,7 @@ Public Class clsDataExchange
             CheckFileLockTaskIdSrc(strFilename, strFileJob, bolErr)
 
             Dim intNcDataType As enumCamDataType = obj.NcDataType
-            Dim strNcExportFileExtensions As String = obj.GetVal("NcExportFileExtensions", 0)
+            Dim strNcExportFileExtensions As String = obj.GetVal("NcExportFileExtensions", "")
             If strNcExportFileExtensions.Length = 0 Then
                 bolErr = True
                 _dtLog.Add(obj.Filename, clsGlobal.Rm.GetString("Msg_NcExpFileExtsMissing", "NC Exportdateierweiterungen fehlen!"))
@@ -1172,6 +1172,7 @@ Public Class clsDataExchange
             ' Keys are re-cased in memory after the source reads. The destination receives the
             ' cased MACHINE, FILENAME and PROGRAMNUMBER, and all destination lookups below use the
             ' same cased form.
+            Dim strFilenameSrc As String = strFilename
             If _intPrimaryKeyCharacterCasing = CharacterCasing.Lower Then
                 strMachine = strMachine.ToLower
                 strFilename = strFilename.ToLower
@@ -1353,7 +1354,7 @@ Public Class clsDataExchange
                     If bolErr = False Then
                         'Update Dr.DataArchive
                         SetCmdParaValue(_dbCmdSrcDUpdDataArchive, "DATAARCHIVE", True)
-                        SetCmdParaValue(_dbCmdSrcDUpdDataArchive, "FILENAME", strFilename)
+                        SetCmdParaValue(_dbCmdSrcDUpdDataArchive, "FILENAME", strFilenameSrc)
                         _dbCmdSrcDUpdDataArchive.Transaction = _DbCnnSrc.BeginTransaction
                         Try
                             _dbCmdSrcDUpdDataArchive.ExecuteNonQuery()
@@ -1367,7 +1368,7 @@ Public Class clsDataExchange
                 End If
 
                 If (_intExpMode = enumExpMode.DataCopyFilesCopy Or _intExpMode = enumExpMode.DataCopyFilesMove) And _
-                        _strSrcDataComment.Length > 0 Then
+                        Not String.IsNullOrEmpty(_strSrcDataComment) Then
                     'Update Dr.DataComment
                     If bolErr = False Then
                         ' The new text is appended on its own line. An existing "A" with
@@ -1378,7 +1379,7 @@ Public Class clsDataExchange
                             strDataComment = String.Concat(strDataComment, vbCrLf, _strSrcDataComment)
                         End If
                         SetCmdParaValue(_dbCmdSrcDUpdDataCommand, "DataComment", strDataComment)
-                        SetCmdParaValue(_dbCmdSrcDUpdDataCommand, "FILENAME", strFilename)
+                        SetCmdParaValue(_dbCmdSrcDUpdDataCommand, "FILENAME", strFilenameSrc)
                         _dbCmdSrcDUpdDataCommand.Transaction = _DbCnnSrc.BeginTransaction
                         Try
                             _dbCmdSrcDUpdDataCommand.ExecuteNonQuery()
@@ -1394,7 +1395,7 @@ Public Class clsDataExchange
                 ' Move-and-move removes the source record through clsNst.NstPrgDelete. This
                 ' happens only after rows and files were handled without error.
                 If Not bolErr AndAlso _intExpMode = enumExpMode.DataMoveFilesMove Then
-                    clsNst.NstPrgDelete(_DbDcSrc.Pf, _DbDcSrc.CnnStr, strFilename, intNcDataType)
+                    clsNst.NstPrgDelete(_DbDcSrc.Pf, _DbDcSrc.CnnStr, strFilenameSrc, intNcDataType)
                     _bolDrSrcDel = True
                 End If
             End If
@@ -1583,6 +1584,7 @@ Public Class clsDataExchange
             End If
             If bolErr Then Return False
 
+            Dim strFilenameSrc As String = strFilename
             If _intPrimaryKeyCharacterCasing = CharacterCasing.Lower Then
                 strMachine = strMachine.ToLower
                 strFilename = strFilename.ToLower
@@ -1677,7 +1679,7 @@ Public Class clsDataExchange
 
             If Not bolErr Then
                 If (_intExpMode = enumExpMode.DataCopyFilesCopy Or _intExpMode = enumExpMode.DataCopyFilesMove) And _
-                _strSrcDataComment.Length > 0 Then
+                Not String.IsNullOrEmpty(_strSrcDataComment) Then
                     If Not bolErr Then
                         'Update Dr.DataComment
                         If strDataComment.Length = 0 Then
@@ -1686,7 +1688,7 @@ Public Class clsDataExchange
                             strDataComment = String.Concat(strDataComment, vbCrLf, _strSrcDataComment)
                         End If
                         SetCmdParaValue(_dbCmdSrcDUpdDataCommand, "DataComment", strDataComment)
-                        SetCmdParaValue(_dbCmdSrcDUpdDataCommand, "FILENAME", strFilename)
+                        SetCmdParaValue(_dbCmdSrcDUpdDataCommand, "FILENAME", strFilenameSrc)
                         _dbCmdSrcDUpdDataCommand.Transaction = _DbCnnSrc.BeginTransaction
                         Try
                             _dbCmdSrcDUpdDataCommand.ExecuteNonQuery()
@@ -1700,7 +1702,7 @@ Public Class clsDataExchange
                 End If
 
                 If Not bolErr AndAlso _intExpMode = enumExpMode.DataMoveFilesMove Then
-                    clsNst.NstPrgDelete(_DbDcSrc.Pf, _DbDcSrc.CnnStr, strFilename, intNcDataType)
+                    clsNst.NstPrgDelete(_DbDcSrc.Pf, _DbDcSrc.CnnStr, strFilenameSrc, intNcDataType)
                     _bolDrSrcDel = True
                 End If
             End If
