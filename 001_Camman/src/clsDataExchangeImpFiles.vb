@@ -229,6 +229,7 @@ Imports MelneNorSettings
         Set(ByVal value As enumCamDatStructurMode)
             If _DatStructurMode <> value Then
                 _DatStructurMode = value
+                _SettingsChanged = True
             End If
         End Set
     End Property
@@ -245,6 +246,7 @@ Imports MelneNorSettings
         Set(ByVal value As Boolean)
             If _ImpFileOverwrite <> value Then
                 _ImpFileOverwrite = value
+                _SettingsChanged = True
             End If
         End Set
     End Property
@@ -290,15 +292,23 @@ Imports MelneNorSettings
             _ImpSearchOption = st.Item(_Key & "_ImpSearchOption", IO.SearchOption.TopDirectoryOnly)
             ' The list is cleared and refilled instead of replaced, so anything already
             ' holding this instance sees the reloaded items.
-            _lstFilterValues.Clear()
+            Dim lstTmp As New List(Of Object)
             For Each objVal In st.Item(_Key & "_lstFilterValues", New ObjectModel.ObservableCollection(Of String))
+                lstTmp.Add(objVal)
+            Next
+            _lstFilterValues.Clear()
+            For Each objVal In lstTmp
                 ' CStr converts each stored item, whatever type it was stored as.
                 _lstFilterValues.Add(CStr(objVal))
             Next
             _ImpFilter = st.Item(_Key & "_ImpFilter", "")
 
-            _lstDirValues.Clear()
+            lstTmp.Clear()
             For Each objVal In st.Item(_Key & "_lstDirValues", New ObjectModel.ObservableCollection(Of String))
+                lstTmp.Add(objVal)
+            Next
+            _lstDirValues.Clear()
+            For Each objVal In lstTmp
                 _lstDirValues.Add(CStr(objVal))
             Next
             _ImpDirJob = st.Item(_Key & "_ImpDirJob", "")
@@ -334,6 +344,7 @@ Imports MelneNorSettings
             st.Item(_Key & "_ImpDirJob") = _ImpDirJob
             st.Item(_Key & "_ImpDirNc") = _ImpDirNc
             st.Item(_Key & "_ImpDirOpt") = _ImpDirOpt
+            st.Item(_Key & "_ImpRowModeD") = _ImpRowModeD
             st.Item(_Key & "_DatStructurMode") = _DatStructurMode
             st.Item(_Key & "_ImpFileOverwrite") = _ImpFileOverwrite
             st.Item(_Key & "_ImpErrorIgnore") = _ImpErrorIgnore
