@@ -252,11 +252,16 @@ Imports System.Drawing.Design
             With _StU
                 ' Clearing and refilling keeps the same collection instance, so references already
                 ' obtained from lstDirValues stay current.
-                _lstDirValues.Clear()
+                ' The items are copied first, since the store may hold this very collection.
+                Dim lstStored As New System.Collections.Generic.List(Of Object)
                 For Each objValue As Object In _
                     .Item(_Key & "_lstDirValues", _
                     New ObservableCollection(Of String))
 
+                    lstStored.Add(objValue)
+                Next
+                _lstDirValues.Clear()
+                For Each objValue As Object In lstStored
                     _lstDirValues.Add(objValue)
                 Next
 
@@ -335,11 +340,15 @@ Imports System.Drawing.Design
 
             strName = _Key & "_ImpDir"
             If _StU.ContainsKey(strName) = False Then
-                ' ImpDir defaults to the first list entry. If the stored list is empty, index 0
-                ' throws, the catch below runs, and the defaults after this point are not written.
-                _StU.Item(strName) = _
+                ' ImpDir defaults to the first list entry, or to "" if the stored list is empty.
+                Dim objDirs As Object = _
                     _StU.Item(_Key & "_lstDirValues", _
-                    New ObservableCollection(Of String))(0)
+                    New ObservableCollection(Of String))
+                If objDirs.Count > 0 Then
+                    _StU.Item(strName) = objDirs(0)
+                Else
+                    _StU.Item(strName) = ""
+                End If
             End If
             strName = _Key & "_ImpXmlRead"
             If _StU.ContainsKey(strName) = False Then

@@ -571,11 +571,15 @@ LocalizedListBoxEditorAttribute("lstDirValues", EnumDlgStrArray.Dir)>
          ' The existing collection is cleared and refilled, not replaced, so any reference
          ' already taken from lstDirValues sees the loaded entries. Each stored item is
          ' converted to String.
-         Me._lstDirValues.Clear()
-
          ' The stored value is walked as a plain IEnumerable, so any stored sequence of strings
-         ' can be loaded. If the key is missing, the fallback is an empty collection.
+         ' can be loaded. If the key is missing, the fallback is an empty collection. The items
+         ' are copied first, since the store may hold this very collection.
+         Dim lstStored As New System.Collections.Generic.List(Of Object)
          For Each objLi As Object In CType(objStU.Item(Me._Key & "_lstDirValues", New Collections.ObjectModel.ObservableCollection(Of String)), Collections.IEnumerable)
+            lstStored.Add(objLi)
+         Next
+         Me._lstDirValues.Clear()
+         For Each objLi As Object In lstStored
             Me._lstDirValues.Add(CType(objLi, String))
          Next
          ' Falls back to "" if the key is missing, although SettingsDefault normally fills it

@@ -74,20 +74,38 @@ Public Class clsAllUserSettings
     Public Sub LoadSettings() Implements SettingsIface.ISettings.LoadSettings
         Try
             With _MelneNorSettings
-                _lstDcs.Clear()
+                ' The items are copied before each Clear, since the store may hold this very
+                ' collection (SaveSettings puts it there).
+                Dim lstStored As New System.Collections.Generic.List(Of Object)
                 For Each i As Object In .Item("lstDcs", New ObservableCollection(Of BrariTro.BrariTroCls))
+                    lstStored.Add(i)
+                Next
+                _lstDcs.Clear()
+                For Each i As Object In lstStored
                     _lstDcs.Add(i)
                 Next
-                _lstFilterValues.Clear()
+                lstStored.Clear()
                 For Each i As Object In .Item("lstFilterValues", New ObservableCollection(Of String))
+                    lstStored.Add(i)
+                Next
+                _lstFilterValues.Clear()
+                For Each i As Object In lstStored
                     _lstFilterValues.Add(i)
                 Next
-                _lstOrderBy.Clear()
+                lstStored.Clear()
                 For Each i As Object In .Item("lstOrderBy", New ObservableCollection(Of String))
+                    lstStored.Add(i)
+                Next
+                _lstOrderBy.Clear()
+                For Each i As Object In lstStored
                     _lstOrderBy.Add(i)
                 Next
-                _lstReportColumns.Clear()
+                lstStored.Clear()
                 For Each i As Object In .Item("lstReportColumns", New ObservableCollection(Of String))
+                    lstStored.Add(i)
+                Next
+                _lstReportColumns.Clear()
+                For Each i As Object In lstStored
                     _lstReportColumns.Add(i)
                 Next
             End With

@@ -134,16 +134,25 @@ Public Class clsAllUserSettings
             With _MelneNorSettings
                 Dim value1 As Object
                 ' Clears and refills the existing instance rather than replacing it, so
-                ' anything already bound to this collection stays attached.
-                _lstDcs.Clear()
+                ' anything already bound to this collection stays attached. The items are copied
+                ' first, since the store may hold this very collection (SaveSettings puts it there).
+                Dim lstStored As New System.Collections.Generic.List(Of Object)
                 For Each value1 In .Item("lstDcs", New ObjectModel.ObservableCollection(Of BrariTro.BrariTroCls))
+                    lstStored.Add(value1)
+                Next
+                _lstDcs.Clear()
+                For Each value1 In lstStored
                     ' Option Strict Off converts each item at run time. An item of the wrong
                     ' type throws, leaving the list partly filled.
                     _lstDcs.Add(value1)
                 Next
                 Dim value2 As Object
-                _lstFilterValues.Clear()
+                lstStored.Clear()
                 For Each value2 In .Item("lstFilterValues", New ObjectModel.ObservableCollection(Of String))
+                    lstStored.Add(value2)
+                Next
+                _lstFilterValues.Clear()
+                For Each value2 In lstStored
                     _lstFilterValues.Add(value2)
                 Next
                 ' A missing key gives "" here. SettingsDefault is what supplies the service

@@ -232,20 +232,34 @@ Public Class clsAllUserSettings
             With _MelneNorSettings
                 'Config laden
 
+                ' The items are copied before each Clear, since the store may hold this very
+                ' collection (SaveSettings puts it there).
+                Dim lstStored As New System.Collections.Generic.List(Of Object)
+                For Each i As Object In .Item("lstDcs", New ObservableCollection(Of BrariTro.BrariTroCls))
+                    lstStored.Add(i)
+                Next
                 _lstDcs.Clear()
                 ' An element that cannot convert to the list's item type throws here and stops
                 ' loading of all later keys.
-                For Each i As Object In .Item("lstDcs", New ObservableCollection(Of BrariTro.BrariTroCls))
+                For Each i As Object In lstStored
                     _lstDcs.Add(i)
                 Next
 
-                _lstFilterValues.Clear()
+                lstStored.Clear()
                 For Each i As Object In .Item("lstFilterValues", New ObservableCollection(Of String))
+                    lstStored.Add(i)
+                Next
+                _lstFilterValues.Clear()
+                For Each i As Object In lstStored
                     _lstFilterValues.Add(i)
                 Next
 
-                _lstOrderBy.Clear()
+                lstStored.Clear()
                 For Each i As Object In .Item("lstOrderBy", New ObservableCollection(Of String))
+                    lstStored.Add(i)
+                Next
+                _lstOrderBy.Clear()
+                For Each i As Object In lstStored
                     _lstOrderBy.Add(i)
                 Next
 
