@@ -505,12 +505,14 @@ Public Class clsElectrode
                     lngFound = CLng(cmd.ExecuteScalar)
                     If strPartnumber.Length = 0 Or lngFound = 0 Then
                         MelneNor.UGrid.SetUgError(ugr.Cells("Partnumber"), "VarValMissing")
+                        If dbCnn.State = ConnectionState.Open Then dbCnn.Close()
                         Return False
                     End If
 
                     strElecFamily = ugr.Cells("ElecFamily").Value.ToString
                     If strElecFamily.Length = 0 Then
                         MelneNor.UGrid.SetUgError(ugr.Cells("ElecFamily"), "VarValMissing")
+                        If dbCnn.State = ConnectionState.Open Then dbCnn.Close()
                         Return False
                     End If
 
@@ -691,80 +693,84 @@ Public Class clsElectrode
             ' ### Temporäre Datei schreiben
             Dim sb As New System.Text.StringBuilder
             Dim strPartnumber As String = ""
-            For Each r As DataRow In elecSel.Rows
-                Dim strPN As String = r("Partnumber").ToString
+            Try
+                For Each r As DataRow In elecSel.Rows
+                    Dim strPN As String = r("Partnumber").ToString
 
-                'Partnummer als Segment schreiben
-                If strPartnumber.ToLower <> strPN.ToLower Then
-                    strPartnumber = strPN
-                    Dim dtNcData As New DataTable
+                    'Partnummer als Segment schreiben
+                    If strPartnumber.ToLower <> strPN.ToLower Then
+                        strPartnumber = strPN
+                        Dim dtNcData As New DataTable
+                        cmd = _dbDc.Pf.CreateCommand
+                        cmd.CommandType = CommandType.Text
+                        cmd.CommandText = "SELECT * FROM NCDATA WHERE Partnumber = @Partnumber AND DataType = @DataType"
+                        cmd.Parameters.Add(BrariTro.clsDbPf.CreateParameter(_dbDc.Pf, "@Partnumber", DbType.String, strPartnumber))
+                        cmd.Parameters.Add(BrariTro.clsDbPf.CreateParameter(_dbDc.Pf, "@DataType", DbType.Int16,
+                                                     JalleLia.enumCamDataType.Prt))
+                        cmd.Connection = dbCnn
+                        ' ### Fix command
+                        BrariTro.clsDbPf.CommandFix(cmd)
+                        dbDataReader = cmd.ExecuteReader()
+                        dtNcData.Load(dbDataReader)
+                        dbDataReader.Close()
+
+                        ' Each record becomes a section headed [Filename], followed by one Field=Value
+                        ' line per column in the table's column order and then a blank line.
+                        For Each r2 As DataRow In dtNcData.Rows
+                            ' Segmentnamen schreiben
+                            sb.AppendLine("[" & r2("Filename").ToString & "]")
+                            ' Datensätze schreiben
+                            For Each col As DataColumn In dtNcData.Columns
+                                Dim strField As String = col.ColumnName
+                                Dim strValue As String = r2(strField).ToString
+                                ' Each line of a multi-line value gets its own "Field=" prefix, so
+                                ' every line of the file keeps the form Field=Value. A value "a" CRLF
+                                ' "b" in field Note becomes "Note=a" and "Note=b". Only CRLF breaks
+                                ' are handled this way.
+                                strValue = strValue.Replace(vbCrLf, vbCrLf & strField & "=")
+                                sb.AppendLine(strField & "=" & strValue)
+                            Next
+                            sb.AppendLine("")
+                            Exit For
+                        Next
+                    End If
+
+                    'Elektrode-Referenzdatei schreiben
+                    Dim strFilename As String = r("Filename").ToString
+                    Dim dtData As New DataTable
                     cmd = _dbDc.Pf.CreateCommand
                     cmd.CommandType = CommandType.Text
-                    cmd.CommandText = "SELECT * FROM NCDATA WHERE Partnumber = @Partnumber AND DataType = @DataType"
-                    cmd.Parameters.Add(BrariTro.clsDbPf.CreateParameter(_dbDc.Pf, "@Partnumber", DbType.String, strPartnumber))
-                    cmd.Parameters.Add(BrariTro.clsDbPf.CreateParameter(_dbDc.Pf, "@DataType", DbType.Int16,
-                                                 JalleLia.enumCamDataType.Prt))
+                    ' This query has no DataType filter, so every record with this file name is
+                    ' written, each as its own section.
+                    cmd.CommandText = "SELECT * FROM NCDATA WHERE Filename = @Filename"
+                    cmd.Parameters.Add(BrariTro.clsDbPf.CreateParameter(_dbDc.Pf, "@Filename", DbType.String, strFilename))
                     cmd.Connection = dbCnn
                     ' ### Fix command
                     BrariTro.clsDbPf.CommandFix(cmd)
                     dbDataReader = cmd.ExecuteReader()
-                    dtNcData.Load(dbDataReader)
+                    dtData.Load(dbDataReader)
                     dbDataReader.Close()
 
-                    ' Each record becomes a section headed [Filename], followed by one Field=Value
-                    ' line per column in the table's column order and then a blank line.
-                    For Each r2 As DataRow In dtNcData.Rows
+                    For Each r2 As DataRow In dtData.Rows
                         ' Segmentnamen schreiben
                         sb.AppendLine("[" & r2("Filename").ToString & "]")
                         ' Datensätze schreiben
-                        For Each col As DataColumn In dtNcData.Columns
+                        For Each col As DataColumn In dtData.Columns
                             Dim strField As String = col.ColumnName
                             Dim strValue As String = r2(strField).ToString
-                            ' Each line of a multi-line value gets its own "Field=" prefix, so
-                            ' every line of the file keeps the form Field=Value. A value "a" CRLF
-                            ' "b" in field Note becomes "Note=a" and "Note=b". Only CRLF breaks
-                            ' are handled this way.
                             strValue = strValue.Replace(vbCrLf, vbCrLf & strField & "=")
                             sb.AppendLine(strField & "=" & strValue)
                         Next
                         sb.AppendLine("")
-                        Exit For
                     Next
-                End If
 
-                'Elektrode-Referenzdatei schreiben
-                Dim strFilename As String = r("Filename").ToString
-                Dim dtData As New DataTable
-                cmd = _dbDc.Pf.CreateCommand
-                cmd.CommandType = CommandType.Text
-                ' This query has no DataType filter, so every record with this file name is
-                ' written, each as its own section.
-                cmd.CommandText = "SELECT * FROM NCDATA WHERE Filename = @Filename"
-                cmd.Parameters.Add(BrariTro.clsDbPf.CreateParameter(_dbDc.Pf, "@Filename", DbType.String, strFilename))
-                cmd.Connection = dbCnn
-                ' ### Fix command
-                BrariTro.clsDbPf.CommandFix(cmd)
-                dbDataReader = cmd.ExecuteReader()
-                dtData.Load(dbDataReader)
-                dbDataReader.Close()
-
-                For Each r2 As DataRow In dtData.Rows
-                    ' Segmentnamen schreiben
-                    sb.AppendLine("[" & r2("Filename").ToString & "]")
-                    ' Datensätze schreiben
-                    For Each col As DataColumn In dtData.Columns
-                        Dim strField As String = col.ColumnName
-                        Dim strValue As String = r2(strField).ToString
-                        strValue = strValue.Replace(vbCrLf, vbCrLf & strField & "=")
-                        sb.AppendLine(strField & "=" & strValue)
-                    Next
-                    sb.AppendLine("")
                 Next
 
-            Next
-
-            ' ### Connection close
-            If dbCnn.State = ConnectionState.Open Then dbCnn.Close()
+            Finally
+                If dbDataReader IsNot Nothing AndAlso Not dbDataReader.IsClosed Then dbDataReader.Close()
+                ' ### Connection close
+                If dbCnn.State = ConnectionState.Open Then dbCnn.Close()
+            End Try
 
             ' ### Write txtFile
             MelneNor.TxtFile.Write(strElectrodeFile, sb.ToString, False)
