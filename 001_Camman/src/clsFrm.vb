@@ -139,6 +139,7 @@ Public Class clsFrm
          container = TryCast(control, ContainerControl)
       End While
 
+      If control Is Nothing Then Return ""
       Return control.Name
    End Function
 

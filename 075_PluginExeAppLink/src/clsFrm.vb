@@ -214,6 +214,7 @@ Public Class clsFrm
       control = container.ActiveControl
       container = TryCast(control, ContainerControl)
     End While
+    If control Is Nothing Then Return ""
     Return control.Name
   End Function
 

@@ -148,6 +148,7 @@ Public Class clsFrm
     Loop While container IsNot Nothing
 
     ' Now control is the focused control.
+    If control Is Nothing Then Return ""
     Return control.Name
   End Function
 

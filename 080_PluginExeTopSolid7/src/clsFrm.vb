@@ -143,6 +143,7 @@ Public Class clsFrm
         Do While TypeOf control Is ContainerControl
             control = DirectCast(control, ContainerControl).ActiveControl
         Loop
+        If control Is Nothing Then Return ""
         Return control.Name
     End Function
 
