@@ -30,7 +30,9 @@ Public Class clsIcon
                                      fi,
                                      Marshal.SizeOf(fi),
                                      attr)
-         Return System.Drawing.Icon.FromHandle(fi.hIcon)
+         Dim ico As System.Drawing.Icon = CType(System.Drawing.Icon.FromHandle(fi.hIcon).Clone(), System.Drawing.Icon)
+         NativeMethods.DestroyIcon(fi.hIcon)
+         Return ico
       Catch
          Return Nothing
       End Try
@@ -57,7 +59,9 @@ Public Class clsIcon
                                      fi,
                                      Marshal.SizeOf(fi),
                                      attr)
-         Return System.Drawing.Icon.FromHandle(fi.hIcon)
+         Dim ico As System.Drawing.Icon = CType(System.Drawing.Icon.FromHandle(fi.hIcon).Clone(), System.Drawing.Icon)
+         NativeMethods.DestroyIcon(fi.hIcon)
+         Return ico
       Catch
          Return Nothing
       End Try

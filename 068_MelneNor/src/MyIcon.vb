@@ -63,9 +63,11 @@ Public Class MyIcon
             ' The return value is not checked; on failure hIcon stays zero, Icon.FromHandle
             ' throws, and the Catch returns Nothing.
             NativeMethods.SHGetFileInfo(path, dwAttr, shinfo, Marshal.SizeOf(shinfo), uFlags)
-            ' The Icon wraps the native handle without owning it; releasing that handle takes
-            ' DestroyIcon.
-            Return Icon.FromHandle(shinfo.hIcon)
+            ' The Icon is cloned, so the native handle can be released with DestroyIcon. This line
+            ' is only reached when SHGetFileInfo ran, so never on a platform without the shell.
+            Dim ico As Icon = CType(Icon.FromHandle(shinfo.hIcon).Clone(), Icon)
+            NativeMethods.DestroyIcon(shinfo.hIcon)
+            Return ico
 
         Catch ex As DllNotFoundException
             ' No shell on this platform: the plain application icon stands for every path.
@@ -88,7 +90,9 @@ Public Class MyIcon
             shinfo.szDisplayName = New String(ControlChars.NullChar, 260)
             shinfo.szTypeName = New String(ControlChars.NullChar, 80)
             NativeMethods.SHGetFileInfo(path, dwAttr, shinfo, Marshal.SizeOf(shinfo), uFlags)
-            Return Icon.FromHandle(shinfo.hIcon)
+            Dim ico As Icon = CType(Icon.FromHandle(shinfo.hIcon).Clone(), Icon)
+            NativeMethods.DestroyIcon(shinfo.hIcon)
+            Return ico
 
         Catch ex As DllNotFoundException
             ' No shell on this platform: the plain application icon stands for every path.
