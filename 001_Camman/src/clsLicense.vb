@@ -225,32 +225,32 @@ Public Class clsLicense
         Dim version As FileVersionInfo = System.Diagnostics.FileVersionInfo.GetVersionInfo(strF)
         Dim row As DataRow = dtl.NewRow
         row.Item("Id") = IO.Path.GetFileName(strF)
-        row.Item("Comments") = version.Comments.Trim
-        row.Item("CompanyName") = version.CompanyName.Trim
+        row.Item("Comments") = If(version.Comments, "").Trim
+        row.Item("CompanyName") = If(version.CompanyName, "").Trim
         row.Item("FileBuildPart") = version.FileBuildPart
         row.Item("FileDescription") = version.FileDescription
         row.Item("FileMinorPart") = version.FileMinorPart
         row.Item("FileName") = version.FileName.Trim
         row.Item("FilePrivatePart") = version.FilePrivatePart
-        row.Item("FileVersion") = version.FileVersion.ToString.Trim
-        row.Item("InternalName") = version.InternalName.Trim
+        row.Item("FileVersion") = If(version.FileVersion, "").ToString.Trim
+        row.Item("InternalName") = If(version.InternalName, "").Trim
         row.Item("IsDebug") = version.IsDebug
         row.Item("IsPatched") = version.IsPatched
         row.Item("IsPreRelease") = version.IsPreRelease
         row.Item("IsPrivateBuild") = version.IsPrivateBuild
         row.Item("IsSpecialBuild") = version.IsSpecialBuild
-        row.Item("Language") = version.Language.Trim
-        row.Item("LegalCopyright") = version.LegalCopyright.Trim
-        row.Item("LegalTrademarks") = version.LegalTrademarks.Trim
-        row.Item("OriginalFilename") = version.OriginalFilename.Trim
+        row.Item("Language") = If(version.Language, "").Trim
+        row.Item("LegalCopyright") = If(version.LegalCopyright, "").Trim
+        row.Item("LegalTrademarks") = If(version.LegalTrademarks, "").Trim
+        row.Item("OriginalFilename") = If(version.OriginalFilename, "").Trim
         row.Item("PrivateBuild") = version.PrivateBuild
         row.Item("ProductBuildPart") = version.ProductBuildPart
         row.Item("ProductMajorPart") = version.ProductMajorPart
         row.Item("ProductMinorPart") = version.ProductMinorPart
-        row.Item("ProductName") = version.ProductName.Trim
+        row.Item("ProductName") = If(version.ProductName, "").Trim
         row.Item("ProductPrivatePart") = version.ProductPrivatePart
-        row.Item("ProductVersion") = version.ProductVersion.ToString.Trim
-        row.Item("SpecialBuild") = version.SpecialBuild.Trim
+        row.Item("ProductVersion") = If(version.ProductVersion, "").ToString.Trim
+        row.Item("SpecialBuild") = If(version.SpecialBuild, "").Trim
         dtl.Rows.Add(row)
       Next
       ' Marks every row Unchanged, so the returned table has no pending changes.
