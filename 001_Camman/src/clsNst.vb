@@ -54,11 +54,12 @@ Public Class clsNst
             End If
             ' A path not found as given is tried under sDirPeps and then under WINDIR. The last
             ' candidate is returned even if it does not exist.
+            Dim strPepsIniRel As String = strPepsIni
             If Not System.IO.File.Exists(strPepsIni) Then
                 strPepsIni = PathCombine(sDirPeps, strPepsIni)
             End If
             If Not System.IO.File.Exists(strPepsIni) Then
-                strPepsIni = PathCombine(Environment.GetEnvironmentVariable("WINDIR"), strPepsIni)
+                strPepsIni = PathCombine(Environment.GetEnvironmentVariable("WINDIR"), strPepsIniRel)
             End If
         End If
 
@@ -130,6 +131,7 @@ Public Class clsNst
     ''' does nothing unless nest mode is on, the name is not empty and the type is Prg.
     ''' </summary>
     Public Shared Sub NstPrgDelete(ByRef dbPf As System.Data.Common.DbProviderFactory, ByRef sCnnStr As String, sPrg As String, iNcDataType As JalleLia.enumCamDataType)
+        Dim dbCnn As System.Data.Common.DbConnection = Nothing
         Try
             Dim strSql As String = ""
             Dim dbCmd As System.Data.Common.DbCommand = Nothing
@@ -142,7 +144,7 @@ Public Class clsNst
             If iNcDataType <> JalleLia.enumCamDataType.Prg Then
                 Return
             End If
-            Dim dbCnn As System.Data.Common.DbConnection = dbPf.CreateConnection
+            dbCnn = dbPf.CreateConnection
             dbCnn.ConnectionString = sCnnStr
             If dbCnn.State = ConnectionState.Closed Then
                 dbCnn.Open()
@@ -189,6 +191,10 @@ Public Class clsNst
             End If
         Catch ex As Exception
             MsgBox(ex.ToString, MsgBoxStyle.Critical)
+        Finally
+            If dbCnn IsNot Nothing Then
+                dbCnn.Dispose()
+            End If
         End Try
     End Sub
 
@@ -197,7 +203,7 @@ Public Class clsNst
     ''' the completion status and the status flags. Any other type returns after LoadDataRowsAdd.
     ''' </summary>
     Public Shared Sub NstOrdUpdate(ByRef dbPf As System.Data.Common.DbProviderFactory, ByRef sCnnStr As String, sOrd As String, iNcDataType As JalleLia.enumCamDataType)
-
+        Dim dbCnn As System.Data.Common.DbConnection = Nothing
         Try
             If sOrd.Length = 0 Then
                 Return
@@ -209,7 +215,7 @@ Public Class clsNst
                 Return
             End If
 
-            Dim dbCnn As System.Data.Common.DbConnection = dbPf.CreateConnection
+            dbCnn = dbPf.CreateConnection
             dbCnn.ConnectionString = sCnnStr
             If dbCnn.State = ConnectionState.Closed Then
                 dbCnn.Open()
@@ -246,6 +252,10 @@ Public Class clsNst
             End If
         Catch ex As Exception
             MsgBox(ex.ToString, MsgBoxStyle.Critical)
+        Finally
+            If dbCnn IsNot Nothing Then
+                dbCnn.Dispose()
+            End If
         End Try
 
     End Sub
@@ -1431,6 +1441,7 @@ Public Class clsNst
     ''' time. This runs only for the Asm type and a non-empty name.
     ''' </summary>
     Public Shared Sub NstAsmUpdate(ByRef dbPf As System.Data.Common.DbProviderFactory, ByRef sCnnStr As String, sAsm As String, iNcDataType As JalleLia.enumCamDataType)
+        Dim dbCnn As System.Data.Common.DbConnection = Nothing
         Try
             If sAsm.Length = 0 Then
                 Return
@@ -1440,7 +1451,7 @@ Public Class clsNst
             End If
 
             LoadDataRowsAdd(sAsm)
-            Dim dbCnn As System.Data.Common.DbConnection = dbPf.CreateConnection
+            dbCnn = dbPf.CreateConnection
             dbCnn.ConnectionString = sCnnStr
             ' The status is updated first. It opens and closes its own connection, and this method
             ' opens it again below.
@@ -1520,6 +1531,10 @@ Public Class clsNst
             End If
         Catch ex As Exception
             MsgBox(ex.ToString, MsgBoxStyle.Critical)
+        Finally
+            If dbCnn IsNot Nothing Then
+                dbCnn.Dispose()
+            End If
         End Try
     End Sub
 
@@ -1591,7 +1606,11 @@ Public Class clsNst
                 clsDbPf.CommandFix(dbCmd)
                 lCount = CLng(dbCmd.ExecuteScalar)
                 If lCount = 0 Then
-                    strSql = "SELECT FILENAME FROM NCDATA WHERE NestStatus<>0 AND Filename=@Filename"
+                    If NcDataIsTable Then
+                        strSql = "SELECT FILENAME FROM NCDATA WHERE NestStatus<>0 AND Filename=@Filename"
+                    Else
+                        strSql = "SELECT FILENAME FROM Nest WHERE NestStatus<>0 AND Filename=@Filename"
+                    End If
                     dbCmd = dbCnn.CreateCommand
                     dbCmd.CommandText = strSql
                     dbCmd.Parameters.Add(clsDbPf.CreateParameter(dbCmd, "@Filename", DbType.String, 225, sFilename))
@@ -1885,6 +1904,7 @@ Public Class clsNst
                     End If
                 End If
 
+                If strSql.Length > 0 Then lStatusCur = lStatusNew
                 'Vielfach
                 If lCount = 0 Then
                     ' Flag 2 is cleared when no order of the program carries it: 2->0, 3->1, 6->4,
