@@ -261,6 +261,7 @@ Public Class clsOptiCam
         Dim attrValue As XmlAttribute
         Dim nodelist As XmlNodeList
         Dim intRet As Integer = 0
+        Dim bolUpdateFailed As Boolean = False
         Dim strJobID As String
         Try
             If Not clsGlobal.StA("OptiCamMode", False) Then Return 0
@@ -354,13 +355,13 @@ Public Class clsOptiCam
                                 If Int32.TryParse(strValue, ov2) Then p.Value = ov2
                             ElseIf dc.DataType Is GetType(Double) Then
                                 strValue = strValue.Replace(",", ".")
-                                If Double.TryParse(strValue, ov2) Then p.Value = ov2
+                                If Double.TryParse(strValue, NumberStyles.Float, CultureInfo.InvariantCulture, ov2) Then p.Value = ov2
                             ElseIf dc.DataType Is GetType(DateTime) Then
                                 ' Dates are parsed with English culture rules, whatever the
                                 ' workstation culture is.
                                 If Date.TryParse(strValue, New CultureInfo("en"), DateTimeStyles.None, ov2) Then p.Value = ov2
                             ElseIf dc.DataType Is GetType(String) Then
-                                If dc.MaxLength <= 255 AndAlso dc.MaxLength < strValue.Length Then
+                                If dc.MaxLength >= 0 AndAlso dc.MaxLength <= 255 AndAlso dc.MaxLength < strValue.Length Then
                                     ov2 = strValue.Substring(0, dc.MaxLength)
                                 Else
                                     ov2 = strValue
@@ -404,11 +405,11 @@ Public Class clsOptiCam
                                 If Int32.TryParse(strValue, ov2) Then p.Value = ov2
                             ElseIf dc.DataType Is GetType(Double) Then
                                 strValue = strValue.Replace(",", ".")
-                                If Double.TryParse(strValue, ov2) Then p.Value = ov2
+                                If Double.TryParse(strValue, NumberStyles.Float, CultureInfo.InvariantCulture, ov2) Then p.Value = ov2
                             ElseIf dc.DataType Is GetType(DateTime) Then
                                 If Date.TryParse(strValue, New CultureInfo("en"), DateTimeStyles.None, ov2) Then p.Value = ov2
                             ElseIf dc.DataType Is GetType(String) Then
-                                If dc.MaxLength <= 255 AndAlso dc.MaxLength < strValue.Length Then
+                                If dc.MaxLength >= 0 AndAlso dc.MaxLength <= 255 AndAlso dc.MaxLength < strValue.Length Then
                                     ov2 = strValue.Substring(0, dc.MaxLength)
                                 Else
                                     ov2 = strValue
@@ -457,6 +458,7 @@ Public Class clsOptiCam
                         intRet = 1
                     Catch ex As Exception
                         ddcM.Transaction.Rollback()
+                        bolUpdateFailed = True
                     End Try
                 End If
                 If ddcD.Parameters.Count > 0 Then
@@ -476,6 +478,7 @@ Public Class clsOptiCam
                         intRet = intRet Or 2
                     Catch ex As Exception
                         ddcD.Transaction.Rollback()
+                        bolUpdateFailed = True
                     End Try
                 End If
                 If dbCnn.State = ConnectionState.Open Then dbCnn.Close()
@@ -483,7 +486,7 @@ Public Class clsOptiCam
 
 
             'Status Cammann to OpticAm
-            XmlAttrSet(xmlDoc, xmlNodeCOMMONVARS, "P2C_CAMMAN_OPTICAM_STATUS", "integer", CStr(CInt(enumOptiCamMode.Synchronized)), bolChange)
+            If Not bolUpdateFailed Then XmlAttrSet(xmlDoc, xmlNodeCOMMONVARS, "P2C_CAMMAN_OPTICAM_STATUS", "integer", CStr(CInt(enumOptiCamMode.Synchronized)), bolChange)
             If bolChange Then
                 xmlDoc.Save(strJobID)
             End If

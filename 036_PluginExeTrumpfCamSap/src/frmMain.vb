@@ -1672,7 +1672,7 @@ Public Class frmMain
       ' CDate parses with the thread culture set in InitCulture. An unreadable date throws, and
       ' the file goes to the error folder.
       dbPara.Value = clsDbPf.GetDateTime(CDate(sVal))
-    ElseIf dc.DataType Is GetType(String) AndAlso dc.MaxLength <= 255 Then
+    ElseIf dc.DataType Is GetType(String) AndAlso dc.MaxLength >= 0 AndAlso dc.MaxLength <= 255 Then
       dbPara.DbType = DbType.String
       ' String columns up to 255 long are cut to the column's MaxLength.
       dbPara.Value = Strings.Left(sVal, dc.MaxLength)
