@@ -391,7 +391,7 @@ Partial Public Class clsPGAllUsersSettings
   ''' Same range as the initial delay: any Integer from 0 upward can be entered in the editor.
   ''' </summary>
   <DisplayName("UgToolTipAutoPopDelay"), Description("UgToolTipAutoPopDelay"), Category("UltraGrid"),
-   LocalizedDisplayMode("426"), [ReadOnly](False), Browsable(True),
+   LocalizedDisplayMode("427"), [ReadOnly](False), Browsable(True),
    TypeConverter(GetType(LocalizedNumericUpDownTypeConverter)),
    Editor(GetType(LocalizedNumericUpDownTypeEditor), GetType(System.Drawing.Design.UITypeEditor)),
    LocalizedMinMax(0, 2147483647, 1)>
