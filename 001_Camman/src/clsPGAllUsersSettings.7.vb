@@ -125,7 +125,7 @@ Partial Public Class clsPGAllUsersSettings
       If Not objSt.ContainsKey(strName) Then objSt(strName) = "*.par;*.vdm;*.sat;*.iges;*.igs;*.x_t;*.xmt;*.step;*.stp;*.prt;*.asm;*.model;*.mod;*.exp;*.session;*.CATproduct;*.idas;*.vda;*.stl;*.cim;*.dgk;*.powershape;*.psm;*.vrml;*.ipt;*.sedirect;*.ics;*.med;*.dwg;*.dxf;*.span;*.sldprt"
 
       strName = "PepsCamCadMode"
-      If Not clsGlobal.StA.ContainsKey(strName) Then clsGlobal.StA(strName) = enumPepsCamCadMode.CamCadStd
+      If Not objSt.ContainsKey(strName) Then objSt(strName) = enumPepsCamCadMode.CamCadStd
 
       strName = "PepsMacroSheetOpenKbf"
       If Not objSt.ContainsKey(strName) Then objSt(strName) = True
