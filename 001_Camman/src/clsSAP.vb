@@ -156,20 +156,24 @@ Public Class clsSap
             Dim searcher As System.Management.ManagementObjectSearcher
             Dim queryCollection As System.Management.ManagementObjectCollection
             searcher = New ManagementObjectSearcher("SELECT * FROM Win32_OperatingSystem")
-            queryCollection = searcher.Get()
-            For Each mo As ManagementObject In queryCollection
-                Dim mgmtData As System.Management.PropertyData
-                For Each mgmtData In mo.Properties
-                    Try
-                        If mgmtData.Name.ToLower = "CodeSet".ToLower Then
-                            Return CInt(mgmtData.Value)
-                        End If
-                    Catch ex As Exception
-                    End Try
-                Next mgmtData
-            Next mo
-            queryCollection.Dispose()
-            searcher.Dispose()
+            queryCollection = Nothing
+            Try
+                queryCollection = searcher.Get()
+                For Each mo As ManagementObject In queryCollection
+                    Dim mgmtData As System.Management.PropertyData
+                    For Each mgmtData In mo.Properties
+                        Try
+                            If mgmtData.Name.ToLower = "CodeSet".ToLower Then
+                                Return CInt(mgmtData.Value)
+                            End If
+                        Catch ex As Exception
+                        End Try
+                    Next mgmtData
+                Next mo
+            Finally
+                If queryCollection IsNot Nothing Then queryCollection.Dispose()
+                searcher.Dispose()
+            End Try
             Return DefaultValue
         Catch ex As Exception
             Return DefaultValue

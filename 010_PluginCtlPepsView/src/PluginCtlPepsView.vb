@@ -742,17 +742,18 @@ Public Class PluginCtlPepsView
       Catch
          Dim queryString As String = "SELECT ExecutablePath, ProcessID FROM Win32_Process"
 
-         Dim searcher As New ManagementObjectSearcher(queryString)
-         For Each obj As ManagementObject In searcher.Get()
-            Dim processId As Object = obj("ProcessID")
-            Dim executablePath As Object = obj("ExecutablePath")
+         Using searcher As New ManagementObjectSearcher(queryString), queryCollection As ManagementObjectCollection = searcher.Get()
+            For Each obj As ManagementObject In queryCollection
+               Dim processId As Object = obj("ProcessID")
+               Dim executablePath As Object = obj("ExecutablePath")
 
-            If executablePath IsNot Nothing Then
-               If processId.ToString() = p.Id.ToString() Then
-                  Return executablePath.ToString()
+               If executablePath IsNot Nothing Then
+                  If processId.ToString() = p.Id.ToString() Then
+                     Return executablePath.ToString()
+                  End If
                End If
-            End If
-         Next
+            Next
+         End Using
       End Try
 
       Return ""

@@ -1275,12 +1275,13 @@ Partial Public Class clsGlobal
 
     ' Find the best match printer name.
     Dim query As New Management.ObjectQuery(qstring.ToString)
-    Dim searcher As New Management.ManagementObjectSearcher(query)
-    ' The first matching printer returns "printerName On port", and no match returns "". Only the
-    ' English "On" form is built here.
-    For Each queryObj As Management.ManagementObject In searcher.Get
-      Return CType(printerName + " On " + queryObj.Item("PortName"), String)
-    Next
+    Using searcher As New Management.ManagementObjectSearcher(query), queryCollection As Management.ManagementObjectCollection = searcher.Get
+      ' The first matching printer returns "printerName On port", and no match returns "". Only the
+      ' English "On" form is built here.
+      For Each queryObj As Management.ManagementObject In queryCollection
+        Return CType(printerName + " On " + queryObj.Item("PortName"), String)
+      Next
+    End Using
     Return String.Empty
   End Function
 #End Region

@@ -1064,12 +1064,13 @@ Public Class clsGlobal
         query.Append("WHERE DeviceID = """ & wqlName & """")
 
         Dim objectQuery As System.Management.ObjectQuery = New System.Management.ObjectQuery(query.ToString())
-        Dim searcher = New System.Management.ManagementObjectSearcher(objectQuery)
+        Using searcher As New System.Management.ManagementObjectSearcher(objectQuery), queryCollection As System.Management.ManagementObjectCollection = searcher.Get()
 
-        ' Only the first matching printer is used. With no match the result is an empty string.
-        For Each oPrinter In searcher.Get()
-            Return printerName & " On " + oPrinter("PortName")
-        Next
+            ' Only the first matching printer is used. With no match the result is an empty string.
+            For Each oPrinter In queryCollection
+                Return printerName & " On " + oPrinter("PortName")
+            Next
+        End Using
 
         Return String.Empty
     End Function
