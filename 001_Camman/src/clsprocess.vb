@@ -272,17 +272,17 @@ Public Class clsProcess
 
             '' select exename.exe path even exename process started without full path
             Dim query As String = "SELECT ExecutablePath, ProcessID FROM Win32_Process"
-            Dim search As New ManagementObjectSearcher(query)
-
-            For Each process As ManagementObject In search.[Get]
-                Dim objProcessId = process("ProcessID")
-                Dim objExecutablepath = process("ExecutablePath")
-                If objExecutablepath IsNot Nothing Then
-                    If objProcessId.ToString() = p.Id.ToString() Then
-                        Return objExecutablepath.ToString()
+            Using search As New ManagementObjectSearcher(query), queryCollection As ManagementObjectCollection = search.[Get]
+                For Each process As ManagementObject In queryCollection
+                    Dim objProcessId = process("ProcessID")
+                    Dim objExecutablepath = process("ExecutablePath")
+                    If objExecutablepath IsNot Nothing Then
+                        If objProcessId.ToString() = p.Id.ToString() Then
+                            Return objExecutablepath.ToString()
+                        End If
                     End If
-                End If
-            Next
+                Next
+            End Using
         End Try
         Return ""
     End Function
@@ -562,11 +562,18 @@ Public Class clsProcess
             ' HasExited skips processes that ended while the dialog was open.
             For Each p As Process In allProcesses
                 If p.HasExited = False Then
-                    ' CloseMainWindow only sends a close request and is not awaited. Kill is used
-                    ' when there is no main window to close.
+                    ' CloseMainWindow only sends a close request, so the exit is awaited. Kill is used
+                    ' when there is no main window to close. HasExited is polled, as Mono cannot wait
+                    ' on a process it did not start; a program still open after 30 seconds (e.g. its
+                    ' own close was cancelled) counts as a cancel.
                     If p.CloseMainWindow() = False Then
                         p.Kill()
                     End If
+                    Dim swExit As Stopwatch = Stopwatch.StartNew
+                    While Not p.HasExited AndAlso swExit.ElapsedMilliseconds < 30000
+                        Threading.Thread.Sleep(100)
+                    End While
+                    If Not p.HasExited Then Return False
                 End If
             Next
             Return True
