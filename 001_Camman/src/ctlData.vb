@@ -197,9 +197,9 @@ Public Class ctlData
 
     Private Sub ctlData_MouseWheel(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles Me.MouseWheel
         Try
-            ' Exactly 120 scrolls up. Every other delta, including larger multiples, scrolls down.
+            ' Any positive delta scrolls up. Every other delta scrolls down.
             ' The step is always one SmallChange, clamped to 0..Maximum.
-            If e.Delta = 120 Then
+            If e.Delta > 0 Then
                 If VScrollBar1.Value - VScrollBar1.SmallChange >= 0 Then
                     VScrollBar1.Value -= VScrollBar1.SmallChange
                 Else

@@ -524,9 +524,9 @@ Public Class PluginCtlImageView
         Try
 
             Dim sca0 As Single = _Scale
-            ' A delta of 120 or more zooms out by 5%, and anything else zooms in by 5%. Example:
+            ' Any positive delta zooms out by 5%, and anything else zooms in by 5%. Example:
             ' 1.0 becomes 0.95 or 1.05.
-            If e.Delta >= 120 Then
+            If e.Delta > 0 Then
                 _Scale -= _Scale / 100 * 5 'Estos *5 son el valor en % de zoom in y zoom out. Si quieres un incremento mas lento modifica este valor.
             Else
                 _Scale += _Scale / 100 * 5

@@ -231,8 +231,8 @@ Public Class ctlData
     Private Sub ctlData_MouseWheel(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles Me.MouseWheel
         Try
             Dim vsbScroll As VScrollBar
-            ' Only a delta of exactly 120 moves up; any other delta, including 240, moves down.
-            If e.Delta = 120 Then
+            ' Any positive delta moves up; every other delta moves down.
+            If e.Delta > 0 Then
                 ' SmallChange is used when it fits, otherwise a step of 1, so Value stays within 0
                 ' to Maximum. From Value 3 with SmallChange 10 the result is 2.
                 If VScrollBar1.Value - VScrollBar1.SmallChange >= 0 Then
