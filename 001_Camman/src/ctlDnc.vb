@@ -482,9 +482,11 @@ Partial Public Class ctlDnc
                 .Parameters.Add(objDbParameter)
                 .ExecuteNonQuery()
             End With
-            If objDbCnn.State = ConnectionState.Open Then objDbCnn.Close()
         Catch ex As Exception
             MsgBox(ex.ToString, MsgBoxStyle.Critical)
+        Finally
+            If objDbCommand IsNot Nothing Then objDbCommand.Dispose()
+            If objDbCnn IsNot Nothing AndAlso objDbCnn.State = ConnectionState.Open Then objDbCnn.Close()
         End Try
     End Sub
 
