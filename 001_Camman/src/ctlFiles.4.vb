@@ -621,32 +621,38 @@ Partial Public Class ctlFiles
         ' Holding F2 while double-clicking a saved e-mail shows its details instead of opening it.
         If strFileKey.EndsWith(".msg", StringComparison.CurrentCultureIgnoreCase) AndAlso WinApi.IsKeyDown(Keys.F2) Then
           Dim msg As New VirtualFileDataObject.OutlookStorage.Message(strFileKey)
-          Dim strInfo As String = msg.GetMapiProperties
-          ' "SentOn: " is padded to 12 characters, the length of "ReceivedOn: ", so both values
-          ' line up.
-          strInfo = "SentOn: ".PadRight(12, " "c) & msg.SentOn.ToString & vbCrLf & "ReceivedOn: " & msg.ReceivedOn.ToString & vbCrLf & vbCrLf & strInfo
-          ' All needed text is already in strInfo, so the message can be released before the
-          ' dialog opens.
-          msg.Dispose()
+          Dim strInfo As String
+          Try
+            strInfo = msg.GetMapiProperties
+            ' "SentOn: " is padded to 12 characters, the length of "ReceivedOn: ", so both values
+            ' line up.
+            strInfo = "SentOn: ".PadRight(12, " "c) & msg.SentOn.ToString & vbCrLf & "ReceivedOn: " & msg.ReceivedOn.ToString & vbCrLf & vbCrLf & strInfo
+          Finally
+            ' All needed text is already in strInfo, so the message can be released before the
+            ' dialog opens.
+            msg.Dispose()
+          End Try
 
-          Dim dlg As New dlgInfo
-          dlg.Name = "dlgInfo"
-          dlg.Text = clsGlobal.Rm.GetString(dlg.Name & "_Text", "CAMMAN Info ..")
-          dlg.Icon = clsGlobal.Rm.GetIcon("dlgInfo")
+          Using dlg As New dlgInfo
+            dlg.Name = "dlgInfo"
+            dlg.Text = clsGlobal.Rm.GetString(dlg.Name & "_Text", "CAMMAN Info ..")
+            dlg.Icon = clsGlobal.Rm.GetIcon("dlgInfo")
 
-          Dim tb As New System.Windows.Forms.TextBox
-          dlg.Panel1.Controls.Add(tb)
-          ' A fixed-width font with no wrapping keeps the property columns aligned.
-          tb.Font = New System.Drawing.Font("Consolas", 10)
-          tb.Dock = System.Windows.Forms.DockStyle.Fill
-          tb.WordWrap = False
-          tb.Multiline = True
-          tb.ScrollBars = ScrollBars.Vertical
-          tb.Text = strInfo
+            Dim tb As New System.Windows.Forms.TextBox
+            dlg.Panel1.Controls.Add(tb)
+            ' A fixed-width font with no wrapping keeps the property columns aligned.
+            tb.Font = New System.Drawing.Font("Consolas", 10)
+            tb.Dock = System.Windows.Forms.DockStyle.Fill
+            tb.WordWrap = False
+            tb.Multiline = True
+            tb.ScrollBars = ScrollBars.Vertical
+            tb.Text = strInfo
 
-          If dlg.ShowDialog(Me) = DialogResult.OK Then
+            If dlg.ShowDialog(Me) = DialogResult.OK Then
 
-          End If
+            End If
+            tb.Font.Dispose()
+          End Using
 
         Else
           clsGlobal.Pro.ShellExecute(strFileKey)
