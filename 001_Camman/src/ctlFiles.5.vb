@@ -119,11 +119,12 @@ Partial Public Class ctlFiles
             iMax = 0
             iVal = 0
             For Each s As String In _CamFiles.lstDir
-                ' Only subfolders named with exactly two digits count as versions. Both sides are
-                ' lowercased, so the match ignores case.
-                If s.ToLower Like sDirZip.ToLower & "\##" Then
+                ' Only subfolders named with exactly two digits count as versions. The prefix
+                ' comparison ignores case.
+                If s.Length = sDirZip.Length + 3 AndAlso s.StartsWith(sDirZip & "\", StringComparison.OrdinalIgnoreCase) AndAlso
+                    s.Substring(sDirZip.Length + 1) Like "##" Then
                     ' The "##" pattern guarantees two digits, so Parse cannot fail here.
-                    iVal = Integer.Parse(Path.GetFileName(s))
+                    iVal = Integer.Parse(s.Substring(sDirZip.Length + 1))
                     If iVal > iMax Then iMax = iVal
                 End If
             Next
@@ -235,9 +236,9 @@ Partial Public Class ctlFiles
                                 Dim files() As String = d.GetData("FileDrop")
                                 If Not files Is Nothing AndAlso files.Count > 0 Then
                                     ' Only the first file is checked. The test is a
-                                    ' case-insensitive prefix, so C:\Job10\a.nc counts as inside
-                                    ' target C:\Job1 and stays a move.
-                                    If Not files(0).ToLower.StartsWith(res.Key.ToLower) AndAlso
+                                    ' case-insensitive prefix ending in a separator, so
+                                    ' C:\Job10\a.nc is not inside target C:\Job1 and becomes a copy.
+                                    If Not files(0).ToLower.StartsWith(res.Key.ToLower.TrimEnd("\"c, "/"c) & Path.DirectorySeparatorChar) AndAlso
                                         (e.AllowedEffect And DragDropEffects.Copy) = DragDropEffects.Copy Then
                                         e.Effect = DragDropEffects.Copy
                                     End If
@@ -371,8 +372,8 @@ Partial Public Class ctlFiles
                 d.SetData(DataFormats.FileDrop, lstFiles.Cast(Of String).ToArray)
                 Dim s As New MemoryStream(4)
                 ' Cut writes 2 (Move) and copy writes 5 (Copy Or Link) as a four-byte value in the
-                ' shell's "Preferred DropEffect" format. PasteFromClipboard accepts exactly these
-                ' two values, so change both places together.
+                ' shell's "Preferred DropEffect" format. PasteFromClipboard accepts these two
+                ' values and plain Copy (1), so change both places together.
                 Dim flag As Byte() = New Byte() {(IIf(cut, 2, 5)), 0, 0, 0}
                 'write the effect to the stream for cut=MOVE, copy=COPY
                 s.Write(flag, 0, flag.Length)
@@ -423,13 +424,14 @@ Partial Public Class ctlFiles
                         ' With no preferred effect present, the files are pasted as a copy.
                         If d.GetDataPresent("Preferred DropEffect") Then
                             Dim s As MemoryStream = d.GetData("Preferred DropEffect", True)
-                            ' Only the first byte is read. This is enough because both accepted
+                            ' Only the first byte is read. This is enough because all accepted
                             ' values are below 256.
                             Dim e As DragDropEffects = s.ReadByte
-                            ' Move (2) and Copy Or Link (5) fall through. Any other value,
-                            ' including plain Copy (1), ends the paste without doing anything.
+                            ' Move (2), Copy (1) and Copy Or Link (5) fall through. Any other
+                            ' value ends the paste without doing anything.
                             Select Case e
                                 Case DragDropEffects.Move
+                                Case DragDropEffects.Copy
                                 Case DragDropEffects.Copy Or DragDropEffects.Link
                                 Case Else
                                     Exit Sub
