@@ -259,7 +259,7 @@ Partial Public Class ctlFiles
                                     Dim noDelim As Boolean = False
                                     EvteVik.FileDelete(dstFilePath, noDelim)
                                 Case MsgBoxResult.No
-                                    'ok
+                                    Continue For
                                 Case MsgBoxResult.Cancel
                                     ' Cancel stops all remaining files. Files written before stay.
                                     Exit Sub
@@ -355,7 +355,7 @@ Partial Public Class ctlFiles
                                     Dim noDelim As Boolean = False
                                     EvteVik.FileDelete(dstFilePath, noDelim)
                                 Case MsgBoxResult.No
-                                    'ok
+                                    Continue For
                                 Case MsgBoxResult.Cancel
                                     Exit Sub
                             End Select
@@ -400,7 +400,7 @@ Partial Public Class ctlFiles
     Private Function DirLocked(dstDir As String) As Boolean
         Dim ok As Boolean
         If _CamFiles Is Nothing Then
-            ok = False
+            ok = True
         ElseIf dstDir.StartsWith(_CamFiles.DirJob, StringComparison.CurrentCultureIgnoreCase) And _CamFiles.DirJob.Length > 0 Then
             ok = False
         ElseIf dstDir.StartsWith(_CamFiles.DirNc, StringComparison.CurrentCultureIgnoreCase) And _CamFiles.DirNc.Length > 0 Then
