@@ -142,7 +142,7 @@ Partial Public Class ctlFiles
                   rNew("Exe") = exe
                   rNew("IsMachine") = True
                   rNew("Tpl") = tplExt
-                  rNew("Ext") = extPlaceholder
+                  rNew("Ext") = "*" & extPlaceholder
                   rNew("IsPepsCall") = isPepsCall
                   _dtT.Rows.Add(rNew)
                 End If
@@ -176,7 +176,7 @@ Partial Public Class ctlFiles
                   rNew("Exe") = exe
                   rNew("IsMachine") = False
                   rNew("Tpl") = tplExt
-                  rNew("Ext") = extPlaceholder
+                  rNew("Ext") = "*" & extPlaceholder
                   rNew("IsPepsCall") = isPepsCall
                   _dtT.Rows.Add(rNew)
                 End If
@@ -278,13 +278,16 @@ Partial Public Class ctlFiles
       ' The watcher is paused while folders are created here, because their tree nodes are added
       ' directly below rather than through Created events.
       FileSystemWatcherStop()
-      For Each SubDir In SetDirs
-        If Not System.IO.Directory.Exists(SubDir) Then
-          System.IO.Directory.CreateDirectory(SubDir)
-          TreeViewNodeAddDir(SubDir)
-        End If
-      Next
-      FileSystemWatcherStart()
+      Try
+        For Each SubDir In SetDirs
+          If Not System.IO.Directory.Exists(SubDir) Then
+            System.IO.Directory.CreateDirectory(SubDir)
+            TreeViewNodeAddDir(SubDir)
+          End If
+        Next
+      Finally
+        FileSystemWatcherStart()
+      End Try
       ' Listeners are told only the subfolder names, not the full paths.
       If (SetSubDirs.Count > 0) Then
         Dim e As New ctlFilesEventArgs(SetSubDirs)
