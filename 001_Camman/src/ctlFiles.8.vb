@@ -130,11 +130,21 @@ Partial Public Class ctlFiles
             If FullPath.EndsWith(".prz.zip", StringComparison.CurrentCultureIgnoreCase) Then Exit Sub
 
             If EvteVik.EvteVik.IsZipFile(FullPath) Then
-                ' Polls every 100 ms with no time limit and returns only when the file is no
-                ' longer in use. Zip entries are read further down.
-                Do While EvteVik.EvteVik.FileInUse(FullPath)
-                    Threading.Thread.Sleep(100)
-                Loop
+                ' While the file is in use, the create is retried every 100 ms by a timer, so
+                ' the UI thread is not blocked. Zip entries are read further down.
+                If EvteVik.EvteVik.FileInUse(FullPath) Then
+                    ' The retry is dropped when the pane has meanwhile been given another file set.
+                    Dim objCamFilesRetry As JalleLia.CamFiles = _CamFiles
+                    Dim tmrRetry As New System.Windows.Forms.Timer()
+                    tmrRetry.Interval = 100
+                    AddHandler tmrRetry.Tick, Sub(tSender As Object, tArgs As EventArgs)
+                                                  tmrRetry.Stop()
+                                                  tmrRetry.Dispose()
+                                                  If Not Me.IsDisposed AndAlso objCamFilesRetry Is _CamFiles Then FileSystemWatcherCreate(FullPath, intCamFileType)
+                                              End Sub
+                    tmrRetry.Start()
+                    Exit Sub
+                End If
             End If
 
             If Directory.Exists(FullPath) Then
