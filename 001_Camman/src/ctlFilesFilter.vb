@@ -333,12 +333,18 @@ Public Class ctlFilesFilter
             '
             'traverse all the nodes and set their visibility
             pCtlFiles.UltraTree1.BeginUpdate()
-            TraverseNodes(pCtlFiles.UltraTree1.Nodes)
-            pCtlFiles.UltraTree1.EndUpdate()
+            Try
+                TraverseNodes(pCtlFiles.UltraTree1.Nodes)
+            Finally
+                pCtlFiles.UltraTree1.EndUpdate()
+            End Try
             '
             pCtlFiles.UltraListView1.BeginUpdate()
-            LoopItems()
-            pCtlFiles.UltraListView1.EndUpdate()
+            Try
+                LoopItems()
+            Finally
+                pCtlFiles.UltraListView1.EndUpdate()
+            End Try
             '
             sw.Stop()
             ' The elapsed filtering time is written into the parent's caption, which requires a
