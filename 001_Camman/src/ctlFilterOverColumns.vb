@@ -267,17 +267,18 @@ Public Class ctlFilterOverColumns
 
     Private Sub tsi_FilterSettings_Click(sender As Object, e As EventArgs) Handles tsi_FilterSettings.Click
         Try
-            Dim _dlg = New dlgFilterOverColumns()
-            _dlg.FilterWildcardMode = _FilterWildcardMode
-            _dlg.FilterMode = _FilterMode
-            _dlg.FilterColumns = _FilterColumns
-            ' Settings change only on OK. The current filter is not rebuilt; new settings take
-            ' effect on the next apply.
-            If _dlg.ShowDialog(Me) = DialogResult.OK Then
-                _FilterWildcardMode = _dlg.FilterWildcardMode
-                _FilterMode = _dlg.FilterMode
-                _FilterColumns = _dlg.FilterColumns
-            End If
+            Using _dlg As New dlgFilterOverColumns()
+                _dlg.FilterWildcardMode = _FilterWildcardMode
+                _dlg.FilterMode = _FilterMode
+                _dlg.FilterColumns = _FilterColumns
+                ' Settings change only on OK. The current filter is not rebuilt; new settings take
+                ' effect on the next apply.
+                If _dlg.ShowDialog(Me) = DialogResult.OK Then
+                    _FilterWildcardMode = _dlg.FilterWildcardMode
+                    _FilterMode = _dlg.FilterMode
+                    _FilterColumns = _dlg.FilterColumns
+                End If
+            End Using
 
         Catch ex As Exception
             MsgBox(ex.ToString(), MsgBoxStyle.Critical)
