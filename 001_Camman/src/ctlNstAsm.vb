@@ -799,6 +799,7 @@ Public Class ctlNstAsm
     Public Function DataUpdate() As Integer
         ' Returns 0 when there is nothing to save (no dataset, or no added, modified or deleted
         ' rows), 1 after a commit, and -1 after any failure, once the message box has been shown.
+        Dim dbCn As System.Data.Common.DbConnection = Nothing
         Try
             Dim iResult As Integer = 0
 
@@ -807,7 +808,7 @@ Public Class ctlNstAsm
 
             ' -- SQL Server connection öffnen
             If _frmData1 Is Nothing Then _frmData1 = GetParentForm(Me)
-            Dim dbCn As System.Data.Common.DbConnection = _frmData1.DbPf.CreateConnection()
+            dbCn = _frmData1.DbPf.CreateConnection()
             dbCn.ConnectionString = _frmData1.dbDc.CnnStr
             If dbCn.State = ConnectionState.Closed Then dbCn.Open()
 
@@ -851,6 +852,7 @@ Public Class ctlNstAsm
         Catch objException As System.Exception
             Dim strErrorMessage As String = objException.ToString
             MsgBox(strErrorMessage, MsgBoxStyle.Critical)
+            If dbCn IsNot Nothing AndAlso dbCn.State = ConnectionState.Open Then dbCn.Close()
             Return -1
         End Try
     End Function
@@ -1012,11 +1014,11 @@ Public Class ctlNstAsm
             Dim iVisibleIndexActive As Integer = 0
 
             If Not Me.UltraGrid1.ActiveRow Is Nothing Then
-                iVisibleIndexActive = Me.UltraGrid1.ActiveRow.VisibleIndex
+                iVisibleIndexActive = Me.UltraGrid1.ActiveRow.VisibleIndex + 1
             End If
             With Me.StatusStrip1
-                ' iVisibleIndexActive is the zero-based VisibleIndex, and it is 0 as well when no
-                ' row is active.
+                ' iVisibleIndexActive is the zero-based VisibleIndex + 1, and it is 0 when no row
+                ' is active.
                 .Items("Status").Text = Rm.GetString("Status_Status", "Datensatz: {0} von {1}", iVisibleIndexActive, Me.UltraGrid1.Rows.FilteredInRowCount)
                 .Items("Select").Text = Rm.GetString("Status_Select", "Markiert: {0}", Me.UltraGrid1.Selected.Rows.Count)
                 ' True as soon as any row is filtered out. Example: 20 rows with 15 passing the
@@ -1203,13 +1205,14 @@ Public Class ctlNstAsm
                             cmd.Connection = db
 
                             If db.State = ConnectionState.Closed Then db.Open()
-
-                            clsDbPf.CommandFix(cmd)
-                            Dim dbDr As System.Data.Common.DbDataReader = cmd.ExecuteReader
-                            dt.Load(dbDr)
-                            dbDr.Close()
-
-                            If db.State = ConnectionState.Open Then db.Close()
+                            Try
+                                clsDbPf.CommandFix(cmd)
+                                Dim dbDr As System.Data.Common.DbDataReader = cmd.ExecuteReader
+                                dt.Load(dbDr)
+                                dbDr.Close()
+                            Finally
+                                If db.State = ConnectionState.Open Then db.Close()
+                            End Try
                         End If
                     End If
 
