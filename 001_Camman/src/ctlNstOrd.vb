@@ -397,13 +397,14 @@ Public Class ctlNstOrd
 
 #Region "Data"
     Public Sub DataLoad()
+        Dim objDbc As System.Data.Common.DbConnection = Nothing
         Try
             With _objDs
                 .Clear()
                 If _frmData1 Is Nothing Then _frmData1 = clsGlobal.GetParentForm(Me)
                 _Filename = _frmData1.FilenameGet
                 Dim objDbPf As System.Data.Common.DbProviderFactory = _frmData1.DbPf
-                Dim objDbc As System.Data.Common.DbConnection = objDbPf.CreateConnection
+                objDbc = objDbPf.CreateConnection
                 objDbc.ConnectionString = _frmData1.dbDc.CnnStr
                 If objDbc.State = ConnectionState.Closed Then objDbc.Open()
                 Dim objDbcm As System.Data.Common.DbCommand = Nothing
@@ -501,6 +502,8 @@ Public Class ctlNstOrd
             End With
         Catch ex As Exception
             MsgBox(ex.ToString, MsgBoxStyle.Critical)
+        Finally
+            If objDbc IsNot Nothing Then objDbc.Dispose()
         End Try
     End Sub
     Public Sub Clear()
@@ -743,6 +746,8 @@ Public Class ctlNstOrd
                 _objDs.Tables("NstOrd").RejectChanges()
                 iProcedeResult = 2
                 Throw
+            Finally
+                If objDbc.State = ConnectionState.Open Then objDbc.Close()
             End Try
             If objDbc.State = ConnectionState.Open Then objDbc.Close()
             Return iProcedeResult
@@ -938,13 +943,13 @@ Public Class ctlNstOrd
         End Try
     End Sub
     ''' <summary>
-    ''' Shows the active row's VisibleIndex unchanged. Filter shows True when any rows are filtered
+    ''' Shows the active row's VisibleIndex + 1 (0 with none). Filter shows True when any rows are filtered
     ''' out, for example 50 rows with 42 filtered in.
     ''' </summary>
     Private Sub StatusStripText()
         Try
             Dim iVisibleIndex As Integer = 0
-            If Not UltraGrid1.ActiveRow Is Nothing Then iVisibleIndex = UltraGrid1.ActiveRow.VisibleIndex
+            If Not UltraGrid1.ActiveRow Is Nothing Then iVisibleIndex = UltraGrid1.ActiveRow.VisibleIndex + 1
             With StatusStrip1
                 .Items.Item("Status").Text = clsGlobal.Rm.GetString("Status_Status", "Datensatz: {0} von {1}", _
                     iVisibleIndex, UltraGrid1.Rows.FilteredInRowCount)
@@ -1142,11 +1147,14 @@ Public Class ctlNstOrd
                     objDbcm.CommandText = strSelect
                     objDbcm.Connection = objDbc
                     If objDbc.State = ConnectionState.Closed Then objDbc.Open()
-                    BrariTro.clsDbPf.CommandFix(objDbcm)
-                    Dim objDbcr As System.Data.Common.DbDataReader = objDbcm.ExecuteReader
-                    dtDropDown.Load(objDbcr)
-                    objDbcr.Close()
-                    If objDbc.State = ConnectionState.Open Then objDbc.Close()
+                    Try
+                        BrariTro.clsDbPf.CommandFix(objDbcm)
+                        Dim objDbcr As System.Data.Common.DbDataReader = objDbcm.ExecuteReader
+                        dtDropDown.Load(objDbcr)
+                        objDbcr.Close()
+                    Finally
+                        If objDbc.State = ConnectionState.Open Then objDbc.Close()
+                    End Try
                 End If
             End If
             If bolColAllowDbNull And (ugCol.Style = Infragistics.Win.UltraWinGrid.ColumnStyle.DropDownList Or _
