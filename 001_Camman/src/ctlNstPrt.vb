@@ -411,11 +411,11 @@ Public Class ctlNstPrt
         Try
             Dim intVisibleIndex As Integer = 0
             If Not Me.UltraGrid1.ActiveRow Is Nothing Then
-                intVisibleIndex = Me.UltraGrid1.ActiveRow.VisibleIndex
+                intVisibleIndex = Me.UltraGrid1.ActiveRow.VisibleIndex + 1
             End If
 
             With Me.StatusStrip1
-                ' VisibleIndex is zero-based, and 0 is shown when no row is active. The item names
+                ' VisibleIndex is zero-based, so 1 is added; 0 is shown when no row is active. The item names
                 ' must match those created in StatusStripInit.
                 .Items("Status").Text = _
                     clsGlobal.Rm.GetString("Status_Status", "Datensatz: {0} von {1}", New Object() {intVisibleIndex, Me.UltraGrid1.Rows.FilteredInRowCount})
@@ -595,76 +595,79 @@ Public Class ctlNstPrt
             Dim cnn As System.Data.Common.DbConnection = dbPf.CreateConnection()
             cnn.ConnectionString = Me._frmData1.dbDc.CnnStr
             If cnn.State = ConnectionState.Closed Then cnn.Open()
-            Dim cmd As System.Data.Common.DbCommand = Nothing
+            Try
+                Dim cmd As System.Data.Common.DbCommand = Nothing
 
-            Dim strSql As String = ""
-            ' The machine data is merged in and then accepted, so those rows stay Unchanged and
-            ' DataUpdate never sends them to the database.
-            Me._objDs.Merge(clsGlobal.DsNcDataMachine)
-            Me._objDs.AcceptChanges()
+                Dim strSql As String = ""
+                ' The machine data is merged in and then accepted, so those rows stay Unchanged and
+                ' DataUpdate never sends them to the database.
+                Me._objDs.Merge(clsGlobal.DsNcDataMachine)
+                Me._objDs.AcceptChanges()
 
 
-            ' The NcData part of the query is built from the grid's current band columns. Columns
-            ' whose key starts with "asm" come from NestAsm instead. Filename, Machine and
-            ' DataType are always fetched, and any other NcData column only while it is visible,
-            ' so a hidden column stays empty until it is shown and the rows are reloaded.
-            Dim lstStr As New List(Of String)
-            For Each col As Infragistics.Win.UltraWinGrid.UltraGridColumn In Me.UltraGrid1.DisplayLayout.Bands(0).Columns
-                If Not col.Key.ToLower.StartsWith("asm") Then
-                    If col.Key.ToLower = "filename" Then
-                        lstStr.Add("d." & col.Key)
-                    ElseIf col.Key.ToLower = "machine" Then
-                        lstStr.Add("d." & col.Key)
-                    ElseIf col.Key.ToLower = "datatype" Then
-                        lstStr.Add("d." & col.Key)
-                    ElseIf col.Hidden = False Then
-                        lstStr.Add("d." & col.Key)
+                ' The NcData part of the query is built from the grid's current band columns. Columns
+                ' whose key starts with "asm" come from NestAsm instead. Filename, Machine and
+                ' DataType are always fetched, and any other NcData column only while it is visible,
+                ' so a hidden column stays empty until it is shown and the rows are reloaded.
+                Dim lstStr As New List(Of String)
+                For Each col As Infragistics.Win.UltraWinGrid.UltraGridColumn In Me.UltraGrid1.DisplayLayout.Bands(0).Columns
+                    If Not col.Key.ToLower.StartsWith("asm") Then
+                        If col.Key.ToLower = "filename" Then
+                            lstStr.Add("d." & col.Key)
+                        ElseIf col.Key.ToLower = "machine" Then
+                            lstStr.Add("d." & col.Key)
+                        ElseIf col.Key.ToLower = "datatype" Then
+                            lstStr.Add("d." & col.Key)
+                        ElseIf col.Hidden = False Then
+                            lstStr.Add("d." & col.Key)
+                        End If
                     End If
+                Next
+                Dim strNcData As String = Join(lstStr.ToArray, ", ")
+
+                ' An empty file name selects the parts that have no AsmPrtFilename. Otherwise the name
+                ' is passed as a parameter rather than joined into the SQL text.
+                If _Filename.Length = 0 Then
+                    strSql = String.Concat("SELECT ", Me._objDs.GetStrDataColumns("NESTASM", "a"), ", ", strNcData, " FROM NestAsm AS a INNER JOIN NcData AS d ON a.AsmFilename = d.Filename WHERE a.AsmPrtFilename Is Null")
+                Else
+                    strSql = String.Concat("SELECT ", Me._objDs.GetStrDataColumns("NESTASM", "a"), ", ", strNcData, " FROM NestAsm AS a INNER JOIN NcData AS d ON a.AsmFilename = d.Filename WHERE a.AsmPrtFilename=@AsmPrtFilename1")
                 End If
-            Next
-            Dim strNcData As String = Join(lstStr.ToArray, ", ")
-
-            ' An empty file name selects the parts that have no AsmPrtFilename. Otherwise the name
-            ' is passed as a parameter rather than joined into the SQL text.
-            If _Filename.Length = 0 Then
-                strSql = String.Concat("SELECT ", Me._objDs.GetStrDataColumns("NESTASM", "a"), ", ", strNcData, " FROM NestAsm AS a INNER JOIN NcData AS d ON a.AsmFilename = d.Filename WHERE a.AsmPrtFilename Is Null")
-            Else
-                strSql = String.Concat("SELECT ", Me._objDs.GetStrDataColumns("NESTASM", "a"), ", ", strNcData, " FROM NestAsm AS a INNER JOIN NcData AS d ON a.AsmFilename = d.Filename WHERE a.AsmPrtFilename=@AsmPrtFilename1")
-            End If
 
 
-            cmd = cnn.CreateCommand
-            cmd.CommandText = strSql
-            If _Filename.Length > 0 Then
-                cmd.Parameters.Add(BrariTro.clsDbPf.CreateParameter(dbPf, "@AsmPrtFilename1", System.Data.DbType.String, 225, _Filename))
-            End If
+                cmd = cnn.CreateCommand
+                cmd.CommandText = strSql
+                If _Filename.Length > 0 Then
+                    cmd.Parameters.Add(BrariTro.clsDbPf.CreateParameter(dbPf, "@AsmPrtFilename1", System.Data.DbType.String, 225, _Filename))
+                End If
 
-            BrariTro.clsDbPf.CommandFix(cmd)
+                BrariTro.clsDbPf.CommandFix(cmd)
 
-            Me._objDs.Tables("NstPrt").Load(cmd.ExecuteReader)
+                Me._objDs.Tables("NstPrt").Load(cmd.ExecuteReader)
 
-            ' This select is never used to fill NstPrt. It only gives the command builder the
-            ' NESTASM columns and key from which it derives the insert, update and delete
-            ' commands.
-            strSql = String.Concat("SELECT ", Me._objDs.GetStrDataColumns("NESTASM"), " FROM NESTASM WHERE ASMFILENAME IS NULL AND ASMPRTFILENAME IS NULL")
-            cmd = cnn.CreateCommand
-            cmd.CommandText = strSql
+                ' This select is never used to fill NstPrt. It only gives the command builder the
+                ' NESTASM columns and key from which it derives the insert, update and delete
+                ' commands.
+                strSql = String.Concat("SELECT ", Me._objDs.GetStrDataColumns("NESTASM"), " FROM NESTASM WHERE ASMFILENAME IS NULL AND ASMPRTFILENAME IS NULL")
+                cmd = cnn.CreateCommand
+                cmd.CommandText = strSql
 
-            _objDaNestPrt = dbPf.CreateDataAdapter
-            Dim cb As System.Data.Common.DbCommandBuilder = dbPf.CreateCommandBuilder
-            cb.ConflictOption = clsGlobal.CbConflictOption
-            cb.DataAdapter = Me._objDaNestPrt
-            With Me._objDaNestPrt
-                .MissingSchemaAction = System.Data.MissingSchemaAction.AddWithKey
-                .SelectCommand = cmd
-                ' The builder reads the schema through the still-open connection of cmd, so the
-                ' commands must be generated before the connection is closed below.
-                .InsertCommand = cb.GetInsertCommand
-                .UpdateCommand = cb.GetUpdateCommand
-                .DeleteCommand = cb.GetDeleteCommand
-            End With
+                _objDaNestPrt = dbPf.CreateDataAdapter
+                Dim cb As System.Data.Common.DbCommandBuilder = dbPf.CreateCommandBuilder
+                cb.ConflictOption = clsGlobal.CbConflictOption
+                cb.DataAdapter = Me._objDaNestPrt
+                With Me._objDaNestPrt
+                    .MissingSchemaAction = System.Data.MissingSchemaAction.AddWithKey
+                    .SelectCommand = cmd
+                    ' The builder reads the schema through the still-open connection of cmd, so the
+                    ' commands must be generated before the connection is closed below.
+                    .InsertCommand = cb.GetInsertCommand
+                    .UpdateCommand = cb.GetUpdateCommand
+                    .DeleteCommand = cb.GetDeleteCommand
+                End With
 
-            If cnn.State = ConnectionState.Open Then cnn.Close()
+            Finally
+                If cnn.State = ConnectionState.Open Then cnn.Close()
+            End Try
             _objDs.AcceptChanges()
 
             ' The parent form sets up the columns first. The local UltraGridColInitCtl runs
@@ -849,39 +852,42 @@ Public Class ctlNstPrt
             Dim cnn As System.Data.Common.DbConnection = _frmData1.DbPf.CreateConnection()
             cnn.ConnectionString = _frmData1.dbDc.CnnStr
             If cnn.State = ConnectionState.Closed Then cnn.Open()
-
-            ' The adapter commands were built in DataLoad on a connection that has since been
-            ' closed, so each save attaches them to a fresh connection. DataLoad must therefore
-            ' have run before any change can be saved.
-            With Me._objDaNestPrt
-                .InsertCommand.Connection = cnn
-                .UpdateCommand.Connection = cnn
-                .DeleteCommand.Connection = cnn
-            End With
-
-            Dim t As System.Data.Common.DbTransaction = cnn.BeginTransaction
             Try
-                Me._objDaNestPrt.DeleteCommand.Transaction = t
-                Me._objDaNestPrt.InsertCommand.Transaction = t
-                Me._objDaNestPrt.UpdateCommand.Transaction = t
-                ' Update runs on a copy returned by GetChanges, so the rows in NstPrt itself stay
-                ' modified until the AcceptChanges after the commit. Without that call the same
-                ' changes would be sent again on the next save.
-                Me._objDaNestPrt.Update(Me._objDs.Tables("NstPrt").GetChanges)
-                t.Commit()
-                Me._objDs.Tables("NstPrt").AcceptChanges()
-                intReturn = 1
-            Catch ex As Exception
-                ' On failure the transaction is rolled back and the pending edits in NstPrt are
-                ' discarded. The exception is then rethrown, so the outer handler shows it and the
-                ' function returns -1.
-                t.Rollback()
-                Me._objDs.Tables("NstPrt").RejectChanges()
-                intReturn = 2
-                Throw
-            End Try
 
-            If cnn.State = ConnectionState.Open Then cnn.Close()
+                ' The adapter commands were built in DataLoad on a connection that has since been
+                ' closed, so each save attaches them to a fresh connection. DataLoad must therefore
+                ' have run before any change can be saved.
+                With Me._objDaNestPrt
+                    .InsertCommand.Connection = cnn
+                    .UpdateCommand.Connection = cnn
+                    .DeleteCommand.Connection = cnn
+                End With
+
+                Dim t As System.Data.Common.DbTransaction = cnn.BeginTransaction
+                Try
+                    Me._objDaNestPrt.DeleteCommand.Transaction = t
+                    Me._objDaNestPrt.InsertCommand.Transaction = t
+                    Me._objDaNestPrt.UpdateCommand.Transaction = t
+                    ' Update runs on a copy returned by GetChanges, so the rows in NstPrt itself stay
+                    ' modified until the AcceptChanges after the commit. Without that call the same
+                    ' changes would be sent again on the next save.
+                    Me._objDaNestPrt.Update(Me._objDs.Tables("NstPrt").GetChanges)
+                    t.Commit()
+                    Me._objDs.Tables("NstPrt").AcceptChanges()
+                    intReturn = 1
+                Catch ex As Exception
+                    ' On failure the transaction is rolled back and the pending edits in NstPrt are
+                    ' discarded. The exception is then rethrown, so the outer handler shows it and the
+                    ' function returns -1.
+                    t.Rollback()
+                    Me._objDs.Tables("NstPrt").RejectChanges()
+                    intReturn = 2
+                    Throw
+                End Try
+
+            Finally
+                If cnn.State = ConnectionState.Open Then cnn.Close()
+            End Try
             Return intReturn
 
         Catch ex As Exception
@@ -1150,12 +1156,15 @@ Public Class ctlNstPrt
                     cmd.CommandText = strSql
                     cmd.Connection = cnn
                     If cnn.State = ConnectionState.Closed Then cnn.Open()
-                    BrariTro.clsDbPf.CommandFix(cmd)
-                    Dim reader As System.Data.Common.DbDataReader
-                    reader = cmd.ExecuteReader()
-                    tb.Load(reader)
-                    reader.Close()
-                    If cnn.State = ConnectionState.Open Then cnn.Close()
+                    Try
+                        BrariTro.clsDbPf.CommandFix(cmd)
+                        Dim reader As System.Data.Common.DbDataReader
+                        reader = cmd.ExecuteReader()
+                        tb.Load(reader)
+                        reader.Close()
+                    Finally
+                        If cnn.State = ConnectionState.Open Then cnn.Close()
+                    End Try
                 End If
 
                 If blnUserValue = True AndAlso (ugCol.Style = Infragistics.Win.UltraWinGrid.ColumnStyle.DropDownList _
