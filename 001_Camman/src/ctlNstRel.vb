@@ -316,6 +316,7 @@ Public Class ctlNstRel
     ''' one appends its rows, so the result is the union of all related record types.
     ''' </summary>
     Public Sub DataLoad()
+        Dim cnn As DbConnection = Nothing
         Try
 
             ' Cleared before the checks below, so when there is no objCamData the grid is left
@@ -351,7 +352,7 @@ Public Class ctlNstRel
 
             'Init Command
             Dim SelectCommand As String
-            Dim cnn As DbConnection = _frmData1.DbPf.CreateConnection
+            cnn = _frmData1.DbPf.CreateConnection
 
             cnn.ConnectionString = _frmData1.dbDc.CnnStr
             SelectCommand = ""
@@ -648,6 +649,8 @@ Public Class ctlNstRel
 
         Catch ex As Exception
             MsgBox(ex.ToString, MsgBoxStyle.Critical)
+        Finally
+            If cnn IsNot Nothing Then cnn.Dispose()
         End Try
     End Sub
 
@@ -936,10 +939,10 @@ Public Class ctlNstRel
         Try
             Dim visibleindex As Integer = 0
             If Not UltraGrid1.ActiveRow Is Nothing Then
-                visibleindex = UltraGrid1.ActiveRow.VisibleIndex
+                visibleindex = UltraGrid1.ActiveRow.VisibleIndex + 1
             End If
             With StatusStrip1
-                ' VisibleIndex is zero-based and stays 0 when no row is active. The top-level Rows
+                ' VisibleIndex is zero-based, so 1 is added; 0 when no row is active. The top-level Rows
                 ' of a grouped grid are the group-by rows, so "von {1}" counts groups, e.g. 3 when
                 ' parts, sheets and programs were found.
                 .Items.Item("Status").Text = Rm.GetString("Status_Status", "Datensatz: {0} von {1}", visibleindex, CType(UltraGrid1.Rows, Infragistics.Win.UltraWinGrid.RowsCollection).FilteredInRowCount)
@@ -1066,7 +1069,7 @@ Public Class ctlNstRel
     ''' </summary>
     Private Sub DataLoadUgDropDownCell(ByVal ugCol As UltraGridColumn)
         'Init Command
-        Dim cnn As DbConnection
+        Dim cnn As DbConnection = Nothing
         Dim com As DbCommand
         Dim SelectCommand As String
         Dim dt As DataTable
@@ -1120,8 +1123,11 @@ Public Class ctlNstRel
                             clsDbPf.CommandFix(com)
                             Dim dr1 As DbDataReader
                             dr1 = com.ExecuteReader
-                            dt.Load(dr1)
-                            dr1.Close()
+                            Try
+                                dt.Load(dr1)
+                            Finally
+                                dr1.Close()
+                            End Try
                             If cnn.State = ConnectionState.Open Then cnn.Close()
 
                     End Select
@@ -1190,6 +1196,8 @@ Public Class ctlNstRel
 
         Catch ex As Exception
             MsgBox(ex.ToString, MsgBoxStyle.Critical)
+        Finally
+            If cnn IsNot Nothing Then cnn.Dispose()
         End Try
     End Sub
 
