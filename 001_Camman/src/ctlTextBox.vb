@@ -218,7 +218,10 @@ Public Class ctlTextBox
         .CheckFileExists = True
         .Multiselect = False
 
-        If .ShowDialog = DialogResult.Cancel Then Return
+        If .ShowDialog = DialogResult.Cancel Then
+          ofd.Dispose()
+          Return
+        End If
         fn = .FileName
       End With
       ofd.Dispose()
@@ -238,7 +241,10 @@ Public Class ctlTextBox
         .Title = clsGlobal.Rm.GetString("SFD_Textbox_Title", "Datei speichern unter")
         .Filter = clsGlobal.Rm.GetString("SFD_Textbox_Filter", "Text Dateien (*.txt)|*.txt|All Dateien (*.*)|*.*")
 
-        If .ShowDialog = DialogResult.Cancel Then Return
+        If .ShowDialog = DialogResult.Cancel Then
+          sfd.Dispose()
+          Return
+        End If
         FileAs = .FileName
       End With
       sfd.Dispose()
@@ -338,10 +344,10 @@ Public Class ctlTextBox
   Private Sub ToolPrint_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ToolPrint.Click
     Try
       'Beginnen Sie mit der Anordnung für den Druckbefehl.
-      _PrintDialog.Document = Me._PrintDocument
       ' The same PrinterSettings object is reused, so the printer chosen is kept for the next
       ' print.
-      _PrintDialog.PrinterSettings = Me._PrinterSettings
+      Me._PrintDocument.PrinterSettings = Me._PrinterSettings
+      _PrintDialog.Document = Me._PrintDocument
 
       ' Überprüfen Sie, ob die Anordnung als gültig festgelegt wird.
 
@@ -449,6 +455,7 @@ Public Class ctlTextBox
       _EventsEnabled = True
       SetPluginParentCtrlCaption()
     Catch ex As Exception
+      _EventsEnabled = True
       MsgBox(ex.ToString, MsgBoxStyle.Critical)
     End Try
   End Sub
@@ -468,6 +475,7 @@ Public Class ctlTextBox
       _EventsEnabled = True
       SetPluginParentCtrlCaption()
     Catch ex As Exception
+      _EventsEnabled = True
       MsgBox(ex.ToString, MsgBoxStyle.Critical)
     End Try
   End Sub
