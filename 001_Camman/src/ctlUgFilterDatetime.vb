@@ -152,6 +152,7 @@ Public Class ctlUgFilterDatetime
                 ' The existing filter object is updated in place, so anything holding
                 ' _ColumnFilter sees the new conditions.
                 _ColumnFilter.FilterConditions.Clear()
+                _ColumnFilter.LogicalOperator = ugColumnFilter.LogicalOperator
                 For Each Condition As Infragistics.Win.UltraWinGrid.FilterCondition In ugColumnFilter.FilterConditions
                     _ColumnFilter.FilterConditions.Add(Condition)
                 Next
