@@ -183,11 +183,11 @@ Public Class ctlUgFilterNumeric
             UltraGridColumnFilter.FilterConditions.Add(UltraWinGrid.FilterComparisionOperator.GreaterThanOrEqualTo, ii)
           End If
         ElseIf _ColumnFilter.Column.DataType Is GetType(Double) Then
-          ' Both "." and "," become the culture's currency decimal separator before parsing, so
+          ' Both "." and "," become the culture's number decimal separator before parsing, so
           ' "2.5" and "2,5" give the same value. Where that separator is ",", "2.5" is parsed as
           ' "2,5".
-          s = s.Replace(".", System.Globalization.NumberFormatInfo.CurrentInfo.CurrencyDecimalSeparator)
-          s = s.Replace(",", System.Globalization.NumberFormatInfo.CurrentInfo.CurrencyDecimalSeparator)
+          s = s.Replace(".", System.Globalization.NumberFormatInfo.CurrentInfo.NumberDecimalSeparator)
+          s = s.Replace(",", System.Globalization.NumberFormatInfo.CurrentInfo.NumberDecimalSeparator)
           Dim ii As Double
           If Double.TryParse(s, ii) Then
             UltraGridColumnFilter.FilterConditions.Add(UltraWinGrid.FilterComparisionOperator.GreaterThanOrEqualTo, ii)
@@ -212,8 +212,8 @@ Public Class ctlUgFilterNumeric
             UltraGridColumnFilter.FilterConditions.Add(UltraWinGrid.FilterComparisionOperator.LessThanOrEqualTo, ii)
           End If
         ElseIf _ColumnFilter.Column.DataType Is GetType(Double) Then
-          s2 = s2.Replace(".", System.Globalization.NumberFormatInfo.CurrentInfo.CurrencyDecimalSeparator)
-          s2 = s2.Replace(",", System.Globalization.NumberFormatInfo.CurrentInfo.CurrencyDecimalSeparator)
+          s2 = s2.Replace(".", System.Globalization.NumberFormatInfo.CurrentInfo.NumberDecimalSeparator)
+          s2 = s2.Replace(",", System.Globalization.NumberFormatInfo.CurrentInfo.NumberDecimalSeparator)
           Dim ii As Double
           If Double.TryParse(s2, ii) Then
             UltraGridColumnFilter.FilterConditions.Add(UltraWinGrid.FilterComparisionOperator.LessThanOrEqualTo, ii)
@@ -233,6 +233,7 @@ Public Class ctlUgFilterNumeric
         ' Conditions are copied into the grid's own filter rather than replacing the object,
         ' because the grid holds that instance.
         _ColumnFilter.FilterConditions.Clear()
+        _ColumnFilter.LogicalOperator = UltraGridColumnFilter.LogicalOperator
         For Each f1 As UltraWinGrid.FilterCondition In UltraGridColumnFilter.FilterConditions
           _ColumnFilter.FilterConditions.Add(f1)
         Next
@@ -303,8 +304,9 @@ Public Class ctlUgFilterNumeric
       s = s.Remove(t.SelectionStart, t.SelectionLength)
       s = s.Insert(t.SelectionStart, e.KeyChar)
 
-      ' Keystrokes are only checked when the column has no format.
-      If IsNothing(_ColumnFormat) And s.Length > 0 Then
+      ' Keystrokes are only checked when the column has no format. A lone minus sign is kept so
+      ' that a negative bound can be started.
+      If IsNothing(_ColumnFormat) And s.Length > 0 And s <> System.Globalization.NumberFormatInfo.CurrentInfo.NegativeSign Then
         If _ColumnDataType Is GetType(Short) Then
           Dim i As Short
           e.Handled = Not Short.TryParse(s, i)
