@@ -193,6 +193,7 @@ Public NotInheritable Partial Class dlgAboutBox
 
             ' Passing this dialog as owner keeps the component list modal above the About box.
             Info.ShowDialog(owner:=Me)
+            Info.Dispose()
 
         Catch ex As Exception
             ' Errors while reading or showing the component list are reported in a message box and

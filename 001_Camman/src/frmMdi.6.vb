@@ -431,6 +431,7 @@ Partial Public Class frmMdi
         Me.Close()
         Exit Sub
       End If
+      dlg.Dispose()
 
     Catch ex As Exception
       MsgBox(ex.ToString, MsgBoxStyle.Critical)
