@@ -190,8 +190,8 @@ Public Class dlgBgwDt
     End Sub
     Private Sub StatusText(ByVal strText As String)
         Try
-            ' Throws once the row count exceeds _c; the Catch then skips the label update too.
-            Me.ProgressBar1.Value = CInt(_i)
+            ' Row counts beyond _c are shown as a full bar.
+            Me.ProgressBar1.Value = CInt(Math.Min(_i, CLng(Me.ProgressBar1.Maximum)))
             Me.ToolStripStatusLabel1.Text = strText
             Me.StatusStrip1.Refresh()
         Catch
