@@ -87,7 +87,7 @@ Public Class dlgCamCadLog
         End Set
     End Property
 
-    Private _IsMultiProgramCallFilename As String = String.Empty
+    Private _IsMultiProgramCallFilename As Boolean = False
     Public Property IsMultiProgramCallFilename() As Boolean
         Get
             Return _IsMultiProgramCallFilename
@@ -983,7 +983,11 @@ Public Class dlgCamCadLog
                     tbx.ScrollBars = ScrollBars.Vertical
                     tbx.Text = sMessage.ToString
                     ' message
-                    If frmInfo.ShowDialog(Me) = DialogResult.Cancel Then
+                    Dim dlgResult As DialogResult = frmInfo.ShowDialog(Me)
+                    Dim tbxFont As Drawing.Font = tbx.Font
+                    frmInfo.Dispose()
+                    tbxFont.Dispose()
+                    If dlgResult = DialogResult.Cancel Then
                         ' Cancel ends RunAccept without raising ToolClick. The Ignore button or
                         ' any other result falls through to the transfer below.
                         Exit Sub
