@@ -70,202 +70,206 @@ Partial Public Class dlgData
 
         Dim cboDropDown As UltraDropDown = _colUDropDown.Item(ugCol.Key)
         cboDropDown.BeginUpdate()
+        Try
 
-        'add all to dropdownlist
-        Dim dt As DataTable = _objDsDropDown.Tables(ugCol.Key)
-        ' Old entries and any earlier error text are cleared before each load.
-        dt.Clear()
-        MyData.DtExtendedPropertiesItem(dt, "ERROR") = ""
+          'add all to dropdownlist
+          Dim dt As DataTable = _objDsDropDown.Tables(ugCol.Key)
+          ' Old entries and any earlier error text are cleared before each load.
+          dt.Clear()
+          MyData.DtExtendedPropertiesItem(dt, "ERROR") = ""
 
-        Dim strTableName As String = ""
-        Dim strDisplayMember As String = ""
-        Dim blnInTableIncombatible As Boolean = False
+          Dim strTableName As String = ""
+          Dim strDisplayMember As String = ""
+          Dim blnInTableIncombatible As Boolean = False
 
-        If ugCol.Key.ToLower = "machine" Then
-          strDisplayMember = ugCol.Key
-          strTableName = ugCol.Key
-          blnInTableIncombatible = False
-          strSqlSelect = String.Format("SELECT DISTINCT {0} FROM MACHINE WHERE NOT({0} IS NULL) ORDER BY {0}", strDisplayMember)
-          dbCmd = dbCnn.CreateCommand
-          dbCmd.CommandType = CommandType.Text
-          dbCmd.CommandText = strSqlSelect
-          dbCmd.Connection = dbCnn
-        ElseIf ugCol.Key.ToLower = "datatype" Then
-          dbCmd = Nothing
-          ' Data types come from GetDtCamDataType, not the database, so progress is marked
-          ' complete at once.
-          dt.Merge(GetDtCamDataType(ugCol.Key))
-          dt.AcceptChanges()
-          strDisplayMember = ugCol.Key
-          strTableName = ugCol.Key & "_Desc"
-          blnInTableIncombatible = False
-          If objProgressArg IsNot Nothing Then
-            objProgressArg.ProgressMax = dt.Rows.Count
-            objProgressArg.ProgressValue = objProgressArg.ProgressMax
-          End If
-        ElseIf ugCol.Key.ToLower = "partnumber" And intDataType = enumCamDataType.Elc Then
-          strDisplayMember = ugCol.Key
-          strTableName = ugCol.Key
-          blnInTableIncombatible = False
-          strSqlSelect = "SELECT DISTINCT PartNumber FROM NcData WHERE DataType = @DataType AND NOT(PartNumber IS NULL) ORDER BY PartNumber"
-          dbCmd = dbCnn.CreateCommand
-          dbCmd.CommandType = CommandType.Text
-          dbCmd.CommandText = strSqlSelect
-          dbCmd.Parameters.Add(clsDbPf.CreateParameter(_dbDc.Pf, "@DataType", DbType.Int16, enumCamDataType.Elc))
-        ElseIf ugCol.Key.ToLower = "elecreffilename" And intDataType = enumCamDataType.Elc Then
-          strDisplayMember = ugCol.Key
-          strTableName = ugCol.Key
-          blnInTableIncombatible = True
-          dbCmd = dbCnn.CreateCommand
-          dbCmd.CommandType = CommandType.Text
-          dt = New DataTable
-          Dim ugRow As UltraGridRow = ugCol.Layout.ActiveRow
-
-          If ugRow Is Nothing Then
-
-            ' Without an active row, every sheet metal file that has no ElecRefFilename is listed;
-            ' with one, only files of that row's part number. FileName is aliased so the result
-            ' column matches the column key.
-            strSqlSelect = "SELECT DISTINCT FileName as ElecRefFilename FROM NcData WHERE ElecRefFilename IS NULL AND DataType = @DataType ORDER BY FileName ASC"
-            dbCmd.Parameters.Add(clsDbPf.CreateParameter(_dbDc.Pf, "@DataType", DbType.Int16, CInt(enumCamDataType.Elc)))
-          Else
-            strSqlSelect = "SELECT DISTINCT FileName as ElecRefFilename FROM NcData WHERE ElecRefFilename IS NULL AND DataType = @DataType AND PartNumber = @PartNumber ORDER BY FileName ASC"
-            dbCmd.Parameters.Add(clsDbPf.CreateParameter(_dbDc.Pf, "@DataType", DbType.Int16, CInt(enumCamDataType.Elc)))
-            dbCmd.Parameters.Add(clsDbPf.CreateParameter(_dbDc.Pf, "@PartNumber", DbType.String, 50, ugRow.Cells("PartNumber").Value.ToString))
-          End If
-
-          dbCmd.CommandText = strSqlSelect
-
-        ElseIf ugCol.Key.ToLower = "elecfamily" And intDataType = enumCamDataType.Elc Then
-          strDisplayMember = ugCol.Key
-          strTableName = ugCol.Key
-          blnInTableIncombatible = True
-          dbCmd = dbCnn.CreateCommand
-          dbCmd.CommandType = CommandType.Text
-          dt = New DataTable
-
-          Dim ugRow As UltraGridRow = ugCol.Layout.ActiveRow
-          If ugRow Is Nothing Then
-            strSqlSelect = "SELECT DISTINCT ElecFamily FROM NcData WHERE NOT(ElecFamily IS NULL) AND DataType = @DataType ORDER BY ElecFamily ASC"
-            dbCmd.Parameters.Add(clsDbPf.CreateParameter(_dbDc.Pf, "@DataType", DbType.Int16, CInt(enumCamDataType.Elc)))
-          Else
-            strSqlSelect = "SELECT DISTINCT ElecFamily FROM NcData WHERE NOT(ElecFamily IS NULL) AND DataType = @DataType AND PartNumber = @PartNumber ORDER BY ElecFamily ASC"
-            dbCmd.Parameters.Add(clsDbPf.CreateParameter(_dbDc.Pf, "@DataType", DbType.Int16, CInt(enumCamDataType.Elc)))
-            dbCmd.Parameters.Add(clsDbPf.CreateParameter(_dbDc.Pf, "@PartNumber", DbType.String, 50, ugRow.Cells("PartNumber").Value.ToString))
-          End If
-
-          dbCmd.CommandText = strSqlSelect
-
-        ElseIf ugCol.Key.ToLower = "nestmode" Then
-          strDisplayMember = ugCol.Key
-          strTableName = ugCol.Key
-          blnInTableIncombatible = True
-          strSqlSelect = String.Format("SELECT DISTINCT {0} FROM NESTMODE WHERE NOT({0} IS NULL) ORDER BY {0}", strDisplayMember)
-          dbCmd = dbCnn.CreateCommand
-          dbCmd.CommandType = CommandType.Text
-          dbCmd.CommandText = strSqlSelect
-          dbCmd.Connection = dbCnn
-
-        ElseIf clsGlobal.DsLayCols.Tables("LayCol").Rows.Contains(ugCol.Key) Then
-          Dim drCol As DataRow = clsGlobal.DsLayCols.Tables("LayCol").Rows.Find(ugCol.Key)
-          ' strDisplayMember takes the ValueMember field; this is the column tested for null
-          ' further down.
-          Dim intStyleEdit As Integer = drCol("StyleEdit")
-          Dim strDataSource As String = drCol("DataSource").ToString
-          strDisplayMember = drCol("ValueMember").ToString
-          Dim strSortMember As String = drCol("DisplayMember").ToString
-
-          blnInTableIncombatible = True
-
-          If strDataSource.Length = 0 Then
+          If ugCol.Key.ToLower = "machine" Then
             strDisplayMember = ugCol.Key
             strTableName = ugCol.Key
-            If Not ColsIsSortAlphaNumeric(ugCol.Key) Then
-              ' Longer columns are listed by their first 255 characters, so two values that differ
-              ' only after character 255 give a single entry.
-              If ugCol.MaxLength <= 255 Then
-                strSqlSelect = String.Format("SELECT DISTINCT {0} FROM NcData WHERE NOT({0} IS NULL) ORDER BY {0}", strDisplayMember)
-              Else
-                strSqlSelect = String.Format("SELECT DISTINCT SUBSTRING({0}, 1, 255) as {0} FROM NcData WHERE NOT({0} IS NULL) ORDER BY SUBSTRING({0}, 1, 255)", strDisplayMember)
-              End If
-            Else
-              If ugCol.MaxLength <= 255 Then
-                strSqlSelect = String.Format("SELECT DISTINCT {0} FROM NcData WHERE NOT({0} IS NULL) ORDER BY {0}", strDisplayMember)
-              Else
-                strSqlSelect = String.Format("SELECT DISTINCT SUBSTRING({0}, 1, 255) as {0} FROM NcData WHERE NOT({0} IS NULL) ORDER BY SUBSTRING({0}, 1, 255)", strDisplayMember)
-              End If
-            End If
-
+            blnInTableIncombatible = False
+            strSqlSelect = String.Format("SELECT DISTINCT {0} FROM MACHINE WHERE NOT({0} IS NULL) ORDER BY {0}", strDisplayMember)
             dbCmd = dbCnn.CreateCommand
             dbCmd.CommandType = CommandType.Text
             dbCmd.CommandText = strSqlSelect
-
-          ElseIf Path.GetExtension(strDataSource).ToLower = ".xml" Then
+            dbCmd.Connection = dbCnn
+          ElseIf ugCol.Key.ToLower = "datatype" Then
             dbCmd = Nothing
-            strDataSource = EvteVik.EvteVik.PathReplacePlaceholder(strDataSource)
-            Dim outDt As New DataTable("Item")
-            ' The schema is read before the data so column types come from it.
-            outDt.ReadXmlSchema(strDataSource)
-            outDt.ReadXml(strDataSource)
-            outDt.PrimaryKey = Nothing
-            ' Lets the first column hold the blank entry that may be added below.
-            outDt.Columns(0).AllowDBNull = True
-            outDt.AcceptChanges()
-            dt.Merge(outDt)
+            ' Data types come from GetDtCamDataType, not the database, so progress is marked
+            ' complete at once.
+            dt.Merge(GetDtCamDataType(ugCol.Key))
             dt.AcceptChanges()
+            strDisplayMember = ugCol.Key
+            strTableName = ugCol.Key & "_Desc"
+            blnInTableIncombatible = False
             If objProgressArg IsNot Nothing Then
               objProgressArg.ProgressMax = dt.Rows.Count
               objProgressArg.ProgressValue = objProgressArg.ProgressMax
             End If
-          Else
+          ElseIf ugCol.Key.ToLower = "partnumber" And intDataType = enumCamDataType.Elc Then
+            strDisplayMember = ugCol.Key
+            strTableName = ugCol.Key
+            blnInTableIncombatible = False
+            strSqlSelect = "SELECT DISTINCT PartNumber FROM NcData WHERE DataType = @DataType AND NOT(PartNumber IS NULL) ORDER BY PartNumber"
             dbCmd = dbCnn.CreateCommand
-            ' Only a source starting with "Select " (any case, trailing space included) runs as
-            ' SQL text; anything else is passed as a table name.
-            If strDataSource.IndexOf("Select ", StringComparison.CurrentCultureIgnoreCase) = 0 Then
-              dbCmd.CommandType = CommandType.Text
+            dbCmd.CommandType = CommandType.Text
+            dbCmd.CommandText = strSqlSelect
+            dbCmd.Parameters.Add(clsDbPf.CreateParameter(_dbDc.Pf, "@DataType", DbType.Int16, enumCamDataType.Elc))
+          ElseIf ugCol.Key.ToLower = "elecreffilename" And intDataType = enumCamDataType.Elc Then
+            strDisplayMember = ugCol.Key
+            strTableName = ugCol.Key
+            blnInTableIncombatible = True
+            dbCmd = dbCnn.CreateCommand
+            dbCmd.CommandType = CommandType.Text
+            dt = _objDsDropDown.Tables(ugCol.Key)
+            Dim ugRow As UltraGridRow = ugCol.Layout.ActiveRow
+
+            If ugRow Is Nothing Then
+
+              ' Without an active row, every sheet metal file that has no ElecRefFilename is listed;
+              ' with one, only files of that row's part number. FileName is aliased so the result
+              ' column matches the column key.
+              strSqlSelect = "SELECT DISTINCT FileName as ElecRefFilename FROM NcData WHERE ElecRefFilename IS NULL AND DataType = @DataType ORDER BY FileName ASC"
+              dbCmd.Parameters.Add(clsDbPf.CreateParameter(_dbDc.Pf, "@DataType", DbType.Int16, CInt(enumCamDataType.Elc)))
             Else
-              dbCmd.CommandType = CommandType.TableDirect
+              strSqlSelect = "SELECT DISTINCT FileName as ElecRefFilename FROM NcData WHERE ElecRefFilename IS NULL AND DataType = @DataType AND PartNumber = @PartNumber ORDER BY FileName ASC"
+              dbCmd.Parameters.Add(clsDbPf.CreateParameter(_dbDc.Pf, "@DataType", DbType.Int16, CInt(enumCamDataType.Elc)))
+              dbCmd.Parameters.Add(clsDbPf.CreateParameter(_dbDc.Pf, "@PartNumber", DbType.String, 50, ugRow.Cells("PartNumber").Value.ToString))
             End If
-            dbCmd.CommandText = strDataSource
-          End If
-        End If
-        If dbCmd IsNot Nothing Then
-          ' The connection is opened only when a command was built, and closed after the load.
-          If dbCnn.State = ConnectionState.Closed Then dbCnn.Open()
-          Dim intRowCount As Integer = 0
-          dbCmd.Connection = dbCnn
-          clsDbPf.CommandFix(dbCmd)
-          If objProgressArg IsNot Nothing Then
-            objProgressArg.ProgressMax = intRowCount
-          End If
-          result = MyTask.DataTableLoad(objMyTask, dbCmd, dt)
-          If dbCnn.State = ConnectionState.Open Then dbCnn.Close()
-        Else
-          result = True
-        End If
-        ' For list or validate styles a blank row is added so the user can choose no value, unless
-        ' a null is already in the list. Columns are made nullable first so the blank row is
-        ' accepted.
-        If blnInTableIncombatible And (ugCol.Style = ColumnStyle.DropDownList Or ugCol.Style = ColumnStyle.DropDownValidate) Then
-          Dim blnIsNullFound As Boolean = dt.Select(String.Format("{0} IS NULL", strDisplayMember)).Count <> 0
-          If blnIsNullFound = False Then
-            For Each dc As DataColumn In dt.Columns
-              If dc.AllowDBNull = False Then
-                dc.AllowDBNull = blnInTableIncombatible
+
+            dbCmd.CommandText = strSqlSelect
+
+          ElseIf ugCol.Key.ToLower = "elecfamily" And intDataType = enumCamDataType.Elc Then
+            strDisplayMember = ugCol.Key
+            strTableName = ugCol.Key
+            blnInTableIncombatible = True
+            dbCmd = dbCnn.CreateCommand
+            dbCmd.CommandType = CommandType.Text
+            dt = _objDsDropDown.Tables(ugCol.Key)
+
+            Dim ugRow As UltraGridRow = ugCol.Layout.ActiveRow
+            If ugRow Is Nothing Then
+              strSqlSelect = "SELECT DISTINCT ElecFamily FROM NcData WHERE NOT(ElecFamily IS NULL) AND DataType = @DataType ORDER BY ElecFamily ASC"
+              dbCmd.Parameters.Add(clsDbPf.CreateParameter(_dbDc.Pf, "@DataType", DbType.Int16, CInt(enumCamDataType.Elc)))
+            Else
+              strSqlSelect = "SELECT DISTINCT ElecFamily FROM NcData WHERE NOT(ElecFamily IS NULL) AND DataType = @DataType AND PartNumber = @PartNumber ORDER BY ElecFamily ASC"
+              dbCmd.Parameters.Add(clsDbPf.CreateParameter(_dbDc.Pf, "@DataType", DbType.Int16, CInt(enumCamDataType.Elc)))
+              dbCmd.Parameters.Add(clsDbPf.CreateParameter(_dbDc.Pf, "@PartNumber", DbType.String, 50, ugRow.Cells("PartNumber").Value.ToString))
+            End If
+
+            dbCmd.CommandText = strSqlSelect
+
+          ElseIf ugCol.Key.ToLower = "nestmode" Then
+            strDisplayMember = ugCol.Key
+            strTableName = ugCol.Key
+            blnInTableIncombatible = True
+            strSqlSelect = String.Format("SELECT DISTINCT {0} FROM NESTMODE WHERE NOT({0} IS NULL) ORDER BY {0}", strDisplayMember)
+            dbCmd = dbCnn.CreateCommand
+            dbCmd.CommandType = CommandType.Text
+            dbCmd.CommandText = strSqlSelect
+            dbCmd.Connection = dbCnn
+
+          ElseIf clsGlobal.DsLayCols.Tables("LayCol").Rows.Contains(ugCol.Key) Then
+            Dim drCol As DataRow = clsGlobal.DsLayCols.Tables("LayCol").Rows.Find(ugCol.Key)
+            ' strDisplayMember takes the ValueMember field; this is the column tested for null
+            ' further down.
+            Dim intStyleEdit As Integer = drCol("StyleEdit")
+            Dim strDataSource As String = drCol("DataSource").ToString
+            strDisplayMember = drCol("ValueMember").ToString
+            Dim strSortMember As String = drCol("DisplayMember").ToString
+
+            blnInTableIncombatible = True
+
+            If strDataSource.Length = 0 Then
+              strDisplayMember = ugCol.Key
+              strTableName = ugCol.Key
+              If Not ColsIsSortAlphaNumeric(ugCol.Key) Then
+                ' Longer columns are listed by their first 255 characters, so two values that differ
+                ' only after character 255 give a single entry.
+                If ugCol.MaxLength <= 255 Then
+                  strSqlSelect = String.Format("SELECT DISTINCT {0} FROM NcData WHERE NOT({0} IS NULL) ORDER BY {0}", strDisplayMember)
+                Else
+                  strSqlSelect = String.Format("SELECT DISTINCT SUBSTRING({0}, 1, 255) as {0} FROM NcData WHERE NOT({0} IS NULL) ORDER BY SUBSTRING({0}, 1, 255)", strDisplayMember)
+                End If
+              Else
+                If ugCol.MaxLength <= 255 Then
+                  strSqlSelect = String.Format("SELECT DISTINCT {0} FROM NcData WHERE NOT({0} IS NULL) ORDER BY {0}", strDisplayMember)
+                Else
+                  strSqlSelect = String.Format("SELECT DISTINCT SUBSTRING({0}, 1, 255) as {0} FROM NcData WHERE NOT({0} IS NULL) ORDER BY SUBSTRING({0}, 1, 255)", strDisplayMember)
+                End If
               End If
-            Next
 
+              dbCmd = dbCnn.CreateCommand
+              dbCmd.CommandType = CommandType.Text
+              dbCmd.CommandText = strSqlSelect
 
-            ' The blank row goes where nulls fall in the sort: last for a descending query, first
-            ' otherwise.
-            If clsDbPf.IsSqlOrderByDesc(strSqlSelect) Then
-              dt.Rows.Add(dt.NewRow)
+            ElseIf Path.GetExtension(strDataSource).ToLower = ".xml" Then
+              dbCmd = Nothing
+              strDataSource = EvteVik.EvteVik.PathReplacePlaceholder(strDataSource)
+              Dim outDt As New DataTable("Item")
+              ' The schema is read before the data so column types come from it.
+              outDt.ReadXmlSchema(strDataSource)
+              outDt.ReadXml(strDataSource)
+              outDt.PrimaryKey = Nothing
+              ' Lets the first column hold the blank entry that may be added below.
+              outDt.Columns(0).AllowDBNull = True
+              outDt.AcceptChanges()
+              dt.Merge(outDt)
+              dt.AcceptChanges()
+              If objProgressArg IsNot Nothing Then
+                objProgressArg.ProgressMax = dt.Rows.Count
+                objProgressArg.ProgressValue = objProgressArg.ProgressMax
+              End If
             Else
-              dt.Rows.InsertAt(dt.NewRow, 0)
+              dbCmd = dbCnn.CreateCommand
+              ' Only a source starting with "Select " (any case, trailing space included) runs as
+              ' SQL text; anything else is passed as a table name.
+              If strDataSource.IndexOf("Select ", StringComparison.CurrentCultureIgnoreCase) = 0 Then
+                dbCmd.CommandType = CommandType.Text
+              Else
+                dbCmd.CommandType = CommandType.TableDirect
+              End If
+              dbCmd.CommandText = strDataSource
             End If
           End If
-        End If
-        cboDropDown.EndUpdate()
+          If dbCmd IsNot Nothing Then
+            ' The connection is opened only when a command was built, and closed after the load.
+            If dbCnn.State = ConnectionState.Closed Then dbCnn.Open()
+            Dim intRowCount As Integer = 0
+            dbCmd.Connection = dbCnn
+            clsDbPf.CommandFix(dbCmd)
+            If objProgressArg IsNot Nothing Then
+              objProgressArg.ProgressMax = intRowCount
+            End If
+            result = MyTask.DataTableLoad(objMyTask, dbCmd, dt)
+            If dbCnn.State = ConnectionState.Open Then dbCnn.Close()
+          Else
+            result = True
+          End If
+          ' For list or validate styles a blank row is added so the user can choose no value, unless
+          ' a null is already in the list. Columns are made nullable first so the blank row is
+          ' accepted.
+          If blnInTableIncombatible And (ugCol.Style = ColumnStyle.DropDownList Or ugCol.Style = ColumnStyle.DropDownValidate) Then
+            Dim blnIsNullFound As Boolean = dt.Select(String.Format("{0} IS NULL", strDisplayMember)).Count <> 0
+            If blnIsNullFound = False Then
+              For Each dc As DataColumn In dt.Columns
+                If dc.AllowDBNull = False Then
+                  dc.AllowDBNull = blnInTableIncombatible
+                End If
+              Next
+
+
+              ' The blank row goes where nulls fall in the sort: last for a descending query, first
+              ' otherwise.
+              If clsDbPf.IsSqlOrderByDesc(strSqlSelect) Then
+                dt.Rows.Add(dt.NewRow)
+              Else
+                dt.Rows.InsertAt(dt.NewRow, 0)
+              End If
+            End If
+          End If
+        Finally
+          cboDropDown.EndUpdate()
+          If dbCnn.State = ConnectionState.Open Then dbCnn.Close()
+        End Try
       End If
 
       Return result
