@@ -99,9 +99,8 @@ Partial Public Class dlgData
                             ' separator.
                             strFeldValue = "#" & CDate(cFilterCon.CompareValue).ToString("MM\/dd\/yyyy") & "#"
                         ElseIf cFilterCon.Column.DataType Is GetType(Double) Then
-                            ' A comma decimal becomes a point, so "1,5" becomes "1.5". The
-                            ' currency separator is taken here, not the number separator.
-                            strFeldValue = strFeldValue.Replace(Globalization.NumberFormatInfo.CurrentInfo.CurrencyDecimalSeparator, ".")
+                            ' A comma decimal becomes a point, so "1,5" becomes "1.5".
+                            strFeldValue = strFeldValue.Replace(Globalization.NumberFormatInfo.CurrentInfo.NumberDecimalSeparator, ".")
                         ElseIf cFilterCon.Column.DataType Is GetType(String) Then
                             ' Quotes are doubled, so O'Neil becomes 'O''Neil' and the literal
                             ' cannot be closed early.
@@ -117,7 +116,7 @@ Partial Public Class dlgData
                             ' Val keeps only the leading number of the text, so "12abc" becomes
                             ' 12. The rebuilt text is then checked against the column's integer
                             ' type.
-                            numDataTypeVal = Int64.Parse(Val(strDataTypeVal))
+                            numDataTypeVal = CLng(Fix(Val(strDataTypeVal)))
                             strDataType = numDataTypeVal.ToString
                             If cFilterCon.Column.DataType Is GetType(Int16) Then
                                 Dim shiDataType As Int16
@@ -182,7 +181,7 @@ Partial Public Class dlgData
                 If _strFilterDesR.IndexOf(" AND ", StringComparison.CurrentCultureIgnoreCase) > 1 Then _strFilterDesR = MelneNor.Text.Vb6Replace(_strFilterDesR, " AND ", String.Format(" {0} ", clsGlobal.Rm.GetString("FilterLogicalOperator_And", "und")), 1, -1, StringComparison.CurrentCultureIgnoreCase)
                 If _strFilterDesR.IndexOf(" OR ", StringComparison.CurrentCultureIgnoreCase) > 1 Then _strFilterDesR = MelneNor.Text.Vb6Replace(_strFilterDesR, " OR ", String.Format(" {0} ", clsGlobal.Rm.GetString("FilterLogicalOperator_Or", "oder")), 1, -1, StringComparison.CurrentCultureIgnoreCase)
                 If _strFilterDesR.IndexOf(" LIKE ", StringComparison.CurrentCultureIgnoreCase) > 1 Then _strFilterDesR = MelneNor.Text.Vb6Replace(_strFilterDesR, " LIKE ", String.Format(" {0} ", clsGlobal.Rm.GetString("FilterComparisionOperator_Like", "like")), 1, -1, StringComparison.CurrentCultureIgnoreCase)
-                If _strFilterDesR.IndexOf("NOT(", StringComparison.CurrentCultureIgnoreCase) > 1 Then _strFilterDesR = MelneNor.Text.Vb6Replace(_strFilterDesR, "NOT(", String.Format("{0}(", clsGlobal.Rm.GetString("FilterComparisionOperator_Not", "Not")), 1, -1, StringComparison.CurrentCultureIgnoreCase)
+                If _strFilterDesR.IndexOf("NOT(", StringComparison.CurrentCultureIgnoreCase) > -1 Then _strFilterDesR = MelneNor.Text.Vb6Replace(_strFilterDesR, "NOT(", String.Format("{0}(", clsGlobal.Rm.GetString("FilterComparisionOperator_Not", "Not")), 1, -1, StringComparison.CurrentCultureIgnoreCase)
             End If
 
             If _bolFilterOnR And bolAdd Then
