@@ -201,6 +201,8 @@ Partial Public Class dlgData
     '
     Private Function DataLoadUgFilterComboValueList2(objMyTask As MyTask, ugCol As Infragistics.Win.UltraWinGrid.UltraGridColumn, ByRef ugValueList As Infragistics.Win.ValueList) As Boolean
         DataLoadUgFilterComboValueList2 = False
+        Dim cnn As System.Data.Common.DbConnection = Nothing
+        Dim timerProgress As Threading.Timer = Nothing
 
         Try
             ' This must run inside a Task, because Task.CurrentId is Nothing outside one and
@@ -215,7 +217,7 @@ Partial Public Class dlgData
                 p.ProgressValue = 0
             End If
 
-            Dim cnn As System.Data.Common.DbConnection = _dbDc.Pf.CreateConnection
+            cnn = _dbDc.Pf.CreateConnection
             cnn.ConnectionString = _dbDc.CnnStr
 
             Dim strSqlSelect As String = ""
@@ -319,17 +321,19 @@ Partial Public Class dlgData
                         Dim strFilterOperator2 As String = GetFilterConditionStr(fc)
 
                         lliFilterRow.Add(String.Format(strFilterOperator2, fc.Column.Key, strParName))
-                        htPaList.Add(strParName, fc.CompareValue)
+                        htPaList.Add(strParName, If(fc.CompareValue, DBNull.Value))
 
-                        Dim strCnn As String = CStr(fc.CompareValue)
-                        If fc.CompareValue.GetType Is GetType(DateTime) Then
+                        Dim bolNoValue As Boolean = fc.CompareValue Is Nothing OrElse TypeOf fc.CompareValue Is DBNull
+                        Dim strCnn As String = If(bolNoValue, "NULL", CStr(fc.CompareValue))
+                        If bolNoValue Then
+                            ' A blank compare value is written as NULL.
+                        ElseIf fc.CompareValue.GetType Is GetType(DateTime) Then
                             ' This is a date literal in DataView expression syntax, with the month
                             ' first regardless of culture.
                             strCnn = "#" & CDate(fc.CompareValue).ToString("MM\/dd\/yyyy") & "#"
                         ElseIf fc.CompareValue.GetType Is GetType(Double) Then
                             ' A culture decimal comma becomes a point, e.g. "2,5" becomes "2.5".
-                            ' It uses the currency separator, not the number separator.
-                            strCnn = strCnn.Replace(System.Globalization.NumberFormatInfo.CurrentInfo.CurrencyDecimalSeparator, ".")
+                            strCnn = strCnn.Replace(System.Globalization.NumberFormatInfo.CurrentInfo.NumberDecimalSeparator, ".")
                         ElseIf fc.CompareValue.GetType Is GetType(String) Then
                             ' Quotes are doubled, so it's becomes 'it''s'.
                             strCnn = "'" & strCnn.Replace("'", "''") & "'"
@@ -443,7 +447,6 @@ Partial Public Class dlgData
 
             ' Value Lader
             Dim lngProgress As Integer = 0
-            Dim timerProgress As Threading.Timer
             timerProgress = Nothing
             If Not objMyTask Is Nothing Then
                 ' This reports p on a thread-pool thread every Periode after DueTime, so the UI
@@ -493,6 +496,9 @@ Partial Public Class dlgData
 
         Catch ex As Exception
             MsgBox(ex.ToString, MsgBoxStyle.Critical)
+        Finally
+            If timerProgress IsNot Nothing Then timerProgress.Dispose()
+            If cnn IsNot Nothing Then cnn.Dispose()
         End Try
     End Function
 
@@ -515,7 +521,7 @@ Partial Public Class dlgData
 
     '_______________________________________________________________________________________
     Private Sub DataRowRefresh(strFilename As String) Implements IFrmData.DataRowRefresh
-        ' There is no Try here, so errors reach the caller. DataRowRefresh2 catches and shows
+        ' There is no Catch here, so errors reach the caller. DataRowRefresh2 catches and shows
         ' them.
         Dim dbProviderFactory As System.Data.Common.DbProviderFactory = _dbDc.Pf
         Dim cnn As System.Data.Common.DbConnection = dbProviderFactory.CreateConnection
@@ -526,16 +532,21 @@ Partial Public Class dlgData
         cmmSelect.Parameters.Add(BrariTro.clsDbPf.CreateParameter(dbProviderFactory, "@FILENAME", DbType.String, 225, strFilename))
 
         Dim values() As Object = Nothing
-        If cnn.State = ConnectionState.Closed Then cnn.Open()
-        BrariTro.clsDbPf.CommandFix(cmmSelect)
-        Dim dtReader As System.Data.Common.DbDataReader = cmmSelect.ExecuteReader
-        ' If several rows match, the last one read wins.
-        While dtReader.Read
-            ReDim values(dtReader.FieldCount - 1)
-            dtReader.GetValues(values)
-        End While
-        dtReader.Close()
-        If cnn.State = ConnectionState.Open Then cnn.Close()
+        Try
+            If cnn.State = ConnectionState.Closed Then cnn.Open()
+            BrariTro.clsDbPf.CommandFix(cmmSelect)
+            Using dtReader As System.Data.Common.DbDataReader = cmmSelect.ExecuteReader
+                ' If several rows match, the last one read wins.
+                While dtReader.Read
+                    ReDim values(dtReader.FieldCount - 1)
+                    dtReader.GetValues(values)
+                End While
+                dtReader.Close()
+            End Using
+            If cnn.State = ConnectionState.Open Then cnn.Close()
+        Finally
+            cnn.Dispose()
+        End Try
 
         ' With no match the table is left untouched, so a row deleted in the database stays in
         ' NCDATA.
