@@ -47,15 +47,16 @@ Partial Public Class dlgData
             If (_UltraGridCell.Column.Style = Infragistics.Win.UltraWinGrid.ColumnStyle.DropDownValidate) AndAlso (TypeOf (_UltraGridCell.ValueListResolved) Is UltraDropDown) Then
                 Dim _UltraDropDown As UltraDropDown = _UltraGridCell.ValueListResolved
                 Dim TaDataTable As DataTable = _UltraDropDown.DataSource
-                Dim rows = (From row In TaDataTable Where (row.Field(Of String)("part") = (strText) Or row.Field(Of String)("short") = (strText)) Select row)
+                Dim rows = (From row In TaDataTable Where (If(row.Field(Of String)("part"), "").StartsWith(strText, StringComparison.Ordinal) Or If(row.Field(Of String)("short"), "").StartsWith(strText, StringComparison.Ordinal)) Select row)
 
                 ' Setting Handled to True swallows the key. Only a keystroke whose resulting text
-                ' equals a whole "part" or "short" value of the dropdown table gets through. The
+                ' begins a "part" or "short" value of the dropdown table gets through. The
                 ' dropdown's DataSource must be a DataTable with those string columns.
                 e.Handled = rows.Count <= 0
             Else
                 'Not a ValueList
-                If ((_UltraGridCell.Column.Style = Infragistics.Win.UltraWinGrid.ColumnStyle.Default) AndAlso ((IsNothing(_UltraGridCell.Column.Format))) And (strText.Length > 0)) Then
+                ' A lone minus sign is let through so that a negative number can be started.
+                If ((_UltraGridCell.Column.Style = Infragistics.Win.UltraWinGrid.ColumnStyle.Default) AndAlso ((IsNothing(_UltraGridCell.Column.Format))) And (strText.Length > 0) And (strText <> System.Globalization.NumberFormatInfo.CurrentInfo.NegativeSign)) Then
                     If _UltraGridCell.Column.DataType = GetType(Short) Then
                         ' The parse check also enforces the range. In a Short column, "3276" plus
                         ' "8" gives "32768", which is above 32767, so the key is swallowed.
@@ -219,9 +220,9 @@ Partial Public Class dlgData
                 If ugColumn.DataType Is GetType(DateTime) Then
                     objFilterValue1 = DateTime.Parse(CStr(objFilterValue1)).Date
                     ' Value2 is parsed from the value already cut to midnight, so the range runs
-                    ' from the cell's day at 00:00 up to and including 00:00 of the next day. For
-                    ' example, a cell at 14:30 gives day 00:00 to next day 00:00.
-                    objFilterValue2 = DateTime.Parse(CStr(objFilterValue1)).AddDays(1)
+                    ' from the cell's day at 00:00 up to the last tick before 00:00 of the next day.
+                    ' For example, a cell at 14:30 gives the whole day of that cell.
+                    objFilterValue2 = DateTime.Parse(CStr(objFilterValue1)).AddDays(1).AddTicks(-1)
                 ElseIf ugColumn.DataType Is GetType(Short) Then
                     objFilterValue1 = Short.Parse(CStr(objFilterValue1))
                     objFilterValue2 = objFilterValue1
@@ -461,6 +462,7 @@ Partial Public Class dlgData
                 'kein DoActivateTa da mit DoPreFilterClick abgefangen
                 DataLoad()
             End If
+            dlg.Dispose()
             dlg = Nothing
 
             'Connection &/or Data Error 

@@ -404,10 +404,9 @@ Partial Public Class frmData
                 ' ------------------------------------------------------------------
                 If uColumn.DataType Is GetType(Date) Then
                     ' A date becomes a whole-day range: a value at 14:30 gives from midnight of
-                    ' that day to midnight of the next day. LessThanOrEqualTo also keeps rows at
-                    ' exactly that next midnight.
+                    ' that day to the last tick before midnight of the next day.
                     objDataFrom = Date.Parse(objDataFrom).Date
-                    objDataTo = Date.Parse(objDataFrom).AddDays(1)
+                    objDataTo = Date.Parse(objDataFrom).AddDays(1).AddTicks(-1)
 
                     ' ------------------------------------------------------------------
                     ' Zahlen-Bereich ermitteln (von/bis)
