@@ -229,185 +229,190 @@ Partial Public Class dlgData
         ' Each load opens its own connection from the provider factory and closes it after the
         ' fill.
         Dim dbCn As DbConnection = _dbDc.Pf.CreateConnection
-        dbCn.ConnectionString = _dbDc.CnnStr
-        If dbCn.State = ConnectionState.Closed Then dbCn.Open()
+        Try
+            dbCn.ConnectionString = _dbDc.CnnStr
+            If dbCn.State = ConnectionState.Closed Then dbCn.Open()
 
-        Dim dbCmd As DbCommand = Nothing
-        Dim strSql As String = ""
-        strSql = "SELECT " & _objDs.GetStrDataColumns("MACHINE", "") & " FROM MACHINE"
-        dbCmd = dbCn.CreateCommand()
-        dbCmd.CommandText = strSql
-        dbCmd.Connection = dbCn
-        Dim dtMachine As DataTable = _objDs.Tables("Machine")
-        ' BeginLoadData suspends notifications and constraint checks during the load; EndLoadData
-        ' checks the constraints again.
-        dtMachine.BeginLoadData()
-        dtMachine.Load(dbCmd.ExecuteReader)
-        dtMachine.EndLoadData()
+            Dim dbCmd As DbCommand = Nothing
+            Dim strSql As String = ""
+            strSql = "SELECT " & _objDs.GetStrDataColumns("MACHINE", "") & " FROM MACHINE"
+            dbCmd = dbCn.CreateCommand()
+            dbCmd.CommandText = strSql
+            dbCmd.Connection = dbCn
+            Dim dtMachine As DataTable = _objDs.Tables("Machine")
+            ' BeginLoadData suspends notifications and constraint checks during the load; EndLoadData
+            ' checks the constraints again.
+            dtMachine.BeginLoadData()
+            dtMachine.Load(dbCmd.ExecuteReader)
+            dtMachine.EndLoadData()
 
-        ' Filter (Soll-Ist-Vergleich)
-        strSql = "SELECT * FROM NCDATA"
-        dbCmd = dbCn.CreateCommand()
-        dbCmd.CommandText = strSql
-        dbCmd.Connection = dbCn
-        ' SchemaOnly with KeyInfo reads column and key metadata without fetching any rows.
-        Dim drNcData As DbDataReader = dbCmd.ExecuteReader(CommandBehavior.SchemaOnly Or CommandBehavior.KeyInfo)
-        ' Get db-schema table
-        Dim dtScheme As DataTable = drNcData.GetSchemaTable
-        drNcData.Close()
+            ' Filter (Soll-Ist-Vergleich)
+            strSql = "SELECT * FROM NCDATA"
+            dbCmd = dbCn.CreateCommand()
+            dbCmd.CommandText = strSql
+            dbCmd.Connection = dbCn
+            ' SchemaOnly with KeyInfo reads column and key metadata without fetching any rows.
+            Dim drNcData As DbDataReader = dbCmd.ExecuteReader(CommandBehavior.SchemaOnly Or CommandBehavior.KeyInfo)
+            ' Get db-schema table
+            Dim dtScheme As DataTable = drNcData.GetSchemaTable
+            drNcData.Close()
 
-        ' Create Bool- und datestring
-        Dim arlFilter As New List(Of String)
-        Dim arlSql As New List(Of String)
-        ' The column filter is forced off, and the flag stays off, when the filter row is hidden
-        ' or either filter text is missing or empty. The row filter has no such check.
-        If Not _bolFilterVisibleC OrElse _strFilterRowC Is Nothing OrElse _strFilterSqlC Is Nothing OrElse _strFilterRowC.Length = 0 OrElse _strFilterSqlC.Length = 0 Then
-            _bolFilterOnC = False
-        End If
-        If _bolFilterOnC Then
-            arlFilter.Add(String.Format("({0})", _strFilterRowC))
-            arlSql.Add(String.Format("({0})", _strFilterSqlC))
-            ' Filter parameters go onto the same dbCmd that later runs both the COUNT and the
-            ' SELECT, so dbCmd must not be recreated after this point.
-            For Each kvp In _dicFilterParC
-                Dim dbParam As DbParameter = dbCmd.CreateParameter
-                dbParam.ParameterName = kvp.Key
-                dbParam.Value = kvp.Value
-                dbCmd.Parameters.Add(dbParam)
-            Next
-        End If
-        If _bolFilterOnR Then
-            arlFilter.Add(String.Format("({0})", _strFilterRowR))
-            arlSql.Add(String.Format("({0})", _strFilterSqlR))
-            For Each kvp In _dicFilterParR
-                Dim dbParam As DbParameter = dbCmd.CreateParameter
-                dbParam.ParameterName = kvp.Key
-                dbParam.Value = kvp.Value
-                dbCmd.Parameters.Add(dbParam)
-            Next
-        End If
-
-        ' 20220816
-        strSql = "SELECT * FROM NCDATA"
-
-        If arlSql.Count > 0 Then
-            ' Each filter is wrapped in parentheses, so an OR inside one cannot bind across the
-            ' AND.
-            strSql = "SELECT * FROM NCDATA WHERE " & Join(arlSql.ToArray, " AND ")
-        End If
-        dbCmd.CommandText = strSql
-        dbCmd.Connection = dbCn
-
-
-        strSql = dbCmd.CommandText
-        ' The count is taken while strSql is still "SELECT * FROM NCDATA [WHERE …]", before the
-        ' column list, pre-filter and ORDER BY are applied. ProgressMax is therefore the number of
-        ' rows matching the column and row filters, which can be larger than what a LastX or
-        ' FirstX pre-filter loads.
-        dbCmd.CommandText = strSql.Replace("*", "COUNT(*)")
-        clsDbPf.CommandFix(dbCmd)
-        ' The count is used only as ProgressMax for the fill below.
-        _intRecords = Val(dbCmd.ExecuteScalar())
-
-        Dim strCols As String = "*"
-        ' With SqlSelectVisibleColumns on, only the columns from GetSqlCols are selected instead
-        ' of every column.
-        If CType(clsGlobal.StA.Item("SqlSelectVisibleColumns", False), Boolean) Then
-            strCols = GetSqlCols(enumCamDataType.All)
-        End If
-        ' The column list replaces "*" here, before the pre-filter is built, so the "SELECT * FROM
-        ' (" wrapper added for Oracle LastX keeps its own star.
-        strSql = strSql.Replace("*", strCols)
-
-        'Prefilter
-        If _PreFilterMode <> clsPGAllUsersSettings.enumPreFilter.Off AndAlso Not _bolFilterOnR Then
-            ' AND RowFilter !!! 20220208 sonst werden beim Converter zu viele Files eingetragen
-            If _PreFilterMode = clsPGAllUsersSettings.enumPreFilter.XDaysAgo Then
-                Dim dtmCutOff As Date = DateTime.Now.Date.AddDays(-_PreFilterXDaysAgo)
-                Dim dbtype As EnumPfType = clsDbPf.GetPfType(dbCmd.GetType.ToString)
-                Select Case dbtype
-                    Case EnumPfType.Oracle, EnumPfType.OracleManaged
-                        ' A record is recent by the later of LastEditDate and CreateDate. With
-                        ' XDaysAgo = 7, a record created ten days ago but edited yesterday is
-                        ' kept, because the cut-off is today's midnight minus 7 days.
-                        strSql += " WHERE (CASE WHEN LastEditDate > CreateDate THEN LastEditDate ELSE CreateDate END) >= @LastEditDate"
-                        Dim dbParam As DbParameter = dbCmd.CreateParameter
-                        dbParam.ParameterName = "@LastEditDate"
-                        dbParam.Value = dtmCutOff
-                        dbCmd.Parameters.Add(dbParam)
-                    Case EnumPfType.SqlClient
-                        strSql += " WHERE (CASE WHEN LastEditDate > CreateDate THEN LastEditDate ELSE CreateDate END) >= @LastEditDate"
-                        Dim dbParam As DbParameter = dbCmd.CreateParameter
-                        dbParam.ParameterName = "@LastEditDate"
-                        dbParam.Value = dtmCutOff
-                        dbCmd.Parameters.Add(dbParam)
-                    Case Else
-                        ' Providers other than Oracle and SqlClient get IIF; the CASE form is
-                        ' built only for those two.
-                        strSql += " WHERE IIF(LastEditDate > CreateDate, LastEditDate, CreateDate) >= @LastEditDate"
-                        Dim dbParam As DbParameter = dbCmd.CreateParameter
-                        dbParam.ParameterName = "@LastEditDate"
-                        dbParam.Value = dtmCutOff
-                        dbCmd.Parameters.Add(dbParam)
-                End Select
-                dbCmd.CommandText = strSql
-            ElseIf _PreFilterMode = clsPGAllUsersSettings.enumPreFilter.LastX Then
-                Dim dbtype As EnumPfType = clsDbPf.GetPfType(dbCmd.GetType.ToString)
-                Select Case dbtype
-                    Case EnumPfType.Oracle, EnumPfType.OracleManaged
-                        ' For Oracle, ROWNUM is applied in an outer query around the ordered
-                        ' subquery, so the N newest rows are kept rather than N arbitrary rows
-                        ' that are then sorted.
-                        strSql = "SELECT * FROM (" & strSql & " ORDER BY (CASE WHEN LastEditDate > CreateDate THEN LastEditDate ELSE CreateDate END) DESC) WHERE ROWNUM <= " & _PreFilterLastX.ToString
-                    Case EnumPfType.SqlClient
-                        strSql = strSql.Replace("SELECT ", "SELECT TOP " & _PreFilterLastX.ToString & " ") & " ORDER BY (CASE WHEN lasteditdate > CreateDate THEN lasteditdate ELSE CreateDate END) DESC"
-                    Case Else
-                        strSql = strSql.Replace("SELECT ", "SELECT TOP " & _PreFilterLastX.ToString & " ") & " ORDER BY IIF(lasteditdate > CreateDate, lasteditdate, CreateDate) DESC"
-                End Select
-                dbCmd.CommandText = strSql
-            ElseIf _PreFilterMode = clsPGAllUsersSettings.enumPreFilter.FirtsX Then
-                Dim dbtype As EnumPfType = clsDbPf.GetPfType(dbCmd.GetType.ToString)
-                Select Case dbtype
-                    Case EnumPfType.Oracle, EnumPfType.OracleManaged
-                        ' FirstX has no ORDER BY, so the database returns the first N rows in
-                        ' whatever order it reads them.
-                        strSql = strSql & " WHERE ROWNUM <= " & _PreFilterFirtsX.ToString
-                    Case EnumPfType.SqlClient
-                        strSql = strSql.Replace("SELECT ", "SELECT TOP " & _PreFilterFirtsX.ToString & " ")
-                    Case Else
-                        strSql = strSql.Replace("SELECT ", "SELECT TOP " & _PreFilterFirtsX.ToString & " ")
-                End Select
+            ' Create Bool- und datestring
+            Dim arlFilter As New List(Of String)
+            Dim arlSql As New List(Of String)
+            ' The column filter is forced off, and the flag stays off, when the filter row is hidden
+            ' or either filter text is missing or empty. The row filter has no such check.
+            If Not _bolFilterVisibleC OrElse _strFilterRowC Is Nothing OrElse _strFilterSqlC Is Nothing OrElse _strFilterRowC.Length = 0 OrElse _strFilterSqlC.Length = 0 Then
+                _bolFilterOnC = False
             End If
-        ElseIf CType(clsGlobal.StA.Item("SqlOrderBy", False), Boolean) Then
-            ' An empty ORDER BY string adds no clause.
-            Dim strOrderBy As String = GetSqlOrderBy(clsDbPf.GetPfType(dbCmd.GetType.ToString))
-            If strOrderBy.Length > 0 Then
-                strSql += " ORDER BY " & strOrderBy
+            If _bolFilterOnC Then
+                arlFilter.Add(String.Format("({0})", _strFilterRowC))
+                arlSql.Add(String.Format("({0})", _strFilterSqlC))
+                ' Filter parameters go onto the same dbCmd that later runs both the COUNT and the
+                ' SELECT, so dbCmd must not be recreated after this point.
+                For Each kvp In _dicFilterParC
+                    Dim dbParam As DbParameter = dbCmd.CreateParameter
+                    dbParam.ParameterName = kvp.Key
+                    dbParam.Value = kvp.Value
+                    dbCmd.Parameters.Add(dbParam)
+                Next
             End If
-        End If
-        dbCmd.CommandText = strSql
+            If _bolFilterOnR Then
+                arlFilter.Add(String.Format("({0})", _strFilterRowR))
+                arlSql.Add(String.Format("({0})", _strFilterSqlR))
+                For Each kvp In _dicFilterParR
+                    Dim dbParam As DbParameter = dbCmd.CreateParameter
+                    dbParam.ParameterName = kvp.Key
+                    dbParam.Value = kvp.Value
+                    dbCmd.Parameters.Add(dbParam)
+                Next
+            End If
 
-        Dim dbDa As DbDataAdapter = _dbDc.Pf.CreateDataAdapter
-        clsDbPf.CommandFix(dbCmd)
-        dbDa.SelectCommand = dbCmd
-        ' objMyTask is Nothing on the direct-call path, so progress is set up only when running as
-        ' a task.
-        If objMyTask IsNot Nothing Then
-            With objMyTask(taskId)
-                .ProgressState = 19
-                .ProgressText = "DataLoadAction_" & Me.Name
-                .ProgressValue = 0
-                .ProgressMax = _intRecords
-            End With
-        End If
-        ' The fill reports progress against ProgressMax from the earlier COUNT.
-        Dim bolRetVal As Boolean = MyTask.DataAdapterFill(objMyTask, dbDa, _objDs.Tables("NcData"))
+            ' 20220816
+            strSql = "SELECT * FROM NCDATA"
 
-        If dbCn.State = ConnectionState.Open Then dbCn.Close()
-        ' AcceptChanges marks the loaded rows as unchanged, so they do not show as pending
-        ' inserts.
-        _objDs.AcceptChanges()
+            If arlSql.Count > 0 Then
+                ' Each filter is wrapped in parentheses, so an OR inside one cannot bind across the
+                ' AND.
+                strSql = "SELECT * FROM NCDATA WHERE " & Join(arlSql.ToArray, " AND ")
+            End If
+            dbCmd.CommandText = strSql
+            dbCmd.Connection = dbCn
 
-        Return bolRetVal
+
+            strSql = dbCmd.CommandText
+            ' The count is taken while strSql is still "SELECT * FROM NCDATA [WHERE …]", before the
+            ' column list, pre-filter and ORDER BY are applied. ProgressMax is therefore the number of
+            ' rows matching the column and row filters, which can be larger than what a LastX or
+            ' FirstX pre-filter loads.
+            dbCmd.CommandText = strSql.Replace("*", "COUNT(*)")
+            clsDbPf.CommandFix(dbCmd)
+            ' The count is used only as ProgressMax for the fill below.
+            _intRecords = Val(dbCmd.ExecuteScalar())
+
+            Dim strCols As String = "*"
+            ' With SqlSelectVisibleColumns on, only the columns from GetSqlCols are selected instead
+            ' of every column.
+            If CType(clsGlobal.StA.Item("SqlSelectVisibleColumns", False), Boolean) Then
+                strCols = GetSqlCols(enumCamDataType.All)
+            End If
+            ' The column list replaces "*" here, before the pre-filter is built, so the "SELECT * FROM
+            ' (" wrapper added for Oracle LastX keeps its own star.
+            strSql = strSql.Replace("*", strCols)
+
+            'Prefilter
+            If _PreFilterMode <> clsPGAllUsersSettings.enumPreFilter.Off AndAlso Not _bolFilterOnR Then
+                ' AND RowFilter !!! 20220208 sonst werden beim Converter zu viele Files eingetragen
+                Dim strWhereAnd As String = If(arlSql.Count > 0, " AND ", " WHERE ")
+                If _PreFilterMode = clsPGAllUsersSettings.enumPreFilter.XDaysAgo Then
+                    Dim dtmCutOff As Date = DateTime.Now.Date.AddDays(-_PreFilterXDaysAgo)
+                    Dim dbtype As EnumPfType = clsDbPf.GetPfType(dbCmd.GetType.ToString)
+                    Select Case dbtype
+                        Case EnumPfType.Oracle, EnumPfType.OracleManaged
+                            ' A record is recent by the later of LastEditDate and CreateDate. With
+                            ' XDaysAgo = 7, a record created ten days ago but edited yesterday is
+                            ' kept, because the cut-off is today's midnight minus 7 days.
+                            strSql += strWhereAnd & "(CASE WHEN LastEditDate > CreateDate THEN LastEditDate ELSE CreateDate END) >= @LastEditDate"
+                            Dim dbParam As DbParameter = dbCmd.CreateParameter
+                            dbParam.ParameterName = "@LastEditDate"
+                            dbParam.Value = dtmCutOff
+                            dbCmd.Parameters.Add(dbParam)
+                        Case EnumPfType.SqlClient
+                            strSql += strWhereAnd & "(CASE WHEN LastEditDate > CreateDate THEN LastEditDate ELSE CreateDate END) >= @LastEditDate"
+                            Dim dbParam As DbParameter = dbCmd.CreateParameter
+                            dbParam.ParameterName = "@LastEditDate"
+                            dbParam.Value = dtmCutOff
+                            dbCmd.Parameters.Add(dbParam)
+                        Case Else
+                            ' Providers other than Oracle and SqlClient get IIF; the CASE form is
+                            ' built only for those two.
+                            strSql += strWhereAnd & "IIF(LastEditDate > CreateDate, LastEditDate, CreateDate) >= @LastEditDate"
+                            Dim dbParam As DbParameter = dbCmd.CreateParameter
+                            dbParam.ParameterName = "@LastEditDate"
+                            dbParam.Value = dtmCutOff
+                            dbCmd.Parameters.Add(dbParam)
+                    End Select
+                    dbCmd.CommandText = strSql
+                ElseIf _PreFilterMode = clsPGAllUsersSettings.enumPreFilter.LastX Then
+                    Dim dbtype As EnumPfType = clsDbPf.GetPfType(dbCmd.GetType.ToString)
+                    Select Case dbtype
+                        Case EnumPfType.Oracle, EnumPfType.OracleManaged
+                            ' For Oracle, ROWNUM is applied in an outer query around the ordered
+                            ' subquery, so the N newest rows are kept rather than N arbitrary rows
+                            ' that are then sorted.
+                            strSql = "SELECT * FROM (" & strSql & " ORDER BY (CASE WHEN LastEditDate > CreateDate THEN LastEditDate ELSE CreateDate END) DESC) WHERE ROWNUM <= " & _PreFilterLastX.ToString
+                        Case EnumPfType.SqlClient
+                            strSql = strSql.Replace("SELECT ", "SELECT TOP " & _PreFilterLastX.ToString & " ") & " ORDER BY (CASE WHEN lasteditdate > CreateDate THEN lasteditdate ELSE CreateDate END) DESC"
+                        Case Else
+                            strSql = strSql.Replace("SELECT ", "SELECT TOP " & _PreFilterLastX.ToString & " ") & " ORDER BY IIF(lasteditdate > CreateDate, lasteditdate, CreateDate) DESC"
+                    End Select
+                    dbCmd.CommandText = strSql
+                ElseIf _PreFilterMode = clsPGAllUsersSettings.enumPreFilter.FirtsX Then
+                    Dim dbtype As EnumPfType = clsDbPf.GetPfType(dbCmd.GetType.ToString)
+                    Select Case dbtype
+                        Case EnumPfType.Oracle, EnumPfType.OracleManaged
+                            ' FirstX has no ORDER BY, so the database returns the first N rows in
+                            ' whatever order it reads them.
+                            strSql = strSql & strWhereAnd & "ROWNUM <= " & _PreFilterFirtsX.ToString
+                        Case EnumPfType.SqlClient
+                            strSql = strSql.Replace("SELECT ", "SELECT TOP " & _PreFilterFirtsX.ToString & " ")
+                        Case Else
+                            strSql = strSql.Replace("SELECT ", "SELECT TOP " & _PreFilterFirtsX.ToString & " ")
+                    End Select
+                End If
+            ElseIf CType(clsGlobal.StA.Item("SqlOrderBy", False), Boolean) Then
+                ' An empty ORDER BY string adds no clause.
+                Dim strOrderBy As String = GetSqlOrderBy(clsDbPf.GetPfType(dbCmd.GetType.ToString))
+                If strOrderBy.Length > 0 Then
+                    strSql += " ORDER BY " & strOrderBy
+                End If
+            End If
+            dbCmd.CommandText = strSql
+
+            Dim dbDa As DbDataAdapter = _dbDc.Pf.CreateDataAdapter
+            clsDbPf.CommandFix(dbCmd)
+            dbDa.SelectCommand = dbCmd
+            ' objMyTask is Nothing on the direct-call path, so progress is set up only when running as
+            ' a task.
+            If objMyTask IsNot Nothing Then
+                With objMyTask(taskId)
+                    .ProgressState = 19
+                    .ProgressText = "DataLoadAction_" & Me.Name
+                    .ProgressValue = 0
+                    .ProgressMax = _intRecords
+                End With
+            End If
+            ' The fill reports progress against ProgressMax from the earlier COUNT.
+            Dim bolRetVal As Boolean = MyTask.DataAdapterFill(objMyTask, dbDa, _objDs.Tables("NcData"))
+
+            If dbCn.State = ConnectionState.Open Then dbCn.Close()
+            ' AcceptChanges marks the loaded rows as unchanged, so they do not show as pending
+            ' inserts.
+            _objDs.AcceptChanges()
+
+            Return bolRetVal
+        Finally
+            dbCn.Dispose()
+        End Try
     End Function
 End Class

@@ -239,7 +239,7 @@ Partial Public Class frmData
                     Dim dtpdaysago As DateTime = DateTime.Now.Date.AddDays(-_PreFilterXDaysAgo)
                     Select Case clsDbPf.GetPfType(objSqlCommand.GetType().ToString)
                         Case EnumPfType.Oracle, EnumPfType.OracleManaged
-                            If _bolFilterOnD Then
+                            If strWherePar.Count > 0 Then
                                 sql &= " AND (CASE WHEN LastEditDate > CreateDate THEN LastEditDate ELSE CreateDate END) >= @LastEditDate"
                             Else
                                 sql &= " WHERE (CASE WHEN LastEditDate > CreateDate THEN LastEditDate ELSE CreateDate END) >= @LastEditDate"
@@ -250,7 +250,7 @@ Partial Public Class frmData
                             objSqlCommand.Parameters.Add(objPar)
                         Case EnumPfType.Odbc
                             ' attenzione che Odbc usa il sql di Access e di conseguenza i parametri nominali !!!
-                            If _bolFilterOnD Then
+                            If strWherePar.Count > 0 Then
                                 sql &= " AND (CASE WHEN LastEditDate > CreateDate THEN LastEditDate ELSE CreateDate END) >= @LastEditDate"
                             Else
                                 sql &= " WHERE (CASE WHEN LastEditDate > CreateDate THEN LastEditDate ELSE CreateDate END) >= @LastEditDate"
@@ -260,7 +260,7 @@ Partial Public Class frmData
                             objPar.Value = dtpdaysago
                             objSqlCommand.Parameters.Add(objPar)
                         Case Else
-                            If _bolFilterOnD Then
+                            If strWherePar.Count > 0 Then
                                 sql &= " AND IIF(LastEditDate > CreateDate, LastEditDate, CreateDate) >= @LastEditDate"
                             Else
                                 sql &= " WHERE IIF(LastEditDate > CreateDate, LastEditDate, CreateDate) >= @LastEditDate"
@@ -294,7 +294,7 @@ Partial Public Class frmData
 
                     Select Case clsDbPf.GetPfType(objSqlCommand.GetType().ToString)
                         Case EnumPfType.Oracle, EnumPfType.OracleManaged
-                            If _bolFilterOnD Then
+                            If strWherePar.Count > 0 Then
                                 ' No ORDER BY is added, so the database decides which rows count
                                 ' as the first N.
                                 sql &= " AND ROWNUM <= " & _PreFilterFirtsX.ToString
