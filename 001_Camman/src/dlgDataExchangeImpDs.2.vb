@@ -367,6 +367,7 @@ Partial Public Class dlgDataExchangeImpDs
 
       Return True
     Catch ex As Exception
+      _objTask = Nothing
       MsgBox(ex.ToString, MsgBoxStyle.Critical)
       Return False
     Finally
@@ -386,10 +387,13 @@ Partial Public Class dlgDataExchangeImpDs
   Private Sub DataLoadDs(Optional ByVal impTable As enumTable = enumTable.NcData)
     Using objWait As MelneNor.WaitCursor = New MelneNor.WaitCursor
       _objTask = New SolmeFen.MyTask(Me, SolmeFen.MyTask.enumMyTask.mtForm, Text)
-      _objTask.TaskAdd(New Task(Sub() If DataLoadDsDst(_objTask) Then DataLoadDsSrc(_objTask)))
-      _objTask.Run(Me, TaskTimeoutTask)
-      If _objTask.ErrMsg.Length > 0 Then MsgBox(_objTask.ErrMsg)
-      _objTask = Nothing
+      Try
+        _objTask.TaskAdd(New Task(Sub() If DataLoadDsDst(_objTask) Then DataLoadDsSrc(_objTask)))
+        _objTask.Run(Me, TaskTimeoutTask)
+        If _objTask.ErrMsg.Length > 0 Then MsgBox(_objTask.ErrMsg)
+      Finally
+        _objTask = Nothing
+      End Try
     End Using
     DataCount()
     DataLoad(_objImpDs.ImpTable.ToString)
@@ -434,11 +438,14 @@ Partial Public Class dlgDataExchangeImpDs
     Dim cnn As DbConnection = _dbDc.Pf.CreateConnection
     cnn.ConnectionString = _dbDc.CnnStr
     cnn.Open()
-    _objDsSrc = New DsNcData With {.EnforceConstraints = False}
-    For Each strTab As String In [Enum].GetNames(GetType(enumTable))
-      DataLoadDsDstDt(objMyTask, _dbDc.Pf, cnn, _objDsSrc.Tables(strTab), "SELECT COUNT(*) FROM " & strTab, "SELECT " & _objDsSrc.GetStrDataColumns(strTab, "") & " FROM " & strTab)
-    Next
-    cnn.Close()
+    Try
+      _objDsSrc = New DsNcData With {.EnforceConstraints = False}
+      For Each strTab As String In [Enum].GetNames(GetType(enumTable))
+        DataLoadDsDstDt(objMyTask, _dbDc.Pf, cnn, _objDsSrc.Tables(strTab), "SELECT COUNT(*) FROM " & strTab, "SELECT " & _objDsSrc.GetStrDataColumns(strTab, "") & " FROM " & strTab)
+      Next
+    Finally
+      cnn.Close()
+    End Try
   End Sub
 
   ''' <summary>

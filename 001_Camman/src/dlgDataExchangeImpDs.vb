@@ -25,7 +25,7 @@ Partial Public Class dlgDataExchangeImpDs
   Private Function DataLoadDsDst(ByVal objMyTask As MyTask) As Boolean
     Dim strSel As String
     Dim dcSrc As BrariTroCls
-    Dim dbcSrc As DbConnection
+    Dim dbcSrc As DbConnection = Nothing
     Dim dcCmdSrc As DbCommand
     Dim strSn As String
 
@@ -1088,6 +1088,8 @@ Partial Public Class dlgDataExchangeImpDs
     Catch
       ' The exception is passed on unchanged to the caller.
       Throw
+    Finally
+      If dbcSrc IsNot Nothing AndAlso dbcSrc.State = ConnectionState.Open Then dbcSrc.Close()
     End Try
   End Function
 
