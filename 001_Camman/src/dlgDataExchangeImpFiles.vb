@@ -366,7 +366,7 @@ Public Class dlgDataExchangeImpFiles
     Try
       Try
         ' When no column uses character casing, the LayCol lookup is skipped.
-        If clsGlobal.CharacterCasingCount = 0 Then Exit Sub
+        If clsGlobal.CharacterCasingCount = 0 Then Exit Try
         Dim drL As DataRow = clsGlobal.DsLayCols.Tables("LayCol").Rows.Find(e.Cell.Column.Key)
         If IsNothing(drL) = False Then
           Dim enumCasing As CharacterCasing = CInt(drL.Item("CharacterCasing"))
@@ -477,6 +477,7 @@ Public Class dlgDataExchangeImpFiles
         UltraGrid1.EventManager.AllEventsEnabled = True
       End Using
     Catch exART As Exception
+      _objTask = Nothing
       MsgBox(exART.ToString, MsgBoxStyle.Critical)
     Finally
       ' Events are re-enabled here as well, because a failure inside the Using block would
@@ -668,7 +669,7 @@ Public Class dlgDataExchangeImpFiles
       With CtlData1
         If IO.File.Exists(strPathFilenameL) Then
           .UltraGrid1.DisplayLayout.LoadFromXml(strPathFilenameL)
-          UGrid.UseFixedHeaders(UltraGrid1)
+          UGrid.UseFixedHeaders(.UltraGrid1)
         Else
           .UltraGridInit2()
           ResetLayoutUgDetail2(False)
@@ -677,7 +678,7 @@ Public Class dlgDataExchangeImpFiles
         .UltraGrid1.DisplayLayout.Override.AllowUpdate = DefaultableBoolean.True
         UltraGridColInit(.UltraGrid1)
         _frmData.DataLoadUgDropDown(.UltraGrid1)
-        UGrid.DefaultRowAppearance(UltraGrid1, StA)
+        UGrid.DefaultRowAppearance(.UltraGrid1, StA)
 
         .UltraGrid1.DisplayLayout.Override.SelectedAppearancesEnabled = DefaultableBoolean.False
         .UltraGrid1.DisplayLayout.Override.ActiveAppearancesEnabled = DefaultableBoolean.False
@@ -758,6 +759,7 @@ Public Class dlgDataExchangeImpFiles
   End Function
 
   Private Function ImportFiles() As Boolean
+    Dim li As ClsDataExchange = Nothing
     Try
       ' With no visible rows, or no selection even after selecting the active row, this returns
       ' True. The caller then closes the dialog with OK although nothing was imported.
@@ -837,7 +839,7 @@ Public Class dlgDataExchangeImpFiles
         End If
       End With
 
-      Dim li As New ClsDataExchange
+      li = New ClsDataExchange
       With li
         .bolNstRelDel = True
 
@@ -897,10 +899,12 @@ Public Class dlgDataExchangeImpFiles
       li = Nothing
       Return bolRet
     Catch exART As Exception
+      _objTask = Nothing
       MsgBox(exART.ToString, MsgBoxStyle.Critical)
       Return False
     Finally
       UltraGrid1.EventManager.AllEventsEnabled = True
+      If li IsNot Nothing Then li.Dispose()
     End Try
   End Function
 
@@ -1047,7 +1051,7 @@ Public Class dlgDataExchangeImpFiles
     Try
       Dim intIndex As Integer = 0
       If UltraGrid1.ActiveRow Is Nothing = False Then
-        intIndex = UltraGrid1.ActiveRow.VisibleIndex
+        intIndex = UltraGrid1.ActiveRow.VisibleIndex + 1
       End If
       With StatusStrip1
         .Items("Status").Text = Rm.GetString("Status_Status", "Datensatz: {0} von {1}", intIndex, UltraGrid1.Rows.FilteredInRowCount)
@@ -1153,6 +1157,7 @@ Public Class dlgDataExchangeImpFiles
   ''' loses its value list.
   ''' </summary>
   Private Sub DataLoadUgDropDownCell(ByVal ugCol As UltraGridColumn)
+    Dim dbCnn As DbConnection = Nothing
     Try
       Me.UseWaitCursor = True
 
@@ -1177,7 +1182,7 @@ Public Class dlgDataExchangeImpFiles
 
         ' Each call uses its own connection with the shared connection string, and closes it after
         ' reading.
-        Dim dbCnn As DbConnection = _pf.CreateConnection
+        dbCnn = _pf.CreateConnection
         dbCnn.ConnectionString = _dbCnn.ConnectionString
         Dim dbCmd As DbCommand = _pf.CreateCommand
 
@@ -1375,6 +1380,7 @@ Public Class dlgDataExchangeImpFiles
     Finally
       ' The wait cursor is reset even when loading the list fails.
       Me.UseWaitCursor = False
+      If dbCnn IsNot Nothing Then dbCnn.Dispose()
     End Try
   End Sub
 
