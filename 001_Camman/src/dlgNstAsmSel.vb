@@ -381,104 +381,108 @@ Public Class dlgNstAsmSel
 
         Dim dbPf As System.Data.Common.DbProviderFactory = objFrmData.dbPf
         Dim dbCnn As System.Data.Common.DbConnection = dbPf.CreateConnection
-        dbCnn.ConnectionString = objFrmData.dbDc.CnnStr
-        If (dbCnn.State <> ConnectionState.Open) Then
-            dbCnn.Open()
-        End If
-
-        ' DbCommand 01
-        Dim dbCmd1 As System.Data.Common.DbCommand = Nothing
-        Dim cmdText1 As String = ""
-        Dim dbCmd2 As System.Data.Common.DbCommand = Nothing
-        Dim cmdText2 As String = ""
-
-        ' The machine table is merged into the freshly cleared dataset. AcceptChanges then keeps
-        ' the merged rows from counting as pending changes.
-        Me._objDs.Merge(DsNcDataMachine)
-
-        Me._objDs.AcceptChanges()
-
-        ' The column list comes from the grid's band, so the grid has to be initialized and bound
-        ' before the first load. Load runs before Shown, which guarantees this.
-        Dim strCols As String = GetSqlCols()
-
-        ' When _NstSelFlagAsmPrt is 0, every record of this data type is listed. Any other value
-        ' also leaves out records with a non-zero DataArchive. The COUNT and the SELECT use the
-        ' same filter, so the record count matches the rows fetched.
-        If (Me._NstSelFlagAsmPrt = 0) Then
-            cmdText1 = "SELECT COUNT(*) FROM NcData WHERE DataType = @DataType"                                          'Anzahl
-            cmdText2 = "SELECT " & strCols & " FROM NcData WHERE DataType = @DataType"      'Reihenfolge der Parameter beachten
-        Else
-            cmdText1 = "SELECT COUNT(*) FROM NcData WHERE DataType =@DataType AND DataArchive <> @DataArchive"                                                  'Anzahl
-            cmdText2 = "SELECT " & strCols & " FROM NcData WHERE DataType = @DataType AND DataArchive <> @DataArchive"                  'Reihenfolge der Parameter beachten
-        End If
-
-        dbCmd1 = dbPf.CreateCommand()
-        dbCmd1.CommandText = cmdText1
-
-        If (Me._NstSelFlagAsmPrt = 0) Then
-            dbCmd1.Parameters.Add(BrariTro.clsDbPf.CreateParameter(dbPf, "@DataType", DbType.Int16, JalleLia.enumCamDataType.Asm))          'Reihenfolge der Parameter beachten
-        Else
-            dbCmd1.Parameters.Add(BrariTro.clsDbPf.CreateParameter(dbPf, "@DataType", DbType.Int16, JalleLia.enumCamDataType.Asm))          'Reihenfolge der Parameter beachten
-            dbCmd1.Parameters.Add(BrariTro.clsDbPf.CreateParameter(dbPf, "@DataArchive", DbType.Int16, 0))          'Reihenfolge der Parameter beachten
-        End If
-
-        dbCmd1.Connection = dbCnn
-        BrariTro.clsDbPf.CommandFix(dbCmd1)
-
-        ' Anzahl Datensätze
-        Me._intRecords = CInt(Val(dbCmd1.ExecuteScalar))
-        ' The record count sets the progress range and is later compared with the rows shown in
-        ' StatusStripText.
-        If (Not objTaskValue Is Nothing) Then
-            objTaskValue.ProgressMax = Me._intRecords
-        End If
-
-        ' DbCommand 02
-        dbCmd2 = dbPf.CreateCommand()
-
-        ' SqlOrderBy
-        Dim strSqlOrderBy As String
-        ' ORDER BY is added only when the SqlOrderBy setting is on and the grid has at least one
-        ' sorted column.
-        If (CBool(StA("SqlOrderBy", False))) Then
-            ' The provider type is taken from the command's type name, which picks the dialect for
-            ' NULL ordering.
-            strSqlOrderBy = GetSqlOrderBy(BrariTro.clsDbPf.GetPfType(dbCmd2.GetType.ToString))
-            If (strSqlOrderBy.Length > 0) Then
-                cmdText2 = cmdText2 & " ORDER BY " & strSqlOrderBy
+        Try
+            dbCnn.ConnectionString = objFrmData.dbDc.CnnStr
+            If (dbCnn.State <> ConnectionState.Open) Then
+                dbCnn.Open()
             End If
-        End If
-        dbCmd2.CommandText = cmdText2
 
-        If (Me._NstSelFlagAsmPrt = 0) Then
-            dbCmd2.Parameters.Add(BrariTro.clsDbPf.CreateParameter(dbPf, "@DataType", DbType.Int16, JalleLia.enumCamDataType.Asm))          'Reihenfolge der Parameter beachten
-        Else
-            dbCmd2.Parameters.Add(BrariTro.clsDbPf.CreateParameter(dbPf, "@DataType", DbType.Int16, JalleLia.enumCamDataType.Asm))          'Reihenfolge der Parameter beachten
-            dbCmd2.Parameters.Add(BrariTro.clsDbPf.CreateParameter(dbPf, "@DataArchive", DbType.Int16, 0))          'Reihenfolge der Parameter beachten
-        End If
+            ' DbCommand 01
+            Dim dbCmd1 As System.Data.Common.DbCommand = Nothing
+            Dim cmdText1 As String = ""
+            Dim dbCmd2 As System.Data.Common.DbCommand = Nothing
+            Dim cmdText2 As String = ""
 
-        dbCmd2.Connection = dbCnn
-        BrariTro.clsDbPf.CommandFix(dbCmd2)
+            ' The machine table is merged into the freshly cleared dataset. AcceptChanges then keeps
+            ' the merged rows from counting as pending changes.
+            Me._objDs.Merge(DsNcDataMachine)
 
-        ' DataAdapter
-        Dim dbDa As System.Data.Common.DbDataAdapter = dbPf.CreateDataAdapter()
-        dbDa.SelectCommand = dbCmd2
+            Me._objDs.AcceptChanges()
 
-        ' DataTable fill
-        DataLoadAction = SolmeFen.MyTask.DataAdapterFill(objMyTask, dbDa, Me._objDs.Tables("NcData"))
-        ' The connection is closed here only after the fill has returned normally.
-        If (dbCnn.State = ConnectionState.Open) Then
-            dbCnn.Close()
-        End If
-        ' Acceptchanges
+            ' The column list comes from the grid's band, so the grid has to be initialized and bound
+            ' before the first load. Load runs before Shown, which guarantees this.
+            Dim strCols As String = GetSqlCols()
 
-        Me._objDs.AcceptChanges()
-        ' Spalteninitialisierung
-        Call objFrmData.UltraGridColInitCtl(Me.UltraGrid1, Me._objDs.Tables("NcData"))
+            ' When _NstSelFlagAsmPrt is 0, every record of this data type is listed. Any other value
+            ' also leaves out records with a non-zero DataArchive. The COUNT and the SELECT use the
+            ' same filter, so the record count matches the rows fetched.
+            If (Me._NstSelFlagAsmPrt = 0) Then
+                cmdText1 = "SELECT COUNT(*) FROM NcData WHERE DataType = @DataType"                                          'Anzahl
+                cmdText2 = "SELECT " & strCols & " FROM NcData WHERE DataType = @DataType"      'Reihenfolge der Parameter beachten
+            Else
+                cmdText1 = "SELECT COUNT(*) FROM NcData WHERE DataType =@DataType AND DataArchive = @DataArchive"                                                  'Anzahl
+                cmdText2 = "SELECT " & strCols & " FROM NcData WHERE DataType = @DataType AND DataArchive = @DataArchive"                  'Reihenfolge der Parameter beachten
+            End If
 
-        ' Columns and drop-downs are set up after the fill, once the table is populated.
-        Call objFrmData.DataLoadUgDropDown(Me.UltraGrid1)
+            dbCmd1 = dbPf.CreateCommand()
+            dbCmd1.CommandText = cmdText1
+
+            If (Me._NstSelFlagAsmPrt = 0) Then
+                dbCmd1.Parameters.Add(BrariTro.clsDbPf.CreateParameter(dbPf, "@DataType", DbType.Int16, JalleLia.enumCamDataType.Asm))          'Reihenfolge der Parameter beachten
+            Else
+                dbCmd1.Parameters.Add(BrariTro.clsDbPf.CreateParameter(dbPf, "@DataType", DbType.Int16, JalleLia.enumCamDataType.Asm))          'Reihenfolge der Parameter beachten
+                dbCmd1.Parameters.Add(BrariTro.clsDbPf.CreateParameter(dbPf, "@DataArchive", DbType.Int16, 0))          'Reihenfolge der Parameter beachten
+            End If
+
+            dbCmd1.Connection = dbCnn
+            BrariTro.clsDbPf.CommandFix(dbCmd1)
+
+            ' Anzahl Datensätze
+            Me._intRecords = CInt(Val(dbCmd1.ExecuteScalar))
+            ' The record count sets the progress range and is later compared with the rows shown in
+            ' StatusStripText.
+            If (Not objTaskValue Is Nothing) Then
+                objTaskValue.ProgressMax = Me._intRecords
+            End If
+
+            ' DbCommand 02
+            dbCmd2 = dbPf.CreateCommand()
+
+            ' SqlOrderBy
+            Dim strSqlOrderBy As String
+            ' ORDER BY is added only when the SqlOrderBy setting is on and the grid has at least one
+            ' sorted column.
+            If (CBool(StA("SqlOrderBy", False))) Then
+                ' The provider type is taken from the command's type name, which picks the dialect for
+                ' NULL ordering.
+                strSqlOrderBy = GetSqlOrderBy(BrariTro.clsDbPf.GetPfType(dbCmd2.GetType.ToString))
+                If (strSqlOrderBy.Length > 0) Then
+                    cmdText2 = cmdText2 & " ORDER BY " & strSqlOrderBy
+                End If
+            End If
+            dbCmd2.CommandText = cmdText2
+
+            If (Me._NstSelFlagAsmPrt = 0) Then
+                dbCmd2.Parameters.Add(BrariTro.clsDbPf.CreateParameter(dbPf, "@DataType", DbType.Int16, JalleLia.enumCamDataType.Asm))          'Reihenfolge der Parameter beachten
+            Else
+                dbCmd2.Parameters.Add(BrariTro.clsDbPf.CreateParameter(dbPf, "@DataType", DbType.Int16, JalleLia.enumCamDataType.Asm))          'Reihenfolge der Parameter beachten
+                dbCmd2.Parameters.Add(BrariTro.clsDbPf.CreateParameter(dbPf, "@DataArchive", DbType.Int16, 0))          'Reihenfolge der Parameter beachten
+            End If
+
+            dbCmd2.Connection = dbCnn
+            BrariTro.clsDbPf.CommandFix(dbCmd2)
+
+            ' DataAdapter
+            Dim dbDa As System.Data.Common.DbDataAdapter = dbPf.CreateDataAdapter()
+            dbDa.SelectCommand = dbCmd2
+
+            ' DataTable fill
+            DataLoadAction = SolmeFen.MyTask.DataAdapterFill(objMyTask, dbDa, Me._objDs.Tables("NcData"))
+            ' The connection is closed here only after the fill has returned normally.
+            If (dbCnn.State = ConnectionState.Open) Then
+                dbCnn.Close()
+            End If
+            ' Acceptchanges
+
+            Me._objDs.AcceptChanges()
+            ' Spalteninitialisierung
+            Call objFrmData.UltraGridColInitCtl(Me.UltraGrid1, Me._objDs.Tables("NcData"))
+
+            ' Columns and drop-downs are set up after the fill, once the table is populated.
+            Call objFrmData.DataLoadUgDropDown(Me.UltraGrid1)
+        Finally
+            dbCnn.Dispose()
+        End Try
     End Function
 
     Private Function GetSqlOrderBy(intPfType As BrariTro.EnumPfType) As String
@@ -784,7 +788,7 @@ Public Class dlgNstAsmSel
         Try
             Dim intPos As Integer = 0
             If (Not Me.UltraGrid1.ActiveRow Is Nothing) Then
-                intPos = Me.UltraGrid1.ActiveRow.VisibleIndex
+                intPos = Me.UltraGrid1.ActiveRow.VisibleIndex + 1
             End If
 
             With Me.StatusStrip1
@@ -1022,7 +1026,11 @@ Public Class dlgNstAsmSel
                                     objDbCmd.ExecuteNonQuery()
                                     objDbTrn.Commit()
                                 Catch ex As Exception
-                                    objDbTrn.Rollback()
+                                    Try
+                                        objDbTrn.Rollback()
+                                    Finally
+                                        objDbCnn.Dispose()
+                                    End Try
                                     Throw
                                 End Try
 
@@ -1044,7 +1052,11 @@ Public Class dlgNstAsmSel
                                     objDbCmd.ExecuteNonQuery()
                                     objDbTrn.Commit()
                                 Catch ex As Exception
-                                    objDbTrn.Rollback()
+                                    Try
+                                        objDbTrn.Rollback()
+                                    Finally
+                                        objDbCnn.Dispose()
+                                    End Try
                                     Throw
                                 End Try
 
