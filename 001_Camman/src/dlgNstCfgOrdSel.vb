@@ -560,163 +560,167 @@ Public Class dlgNstCfgOrdSel
         '## Connect
         Dim dbDcFactory As Common.DbProviderFactory = frmNstCfg.dbDc.Pf
         Dim dbCnn As Common.DbConnection = dbDcFactory.CreateConnection
-        dbCnn.ConnectionString = frmNstCfg.dbDc.CnnStr
-        If dbCnn.State = ConnectionState.Closed Then
-            dbCnn.Open()
-        End If
-        Dim dbCmdCount As Common.DbCommand = Nothing
-        Dim strSqlCount As String = ""
-        Dim dbCmd As Common.DbCommand = Nothing
-        Dim strSql As String = ""
+        Try
+            dbCnn.ConnectionString = frmNstCfg.dbDc.CnnStr
+            If dbCnn.State = ConnectionState.Closed Then
+                dbCnn.Open()
+            End If
+            Dim dbCmdCount As Common.DbCommand = Nothing
+            Dim strSqlCount As String = ""
+            Dim dbCmd As Common.DbCommand = Nothing
+            Dim strSql As String = ""
 
-        '######
-        '## Machine
-        _objDs.Tables("MACHINE").Merge(clsGlobal.DsNcDataMachine.Tables("MACHINE"))
-        _objDs.Tables("MACHINE").AcceptChanges()
+            '######
+            '## Machine
+            _objDs.Tables("MACHINE").Merge(clsGlobal.DsNcDataMachine.Tables("MACHINE"))
+            _objDs.Tables("MACHINE").AcceptChanges()
 
-        '########
-        '## SQL Ord
-        Dim strSqlCols As String = GetSqlCols()
-        ' The count query uses this fixed alias list because its join and WHERE clause need
-        ' XOFilename, XODataArchive and XONestStatus whatever columns the grid has.
-        Dim strSqlCxCols As String = "do2.Filename as XOFilename, do2.DataArchive as XoDataArchive, do2.NestStatus as XONestStatus"
-        ' The derived table "do" in the data query comes from GetSqlCols2. The join and WHERE
-        ' clause depend on it emitting XOFilename, XODataArchive and XONestStatus, and it does so
-        ' only when the band has those columns.
-        Dim strSqlCxCols2 As String = GetSqlCols2()
+            '########
+            '## SQL Ord
+            Dim strSqlCols As String = GetSqlCols()
+            ' The count query uses this fixed alias list because its join and WHERE clause need
+            ' XOFilename, XODataArchive and XONestStatus whatever columns the grid has.
+            Dim strSqlCxCols As String = "do2.Filename as XOFilename, do2.DataArchive as XoDataArchive, do2.NestStatus as XONestStatus"
+            ' The derived table "do" in the data query comes from GetSqlCols2. The join and WHERE
+            ' clause depend on it emitting XOFilename, XODataArchive and XONestStatus, and it does so
+            ' only when the band has those columns.
+            Dim strSqlCxCols2 As String = GetSqlCols2()
 
-        Dim strDataColumns As String = clsGlobal.DsNcData.GetStrDataColumns("NESTORD", "o")
+            Dim strDataColumns As String = clsGlobal.DsNcData.GetStrDataColumns("NESTORD", "o")
 
-        ' The count query and the data query in each branch must keep the same FROM and WHERE
-        ' clauses, because the count sets the progress maximum and the total shown in the status
-        ' bar. Every branch keeps only parts whose order has nest status 0, with more ordered than
-        ' programmed, with matching material and thickness, and with no NestCfgOrd row yet for the
-        ' same order, part and assembly. A nonzero NstSelFlagCfgPrt adds dp.DataArchive <> 0
-        ' (part). A nonzero NstSelFlagCfgOrd adds do.XODataArchive <> 0 (order). A nonzero
-        ' NstCfgPrtSelMachine adds dp.Machine = @Machine.
-        If _NstCfgPrtSelMachine = 0 Then
-            If _NstSelFlagCfgPrt = 0 And _NstSelFlagCfgOrd = 0 Then
+            ' The count query and the data query in each branch must keep the same FROM and WHERE
+            ' clauses, because the count sets the progress maximum and the total shown in the status
+            ' bar. Every branch keeps only parts whose order has nest status 0, with more ordered than
+            ' programmed, with matching material and thickness, and with no NestCfgOrd row yet for the
+            ' same order, part and assembly. A nonzero NstSelFlagCfgPrt adds dp.DataArchive <> 0
+            ' (part). A nonzero NstSelFlagCfgOrd adds do.XODataArchive <> 0 (order). A nonzero
+            ' NstCfgPrtSelMachine adds dp.Machine = @Machine.
+            If _NstCfgPrtSelMachine = 0 Then
+                If _NstSelFlagCfgPrt = 0 And _NstSelFlagCfgOrd = 0 Then
 
-                'SQL
-                strSqlCount = $"SELECT COUNT(*) FROM (NestOrd AS o INNER JOIN (SELECT { strSqlCxCols } FROM NcData AS do2) AS do ON o.OrdFilename = do.XOFilename) INNER JOIN NcData AS dp ON o.OrdPrtFilename = dp.Filename WHERE do.XONestStatus=0 AND o.OrdPrtCount>o.OrdPrtPrgCount AND o.OrdPrtMaterial=@OrdPrtMaterial AND dp.MaterialThickness=@MaterialThickness AND NOT(Exists (select CfgOrdFilename, CfgOrdPrtFilename, CfgOrdAsmFilename From NestCfgOrd WHERE CfgOrdFilename = o.OrdFilename AND CfgOrdPrtFilename = o.OrdPrtFilename AND CfgOrdAsmFilename = o.OrdAsmFilename))"
-                ' OrdPrtDiff is OrdPrtPrgCount minus OrdPrtCount, so an open part reads negative:
-                ' 10 ordered and 4 programmed gives -6. NstCfgOrdAdd uses the opposite difference
-                ' (+6) as the quantity to nest.
-                strSql = $"SELECT (o.OrdPrtPrgCount - o.OrdPrtCount) as OrdPrtDiff, { strDataColumns }, { strSqlCols } FROM (NestOrd AS o INNER JOIN (SELECT { strSqlCxCols2 } FROM NcData AS do2) AS do ON o.OrdFilename = do.XOFilename) INNER JOIN NcData AS dp ON o.OrdPrtFilename = dp.Filename WHERE do.XONestStatus=0 AND o.OrdPrtCount>o.OrdPrtPrgCount AND o.OrdPrtMaterial=@OrdPrtMaterial AND dp.MaterialThickness=@MaterialThickness AND NOT(Exists (select CfgOrdFilename, CfgOrdPrtFilename, CfgOrdAsmFilename From NestCfgOrd WHERE CfgOrdFilename = o.OrdFilename AND CfgOrdPrtFilename = o.OrdPrtFilename AND CfgOrdAsmFilename = o.OrdAsmFilename))"
+                    'SQL
+                    strSqlCount = $"SELECT COUNT(*) FROM (NestOrd AS o INNER JOIN (SELECT { strSqlCxCols } FROM NcData AS do2) AS do ON o.OrdFilename = do.XOFilename) INNER JOIN NcData AS dp ON o.OrdPrtFilename = dp.Filename WHERE do.XONestStatus=0 AND o.OrdPrtCount>o.OrdPrtPrgCount AND o.OrdPrtMaterial=@OrdPrtMaterial AND dp.MaterialThickness=@MaterialThickness AND NOT(Exists (select CfgOrdFilename, CfgOrdPrtFilename, CfgOrdAsmFilename From NestCfgOrd WHERE CfgOrdFilename = o.OrdFilename AND CfgOrdPrtFilename = o.OrdPrtFilename AND CfgOrdAsmFilename = o.OrdAsmFilename))"
+                    ' OrdPrtDiff is OrdPrtPrgCount minus OrdPrtCount, so an open part reads negative:
+                    ' 10 ordered and 4 programmed gives -6. NstCfgOrdAdd uses the opposite difference
+                    ' (+6) as the quantity to nest.
+                    strSql = $"SELECT (o.OrdPrtPrgCount - o.OrdPrtCount) as OrdPrtDiff, { strDataColumns }, { strSqlCols } FROM (NestOrd AS o INNER JOIN (SELECT { strSqlCxCols2 } FROM NcData AS do2) AS do ON o.OrdFilename = do.XOFilename) INNER JOIN NcData AS dp ON o.OrdPrtFilename = dp.Filename WHERE do.XONestStatus=0 AND o.OrdPrtCount>o.OrdPrtPrgCount AND o.OrdPrtMaterial=@OrdPrtMaterial AND dp.MaterialThickness=@MaterialThickness AND NOT(Exists (select CfgOrdFilename, CfgOrdPrtFilename, CfgOrdAsmFilename From NestCfgOrd WHERE CfgOrdFilename = o.OrdFilename AND CfgOrdPrtFilename = o.OrdPrtFilename AND CfgOrdAsmFilename = o.OrdAsmFilename))"
 
-            ElseIf _NstSelFlagCfgPrt <> 0 And _NstSelFlagCfgOrd = 0 Then
-                'SQL
-                strSqlCount = $"SELECT COUNT(*) FROM (NestOrd AS o INNER JOIN (SELECT { strSqlCxCols } FROM NcData AS do2) AS do ON o.OrdFilename = do.XOFilename) INNER JOIN NcData AS dp ON o.OrdPrtFilename = dp.Filename WHERE do.XONestStatus=0 AND o.OrdPrtCount>o.OrdPrtPrgCount AND o.OrdPrtMaterial=@OrdPrtMaterial AND dp.MaterialThickness=@MaterialThickness AND dp.DataArchive <> 0 AND NOT(Exists (select CfgOrdFilename, CfgOrdPrtFilename, CfgOrdAsmFilename From NestCfgOrd WHERE CfgOrdFilename = o.OrdFilename AND CfgOrdPrtFilename = o.OrdPrtFilename AND CfgOrdAsmFilename = o.OrdAsmFilename))"
-                strSql = $"SELECT (o.OrdPrtPrgCount - o.OrdPrtCount) as OrdPrtDiff, { strDataColumns }, { strSqlCols } FROM (NestOrd AS o INNER JOIN (SELECT { strSqlCxCols2 } FROM NcData AS do2) AS do ON o.OrdFilename = do.XOFilename) INNER JOIN NcData AS dp ON o.OrdPrtFilename = dp.Filename WHERE do.XONestStatus=0 AND o.OrdPrtCount>o.OrdPrtPrgCount AND o.OrdPrtMaterial=@OrdPrtMaterial AND dp.MaterialThickness=@MaterialThickness AND dp.DataArchive <> 0 AND NOT(Exists (select CfgOrdFilename, CfgOrdPrtFilename, CfgOrdAsmFilename From NestCfgOrd WHERE CfgOrdFilename = o.OrdFilename AND CfgOrdPrtFilename = o.OrdPrtFilename AND CfgOrdAsmFilename = o.OrdAsmFilename))"
+                ElseIf _NstSelFlagCfgPrt <> 0 And _NstSelFlagCfgOrd = 0 Then
+                    'SQL
+                    strSqlCount = $"SELECT COUNT(*) FROM (NestOrd AS o INNER JOIN (SELECT { strSqlCxCols } FROM NcData AS do2) AS do ON o.OrdFilename = do.XOFilename) INNER JOIN NcData AS dp ON o.OrdPrtFilename = dp.Filename WHERE do.XONestStatus=0 AND o.OrdPrtCount>o.OrdPrtPrgCount AND o.OrdPrtMaterial=@OrdPrtMaterial AND dp.MaterialThickness=@MaterialThickness AND dp.DataArchive <> 0 AND NOT(Exists (select CfgOrdFilename, CfgOrdPrtFilename, CfgOrdAsmFilename From NestCfgOrd WHERE CfgOrdFilename = o.OrdFilename AND CfgOrdPrtFilename = o.OrdPrtFilename AND CfgOrdAsmFilename = o.OrdAsmFilename))"
+                    strSql = $"SELECT (o.OrdPrtPrgCount - o.OrdPrtCount) as OrdPrtDiff, { strDataColumns }, { strSqlCols } FROM (NestOrd AS o INNER JOIN (SELECT { strSqlCxCols2 } FROM NcData AS do2) AS do ON o.OrdFilename = do.XOFilename) INNER JOIN NcData AS dp ON o.OrdPrtFilename = dp.Filename WHERE do.XONestStatus=0 AND o.OrdPrtCount>o.OrdPrtPrgCount AND o.OrdPrtMaterial=@OrdPrtMaterial AND dp.MaterialThickness=@MaterialThickness AND dp.DataArchive <> 0 AND NOT(Exists (select CfgOrdFilename, CfgOrdPrtFilename, CfgOrdAsmFilename From NestCfgOrd WHERE CfgOrdFilename = o.OrdFilename AND CfgOrdPrtFilename = o.OrdPrtFilename AND CfgOrdAsmFilename = o.OrdAsmFilename))"
 
-            ElseIf _NstSelFlagCfgPrt = 0 And _NstSelFlagCfgOrd <> 0 Then
+                ElseIf _NstSelFlagCfgPrt = 0 And _NstSelFlagCfgOrd <> 0 Then
 
-                'SQL
-                strSqlCount = $"SELECT COUNT(*) FROM (NestOrd AS o INNER JOIN (SELECT { strSqlCxCols } FROM NcData AS do2) AS do ON o.OrdFilename = do.XOFilename) INNER JOIN NcData AS dp ON o.OrdPrtFilename = dp.Filename WHERE do.XONestStatus=0 AND o.OrdPrtCount>o.OrdPrtPrgCount AND o.OrdPrtMaterial=@OrdPrtMaterial AND dp.MaterialThickness=@MaterialThickness AND do.XODataArchive <> 0 AND NOT(Exists (select CfgOrdFilename, CfgOrdPrtFilename, CfgOrdAsmFilename From NestCfgOrd WHERE CfgOrdFilename = o.OrdFilename AND CfgOrdPrtFilename = o.OrdPrtFilename AND CfgOrdAsmFilename = o.OrdAsmFilename))"
-                strSql = $"SELECT (o.OrdPrtPrgCount - o.OrdPrtCount) as OrdPrtDiff, { strDataColumns }, { strSqlCols } FROM (NestOrd AS o INNER JOIN (SELECT { strSqlCxCols2 } FROM NcData AS do2) AS do ON o.OrdFilename = do.XOFilename) INNER JOIN NcData AS dp ON o.OrdPrtFilename = dp.Filename WHERE do.XONestStatus=0 AND o.OrdPrtCount>o.OrdPrtPrgCount AND o.OrdPrtMaterial=@OrdPrtMaterial AND dp.MaterialThickness=@MaterialThickness AND do.XODataArchive <> 0 AND NOT(Exists (select CfgOrdFilename, CfgOrdPrtFilename, CfgOrdAsmFilename From NestCfgOrd WHERE CfgOrdFilename = o.OrdFilename AND CfgOrdPrtFilename = o.OrdPrtFilename AND CfgOrdAsmFilename = o.OrdAsmFilename))"
+                    'SQL
+                    strSqlCount = $"SELECT COUNT(*) FROM (NestOrd AS o INNER JOIN (SELECT { strSqlCxCols } FROM NcData AS do2) AS do ON o.OrdFilename = do.XOFilename) INNER JOIN NcData AS dp ON o.OrdPrtFilename = dp.Filename WHERE do.XONestStatus=0 AND o.OrdPrtCount>o.OrdPrtPrgCount AND o.OrdPrtMaterial=@OrdPrtMaterial AND dp.MaterialThickness=@MaterialThickness AND do.XODataArchive <> 0 AND NOT(Exists (select CfgOrdFilename, CfgOrdPrtFilename, CfgOrdAsmFilename From NestCfgOrd WHERE CfgOrdFilename = o.OrdFilename AND CfgOrdPrtFilename = o.OrdPrtFilename AND CfgOrdAsmFilename = o.OrdAsmFilename))"
+                    strSql = $"SELECT (o.OrdPrtPrgCount - o.OrdPrtCount) as OrdPrtDiff, { strDataColumns }, { strSqlCols } FROM (NestOrd AS o INNER JOIN (SELECT { strSqlCxCols2 } FROM NcData AS do2) AS do ON o.OrdFilename = do.XOFilename) INNER JOIN NcData AS dp ON o.OrdPrtFilename = dp.Filename WHERE do.XONestStatus=0 AND o.OrdPrtCount>o.OrdPrtPrgCount AND o.OrdPrtMaterial=@OrdPrtMaterial AND dp.MaterialThickness=@MaterialThickness AND do.XODataArchive <> 0 AND NOT(Exists (select CfgOrdFilename, CfgOrdPrtFilename, CfgOrdAsmFilename From NestCfgOrd WHERE CfgOrdFilename = o.OrdFilename AND CfgOrdPrtFilename = o.OrdPrtFilename AND CfgOrdAsmFilename = o.OrdAsmFilename))"
 
+                Else
+
+                    'SQL
+                    strSqlCount = $"SELECT COUNT(*) FROM (NestOrd AS o INNER JOIN (SELECT { strSqlCxCols } FROM NcData AS do2) AS do ON o.OrdFilename = do.XOFilename) INNER JOIN NcData AS dp ON o.OrdPrtFilename = dp.Filename WHERE do.XONestStatus=0 AND o.OrdPrtCount>o.OrdPrtPrgCount AND o.OrdPrtMaterial=@OrdPrtMaterial AND dp.MaterialThickness=@MaterialThickness AND dp.DataArchive <> 0 AND do.XODataArchive <> 0 AND NOT(Exists (select CfgOrdFilename, CfgOrdPrtFilename, CfgOrdAsmFilename From NestCfgOrd WHERE CfgOrdFilename = o.OrdFilename AND CfgOrdPrtFilename = o.OrdPrtFilename AND CfgOrdAsmFilename = o.OrdAsmFilename))"
+                    strSql = $"SELECT (o.OrdPrtPrgCount - o.OrdPrtCount) as OrdPrtDiff, { strDataColumns }, { strSqlCols } FROM (NestOrd AS o INNER JOIN (SELECT { strSqlCxCols2 } FROM NcData AS do2) AS do ON o.OrdFilename = do.XOFilename) INNER JOIN NcData AS dp ON o.OrdPrtFilename = dp.Filename WHERE do.XONestStatus=0 AND o.OrdPrtCount>o.OrdPrtPrgCount AND o.OrdPrtMaterial=@OrdPrtMaterial AND dp.MaterialThickness=@MaterialThickness AND dp.DataArchive <> 0 AND do.XODataArchive <> 0 AND NOT(Exists (select CfgOrdFilename, CfgOrdPrtFilename, CfgOrdAsmFilename From NestCfgOrd WHERE CfgOrdFilename = o.OrdFilename AND CfgOrdPrtFilename = o.OrdPrtFilename AND CfgOrdAsmFilename = o.OrdAsmFilename))"
+
+                End If
             Else
 
-                'SQL
-                strSqlCount = $"SELECT COUNT(*) FROM (NestOrd AS o INNER JOIN (SELECT { strSqlCxCols } FROM NcData AS do2) AS do ON o.OrdFilename = do.XOFilename) INNER JOIN NcData AS dp ON o.OrdPrtFilename = dp.Filename WHERE do.XONestStatus=0 AND o.OrdPrtCount>o.OrdPrtPrgCount AND o.OrdPrtMaterial=@OrdPrtMaterial AND dp.MaterialThickness=@MaterialThickness AND dp.DataArchive <> 0 AND do.XODataArchive <> 0 AND NOT(Exists (select CfgOrdFilename, CfgOrdPrtFilename, CfgOrdAsmFilename From NestCfgOrd WHERE CfgOrdFilename = o.OrdFilename AND CfgOrdPrtFilename = o.OrdPrtFilename AND CfgOrdAsmFilename = o.OrdAsmFilename))"
-                strSql = $"SELECT (o.OrdPrtPrgCount - o.OrdPrtCount) as OrdPrtDiff, { strDataColumns }, { strSqlCols } FROM (NestOrd AS o INNER JOIN (SELECT { strSqlCxCols2 } FROM NcData AS do2) AS do ON o.OrdFilename = do.XOFilename) INNER JOIN NcData AS dp ON o.OrdPrtFilename = dp.Filename WHERE do.XONestStatus=0 AND o.OrdPrtCount>o.OrdPrtPrgCount AND o.OrdPrtMaterial=@OrdPrtMaterial AND dp.MaterialThickness=@MaterialThickness AND dp.DataArchive <> 0 AND do.XODataArchive <> 0 AND NOT(Exists (select CfgOrdFilename, CfgOrdPrtFilename, CfgOrdAsmFilename From NestCfgOrd WHERE CfgOrdFilename = o.OrdFilename AND CfgOrdPrtFilename = o.OrdPrtFilename AND CfgOrdAsmFilename = o.OrdAsmFilename))"
+                'Selected Machine
+                If _NstSelFlagCfgPrt = 0 And _NstSelFlagCfgOrd = 0 Then
 
+                    'SQL
+                    strSqlCount = $"SELECT COUNT(*) FROM (NestOrd AS o INNER JOIN (SELECT { strSqlCxCols } FROM NcData AS do2) AS do ON o.OrdFilename = do.XOFilename) INNER JOIN NcData AS dp ON o.OrdPrtFilename = dp.Filename WHERE do.XONestStatus=0 AND o.OrdPrtCount>o.OrdPrtPrgCount AND o.OrdPrtMaterial=@OrdPrtMaterial AND dp.MaterialThickness=@MaterialThickness AND dp.Machine=@Machine AND NOT(Exists (select CfgOrdFilename, CfgOrdPrtFilename, CfgOrdAsmFilename From NestCfgOrd WHERE CfgOrdFilename = o.OrdFilename AND CfgOrdPrtFilename = o.OrdPrtFilename AND CfgOrdAsmFilename = o.OrdAsmFilename))"
+                    strSql = $"SELECT (o.OrdPrtPrgCount - o.OrdPrtCount) as OrdPrtDiff, { strDataColumns }, { strSqlCols } FROM (NestOrd AS o INNER JOIN (SELECT { strSqlCxCols2 } FROM NcData AS do2) AS do ON o.OrdFilename = do.XOFilename) INNER JOIN NcData AS dp ON o.OrdPrtFilename = dp.Filename WHERE do.XONestStatus=0 AND o.OrdPrtCount>o.OrdPrtPrgCount AND o.OrdPrtMaterial=@OrdPrtMaterial AND dp.MaterialThickness=@MaterialThickness AND dp.Machine=@Machine AND NOT(Exists (select CfgOrdFilename, CfgOrdPrtFilename, CfgOrdAsmFilename From NestCfgOrd WHERE CfgOrdFilename = o.OrdFilename AND CfgOrdPrtFilename = o.OrdPrtFilename AND CfgOrdAsmFilename = o.OrdAsmFilename))"
+
+                ElseIf _NstSelFlagCfgPrt <> 0 And _NstSelFlagCfgOrd = 0 Then
+
+                    'SQL
+                    strSqlCount = $"SELECT COUNT(*) FROM (NestOrd AS o INNER JOIN (SELECT { strSqlCxCols } FROM NcData AS do2) AS do ON o.OrdFilename = do.XOFilename) INNER JOIN NcData AS dp ON o.OrdPrtFilename = dp.Filename WHERE do.XONestStatus=0 AND o.OrdPrtCount>o.OrdPrtPrgCount AND o.OrdPrtMaterial=@OrdPrtMaterial AND dp.MaterialThickness=@MaterialThickness AND dp.Machine=@Machine AND dp.DataArchive <> 0 AND NOT(Exists (select CfgOrdFilename, CfgOrdPrtFilename, CfgOrdAsmFilename From NestCfgOrd WHERE CfgOrdFilename = o.OrdFilename AND CfgOrdPrtFilename = o.OrdPrtFilename AND CfgOrdAsmFilename = o.OrdAsmFilename))"
+                    strSql = $"SELECT (o.OrdPrtPrgCount - o.OrdPrtCount) as OrdPrtDiff, { strDataColumns }, { strSqlCols } FROM (NestOrd AS o INNER JOIN (SELECT { strSqlCxCols2 } FROM NcData AS do2) AS do ON o.OrdFilename = do.XOFilename) INNER JOIN NcData AS dp ON o.OrdPrtFilename = dp.Filename WHERE do.XONestStatus=0 AND o.OrdPrtCount>o.OrdPrtPrgCount AND o.OrdPrtMaterial=@OrdPrtMaterial AND dp.MaterialThickness=@MaterialThickness AND dp.Machine=@Machine AND dp.DataArchive <> 0 AND NOT(Exists (select CfgOrdFilename, CfgOrdPrtFilename, CfgOrdAsmFilename From NestCfgOrd WHERE CfgOrdFilename = o.OrdFilename AND CfgOrdPrtFilename = o.OrdPrtFilename AND CfgOrdAsmFilename = o.OrdAsmFilename))"
+
+                ElseIf _NstSelFlagCfgPrt = 0 And _NstSelFlagCfgOrd <> 0 Then
+
+                    'SQL
+                    strSqlCount = $"SELECT COUNT(*) FROM (NestOrd AS o INNER JOIN (SELECT { strSqlCxCols } FROM NcData AS do2) AS do ON o.OrdFilename = do.XOFilename) INNER JOIN NcData AS dp ON o.OrdPrtFilename = dp.Filename WHERE do.XONestStatus=0 AND o.OrdPrtCount>o.OrdPrtPrgCount AND o.OrdPrtMaterial=@OrdPrtMaterial AND dp.MaterialThickness=@MaterialThickness AND dp.Machine=@Machine AND do.XODataArchive <> 0 AND NOT(Exists (select CfgOrdFilename, CfgOrdPrtFilename, CfgOrdAsmFilename From NestCfgOrd WHERE CfgOrdFilename = o.OrdFilename AND CfgOrdPrtFilename = o.OrdPrtFilename AND CfgOrdAsmFilename = o.OrdAsmFilename))"
+                    strSql = $"SELECT (o.OrdPrtPrgCount - o.OrdPrtCount) as OrdPrtDiff, { strDataColumns }, { strSqlCols } FROM (NestOrd AS o INNER JOIN (SELECT { strSqlCxCols2 } FROM NcData AS do2) AS do ON o.OrdFilename = do.XOFilename) INNER JOIN NcData AS dp ON o.OrdPrtFilename = dp.Filename WHERE do.XONestStatus=0 AND o.OrdPrtCount>o.OrdPrtPrgCount AND o.OrdPrtMaterial=@OrdPrtMaterial AND dp.MaterialThickness=@MaterialThickness AND dp.Machine=@Machine AND do.XODataArchive <> 0 AND NOT(Exists (select CfgOrdFilename, CfgOrdPrtFilename, CfgOrdAsmFilename From NestCfgOrd WHERE CfgOrdFilename = o.OrdFilename AND CfgOrdPrtFilename = o.OrdPrtFilename AND CfgOrdAsmFilename = o.OrdAsmFilename))"
+
+                Else
+
+                    'SQL
+                    strSqlCount = $"SELECT COUNT(*) FROM (NestOrd AS o INNER JOIN (SELECT { strSqlCxCols } FROM NcData AS do2) AS do ON o.OrdFilename = do.XOFilename) INNER JOIN NcData AS dp ON o.OrdPrtFilename = dp.Filename WHERE do.XONestStatus=0 AND o.OrdPrtCount>o.OrdPrtPrgCount AND o.OrdPrtMaterial=@OrdPrtMaterial AND dp.MaterialThickness=@MaterialThickness AND dp.Machine=@Machine AND dp.DataArchive <> 0 AND do.XODataArchive <> 0 AND NOT(Exists (select CfgOrdFilename, CfgOrdPrtFilename, CfgOrdAsmFilename From NestCfgOrd WHERE CfgOrdFilename = o.OrdFilename AND CfgOrdPrtFilename = o.OrdPrtFilename AND CfgOrdAsmFilename = o.OrdAsmFilename))"
+                    strSql = $"SELECT (o.OrdPrtPrgCount - o.OrdPrtCount) as OrdPrtDiff, { strDataColumns }, { strSqlCols } FROM (NestOrd AS o INNER JOIN (SELECT { strSqlCxCols2 } FROM NcData AS do2) AS do ON o.OrdFilename = do.XOFilename) INNER JOIN NcData AS dp ON o.OrdPrtFilename = dp.Filename WHERE do.XONestStatus=0 AND o.OrdPrtCount>o.OrdPrtPrgCount AND o.OrdPrtMaterial=@OrdPrtMaterial AND dp.MaterialThickness=@MaterialThickness AND dp.Machine=@Machine AND dp.DataArchive <> 0 AND do.XODataArchive <> 0 AND NOT(Exists (select CfgOrdFilename, CfgOrdPrtFilename, CfgOrdAsmFilename From NestCfgOrd WHERE CfgOrdFilename = o.OrdFilename AND CfgOrdPrtFilename = o.OrdPrtFilename AND CfgOrdAsmFilename = o.OrdAsmFilename))"
+
+                End If
             End If
-        Else
 
-            'Selected Machine
-            If _NstSelFlagCfgPrt = 0 And _NstSelFlagCfgOrd = 0 Then
+            '##########
+            '## Data Count Ord
+            dbCmdCount = dbDcFactory.CreateCommand
+            dbCmdCount.CommandText = strSqlCount
 
-                'SQL
-                strSqlCount = $"SELECT COUNT(*) FROM (NestOrd AS o INNER JOIN (SELECT { strSqlCxCols } FROM NcData AS do2) AS do ON o.OrdFilename = do.XOFilename) INNER JOIN NcData AS dp ON o.OrdPrtFilename = dp.Filename WHERE do.XONestStatus=0 AND o.OrdPrtCount>o.OrdPrtPrgCount AND o.OrdPrtMaterial=@OrdPrtMaterial AND dp.MaterialThickness=@MaterialThickness AND dp.Machine=@Machine AND NOT(Exists (select CfgOrdFilename, CfgOrdPrtFilename, CfgOrdAsmFilename From NestCfgOrd WHERE CfgOrdFilename = o.OrdFilename AND CfgOrdPrtFilename = o.OrdPrtFilename AND CfgOrdAsmFilename = o.OrdAsmFilename))"
-                strSql = $"SELECT (o.OrdPrtPrgCount - o.OrdPrtCount) as OrdPrtDiff, { strDataColumns }, { strSqlCols } FROM (NestOrd AS o INNER JOIN (SELECT { strSqlCxCols2 } FROM NcData AS do2) AS do ON o.OrdFilename = do.XOFilename) INNER JOIN NcData AS dp ON o.OrdPrtFilename = dp.Filename WHERE do.XONestStatus=0 AND o.OrdPrtCount>o.OrdPrtPrgCount AND o.OrdPrtMaterial=@OrdPrtMaterial AND dp.MaterialThickness=@MaterialThickness AND dp.Machine=@Machine AND NOT(Exists (select CfgOrdFilename, CfgOrdPrtFilename, CfgOrdAsmFilename From NestCfgOrd WHERE CfgOrdFilename = o.OrdFilename AND CfgOrdPrtFilename = o.OrdPrtFilename AND CfgOrdAsmFilename = o.OrdAsmFilename))"
-
-            ElseIf _NstSelFlagCfgPrt <> 0 And _NstSelFlagCfgOrd = 0 Then
-
-                'SQL
-                strSqlCount = $"SELECT COUNT(*) FROM (NestOrd AS o INNER JOIN (SELECT { strSqlCxCols } FROM NcData AS do2) AS do ON o.OrdFilename = do.XOFilename) INNER JOIN NcData AS dp ON o.OrdPrtFilename = dp.Filename WHERE do.XONestStatus=0 AND o.OrdPrtCount>o.OrdPrtPrgCount AND o.OrdPrtMaterial=@OrdPrtMaterial AND dp.MaterialThickness=@MaterialThickness AND dp.Machine=@Machine AND dp.DataArchive <> 0 AND NOT(Exists (select CfgOrdFilename, CfgOrdPrtFilename, CfgOrdAsmFilename From NestCfgOrd WHERE CfgOrdFilename = o.OrdFilename AND CfgOrdPrtFilename = o.OrdPrtFilename AND CfgOrdAsmFilename = o.OrdAsmFilename))"
-                strSql = $"SELECT (o.OrdPrtPrgCount - o.OrdPrtCount) as OrdPrtDiff, { strDataColumns }, { strSqlCols } FROM (NestOrd AS o INNER JOIN (SELECT { strSqlCxCols2 } FROM NcData AS do2) AS do ON o.OrdFilename = do.XOFilename) INNER JOIN NcData AS dp ON o.OrdPrtFilename = dp.Filename WHERE do.XONestStatus=0 AND o.OrdPrtCount>o.OrdPrtPrgCount AND o.OrdPrtMaterial=@OrdPrtMaterial AND dp.MaterialThickness=@MaterialThickness AND dp.Machine=@Machine AND dp.DataArchive <> 0 AND NOT(Exists (select CfgOrdFilename, CfgOrdPrtFilename, CfgOrdAsmFilename From NestCfgOrd WHERE CfgOrdFilename = o.OrdFilename AND CfgOrdPrtFilename = o.OrdPrtFilename AND CfgOrdAsmFilename = o.OrdAsmFilename))"
-
-            ElseIf _NstSelFlagCfgPrt = 0 And _NstSelFlagCfgOrd <> 0 Then
-
-                'SQL
-                strSqlCount = $"SELECT COUNT(*) FROM (NestOrd AS o INNER JOIN (SELECT { strSqlCxCols } FROM NcData AS do2) AS do ON o.OrdFilename = do.XOFilename) INNER JOIN NcData AS dp ON o.OrdPrtFilename = dp.Filename WHERE do.XONestStatus=0 AND o.OrdPrtCount>o.OrdPrtPrgCount AND o.OrdPrtMaterial=@OrdPrtMaterial AND dp.MaterialThickness=@MaterialThickness AND dp.Machine=@Machine AND do.XODataArchive <> 0 AND NOT(Exists (select CfgOrdFilename, CfgOrdPrtFilename, CfgOrdAsmFilename From NestCfgOrd WHERE CfgOrdFilename = o.OrdFilename AND CfgOrdPrtFilename = o.OrdPrtFilename AND CfgOrdAsmFilename = o.OrdAsmFilename))"
-                strSql = $"SELECT (o.OrdPrtPrgCount - o.OrdPrtCount) as OrdPrtDiff, { strDataColumns }, { strSqlCols } FROM (NestOrd AS o INNER JOIN (SELECT { strSqlCxCols2 } FROM NcData AS do2) AS do ON o.OrdFilename = do.XOFilename) INNER JOIN NcData AS dp ON o.OrdPrtFilename = dp.Filename WHERE do.XONestStatus=0 AND o.OrdPrtCount>o.OrdPrtPrgCount AND o.OrdPrtMaterial=@OrdPrtMaterial AND dp.MaterialThickness=@MaterialThickness AND dp.Machine=@Machine AND do.XODataArchive <> 0 AND NOT(Exists (select CfgOrdFilename, CfgOrdPrtFilename, CfgOrdAsmFilename From NestCfgOrd WHERE CfgOrdFilename = o.OrdFilename AND CfgOrdPrtFilename = o.OrdPrtFilename AND CfgOrdAsmFilename = o.OrdAsmFilename))"
-
-            Else
-
-                'SQL
-                strSqlCount = $"SELECT COUNT(*) FROM (NestOrd AS o INNER JOIN (SELECT { strSqlCxCols } FROM NcData AS do2) AS do ON o.OrdFilename = do.XOFilename) INNER JOIN NcData AS dp ON o.OrdPrtFilename = dp.Filename WHERE do.XONestStatus=0 AND o.OrdPrtCount>o.OrdPrtPrgCount AND o.OrdPrtMaterial=@OrdPrtMaterial AND dp.MaterialThickness=@MaterialThickness AND dp.Machine=@Machine AND dp.DataArchive <> 0 AND do.XODataArchive <> 0 AND NOT(Exists (select CfgOrdFilename, CfgOrdPrtFilename, CfgOrdAsmFilename From NestCfgOrd WHERE CfgOrdFilename = o.OrdFilename AND CfgOrdPrtFilename = o.OrdPrtFilename AND CfgOrdAsmFilename = o.OrdAsmFilename))"
-                strSql = $"SELECT (o.OrdPrtPrgCount - o.OrdPrtCount) as OrdPrtDiff, { strDataColumns }, { strSqlCols } FROM (NestOrd AS o INNER JOIN (SELECT { strSqlCxCols2 } FROM NcData AS do2) AS do ON o.OrdFilename = do.XOFilename) INNER JOIN NcData AS dp ON o.OrdPrtFilename = dp.Filename WHERE do.XONestStatus=0 AND o.OrdPrtCount>o.OrdPrtPrgCount AND o.OrdPrtMaterial=@OrdPrtMaterial AND dp.MaterialThickness=@MaterialThickness AND dp.Machine=@Machine AND dp.DataArchive <> 0 AND do.XODataArchive <> 0 AND NOT(Exists (select CfgOrdFilename, CfgOrdPrtFilename, CfgOrdAsmFilename From NestCfgOrd WHERE CfgOrdFilename = o.OrdFilename AND CfgOrdPrtFilename = o.OrdPrtFilename AND CfgOrdAsmFilename = o.OrdAsmFilename))"
-
+            '########
+            '## Parameter
+            dbCmdCount.Parameters.Add(BrariTro.clsDbPf.CreateParameter(dbCmdCount, "@OrdPrtMaterial", DbType.String, 50, _NstMaterial))
+            dbCmdCount.Parameters.Add(BrariTro.clsDbPf.CreateParameter(dbCmdCount, "@MaterialThickness", DbType.Double, _NstMaterialthickness))
+            ' The machine parameter is added after material and thickness, the same order as the
+            ' placeholders in the SQL. Keep this order for providers that bind parameters by position.
+            If _NstCfgPrtSelMachine > 0 Then
+                dbCmdCount.Parameters.Add(BrariTro.clsDbPf.CreateParameter(dbCmdCount, "@Machine", DbType.String, 100, _NstMachine))
             End If
-        End If
+            dbCmdCount.Connection = dbCnn
+            BrariTro.clsDbPf.CommandFix(dbCmdCount)
 
-        '##########
-        '## Data Count Ord
-        dbCmdCount = dbDcFactory.CreateCommand
-        dbCmdCount.CommandText = strSqlCount
-
-        '########
-        '## Parameter
-        dbCmdCount.Parameters.Add(BrariTro.clsDbPf.CreateParameter(dbCmdCount, "@OrdPrtMaterial", DbType.String, 50, _NstMaterial))
-        dbCmdCount.Parameters.Add(BrariTro.clsDbPf.CreateParameter(dbCmdCount, "@MaterialThickness", DbType.Double, _NstMaterialthickness))
-        ' The machine parameter is added after material and thickness, the same order as the
-        ' placeholders in the SQL. Keep this order for providers that bind parameters by position.
-        If _NstCfgPrtSelMachine > 0 Then
-            dbCmdCount.Parameters.Add(BrariTro.clsDbPf.CreateParameter(dbCmdCount, "@Machine", DbType.String, 100, _NstMachine))
-        End If
-        dbCmdCount.Connection = dbCnn
-        BrariTro.clsDbPf.CommandFix(dbCmdCount)
-
-        '##########
-        '## ExecuteScalar
-        _intRecords = Val(dbCmdCount.ExecuteScalar)
-        If objPci IsNot Nothing Then
-            objPci.ProgressMax = _intRecords
-        End If
-
-        '##########
-        '## Data NcData Ord
-        dbCmd = dbDcFactory.CreateCommand
-        ' The optional ORDER BY is built from the grid's current sort, so rows arrive in the order
-        ' the grid shows. When no column is sorted, nothing is appended.
-        If CBool(clsGlobal.StA("SqlOrderBy", False)) Then
-            Dim strSqlOrderBy As String = GetSqlOrderBy(BrariTro.clsDbPf.GetPfType(dbCmd.GetType.ToString))
-            If strSqlOrderBy.Length > 0 Then
-                strSql = $"{ strSql} ORDER BY { strSqlOrderBy}"
+            '##########
+            '## ExecuteScalar
+            _intRecords = Val(dbCmdCount.ExecuteScalar)
+            If objPci IsNot Nothing Then
+                objPci.ProgressMax = _intRecords
             End If
-        End If
-        dbCmd.CommandText = strSql
 
-        '########
-        '## Parameter
-        dbCmd.Connection = dbCnn
-        dbCmd.Parameters.Add(BrariTro.clsDbPf.CreateParameter(dbCmd, "@OrdPrtMaterial", DbType.String, 50, _NstMaterial))
-        dbCmd.Parameters.Add(BrariTro.clsDbPf.CreateParameter(dbCmd, "@MaterialThickness", DbType.Double, _NstMaterialthickness))
-        If _NstCfgPrtSelMachine > 0 Then
-            dbCmd.Parameters.Add(BrariTro.clsDbPf.CreateParameter(dbCmd, "@Machine", DbType.String, 100, _NstMachine))
-        End If
-        BrariTro.clsDbPf.CommandFix(dbCmd)
-        Dim dbDap As Common.DbDataAdapter = dbDcFactory.CreateDataAdapter
-        dbDap.SelectCommand = dbCmd
-        Dim blRc As Boolean = SolmeFen.MyTask.DataAdapterFill(objMyTask, dbDap, _objDs.Tables("NcDataOrd"))
+            '##########
+            '## Data NcData Ord
+            dbCmd = dbDcFactory.CreateCommand
+            ' The optional ORDER BY is built from the grid's current sort, so rows arrive in the order
+            ' the grid shows. When no column is sorted, nothing is appended.
+            If CBool(clsGlobal.StA("SqlOrderBy", False)) Then
+                Dim strSqlOrderBy As String = GetSqlOrderBy(BrariTro.clsDbPf.GetPfType(dbCmd.GetType.ToString))
+                If strSqlOrderBy.Length > 0 Then
+                    strSql = $"{ strSql} ORDER BY { strSqlOrderBy}"
+                End If
+            End If
+            dbCmd.CommandText = strSql
 
-        '######
-        '## Disconnect
-        If dbCnn.State <> ConnectionState.Closed Then
-            dbCnn.Close()
-        End If
+            '########
+            '## Parameter
+            dbCmd.Connection = dbCnn
+            dbCmd.Parameters.Add(BrariTro.clsDbPf.CreateParameter(dbCmd, "@OrdPrtMaterial", DbType.String, 50, _NstMaterial))
+            dbCmd.Parameters.Add(BrariTro.clsDbPf.CreateParameter(dbCmd, "@MaterialThickness", DbType.Double, _NstMaterialthickness))
+            If _NstCfgPrtSelMachine > 0 Then
+                dbCmd.Parameters.Add(BrariTro.clsDbPf.CreateParameter(dbCmd, "@Machine", DbType.String, 100, _NstMachine))
+            End If
+            BrariTro.clsDbPf.CommandFix(dbCmd)
+            Dim dbDap As Common.DbDataAdapter = dbDcFactory.CreateDataAdapter
+            dbDap.SelectCommand = dbCmd
+            Dim blRc As Boolean = SolmeFen.MyTask.DataAdapterFill(objMyTask, dbDap, _objDs.Tables("NcDataOrd"))
 
-        '######
-        '## Accept
-        _objDs.AcceptChanges()
+            '######
+            '## Disconnect
+            If dbCnn.State <> ConnectionState.Closed Then
+                dbCnn.Close()
+            End If
 
-        '######
-        '## UltraGridCol / Cols
-        UltraGridColInit()
+            '######
+            '## Accept
+            _objDs.AcceptChanges()
 
-        Return blRc
+            '######
+            '## UltraGridCol / Cols
+            UltraGridColInit()
+
+            Return blRc
+        Finally
+            dbCnn.Dispose()
+        End Try
     End Function
 
     ''' <summary>
@@ -1208,7 +1212,7 @@ Public Class dlgNstCfgOrdSel
             Dim intPos As Integer = 0
             If Not (Me.UltraGrid1.ActiveRow Is Nothing) Then
                 ' VisibleIndex is zero-based.
-                intPos = Me.UltraGrid1.ActiveRow.VisibleIndex
+                intPos = Me.UltraGrid1.ActiveRow.VisibleIndex + 1
             End If
 
             With StatusStrip1
