@@ -410,162 +410,166 @@ Public Class dlgNstCfgOrdSelNew
         Dim dbConn As DbConnection = dbPf.CreateConnection
         dbConn.ConnectionString = frmNstCfg.dbDc.CnnStr
         If dbConn.State = ConnectionState.Closed Then dbConn.Open()
+        Try
 
-        Dim dbCmd1 As DbCommand = Nothing
-        Dim sqlCmd1 As String = ""
-        Dim dbCmd2 As DbCommand = Nothing
-        Dim sqlCmd2 As String = ""
+            Dim dbCmd1 As DbCommand = Nothing
+            Dim sqlCmd1 As String = ""
+            Dim dbCmd2 As DbCommand = Nothing
+            Dim sqlCmd2 As String = ""
 
-        ' The machine list is taken from the global dataset, and AcceptChanges keeps the merged
-        ' rows from counting as changes.
-        _objDs.Tables("MACHINE").Merge(clsGlobal.DsNcDataMachine.Tables("MACHINE"))
-        _objDs.Tables("MACHINE").AcceptChanges()
+            ' The machine list is taken from the global dataset, and AcceptChanges keeps the merged
+            ' rows from counting as changes.
+            _objDs.Tables("MACHINE").Merge(clsGlobal.DsNcDataMachine.Tables("MACHINE"))
+            _objDs.Tables("MACHINE").AcceptChanges()
 
-        'Basis Datatable is "NcData"
-        Dim strDataColsBand0 As String = GetSqlCols()
-        ' The count query only needs the join key and the two filter columns, so its derived table
-        ' has these three fixed columns. The data query uses GetSqlCols2 instead.
-        Dim strDataColsBand1 As String = "do2.Filename as XOFilename, do2.DataArchive as XoDataArchive, do2.NestStatus as XONestStatus"
-        Dim strDataColsBand1b As String = GetSqlCols2()
-        'Cols from fitting Datatable above
-        Dim strDataColsBand2 As String = clsGlobal.DsNcData.GetStrDataColumns("NESTORD", "o")
-        'cdp - Alias for other Datatable 
+            'Basis Datatable is "NcData"
+            Dim strDataColsBand0 As String = GetSqlCols()
+            ' The count query only needs the join key and the two filter columns, so its derived table
+            ' has these three fixed columns. The data query uses GetSqlCols2 instead.
+            Dim strDataColsBand1 As String = "do2.Filename as XOFilename, do2.DataArchive as XoDataArchive, do2.NestStatus as XONestStatus"
+            Dim strDataColsBand1b As String = GetSqlCols2()
+            'Cols from fitting Datatable above
+            Dim strDataColsBand2 As String = clsGlobal.DsNcData.GetStrDataColumns("NESTORD", "o")
+            'cdp - Alias for other Datatable 
 
-        'Nof.Entweder oder, nie alle ausgewählt
-        If _NstSelFlagCfgPrt = 0 And _NstSelFlagCfgOrd = 0 Then
-            ' The four branches differ only in archive filters. Both flags 0 means no archive
-            ' filter. The part flag alone requires dp.DataArchive <> 0, the order flag alone
-            ' requires do.XODataArchive <> 0, and both flags require both. All branches keep order
-            ' parts whose order has nest status 0 and that still have an open quantity. They drop
-            ' parts that a NestCfgOrd row assigns to another workstation or user, while parts held
-            ' by this workstation and user stay listed.
-            sqlCmd1 = "SELECT COUNT(*) FROM (" &
-                "NestOrd AS o " & _
-                "INNER JOIN " & _
-                "(SELECT " & strDataColsBand1 & " FROM NcData AS do2) AS do ON o.OrdFilename = do.XOFilename" & _
-                ") INNER JOIN " & _
-                "NcData AS dp ON o.OrdPrtFilename = dp.Filename " & _
-                "WHERE do.XONestStatus=0 " & _
-                "AND o.OrdPrtCount>o.OrdPrtPrgCount " & _
-                "AND NOT(Exists (select CfgOrdFilename, CfgOrdPrtFilename, CfgOrdAsmFilename From NestCfgOrd WHERE CfgOrdFilename = o.OrdFilename AND CfgOrdPrtFilename = o.OrdPrtFilename AND CfgOrdAsmFilename = o.OrdAsmFilename AND Not(CfgOrdWsId = @CfgOrdWsId and CfgOrdUserId = @CfgOrdUserId)))"
+            'Nof.Entweder oder, nie alle ausgewählt
+            If _NstSelFlagCfgPrt = 0 And _NstSelFlagCfgOrd = 0 Then
+                ' The four branches differ only in archive filters. Both flags 0 means no archive
+                ' filter. The part flag alone requires dp.DataArchive <> 0, the order flag alone
+                ' requires do.XODataArchive <> 0, and both flags require both. All branches keep order
+                ' parts whose order has nest status 0 and that still have an open quantity. They drop
+                ' parts that a NestCfgOrd row assigns to another workstation or user, while parts held
+                ' by this workstation and user stay listed.
+                sqlCmd1 = "SELECT COUNT(*) FROM (" &
+                    "NestOrd AS o " & _
+                    "INNER JOIN " & _
+                    "(SELECT " & strDataColsBand1 & " FROM NcData AS do2) AS do ON o.OrdFilename = do.XOFilename" & _
+                    ") INNER JOIN " & _
+                    "NcData AS dp ON o.OrdPrtFilename = dp.Filename " & _
+                    "WHERE do.XONestStatus=0 " & _
+                    "AND o.OrdPrtCount>o.OrdPrtPrgCount " & _
+                    "AND NOT(Exists (select CfgOrdFilename, CfgOrdPrtFilename, CfgOrdAsmFilename From NestCfgOrd WHERE CfgOrdFilename = o.OrdFilename AND CfgOrdPrtFilename = o.OrdPrtFilename AND CfgOrdAsmFilename = o.OrdAsmFilename AND Not(CfgOrdWsId = @CfgOrdWsId and CfgOrdUserId = @CfgOrdUserId)))"
 
-            ' OrdPrtDiff is programmed minus ordered, so it is negative for every row the WHERE
-            ' keeps. Example: 4 - 10 = -6. NstCfgOrdAdd computes the open quantity the other way
-            ' round.
-            sqlCmd2 = "SELECT (o.OrdPrtPrgCount - o.OrdPrtCount) as OrdPrtDiff, " & strDataColsBand2 & ", " & strDataColsBand0 & " FROM (" & _
-                "NestOrd AS o INNER JOIN (SELECT " & strDataColsBand1b & " FROM NcData AS do2) AS do ON o.OrdFilename = do.XOFilename" & _
-                ") INNER JOIN " & _
-                "NcData AS dp ON o.OrdPrtFilename = dp.Filename " & _
-                "WHERE do.XONestStatus=0 " & _
-                "AND o.OrdPrtCount>o.OrdPrtPrgCount " & _
-                "AND NOT(Exists (select CfgOrdFilename, CfgOrdPrtFilename, CfgOrdAsmFilename From NestCfgOrd WHERE CfgOrdFilename = o.OrdFilename AND CfgOrdPrtFilename = o.OrdPrtFilename AND CfgOrdAsmFilename = o.OrdAsmFilename AND Not(CfgOrdWsId = @CfgOrdWsId and CfgOrdUserId = @CfgOrdUserId)))"
+                ' OrdPrtDiff is programmed minus ordered, so it is negative for every row the WHERE
+                ' keeps. Example: 4 - 10 = -6. NstCfgOrdAdd computes the open quantity the other way
+                ' round.
+                sqlCmd2 = "SELECT (o.OrdPrtPrgCount - o.OrdPrtCount) as OrdPrtDiff, " & strDataColsBand2 & ", " & strDataColsBand0 & " FROM (" & _
+                    "NestOrd AS o INNER JOIN (SELECT " & strDataColsBand1b & " FROM NcData AS do2) AS do ON o.OrdFilename = do.XOFilename" & _
+                    ") INNER JOIN " & _
+                    "NcData AS dp ON o.OrdPrtFilename = dp.Filename " & _
+                    "WHERE do.XONestStatus=0 " & _
+                    "AND o.OrdPrtCount>o.OrdPrtPrgCount " & _
+                    "AND NOT(Exists (select CfgOrdFilename, CfgOrdPrtFilename, CfgOrdAsmFilename From NestCfgOrd WHERE CfgOrdFilename = o.OrdFilename AND CfgOrdPrtFilename = o.OrdPrtFilename AND CfgOrdAsmFilename = o.OrdAsmFilename AND Not(CfgOrdWsId = @CfgOrdWsId and CfgOrdUserId = @CfgOrdUserId)))"
 
-        ElseIf _NstSelFlagCfgPrt <> 0 And _NstSelFlagCfgOrd = 0 Then
-            sqlCmd1 = "SELECT COUNT(*) FROM (" & _
-                "NestOrd AS o INNER JOIN (SELECT " & strDataColsBand1 & " FROM NcData AS do2) AS do ON o.OrdFilename = do.XOFilename" & _
-                ") INNER JOIN " & _
-                "NcData AS dp ON o.OrdPrtFilename = dp.Filename " & _
-                "WHERE do.XONestStatus=0 " & _
-                "AND o.OrdPrtCount>o.OrdPrtPrgCount " & _
-                "AND dp.DataArchive <> 0 " & _
-                "AND NOT(Exists (select CfgOrdFilename, CfgOrdPrtFilename, CfgOrdAsmFilename From NestCfgOrd WHERE CfgOrdFilename = o.OrdFilename AND CfgOrdPrtFilename = o.OrdPrtFilename AND CfgOrdAsmFilename = o.OrdAsmFilename AND Not(CfgOrdWsId = @CfgOrdWsId and CfgOrdUserId = @CfgOrdUserId)))"
+            ElseIf _NstSelFlagCfgPrt <> 0 And _NstSelFlagCfgOrd = 0 Then
+                sqlCmd1 = "SELECT COUNT(*) FROM (" & _
+                    "NestOrd AS o INNER JOIN (SELECT " & strDataColsBand1 & " FROM NcData AS do2) AS do ON o.OrdFilename = do.XOFilename" & _
+                    ") INNER JOIN " & _
+                    "NcData AS dp ON o.OrdPrtFilename = dp.Filename " & _
+                    "WHERE do.XONestStatus=0 " & _
+                    "AND o.OrdPrtCount>o.OrdPrtPrgCount " & _
+                    "AND dp.DataArchive <> 0 " & _
+                    "AND NOT(Exists (select CfgOrdFilename, CfgOrdPrtFilename, CfgOrdAsmFilename From NestCfgOrd WHERE CfgOrdFilename = o.OrdFilename AND CfgOrdPrtFilename = o.OrdPrtFilename AND CfgOrdAsmFilename = o.OrdAsmFilename AND Not(CfgOrdWsId = @CfgOrdWsId and CfgOrdUserId = @CfgOrdUserId)))"
 
-            sqlCmd2 = "SELECT (o.OrdPrtPrgCount - o.OrdPrtCount) as OrdPrtDiff, " & strDataColsBand2 & ", " & strDataColsBand0 & " FROM (" & _
-                "NestOrd AS o INNER JOIN (SELECT " & strDataColsBand1b & " FROM NcData AS do2) AS do ON o.OrdFilename = do.XOFilename" & _
-                ") INNER JOIN " & _
-                "NcData AS dp ON o.OrdPrtFilename = dp.Filename " & _
-                "WHERE do.XONestStatus=0 " & _
-                "AND o.OrdPrtCount>o.OrdPrtPrgCount " & _
-                "AND dp.DataArchive <> 0 " & _
-                "AND NOT(Exists (select CfgOrdFilename, CfgOrdPrtFilename, CfgOrdAsmFilename From NestCfgOrd WHERE CfgOrdFilename = o.OrdFilename AND CfgOrdPrtFilename = o.OrdPrtFilename AND CfgOrdAsmFilename = o.OrdAsmFilename AND Not(CfgOrdWsId = @CfgOrdWsId and CfgOrdUserId = @CfgOrdUserId)))"
+                sqlCmd2 = "SELECT (o.OrdPrtPrgCount - o.OrdPrtCount) as OrdPrtDiff, " & strDataColsBand2 & ", " & strDataColsBand0 & " FROM (" & _
+                    "NestOrd AS o INNER JOIN (SELECT " & strDataColsBand1b & " FROM NcData AS do2) AS do ON o.OrdFilename = do.XOFilename" & _
+                    ") INNER JOIN " & _
+                    "NcData AS dp ON o.OrdPrtFilename = dp.Filename " & _
+                    "WHERE do.XONestStatus=0 " & _
+                    "AND o.OrdPrtCount>o.OrdPrtPrgCount " & _
+                    "AND dp.DataArchive <> 0 " & _
+                    "AND NOT(Exists (select CfgOrdFilename, CfgOrdPrtFilename, CfgOrdAsmFilename From NestCfgOrd WHERE CfgOrdFilename = o.OrdFilename AND CfgOrdPrtFilename = o.OrdPrtFilename AND CfgOrdAsmFilename = o.OrdAsmFilename AND Not(CfgOrdWsId = @CfgOrdWsId and CfgOrdUserId = @CfgOrdUserId)))"
 
-        ElseIf _NstSelFlagCfgPrt = 0 And _NstSelFlagCfgOrd <> 0 Then
-            sqlCmd1 = "SELECT COUNT(*) FROM (" & _
-                "NestOrd AS o INNER JOIN (SELECT " & strDataColsBand1 & " FROM NcData AS do2) AS do ON o.OrdFilename = do.XOFilename" & _
-                ") INNER JOIN " & _
-                "NcData AS dp ON o.OrdPrtFilename = dp.Filename " & _
-                "WHERE do.XONestStatus=0 " & _
-                "AND o.OrdPrtCount>o.OrdPrtPrgCount " & _
-                "AND do.XODataArchive <> 0 " & _
-                "AND NOT(Exists (select CfgOrdFilename, CfgOrdPrtFilename, CfgOrdAsmFilename From NestCfgOrd WHERE CfgOrdFilename = o.OrdFilename AND CfgOrdPrtFilename = o.OrdPrtFilename AND CfgOrdAsmFilename = o.OrdAsmFilename AND Not(CfgOrdWsId = @CfgOrdWsId and CfgOrdUserId = @CfgOrdUserId)))"
+            ElseIf _NstSelFlagCfgPrt = 0 And _NstSelFlagCfgOrd <> 0 Then
+                sqlCmd1 = "SELECT COUNT(*) FROM (" & _
+                    "NestOrd AS o INNER JOIN (SELECT " & strDataColsBand1 & " FROM NcData AS do2) AS do ON o.OrdFilename = do.XOFilename" & _
+                    ") INNER JOIN " & _
+                    "NcData AS dp ON o.OrdPrtFilename = dp.Filename " & _
+                    "WHERE do.XONestStatus=0 " & _
+                    "AND o.OrdPrtCount>o.OrdPrtPrgCount " & _
+                    "AND do.XODataArchive <> 0 " & _
+                    "AND NOT(Exists (select CfgOrdFilename, CfgOrdPrtFilename, CfgOrdAsmFilename From NestCfgOrd WHERE CfgOrdFilename = o.OrdFilename AND CfgOrdPrtFilename = o.OrdPrtFilename AND CfgOrdAsmFilename = o.OrdAsmFilename AND Not(CfgOrdWsId = @CfgOrdWsId and CfgOrdUserId = @CfgOrdUserId)))"
 
-            sqlCmd2 = "SELECT (o.OrdPrtPrgCount - o.OrdPrtCount) as OrdPrtDiff, " & strDataColsBand2 & ", " & strDataColsBand0 & " FROM (" & _
-                "NestOrd AS o INNER JOIN (SELECT " & strDataColsBand1b & " FROM NcData AS do2) AS do ON o.OrdFilename = do.XOFilename" & _
-                ") INNER JOIN " & _
-                "NcData AS dp ON o.OrdPrtFilename = dp.Filename " & _
-                "WHERE do.XONestStatus=0 " & _
-                "AND o.OrdPrtCount>o.OrdPrtPrgCount " & _
-                "AND do.XODataArchive <> 0 " & _
-                "AND NOT(Exists (select CfgOrdFilename, CfgOrdPrtFilename, CfgOrdAsmFilename From NestCfgOrd WHERE CfgOrdFilename = o.OrdFilename AND CfgOrdPrtFilename = o.OrdPrtFilename AND CfgOrdAsmFilename = o.OrdAsmFilename AND Not(CfgOrdWsId = @CfgOrdWsId and CfgOrdUserId = @CfgOrdUserId)))"
+                sqlCmd2 = "SELECT (o.OrdPrtPrgCount - o.OrdPrtCount) as OrdPrtDiff, " & strDataColsBand2 & ", " & strDataColsBand0 & " FROM (" & _
+                    "NestOrd AS o INNER JOIN (SELECT " & strDataColsBand1b & " FROM NcData AS do2) AS do ON o.OrdFilename = do.XOFilename" & _
+                    ") INNER JOIN " & _
+                    "NcData AS dp ON o.OrdPrtFilename = dp.Filename " & _
+                    "WHERE do.XONestStatus=0 " & _
+                    "AND o.OrdPrtCount>o.OrdPrtPrgCount " & _
+                    "AND do.XODataArchive <> 0 " & _
+                    "AND NOT(Exists (select CfgOrdFilename, CfgOrdPrtFilename, CfgOrdAsmFilename From NestCfgOrd WHERE CfgOrdFilename = o.OrdFilename AND CfgOrdPrtFilename = o.OrdPrtFilename AND CfgOrdAsmFilename = o.OrdAsmFilename AND Not(CfgOrdWsId = @CfgOrdWsId and CfgOrdUserId = @CfgOrdUserId)))"
 
-        Else
-            sqlCmd1 = "SELECT COUNT(*) FROM (" & _
-                "NestOrd AS o INNER JOIN (SELECT " & strDataColsBand1 & " FROM NcData AS do2) AS do ON o.OrdFilename = do.XOFilename" & _
-                ") INNER JOIN " & _
-                "NcData AS dp ON o.OrdPrtFilename = dp.Filename " & _
-                "WHERE do.XONestStatus=0 " & _
-                "AND o.OrdPrtCount>o.OrdPrtPrgCount " & _
-                "AND dp.DataArchive <> 0 " & _
-                "AND do.XODataArchive <> 0 " & _
-                "AND NOT(Exists (select CfgOrdFilename, CfgOrdPrtFilename, CfgOrdAsmFilename From NestCfgOrd WHERE CfgOrdFilename = o.OrdFilename AND CfgOrdPrtFilename = o.OrdPrtFilename AND CfgOrdAsmFilename = o.OrdAsmFilename AND Not(CfgOrdWsId = @CfgOrdWsId and CfgOrdUserId = @CfgOrdUserId)))"
+            Else
+                sqlCmd1 = "SELECT COUNT(*) FROM (" & _
+                    "NestOrd AS o INNER JOIN (SELECT " & strDataColsBand1 & " FROM NcData AS do2) AS do ON o.OrdFilename = do.XOFilename" & _
+                    ") INNER JOIN " & _
+                    "NcData AS dp ON o.OrdPrtFilename = dp.Filename " & _
+                    "WHERE do.XONestStatus=0 " & _
+                    "AND o.OrdPrtCount>o.OrdPrtPrgCount " & _
+                    "AND dp.DataArchive <> 0 " & _
+                    "AND do.XODataArchive <> 0 " & _
+                    "AND NOT(Exists (select CfgOrdFilename, CfgOrdPrtFilename, CfgOrdAsmFilename From NestCfgOrd WHERE CfgOrdFilename = o.OrdFilename AND CfgOrdPrtFilename = o.OrdPrtFilename AND CfgOrdAsmFilename = o.OrdAsmFilename AND Not(CfgOrdWsId = @CfgOrdWsId and CfgOrdUserId = @CfgOrdUserId)))"
 
-            sqlCmd2 = "SELECT (o.OrdPrtPrgCount - o.OrdPrtCount) as OrdPrtDiff, " & strDataColsBand2 & ", " & strDataColsBand0 & " FROM (" & _
-                "NestOrd AS o INNER JOIN (SELECT " & strDataColsBand1b & " FROM NcData AS do2) AS do ON o.OrdFilename = do.XOFilename" & _
-                ") INNER JOIN " & _
-                "NcData AS dp ON o.OrdPrtFilename = dp.Filename " & _
-                "WHERE do.XONestStatus=0 " & _
-                "AND o.OrdPrtCount>o.OrdPrtPrgCount " & _
-                "AND dp.DataArchive <> 0 " & _
-                "AND do.XODataArchive <> 0 " & _
-                "AND NOT(Exists (select CfgOrdFilename, CfgOrdPrtFilename, CfgOrdAsmFilename From NestCfgOrd WHERE CfgOrdFilename = o.OrdFilename AND CfgOrdPrtFilename = o.OrdPrtFilename AND CfgOrdAsmFilename = o.OrdAsmFilename AND Not(CfgOrdWsId = @CfgOrdWsId and CfgOrdUserId = @CfgOrdUserId)))"
-        End If
+                sqlCmd2 = "SELECT (o.OrdPrtPrgCount - o.OrdPrtCount) as OrdPrtDiff, " & strDataColsBand2 & ", " & strDataColsBand0 & " FROM (" & _
+                    "NestOrd AS o INNER JOIN (SELECT " & strDataColsBand1b & " FROM NcData AS do2) AS do ON o.OrdFilename = do.XOFilename" & _
+                    ") INNER JOIN " & _
+                    "NcData AS dp ON o.OrdPrtFilename = dp.Filename " & _
+                    "WHERE do.XONestStatus=0 " & _
+                    "AND o.OrdPrtCount>o.OrdPrtPrgCount " & _
+                    "AND dp.DataArchive <> 0 " & _
+                    "AND do.XODataArchive <> 0 " & _
+                    "AND NOT(Exists (select CfgOrdFilename, CfgOrdPrtFilename, CfgOrdAsmFilename From NestCfgOrd WHERE CfgOrdFilename = o.OrdFilename AND CfgOrdPrtFilename = o.OrdPrtFilename AND CfgOrdAsmFilename = o.OrdAsmFilename AND Not(CfgOrdWsId = @CfgOrdWsId and CfgOrdUserId = @CfgOrdUserId)))"
+            End If
 
 
-        'db SELECT COUNT(*) FROM Task
-        dbCmd1 = dbPf.CreateCommand
-        With dbCmd1
-            .CommandText = sqlCmd1
-            .Parameters.Add(clsDbPf.CreateParameter(dbCmd1, "@CfgOrdWsId", DbType.String, 50, _WsId))
-            .Parameters.Add(clsDbPf.CreateParameter(dbCmd1, "@CfgOrdUserId", DbType.String, 50, _UserId))
-            .Connection = dbConn
-            clsDbPf.CommandFix(dbCmd1)
-        End With
-        ' This total feeds StatusStripText, which compares it with the rows the grid actually
-        ' shows.
-        _intRecords = CInt(Val(dbCmd1.ExecuteScalar))
+            'db SELECT COUNT(*) FROM Task
+            dbCmd1 = dbPf.CreateCommand
+            With dbCmd1
+                .CommandText = sqlCmd1
+                .Parameters.Add(clsDbPf.CreateParameter(dbCmd1, "@CfgOrdWsId", DbType.String, 50, _WsId))
+                .Parameters.Add(clsDbPf.CreateParameter(dbCmd1, "@CfgOrdUserId", DbType.String, 50, _UserId))
+                .Connection = dbConn
+                clsDbPf.CommandFix(dbCmd1)
+            End With
+            ' This total feeds StatusStripText, which compares it with the rows the grid actually
+            ' shows.
+            _intRecords = CInt(Val(dbCmd1.ExecuteScalar))
 
-        'db SELECT * FROM NestOrd
-        dbCmd2 = dbPf.CreateCommand
-        ' ORDER BY is added only when the SqlOrderBy setting is on, and only if the grid has
-        ' sorted columns.
-        If CBool(StA.Item("SqlOrderBy")) = True Then
-            Dim cmdText As String = GetSqlOrderBy(clsDbPf.GetPfType(dbCmd2.GetType.ToString))
-            If cmdText.Length > 0 Then sqlCmd2 &= " ORDER BY " & cmdText
-        End If
-        With dbCmd2
-            .CommandText = sqlCmd2
-            .Connection = dbConn
-            .Parameters.Add(clsDbPf.CreateParameter(dbCmd2, "@CfgOrdWsId", DbType.String, 50, _WsId))
-            .Parameters.Add(clsDbPf.CreateParameter(dbCmd2, "@CfgOrdUserId", DbType.String, 50, _UserId))
-            clsDbPf.CommandFix(dbCmd2)
-        End With
+            'db SELECT * FROM NestOrd
+            dbCmd2 = dbPf.CreateCommand
+            ' ORDER BY is added only when the SqlOrderBy setting is on, and only if the grid has
+            ' sorted columns.
+            If CBool(StA.Item("SqlOrderBy")) = True Then
+                Dim cmdText As String = GetSqlOrderBy(clsDbPf.GetPfType(dbCmd2.GetType.ToString))
+                If cmdText.Length > 0 Then sqlCmd2 &= " ORDER BY " & cmdText
+            End If
+            With dbCmd2
+                .CommandText = sqlCmd2
+                .Connection = dbConn
+                .Parameters.Add(clsDbPf.CreateParameter(dbCmd2, "@CfgOrdWsId", DbType.String, 50, _WsId))
+                .Parameters.Add(clsDbPf.CreateParameter(dbCmd2, "@CfgOrdUserId", DbType.String, 50, _UserId))
+                clsDbPf.CommandFix(dbCmd2)
+            End With
 
-        Dim dbDa As DbDataAdapter = dbPf.CreateDataAdapter
-        dbDa.SelectCommand = dbCmd2
-        ' The fill runs with the task object so it can report progress. Its result is passed back
-        ' to the caller unchanged.
-        Dim blnReturn As Boolean = SolmeFen.MyTask.DataAdapterFill(objMyTask, dbDa, _objDs.Tables("NcDataOrd"))
-        ' The connection is opened and closed within this call; nothing keeps it open between
-        ' loads.
-        If dbConn.State = ConnectionState.Open Then dbConn.Close()
+            Dim dbDa As DbDataAdapter = dbPf.CreateDataAdapter
+            dbDa.SelectCommand = dbCmd2
+            ' The fill runs with the task object so it can report progress. Its result is passed back
+            ' to the caller unchanged.
+            Dim blnReturn As Boolean = SolmeFen.MyTask.DataAdapterFill(objMyTask, dbDa, _objDs.Tables("NcDataOrd"))
+            ' The connection is opened and closed within this call; nothing keeps it open between
+            ' loads.
+            If dbConn.State = ConnectionState.Open Then dbConn.Close()
 
-        ' Loaded rows are marked Unchanged, so the grid does not treat them as pending edits.
-        _objDs.AcceptChanges()
+            ' Loaded rows are marked Unchanged, so the grid does not treat them as pending edits.
+            _objDs.AcceptChanges()
 
-        ' Captions are set after the fill, once the tables and bands hold their final columns.
-        Call UltraGridColInit()
+            ' Captions are set after the fill, once the tables and bands hold their final columns.
+            Call UltraGridColInit()
 
-        Return blnReturn
+            Return blnReturn
+        Finally
+            If dbConn.State = ConnectionState.Open Then dbConn.Close()
+        End Try
     End Function
 
     ''' <summary>
@@ -957,13 +961,13 @@ Public Class dlgNstCfgOrdSelNew
     ''' <summary>
     ''' A visible count below the COUNT total is shown in red. Example: 800 shown of 1000 counted. A
     ''' grid filter also lowers the visible count, so it triggers the same warning. RowIndex is
-    ''' zero-based and stays 0 when no row is active.
+    ''' VisibleIndex + 1 and stays 0 when no row is active.
     ''' </summary>
     Private Sub StatusStripText()
         Try
             Dim RowIndex As Integer = 0
             If IsNothing(UltraGrid1.ActiveRow) = False Then
-                RowIndex = UltraGrid1.ActiveRow.VisibleIndex
+                RowIndex = UltraGrid1.ActiveRow.VisibleIndex + 1
             End If
             Dim sts As StatusStrip = StatusStrip1
             If UltraGrid1.Rows.FilteredInRowCount < _intRecords Then
@@ -1141,21 +1145,21 @@ Public Class dlgNstCfgOrdSelNew
 
                     strPrtMaterial = CStr(NZ(Row.Cells("OrdPrtMaterial").Value, ""))
                     dblPrtMaterialthickness = CDbl(NZ(Row.Cells("MaterialThickness").Value, 0))
-                    ' With a DBNull machine, NZ returns 0 and CStr makes it "0", which is then
-                    ' compared to _NstMachine as text.
-                    strActCfgMachine = CStr(NZ(Row.Cells("Machine").Value, 0))
+                    ' A DBNull machine becomes "", as for _NstMachine above, so the two compare
+                    ' as text alike.
+                    strActCfgMachine = CStr(NZ(Row.Cells("Machine").Value, ""))
                     ' Open quantity is ordered minus programmed, with DBNull taken as 0. Example:
                     ' OrdPrtCount 10, OrdPrtPrgCount 4 gives 6. Rows with 0 or less are skipped by
                     ' the test below.
                     intCfgOrderCount = CInt(NZ(Row.Cells("OrdPrtCount").Value, 0) - NZ(Row.Cells("OrdPrtPrgCount").Value, 0))
 
                     ' And binds tighter than Or, so this reads as (flag 0 and open > 0 and same
-                    ' material and same thickness) Or (flag 1 and the same three tests and same
-                    ' machine). Any other flag value adds no row. Material is an exact string
+                    ' material and same thickness) Or (flag nonzero, as for the job machine above,
+                    ' and the same three tests and same machine). Material is an exact string
                     ' compare and thickness an exact Double compare, so 2 and 2.0 match but
                     ' 2.00001 does not. The first row is tested here too, so it is added only if
                     ' it has an open quantity.
-                    If _NstCfgPrtNewMachine = 0 And intCfgOrderCount > 0 And strPrtMaterial = _NstMaterial And dblPrtMaterialthickness = _NstMaterialthickness Or _NstCfgPrtNewMachine = 1 And intCfgOrderCount > 0 And strPrtMaterial = _NstMaterial And dblPrtMaterialthickness = _NstMaterialthickness And strActCfgMachine = _NstMachine Then
+                    If _NstCfgPrtNewMachine = 0 And intCfgOrderCount > 0 And strPrtMaterial = _NstMaterial And dblPrtMaterialthickness = _NstMaterialthickness Or _NstCfgPrtNewMachine <> 0 And intCfgOrderCount > 0 And strPrtMaterial = _NstMaterial And dblPrtMaterialthickness = _NstMaterialthickness And strActCfgMachine = _NstMachine Then
                         With frmNstCfg.ObjDs.Tables("NestCfgOrd")
                             Dim CfgOrd As DataRow = frmNstCfg.ObjDs.Tables("NestCfgOrd").NewRow
                             With CfgOrd
