@@ -579,8 +579,9 @@ Public Class dlgNstCfgShtSel
         Dim listCols As New List(Of String)
         Dim col As Infragistics.Win.UltraWinGrid.UltraGridColumn
 
-        ' Filename, Machine, DataType, NestShtType and NestShtCount are fetched even when hidden.
-        ' NstCfgShtAdd reads Filename, NestShtType and NestShtCount from the cells. Any other
+        ' Filename, Machine, DataType, NestShtType, NestShtCount, Material, MaterialThickness and
+        ' MaterialFormat are fetched even when hidden. NstCfgShtAdd reads Filename, NestShtType,
+        ' NestShtCount, Material, MaterialThickness and MaterialFormat from the cells. Any other
         ' column is fetched only while it is visible.
         For Each col In UltraGrid1.DisplayLayout.Bands(0).Columns
             If col.Key.ToLower = "filename" Then
@@ -592,6 +593,12 @@ Public Class dlgNstCfgShtSel
             ElseIf col.Key.ToLower = "nestshttype" Then
                 listCols.Add(col.Key)
             ElseIf col.Key.ToLower = "nestshtcount" Then
+                listCols.Add(col.Key)
+            ElseIf col.Key.ToLower = "material" Then
+                listCols.Add(col.Key)
+            ElseIf col.Key.ToLower = "materialthickness" Then
+                listCols.Add(col.Key)
+            ElseIf col.Key.ToLower = "materialformat" Then
                 listCols.Add(col.Key)
             ElseIf Not col.Hidden Then
                 listCols.Add(col.Key)
@@ -800,7 +807,7 @@ Public Class dlgNstCfgShtSel
         Try
             Dim RowVisibleIndex As Integer = 0
             If Not UltraGrid1.ActiveRow Is Nothing Then
-                RowVisibleIndex = UltraGrid1.ActiveRow.VisibleIndex
+                RowVisibleIndex = UltraGrid1.ActiveRow.VisibleIndex + 1
             End If
 
             With StatusStrip1
