@@ -413,66 +413,68 @@ Public Class dlgNstCut
         If cnn.State = ConnectionState.Closed Then
             cnn.Open()
         End If
+        Try
 
-        Dim cmdRecordsTemp As Data.Common.DbCommand = Nothing, strRecordsTemp As String = ""
-        Dim cmdNstCut As Data.Common.DbCommand = Nothing, strNstCut As String = ""
+            Dim cmdRecordsTemp As Data.Common.DbCommand = Nothing, strRecordsTemp As String = ""
+            Dim cmdNstCut As Data.Common.DbCommand = Nothing, strNstCut As String = ""
 
-        ' The machine list is merged and accepted first, so its rows never count as changes for
-        ' HasChanges.
-        _objDs.Merge(DsNcDataMachine)
-        _objDs.AcceptChanges()
+            ' The machine list is merged and accepted first, so its rows never count as changes for
+            ' HasChanges.
+            _objDs.Merge(DsNcDataMachine)
+            _objDs.AcceptChanges()
 
-        strRecordsTemp = "SELECT COUNT(*) FROM NestCut"
-        cmdRecordsTemp = pf.CreateCommand
-        cmdRecordsTemp.CommandText = strRecordsTemp
-        cmdRecordsTemp.Connection = cnn
-        BrariTro.clsDbPf.CommandFix(cmdRecordsTemp)
+            strRecordsTemp = "SELECT COUNT(*) FROM NestCut"
+            cmdRecordsTemp = pf.CreateCommand
+            cmdRecordsTemp.CommandText = strRecordsTemp
+            cmdRecordsTemp.Connection = cnn
+            BrariTro.clsDbPf.CommandFix(cmdRecordsTemp)
 
-        ' The total row count in the database. StatusStripText compares it with the rows shown,
-        ' for example 120 shown of 150 turns the status red.
-        _intRecords = Val(cmdRecordsTemp.ExecuteScalar)
+            ' The total row count in the database. StatusStripText compares it with the rows shown,
+            ' for example 120 shown of 150 turns the status red.
+            _intRecords = Val(cmdRecordsTemp.ExecuteScalar)
 
-        ' The column list comes from the dataset schema, so the query matches the NestCut table it
-        ' fills.
-        strNstCut = "SELECT " & _objDs.GetStrDataColumns("NESTCUT") & " FROM NestCut"
-        cmdNstCut = pf.CreateCommand
-        ' ORDER BY is added only when SqlOrderBy is set and the grid has sorted columns. Otherwise
-        ' the database order is kept.
-        If CBool(StA.Item("SqlOrderBy", False)) Then
-            Dim strOrderBy As String = GetSqlOrderBy(BrariTro.clsDbPf.GetPfType(cmdNstCut.GetType.ToString))
-            If strOrderBy.Length > 0 Then
-                strNstCut = strNstCut & " ORDER BY " & strOrderBy
+            ' The column list comes from the dataset schema, so the query matches the NestCut table it
+            ' fills.
+            strNstCut = "SELECT " & _objDs.GetStrDataColumns("NESTCUT") & " FROM NestCut"
+            cmdNstCut = pf.CreateCommand
+            ' ORDER BY is added only when SqlOrderBy is set and the grid has sorted columns. Otherwise
+            ' the database order is kept.
+            If CBool(StA.Item("SqlOrderBy", False)) Then
+                Dim strOrderBy As String = GetSqlOrderBy(BrariTro.clsDbPf.GetPfType(cmdNstCut.GetType.ToString))
+                If strOrderBy.Length > 0 Then
+                    strNstCut = strNstCut & " ORDER BY " & strOrderBy
+                End If
             End If
-        End If
-        cmdNstCut.CommandText = strNstCut
-        cmdNstCut.Connection = cnn
-        BrariTro.clsDbPf.CommandFix(cmdNstCut)
-        _objDaNstCut = pf.CreateDataAdapter
+            cmdNstCut.CommandText = strNstCut
+            cmdNstCut.Connection = cnn
+            BrariTro.clsDbPf.CommandFix(cmdNstCut)
+            _objDaNstCut = pf.CreateDataAdapter
 
-        ' AddWithKey brings in the primary key. The command builder needs it to generate the
-        ' update and delete commands.
-        _objDaNstCut.MissingSchemaAction = MissingSchemaAction.AddWithKey
-        _objDaNstCut.SelectCommand = cmdNstCut
+            ' AddWithKey brings in the primary key. The command builder needs it to generate the
+            ' update and delete commands.
+            _objDaNstCut.MissingSchemaAction = MissingSchemaAction.AddWithKey
+            _objDaNstCut.SelectCommand = cmdNstCut
 
-        Dim retDaNstCut As Boolean = SolmeFen.MyTask.DataAdapterFill(objMyTask, _objDaNstCut, _objDs.Tables("NestCut"))
+            Dim retDaNstCut As Boolean = SolmeFen.MyTask.DataAdapterFill(objMyTask, _objDaNstCut, _objDs.Tables("NestCut"))
 
-        ' The commands are generated once here while the connection is open. DataUpdate later
-        ' binds them to a fresh connection and transaction.
-        Dim cbNstCut As Data.Common.DbCommandBuilder = pf.CreateCommandBuilder
-        cbNstCut.ConflictOption = clsGlobal.CbConflictOption
-        cbNstCut.DataAdapter = _objDaNstCut
+            ' The commands are generated once here while the connection is open. DataUpdate later
+            ' binds them to a fresh connection and transaction.
+            Dim cbNstCut As Data.Common.DbCommandBuilder = pf.CreateCommandBuilder
+            cbNstCut.ConflictOption = clsGlobal.CbConflictOption
+            cbNstCut.DataAdapter = _objDaNstCut
 
-        With _objDaNstCut
-            .InsertCommand = cbNstCut.GetInsertCommand
-            .UpdateCommand = cbNstCut.GetUpdateCommand
-            .DeleteCommand = cbNstCut.GetDeleteCommand
-        End With
+            With _objDaNstCut
+                .InsertCommand = cbNstCut.GetInsertCommand
+                .UpdateCommand = cbNstCut.GetUpdateCommand
+                .DeleteCommand = cbNstCut.GetDeleteCommand
+            End With
 
-        ' The adapter commands keep this closed connection until DataUpdate assigns a new one.
-        If cnn.State = ConnectionState.Open Then cnn.Close()
-
-        _objDs.AcceptChanges()
-        Return retDaNstCut
+            _objDs.AcceptChanges()
+            Return retDaNstCut
+        Finally
+            ' The adapter commands keep this closed connection until DataUpdate assigns a new one.
+            If cnn.State = ConnectionState.Open Then cnn.Close()
+        End Try
     End Function
     ''' <summary>
     ''' Builds the ORDER BY list from the sorted columns of band 0, in their sort order. Columns
@@ -640,10 +642,11 @@ Public Class dlgNstCut
                         ' failing row, and the exception goes on to the outer handler.
                         _objDs.Tables("NestCut").RejectChanges()
                         Throw
+                    Finally
+                        If cnn.State = ConnectionState.Open Then
+                            cnn.Close()
+                        End If
                     End Try
-                    If cnn.State = ConnectionState.Open Then
-                        cnn.Close()
-                    End If
                 End With
             End If
 
@@ -855,7 +858,7 @@ Public Class dlgNstCut
         Try
             Dim li_rad As Integer = 0
             If Not UltraGrid1.ActiveRow Is Nothing Then
-                li_rad = UltraGrid1.ActiveRow.VisibleIndex
+                li_rad = UltraGrid1.ActiveRow.VisibleIndex + 1
             End If
             With StatusStrip1
                 'Status melden
@@ -948,7 +951,7 @@ Public Class dlgNstCut
 
     Private Sub SaveLayoutUg()
         Try
-            Dim lit1 As New List(Of String) From {_objDs.Tables("NcData").TableName}
+            Dim lit1 As New List(Of String) From {_objDs.Tables("NestCut").TableName}
             DefaultLayoutSave(_UgFilenameT, StU, LayoutSave, StL, UltraGrid1, _UgKeyT, lit1)
         Catch ex As Exception
             MsgBox(ex.ToString, MsgBoxStyle.Critical)
