@@ -329,65 +329,69 @@ Public Class dlgNstOrdSel
         _Filename = CtlOwner.FilenameGet
         Dim pf As System.Data.Common.DbProviderFactory = CtlOwner.DbPf
         Dim cnn As System.Data.Common.DbConnection = pf.CreateConnection
-        cnn.ConnectionString = CtlOwner.dbDc.CnnStr
-        If cnn.State = ConnectionState.Closed Then cnn.Open()
-        Dim cmdR As System.Data.Common.DbCommand = Nothing
-        Dim strSqlR As String = ""
-        Dim cmdS As System.Data.Common.DbCommand = Nothing
-        Dim strSqlS As String = ""
-        ' The machine data is merged and accepted before the fill, so those rows are Unchanged and
-        ' are not cleared by the NcData load.
-        _objDs.Merge(clsGlobal.DsNcDataMachine)
-        _objDs.AcceptChanges()
-        Dim strCols As String = Me.GetSqlCols()
-        ' A nonzero flag limits that data type to rows with DataArchive <> 0. For example,
-        ' NstSelFlagOrdPrt = 1 and NstSelFlagOrdAsm = 0 list only parts with DataArchive <> 0, but
-        ' every assembly.
-        If _NstSelFlagOrdPrt = 0 And _NstSelFlagOrdAsm = 0 Then
-            strSqlR = "SELECT COUNT(*) FROM NcData WHERE (DataType = @DataTypePrt OR DataType = @DataTypeAsm)"
-            strSqlS = "SELECT " & strCols & " FROM NcData WHERE (DataType = @DataTypePrt OR DataType = @DataTypeAsm)"
-        ElseIf _NstSelFlagOrdPrt <> 0 And _NstSelFlagOrdAsm = 0 Then
-            strSqlR = "SELECT COUNT(*) FROM NcData WHERE ((DataType = @DataTypePrt AND DataArchive <> 0) OR DataType = @DataTypeAsm)"
-            strSqlS = "SELECT " & strCols & " FROM NcData WHERE ((DataType = @DataTypePrt AND DataArchive <> 0) OR DataType = @DataTypeAsm)"
-        ElseIf _NstSelFlagOrdPrt = 0 And _NstSelFlagOrdAsm <> 0 Then
-            strSqlR = "SELECT COUNT(*) FROM NcData WHERE (DataType = @DataTypePrt OR (DataType = @DataTypeAsm AND DataArchive <> 0))"
-            strSqlS = "SELECT " & strCols & " FROM NcData WHERE (DataType = @DataTypePrt OR (DataType = @DataTypeAsm AND DataArchive <> 0))"
-        Else
-            strSqlR = "SELECT COUNT(*) FROM NcData WHERE ((DataType = @DataTypePrt AND DataArchive <> 0) OR (DataType = @DataTypeAsm AND DataArchive <> 0))"
-            strSqlS = "SELECT " & strCols & " FROM NcData WHERE ((DataType = @DataTypePrt AND DataArchive <> 0) OR (DataType = @DataTypeAsm AND DataArchive <> 0))"
-        End If
-        '   Records
-        cmdR = pf.CreateCommand
-        cmdR.CommandText = strSqlR
-        cmdR.Parameters.Add(clsDbPf.CreateParameter(pf, "@DataTypePrt", DbType.Int16, enumCamDataType.Prt))
-        cmdR.Parameters.Add(clsDbPf.CreateParameter(pf, "@DataTypeAsm", DbType.Int16, enumCamDataType.Asm))
-        cmdR.Connection = cnn
-        clsDbPf.CommandFix(cmdR)
-        _intRecords = CType(Val(cmdR.ExecuteScalar), Integer)
-
-        '   Select
-        cmdS = pf.CreateCommand
-        '   Df Sort
-        If CType(StA.Content("SqlOrderBy", False), Boolean) Then
-            Dim strSqlOrderBy As String = GetSqlOrderBy(clsDbPf.GetPfType(cmdS.GetType.ToString))
-            If strSqlOrderBy.Length > 0 Then
-                strSqlS &= " ORDER BY " & strSqlOrderBy
+        Try
+            cnn.ConnectionString = CtlOwner.dbDc.CnnStr
+            If cnn.State = ConnectionState.Closed Then cnn.Open()
+            Dim cmdR As System.Data.Common.DbCommand = Nothing
+            Dim strSqlR As String = ""
+            Dim cmdS As System.Data.Common.DbCommand = Nothing
+            Dim strSqlS As String = ""
+            ' The machine data is merged and accepted before the fill, so those rows are Unchanged and
+            ' are not cleared by the NcData load.
+            _objDs.Merge(clsGlobal.DsNcDataMachine)
+            _objDs.AcceptChanges()
+            Dim strCols As String = Me.GetSqlCols()
+            ' A nonzero flag limits that data type to rows with DataArchive <> 0. For example,
+            ' NstSelFlagOrdPrt = 1 and NstSelFlagOrdAsm = 0 list only parts with DataArchive <> 0, but
+            ' every assembly.
+            If _NstSelFlagOrdPrt = 0 And _NstSelFlagOrdAsm = 0 Then
+                strSqlR = "SELECT COUNT(*) FROM NcData WHERE (DataType = @DataTypePrt OR DataType = @DataTypeAsm)"
+                strSqlS = "SELECT " & strCols & " FROM NcData WHERE (DataType = @DataTypePrt OR DataType = @DataTypeAsm)"
+            ElseIf _NstSelFlagOrdPrt <> 0 And _NstSelFlagOrdAsm = 0 Then
+                strSqlR = "SELECT COUNT(*) FROM NcData WHERE ((DataType = @DataTypePrt AND DataArchive <> 0) OR DataType = @DataTypeAsm)"
+                strSqlS = "SELECT " & strCols & " FROM NcData WHERE ((DataType = @DataTypePrt AND DataArchive <> 0) OR DataType = @DataTypeAsm)"
+            ElseIf _NstSelFlagOrdPrt = 0 And _NstSelFlagOrdAsm <> 0 Then
+                strSqlR = "SELECT COUNT(*) FROM NcData WHERE (DataType = @DataTypePrt OR (DataType = @DataTypeAsm AND DataArchive <> 0))"
+                strSqlS = "SELECT " & strCols & " FROM NcData WHERE (DataType = @DataTypePrt OR (DataType = @DataTypeAsm AND DataArchive <> 0))"
+            Else
+                strSqlR = "SELECT COUNT(*) FROM NcData WHERE ((DataType = @DataTypePrt AND DataArchive <> 0) OR (DataType = @DataTypeAsm AND DataArchive <> 0))"
+                strSqlS = "SELECT " & strCols & " FROM NcData WHERE ((DataType = @DataTypePrt AND DataArchive <> 0) OR (DataType = @DataTypeAsm AND DataArchive <> 0))"
             End If
-        End If
-        cmdS.CommandText = strSqlS
-        cmdS.Parameters.Add(clsDbPf.CreateParameter(pf, "@DataTypePrt", DbType.Int16, enumCamDataType.Prt))
-        cmdS.Parameters.Add(clsDbPf.CreateParameter(pf, "@DataTypeAsm", DbType.Int16, enumCamDataType.Asm))
-        cmdS.Connection = cnn
-        clsDbPf.CommandFix(cmdS)
-        Dim DaS As System.Data.Common.DbDataAdapter = pf.CreateDataAdapter
-        DaS.SelectCommand = cmdS
-        Dim bolReturn As Boolean = SolmeFen.MyTask.DataAdapterFill(objMyTask, DaS, _objDs.Tables("NcData"))
+            '   Records
+            cmdR = pf.CreateCommand
+            cmdR.CommandText = strSqlR
+            cmdR.Parameters.Add(clsDbPf.CreateParameter(pf, "@DataTypePrt", DbType.Int16, enumCamDataType.Prt))
+            cmdR.Parameters.Add(clsDbPf.CreateParameter(pf, "@DataTypeAsm", DbType.Int16, enumCamDataType.Asm))
+            cmdR.Connection = cnn
+            clsDbPf.CommandFix(cmdR)
+            _intRecords = CType(Val(cmdR.ExecuteScalar), Integer)
 
-        If cnn.State = ConnectionState.Open Then cnn.Close()
-        _objDs.AcceptChanges()
-        CtlOwner.UltraGridColInitCtl(UltraGrid1, _objDs.Tables("NcData"))
-        CtlOwner.DataLoadUgDropDown(UltraGrid1)
-        Return bolReturn
+            '   Select
+            cmdS = pf.CreateCommand
+            '   Df Sort
+            If CType(StA.Content("SqlOrderBy", False), Boolean) Then
+                Dim strSqlOrderBy As String = GetSqlOrderBy(clsDbPf.GetPfType(cmdS.GetType.ToString))
+                If strSqlOrderBy.Length > 0 Then
+                    strSqlS &= " ORDER BY " & strSqlOrderBy
+                End If
+            End If
+            cmdS.CommandText = strSqlS
+            cmdS.Parameters.Add(clsDbPf.CreateParameter(pf, "@DataTypePrt", DbType.Int16, enumCamDataType.Prt))
+            cmdS.Parameters.Add(clsDbPf.CreateParameter(pf, "@DataTypeAsm", DbType.Int16, enumCamDataType.Asm))
+            cmdS.Connection = cnn
+            clsDbPf.CommandFix(cmdS)
+            Dim DaS As System.Data.Common.DbDataAdapter = pf.CreateDataAdapter
+            DaS.SelectCommand = cmdS
+            Dim bolReturn As Boolean = SolmeFen.MyTask.DataAdapterFill(objMyTask, DaS, _objDs.Tables("NcData"))
+
+            If cnn.State = ConnectionState.Open Then cnn.Close()
+            _objDs.AcceptChanges()
+            CtlOwner.UltraGridColInitCtl(UltraGrid1, _objDs.Tables("NcData"))
+            CtlOwner.DataLoadUgDropDown(UltraGrid1)
+            Return bolReturn
+        Finally
+            cnn.Dispose()
+        End Try
     End Function
     ''' <summary>
     ''' Builds an ORDER BY list from the band's sorted columns, in SortedColumns order. Unsorted
@@ -613,13 +617,13 @@ Public Class dlgNstOrdSel
         End Try
     End Sub
     ''' <summary>
-    ''' The row number is the zero-based VisibleIndex. Red text means fewer rows are filtered in
+    ''' The row number is VisibleIndex + 1, 0 with no active row. Red text means fewer rows are filtered in
     ''' than the database count. For example, with 500 counted and 120 shown, it reads "120 of 500".
     ''' </summary>
     Private Sub StatusStripText()
         Try
             Dim intRowNr As Integer = 0
-            If Not UltraGrid1.ActiveRow Is Nothing Then intRowNr = UltraGrid1.ActiveRow.VisibleIndex
+            If Not UltraGrid1.ActiveRow Is Nothing Then intRowNr = UltraGrid1.ActiveRow.VisibleIndex + 1
             With Me.StatusStrip1
                 If UltraGrid1.Rows.FilteredInRowCount < _intRecords Then
                     .Items("Status").ForeColor = System.Drawing.Color.Tomato
@@ -735,188 +739,192 @@ Public Class dlgNstOrdSel
             End If
             Dim pf As System.Data.Common.DbProviderFactory = CtlOwner.DbPf
             Dim cnn As System.Data.Common.DbConnection = pf.CreateConnection
-            cnn.ConnectionString = CtlOwner.dbDc.CnnStr
-            Dim tspBase As ToolStripProgressBar = CType(StatusStrip1.Items("Progress"), ToolStripProgressBar)
-            UltraGrid1.EventManager.AllEventsEnabled = False
-            tspBase.Value = 0
-            tspBase.Minimum = 0
-            ' The maximum is one more than the selected rows. Each row adds a step, and the final
-            ' step after the loop fills the bar. For example, 4 rows give a maximum of 5.
-            tspBase.Maximum = UltraGrid1.Selected.Rows.Count + 1
-            tspBase.Visible = True
-            StatusStrip1.Refresh()
-            UltraGrid1.DisplayLayout.Override.AllowDelete = DefaultableBoolean.False
-            '   Rows sortieren und in array kopieren
-            UltraGrid1.Selected.Rows.Sort()
-            Dim aryRows(UltraGrid1.Selected.Rows.Count - 1) As UltraGridRow
-            UltraGrid1.Selected.Rows.CopyTo(aryRows, 0)
-            For Each objNcRow As Infragistics.Win.UltraWinGrid.UltraGridRow In aryRows
-                If objNcRow.Selected Then
-                    objNcRow.Activate()
-                    tspBase.Value += 1
-                    ' A missing DataType becomes 0. That matches neither Prt nor Asm, so the row
-                    ' is skipped without any message.
-                    Dim DataType As JalleLia.enumCamDataType = CType(NZ(objNcRow.Cells("DataType").Value, 0), JalleLia.enumCamDataType)
-                    If DataType = enumCamDataType.Prt Then
-                        Dim PrtFilename As String = CType(NZ(objNcRow.Cells("Filename").Value, ""), String)
-                        Dim PrtMaterial As String = CType(NZ(objNcRow.Cells("Material").Value, ""), String)
-                        Dim PrtMaterialThickness As Double = Val(NZ(objNcRow.Cells("MaterialThickness").Value, "0"))
-                        Dim ArchivFiles As Integer = CType(NZ(objNcRow.Cells("DataArchive").Value, 0), Integer)
-                        ' A part is written only when it has a material and a thickness above 0.
-                        ' Other parts are collected in strMsg and reported after the loop instead
-                        ' of being added.
-                        If PrtMaterial.Length > 0 And PrtMaterialThickness > 0 Then
+            Try
+                cnn.ConnectionString = CtlOwner.dbDc.CnnStr
+                Dim tspBase As ToolStripProgressBar = CType(StatusStrip1.Items("Progress"), ToolStripProgressBar)
+                UltraGrid1.EventManager.AllEventsEnabled = False
+                tspBase.Value = 0
+                tspBase.Minimum = 0
+                ' The maximum is one more than the selected rows. Each row adds a step, and the final
+                ' step after the loop fills the bar. For example, 4 rows give a maximum of 5.
+                tspBase.Maximum = UltraGrid1.Selected.Rows.Count + 1
+                tspBase.Visible = True
+                StatusStrip1.Refresh()
+                UltraGrid1.DisplayLayout.Override.AllowDelete = DefaultableBoolean.False
+                '   Rows sortieren und in array kopieren
+                UltraGrid1.Selected.Rows.Sort()
+                Dim aryRows(UltraGrid1.Selected.Rows.Count - 1) As UltraGridRow
+                UltraGrid1.Selected.Rows.CopyTo(aryRows, 0)
+                For Each objNcRow As Infragistics.Win.UltraWinGrid.UltraGridRow In aryRows
+                    If objNcRow.Selected Then
+                        objNcRow.Activate()
+                        tspBase.Value += 1
+                        ' A missing DataType becomes 0. That matches neither Prt nor Asm, so the row
+                        ' is skipped without any message.
+                        Dim DataType As JalleLia.enumCamDataType = CType(NZ(objNcRow.Cells("DataType").Value, 0), JalleLia.enumCamDataType)
+                        If DataType = enumCamDataType.Prt Then
+                            Dim PrtFilename As String = CType(NZ(objNcRow.Cells("Filename").Value, ""), String)
+                            Dim PrtMaterial As String = CType(NZ(objNcRow.Cells("Material").Value, ""), String)
+                            Dim PrtMaterialThickness As Double = Val(NZ(objNcRow.Cells("MaterialThickness").Value, "0"))
+                            Dim ArchivFiles As Integer = CType(NZ(objNcRow.Cells("DataArchive").Value, 0), Integer)
+                            ' A part is written only when it has a material and a thickness above 0.
+                            ' Other parts are collected in strMsg and reported after the loop instead
+                            ' of being added.
+                            If PrtMaterial.Length > 0 And PrtMaterialThickness > 0 Then
+                                If cnn.State = ConnectionState.Closed Then cnn.Open()
+                                '   Prüfen
+                                Dim cmd As System.Data.Common.DbCommand = cnn.CreateCommand
+                                cmd.CommandText = "SELECT COUNT(*) FROM NestOrd WHERE OrdFilename = @OrdFilename AND OrdPrtFilename = @OrdPrtFilename AND OrdDataType = @OrdDataType"
+                                cmd.Parameters.Add(clsDbPf.CreateParameter(pf, "@OrdFilename", DbType.String, 225, strFilenameNst))
+                                cmd.Parameters.Add(clsDbPf.CreateParameter(pf, "@OrdPrtFilename", DbType.String, 225, PrtFilename))
+                                cmd.Parameters.Add(clsDbPf.CreateParameter(pf, "@OrdDataType", DbType.Int16, DataType))
+                                clsDbPf.CommandFix(cmd)
+                                If CType(cmd.ExecuteScalar, Integer) = 0 Then
+                                    cmd = cnn.CreateCommand
+                                    cmd.CommandText = "INSERT INTO NestOrd (OrdFilename, OrdPrtFilename, OrdDataType, OrdAsmFilename, OrdPrtMaterial, OrdPrtPriority, OrdPrtCount, OrdPrtPrgCount, OrdPrtProCount) VALUES(@OrdFilename, @OrdPrtFilename, @OrdDataType, @OrdAsmFilename, @OrdPrtMaterial, @OrdPrtPriority, @OrdPrtCount, @OrdPrtPrgCount, @OrdPrtProCount)"
+                                    cmd.Parameters.Add(clsDbPf.CreateParameter(pf, "@OrdFilename", DbType.String, 225, strFilenameNst))
+                                    cmd.Parameters.Add(clsDbPf.CreateParameter(pf, "@OrdPrtFilename", DbType.String, 225, PrtFilename))
+                                    cmd.Parameters.Add(clsDbPf.CreateParameter(pf, "@OrdDataType", DbType.Int16, DataType))
+                                    ' Direct parts are stored with "_" as the assembly name and
+                                    ' DataType Prt. Assembly children are stored with DataType Asm and
+                                    ' their assembly's filename. So the same part can appear once on
+                                    ' its own and once for each assembly that contains it, without the
+                                    ' rows colliding.
+                                    cmd.Parameters.Add(clsDbPf.CreateParameter(pf, "@OrdAsmFilename", DbType.String, 225, "_"))
+                                    cmd.Parameters.Add(clsDbPf.CreateParameter(pf, "@OrdPrtMaterial", DbType.String, 50, PrtMaterial))
+                                    ' New rows always start with priority 50 and with OrdPrtPrgCount
+                                    ' and OrdPrtProCount at 0.
+                                    cmd.Parameters.Add(clsDbPf.CreateParameter(pf, "@OrdPrtPriority", DbType.Int32, 50))
+                                    cmd.Parameters.Add(clsDbPf.CreateParameter(pf, "@OrdPrtCount", DbType.Int32, _intPrtCount))
+                                    cmd.Parameters.Add(clsDbPf.CreateParameter(pf, "@OrdPrtPrgCount", DbType.Int32, 0))
+                                    cmd.Parameters.Add(clsDbPf.CreateParameter(pf, "@OrdPrtProCount", DbType.Int32, 0))
+                                    clsDbPf.CommandFix(cmd)
+                                    ' Each insert or update commits on its own. A failure rolls back
+                                    ' only that statement and is rethrown to the outer Catch. Rows
+                                    ' handled before it stay committed, and the rows after it are not
+                                    ' processed.
+                                    Dim tra As System.Data.Common.DbTransaction = cnn.BeginTransaction
+                                    cmd.Transaction = tra
+                                    Try
+                                        cmd.ExecuteNonQuery()
+                                        tra.Commit()
+                                    Catch ex As Exception
+                                        tra.Rollback()
+                                        Throw
+                                    End Try
+                                Else
+                                    cmd = cnn.CreateCommand
+                                    ' An existing order row keeps its entry and its count grows. For
+                                    ' example, a stored OrdPrtCount of 3 plus a quantity of 2 gives 5.
+                                    cmd.CommandText = "UPDATE NestOrd SET OrdPrtCount = (OrdPrtCount + @OrdPrtCount) WHERE OrdFilename = @OrdFilename AND OrdPrtFilename = @OrdPrtFilename AND OrdDataType = @OrdDataType"
+                                    cmd.Parameters.Add(clsDbPf.CreateParameter(pf, "@OrdPrtCount", DbType.Int32, _intPrtCount))
+                                    cmd.Parameters.Add(clsDbPf.CreateParameter(pf, "@OrdFilename", DbType.String, 225, strFilenameNst))
+                                    cmd.Parameters.Add(clsDbPf.CreateParameter(pf, "@OrdPrtFilename", DbType.String, 225, PrtFilename))
+                                    cmd.Parameters.Add(clsDbPf.CreateParameter(pf, "@OrdDataType", DbType.Int16, DataType))
+                                    clsDbPf.CommandFix(cmd)
+                                    Dim tra As System.Data.Common.DbTransaction = cnn.BeginTransaction
+                                    cmd.Transaction = tra
+                                    Try
+                                        cmd.ExecuteNonQuery()
+                                        tra.Commit()
+                                    Catch ex As Exception
+                                        tra.Rollback()
+                                        Throw
+                                    End Try
+                                End If
+                                If cnn.State = ConnectionState.Open Then cnn.Close()
+                            Else
+                                strMsg.AppendLine(Rm.GetString("Msg_InfoNestOrdPrtCheck01", " - Teil: {0}; Material: {1}; Dicke: {2}", PrtFilename, PrtMaterial, PrtMaterialThickness))
+                            End If
+                        ElseIf DataType = enumCamDataType.Asm Then
+                            Dim AsmFilename As String = CType(NZ(objNcRow.Cells("Filename").Value, ""), String)
                             If cnn.State = ConnectionState.Closed Then cnn.Open()
-                            '   Prüfen
                             Dim cmd As System.Data.Common.DbCommand = cnn.CreateCommand
-                            cmd.CommandText = "SELECT COUNT(*) FROM NestOrd WHERE OrdFilename = @OrdFilename AND OrdPrtFilename = @OrdPrtFilename AND OrdDataType = @OrdDataType"
-                            cmd.Parameters.Add(clsDbPf.CreateParameter(pf, "@OrdFilename", DbType.String, 225, strFilenameNst))
-                            cmd.Parameters.Add(clsDbPf.CreateParameter(pf, "@OrdPrtFilename", DbType.String, 225, PrtFilename))
-                            cmd.Parameters.Add(clsDbPf.CreateParameter(pf, "@OrdDataType", DbType.Int16, DataType))
+                            ' The inner join drops child entries that have no NcData row. The material
+                            ' comes from NestAsm and the thickness from NcData. Children are written
+                            ' without the material and thickness check used for single parts.
+                            cmd.CommandText = "SELECT " & clsGlobal.DsNcData.GetStrDataColumns("NESTASM", "NestAsm") & ", " & clsGlobal.DsNcData.GetStrDataColumns("NCDATA", "NcData") & " FROM NestAsm INNER JOIN NcData ON NestAsm.AsmPrtFilename = NcData.Filename WHERE NestAsm.AsmFilename = @AsmFilename"
+                            cmd.Parameters.Add(clsDbPf.CreateParameter(pf, "@AsmFilename", DbType.String, 225, AsmFilename))
                             clsDbPf.CommandFix(cmd)
-                            If CType(cmd.ExecuteScalar, Integer) = 0 Then
+                            Dim DtChdAsmAll As New DataTable("NstAsm ")
+                            DtChdAsmAll.Load(cmd.ExecuteReader)
+                            DtChdAsmAll.AcceptChanges()
+                            For Each objRow As DataRow In DtChdAsmAll.Rows
+                                Dim AsmPrtFilename As String = CType(NZ(objRow("AsmPrtFilename"), ""), String)
+                                Dim AsmPrtMaterial As String = CType(NZ(objRow("AsmPrtMaterial"), ""), String)
+                                Dim AsmPrtMaterialThickness As Double = Val(NZ(objRow("MaterialThickness"), "0"))
+                                Dim AsmPrtCount As Object = NZ(objRow("AsmPrtCount"), "0")
                                 cmd = cnn.CreateCommand
-                                cmd.CommandText = "INSERT INTO NestOrd (OrdFilename, OrdPrtFilename, OrdDataType, OrdAsmFilename, OrdPrtMaterial, OrdPrtPriority, OrdPrtCount, OrdPrtPrgCount, OrdPrtProCount) VALUES(@OrdFilename, @OrdPrtFilename, @OrdDataType, @OrdAsmFilename, @OrdPrtMaterial, @OrdPrtPriority, @OrdPrtCount, @OrdPrtPrgCount, @OrdPrtProCount)"
+                                cmd.CommandText = "SELECT COUNT(*) FROM NestOrd WHERE OrdFilename = @OrdFilename AND OrdPrtFilename = @OrdPrtFilename AND OrdDataType = @OrdDataType AND OrdAsmFilename = @OrdAsmFilename"
                                 cmd.Parameters.Add(clsDbPf.CreateParameter(pf, "@OrdFilename", DbType.String, 225, strFilenameNst))
-                                cmd.Parameters.Add(clsDbPf.CreateParameter(pf, "@OrdPrtFilename", DbType.String, 225, PrtFilename))
+                                cmd.Parameters.Add(clsDbPf.CreateParameter(pf, "@OrdPrtFilename", DbType.String, 225, AsmPrtFilename))
                                 cmd.Parameters.Add(clsDbPf.CreateParameter(pf, "@OrdDataType", DbType.Int16, DataType))
-                                ' Direct parts are stored with "_" as the assembly name and
-                                ' DataType Prt. Assembly children are stored with DataType Asm and
-                                ' their assembly's filename. So the same part can appear once on
-                                ' its own and once for each assembly that contains it, without the
-                                ' rows colliding.
-                                cmd.Parameters.Add(clsDbPf.CreateParameter(pf, "@OrdAsmFilename", DbType.String, 225, "_"))
-                                cmd.Parameters.Add(clsDbPf.CreateParameter(pf, "@OrdPrtMaterial", DbType.String, 50, PrtMaterial))
-                                ' New rows always start with priority 50 and with OrdPrtPrgCount
-                                ' and OrdPrtProCount at 0.
-                                cmd.Parameters.Add(clsDbPf.CreateParameter(pf, "@OrdPrtPriority", DbType.Int32, 50))
-                                cmd.Parameters.Add(clsDbPf.CreateParameter(pf, "@OrdPrtCount", DbType.Int32, _intPrtCount))
-                                cmd.Parameters.Add(clsDbPf.CreateParameter(pf, "@OrdPrtPrgCount", DbType.Int32, 0))
-                                cmd.Parameters.Add(clsDbPf.CreateParameter(pf, "@OrdPrtProCount", DbType.Int32, 0))
+                                cmd.Parameters.Add(clsDbPf.CreateParameter(pf, "@OrdAsmFilename", DbType.String, 225, AsmFilename))
                                 clsDbPf.CommandFix(cmd)
-                                ' Each insert or update commits on its own. A failure rolls back
-                                ' only that statement and is rethrown to the outer Catch. Rows
-                                ' handled before it stay committed, and the rows after it are not
-                                ' processed.
-                                Dim tra As System.Data.Common.DbTransaction = cnn.BeginTransaction
-                                cmd.Transaction = tra
-                                Try
-                                    cmd.ExecuteNonQuery()
-                                    tra.Commit()
-                                Catch ex As Exception
-                                    tra.Rollback()
-                                    Throw
-                                End Try
-                            Else
-                                cmd = cnn.CreateCommand
-                                ' An existing order row keeps its entry and its count grows. For
-                                ' example, a stored OrdPrtCount of 3 plus a quantity of 2 gives 5.
-                                cmd.CommandText = "UPDATE NestOrd SET OrdPrtCount = (OrdPrtCount + @OrdPrtCount) WHERE OrdFilename = @OrdFilename AND OrdPrtFilename = @OrdPrtFilename AND OrdDataType = @OrdDataType"
-                                cmd.Parameters.Add(clsDbPf.CreateParameter(pf, "@OrdPrtCount", DbType.Int32, _intPrtCount))
-                                cmd.Parameters.Add(clsDbPf.CreateParameter(pf, "@OrdFilename", DbType.String, 225, strFilenameNst))
-                                cmd.Parameters.Add(clsDbPf.CreateParameter(pf, "@OrdPrtFilename", DbType.String, 225, PrtFilename))
-                                cmd.Parameters.Add(clsDbPf.CreateParameter(pf, "@OrdDataType", DbType.Int16, DataType))
-                                clsDbPf.CommandFix(cmd)
-                                Dim tra As System.Data.Common.DbTransaction = cnn.BeginTransaction
-                                cmd.Transaction = tra
-                                Try
-                                    cmd.ExecuteNonQuery()
-                                    tra.Commit()
-                                Catch ex As Exception
-                                    tra.Rollback()
-                                    Throw
-                                End Try
-                            End If
+                                If CType(cmd.ExecuteScalar, Integer) = 0 Then
+                                    cmd = cnn.CreateCommand
+                                    cmd.CommandText = "INSERT INTO NestOrd (OrdFilename, OrdPrtFilename, OrdDataType, OrdAsmFilename, OrdPrtMaterial, OrdPrtPriority, OrdPrtCount, OrdPrtPrgCount, OrdPrtProCount) VALUES(@OrdFilename, @OrdPrtFilename, @OrdDataType, @OrdAsmFilename, @OrdPrtMaterial, @OrdPrtPriority, @OrdPrtCount, @OrdPrtPrgCount, @OrdPrtProCount)"
+                                    cmd.Parameters.Add(clsDbPf.CreateParameter(pf, "@OrdFilename", DbType.String, 225, strFilenameNst))
+                                    cmd.Parameters.Add(clsDbPf.CreateParameter(pf, "@OrdPrtFilename", DbType.String, 225, AsmPrtFilename))
+                                    cmd.Parameters.Add(clsDbPf.CreateParameter(pf, "@OrdDataType", DbType.Int16, DataType))
+                                    cmd.Parameters.Add(clsDbPf.CreateParameter(pf, "@OrdAsmFilename", DbType.String, 225, AsmFilename))
+                                    cmd.Parameters.Add(clsDbPf.CreateParameter(pf, "@OrdPrtMaterial", DbType.String, 50, AsmPrtMaterial))
+                                    cmd.Parameters.Add(clsDbPf.CreateParameter(pf, "@OrdPrtPriority", DbType.Int32, 50))
+                                    ' Each child part gets the entered quantity times its count in the
+                                    ' assembly. For example, a quantity of 2 and an AsmPrtCount of 4
+                                    ' write 8. A null AsmPrtCount becomes "0", so the child row is
+                                    ' still inserted or updated, but with zero pieces.
+                                    cmd.Parameters.Add(clsDbPf.CreateParameter(pf, "@OrdPrtCount", DbType.Int32, _intPrtCount * AsmPrtCount))
+                                    cmd.Parameters.Add(clsDbPf.CreateParameter(pf, "@OrdPrtPrgCount", DbType.Int32, 0))
+                                    cmd.Parameters.Add(clsDbPf.CreateParameter(pf, "@OrdPrtProCount", DbType.Int32, 0))
+                                    clsDbPf.CommandFix(cmd)
+                                    Dim tra As System.Data.Common.DbTransaction = cnn.BeginTransaction
+                                    cmd.Transaction = tra
+                                    Try
+                                        cmd.ExecuteNonQuery()
+                                        tra.Commit()
+                                    Catch ex As Exception
+                                        tra.Rollback()
+                                        Throw
+                                    End Try
+                                Else
+                                    cmd = cnn.CreateCommand
+                                    cmd.CommandText = "UPDATE NestOrd SET OrdPrtCount = (OrdPrtCount + @OrdPrtCount) WHERE OrdFilename = @OrdFilename AND OrdPrtFilename = @OrdPrtFilename AND OrdDataType = @OrdDataType AND OrdAsmFilename = @OrdAsmFilename"
+                                    cmd.Parameters.Add(clsDbPf.CreateParameter(pf, "@OrdPrtCount", DbType.Int32, _intPrtCount * AsmPrtCount))
+                                    cmd.Parameters.Add(clsDbPf.CreateParameter(pf, "@OrdFilename", DbType.String, 225, strFilenameNst))
+                                    cmd.Parameters.Add(clsDbPf.CreateParameter(pf, "@OrdPrtFilename", DbType.String, 225, AsmPrtFilename))
+                                    cmd.Parameters.Add(clsDbPf.CreateParameter(pf, "@OrdDataType", DbType.Int16, DataType))
+                                    cmd.Parameters.Add(clsDbPf.CreateParameter(pf, "@OrdAsmFilename", DbType.String, 225, AsmFilename))
+                                    clsDbPf.CommandFix(cmd)
+                                    Dim tra As System.Data.Common.DbTransaction = cnn.BeginTransaction
+                                    cmd.Transaction = tra
+                                    Try
+                                        cmd.ExecuteNonQuery()
+                                        tra.Commit()
+                                    Catch ex As Exception
+                                        tra.Rollback()
+                                        Throw
+                                    End Try
+                                End If
+                            Next
                             If cnn.State = ConnectionState.Open Then cnn.Close()
-                        Else
-                            strMsg.AppendLine(Rm.GetString("Msg_InfoNestOrdPrtCheck01", " - Teil: {0}; Material: {1}; Dicke: {2}", PrtFilename, PrtMaterial, PrtMaterialThickness))
                         End If
-                    ElseIf DataType = enumCamDataType.Asm Then
-                        Dim AsmFilename As String = CType(NZ(objNcRow.Cells("Filename").Value, ""), String)
-                        If cnn.State = ConnectionState.Closed Then cnn.Open()
-                        Dim cmd As System.Data.Common.DbCommand = cnn.CreateCommand
-                        ' The inner join drops child entries that have no NcData row. The material
-                        ' comes from NestAsm and the thickness from NcData. Children are written
-                        ' without the material and thickness check used for single parts.
-                        cmd.CommandText = "SELECT " & clsGlobal.DsNcData.GetStrDataColumns("NESTASM", "NestAsm") & ", " & clsGlobal.DsNcData.GetStrDataColumns("NCDATA", "NcData") & " FROM NestAsm INNER JOIN NcData ON NestAsm.AsmPrtFilename = NcData.Filename WHERE NestAsm.AsmFilename = @AsmFilename"
-                        cmd.Parameters.Add(clsDbPf.CreateParameter(pf, "@AsmFilename", DbType.String, 225, AsmFilename))
-                        clsDbPf.CommandFix(cmd)
-                        Dim DtChdAsmAll As New DataTable("NstAsm ")
-                        DtChdAsmAll.Load(cmd.ExecuteReader)
-                        DtChdAsmAll.AcceptChanges()
-                        For Each objRow As DataRow In DtChdAsmAll.Rows
-                            Dim AsmPrtFilename As String = CType(NZ(objRow("AsmPrtFilename"), ""), String)
-                            Dim AsmPrtMaterial As String = CType(NZ(objRow("AsmPrtMaterial"), ""), String)
-                            Dim AsmPrtMaterialThickness As Double = Val(NZ(objRow("MaterialThickness"), "0"))
-                            Dim AsmPrtCount As Object = NZ(objRow("AsmPrtCount"), "0")
-                            cmd = cnn.CreateCommand
-                            cmd.CommandText = "SELECT COUNT(*) FROM NestOrd WHERE OrdFilename = @OrdFilename AND OrdPrtFilename = @OrdPrtFilename AND OrdDataType = @OrdDataType AND OrdAsmFilename = @OrdAsmFilename"
-                            cmd.Parameters.Add(clsDbPf.CreateParameter(pf, "@OrdFilename", DbType.String, 225, strFilenameNst))
-                            cmd.Parameters.Add(clsDbPf.CreateParameter(pf, "@OrdPrtFilename", DbType.String, 225, AsmPrtFilename))
-                            cmd.Parameters.Add(clsDbPf.CreateParameter(pf, "@OrdDataType", DbType.Int16, DataType))
-                            cmd.Parameters.Add(clsDbPf.CreateParameter(pf, "@OrdAsmFilename", DbType.String, 225, AsmFilename))
-                            clsDbPf.CommandFix(cmd)
-                            If CType(cmd.ExecuteScalar, Integer) = 0 Then
-                                cmd = cnn.CreateCommand
-                                cmd.CommandText = "INSERT INTO NestOrd (OrdFilename, OrdPrtFilename, OrdDataType, OrdAsmFilename, OrdPrtMaterial, OrdPrtPriority, OrdPrtCount, OrdPrtPrgCount, OrdPrtProCount) VALUES(@OrdFilename, @OrdPrtFilename, @OrdDataType, @OrdAsmFilename, @OrdPrtMaterial, @OrdPrtPriority, @OrdPrtCount, @OrdPrtPrgCount, @OrdPrtProCount)"
-                                cmd.Parameters.Add(clsDbPf.CreateParameter(pf, "@OrdFilename", DbType.String, 225, strFilenameNst))
-                                cmd.Parameters.Add(clsDbPf.CreateParameter(pf, "@OrdPrtFilename", DbType.String, 225, AsmPrtFilename))
-                                cmd.Parameters.Add(clsDbPf.CreateParameter(pf, "@OrdDataType", DbType.Int16, DataType))
-                                cmd.Parameters.Add(clsDbPf.CreateParameter(pf, "@OrdAsmFilename", DbType.String, 225, AsmFilename))
-                                cmd.Parameters.Add(clsDbPf.CreateParameter(pf, "@OrdPrtMaterial", DbType.String, 50, AsmPrtMaterial))
-                                cmd.Parameters.Add(clsDbPf.CreateParameter(pf, "@OrdPrtPriority", DbType.Int32, 50))
-                                ' Each child part gets the entered quantity times its count in the
-                                ' assembly. For example, a quantity of 2 and an AsmPrtCount of 4
-                                ' write 8. A null AsmPrtCount becomes "0", so the child row is
-                                ' still inserted or updated, but with zero pieces.
-                                cmd.Parameters.Add(clsDbPf.CreateParameter(pf, "@OrdPrtCount", DbType.Int32, _intPrtCount * AsmPrtCount))
-                                cmd.Parameters.Add(clsDbPf.CreateParameter(pf, "@OrdPrtPrgCount", DbType.Int32, 0))
-                                cmd.Parameters.Add(clsDbPf.CreateParameter(pf, "@OrdPrtProCount", DbType.Int32, 0))
-                                clsDbPf.CommandFix(cmd)
-                                Dim tra As System.Data.Common.DbTransaction = cnn.BeginTransaction
-                                cmd.Transaction = tra
-                                Try
-                                    cmd.ExecuteNonQuery()
-                                    tra.Commit()
-                                Catch ex As Exception
-                                    tra.Rollback()
-                                    Throw
-                                End Try
-                            Else
-                                cmd = cnn.CreateCommand
-                                cmd.CommandText = "UPDATE NestOrd SET OrdPrtCount = (OrdPrtCount + @OrdPrtCount) WHERE OrdFilename = @OrdFilename AND OrdPrtFilename = @OrdPrtFilename AND OrdDataType = @OrdDataType AND OrdAsmFilename = @OrdAsmFilename"
-                                cmd.Parameters.Add(clsDbPf.CreateParameter(pf, "@OrdPrtCount", DbType.Int32, _intPrtCount * AsmPrtCount))
-                                cmd.Parameters.Add(clsDbPf.CreateParameter(pf, "@OrdFilename", DbType.String, 225, strFilenameNst))
-                                cmd.Parameters.Add(clsDbPf.CreateParameter(pf, "@OrdPrtFilename", DbType.String, 225, AsmPrtFilename))
-                                cmd.Parameters.Add(clsDbPf.CreateParameter(pf, "@OrdDataType", DbType.Int16, DataType))
-                                cmd.Parameters.Add(clsDbPf.CreateParameter(pf, "@OrdAsmFilename", DbType.String, 225, AsmFilename))
-                                clsDbPf.CommandFix(cmd)
-                                Dim tra As System.Data.Common.DbTransaction = cnn.BeginTransaction
-                                cmd.Transaction = tra
-                                Try
-                                    cmd.ExecuteNonQuery()
-                                    tra.Commit()
-                                Catch ex As Exception
-                                    tra.Rollback()
-                                    Throw
-                                End Try
-                            End If
-                        Next
-                        If cnn.State = ConnectionState.Open Then cnn.Close()
                     End If
-                End If
-            Next
-            tspBase.Value += 1
-            tspBase.Visible = False
-            UltraGrid1.EventManager.AllEventsEnabled = True
-            Dim bolReturn As Boolean = True
-            clsNst.NstStatusUpdate(cnn, strFilenameNst, enumCamDataType.Ord)
-            If strMsg.Length > 0 Then MyMsgBox.Show(Rm.GetString("Msg_InfoNestOrdCheck01", "Parameter überprüfen") & vbCrLf & _
-                                                    strMsg.ToString, MsgBoxStyle.Information)
-            ' Reloads the owner's order list, if it is open, so the new counts show there.
-            If CtlOwner._CtlNstOrd IsNot Nothing Then CtlOwner._CtlNstOrd.DataLoad()
-            cnn.Dispose()
-            Return bolReturn
+                Next
+                tspBase.Value += 1
+                tspBase.Visible = False
+                UltraGrid1.EventManager.AllEventsEnabled = True
+                Dim bolReturn As Boolean = True
+                clsNst.NstStatusUpdate(cnn, strFilenameNst, enumCamDataType.Ord)
+                If strMsg.Length > 0 Then MyMsgBox.Show(Rm.GetString("Msg_InfoNestOrdCheck01", "Parameter überprüfen") & vbCrLf & _
+                                                        strMsg.ToString, MsgBoxStyle.Information)
+                ' Reloads the owner's order list, if it is open, so the new counts show there.
+                If CtlOwner._CtlNstOrd IsNot Nothing Then CtlOwner._CtlNstOrd.DataLoad()
+                cnn.Dispose()
+                Return bolReturn
+            Finally
+                cnn.Dispose()
+            End Try
         Catch ex As Exception
             MsgBox(ex.ToString, MsgBoxStyle.Critical)
             Return False
