@@ -392,61 +392,66 @@ Public Class dlgNstPrtSel
     Dim pf As DbProviderFactory = frmData.DbPf
     Dim cnn As DbConnection = pf.CreateConnection
     cnn.ConnectionString = frmData.dbDc.CnnStr
-    If cnn.State = ConnectionState.Closed Then cnn.Open()
+    Dim blnOk As Boolean
+    Try
+      If cnn.State = ConnectionState.Closed Then cnn.Open()
 
-    ' SQL Abfragen
-    Dim c As DbCommand = Nothing
-    Dim strCntCmd As String = ""
-    Dim adp As DbCommand = Nothing
-    Dim strAdpCmd As String = ""
+      ' SQL Abfragen
+      Dim c As DbCommand = Nothing
+      Dim strCntCmd As String = ""
+      Dim adp As DbCommand = Nothing
+      Dim strAdpCmd As String = ""
 
-    '' DataMachine: Merge
-    _objDs.Merge(clsGlobal.DsNcDataMachine)
-    ' The machine rows are accepted right after the merge, so they do not count as pending
-    ' changes.
-    _objDs.AcceptChanges()
+      '' DataMachine: Merge
+      _objDs.Merge(clsGlobal.DsNcDataMachine)
+      ' The machine rows are accepted right after the merge, so they do not count as pending
+      ' changes.
+      _objDs.AcceptChanges()
 
-    ' DataAdd
-    Dim strCols As String = GetSqlCols()
-    ' The count and the select use the same filter, so _intRecords matches what a complete load
-    ' returns.
-    If _NstSelFlagPrtAsm = 0 Then
-      strCntCmd = "SELECT COUNT(*) FROM NcData WHERE DataType = @DataType"
-      strAdpCmd = "SELECT " & strCols & " FROM NcData WHERE DataType = @DataType"
-    Else
-      strCntCmd = "SELECT COUNT(*) FROM NcData WHERE DataType = @DataType AND DataArchive = 0"
-      strAdpCmd = "SELECT " & strCols & " FROM NcData WHERE DataType = @DataType AND DataArchive = 0"
-    End If
-    c = pf.CreateCommand
-    c.CommandText = strCntCmd
-    c.Parameters.Add(clsDbPf.CreateParameter(pf, "@DataType", DbType.Int16, enumCamDataType.Prt))
-    c.Connection = cnn
-    CommandFix(c)
-    ' The total count drives the status strip, which compares it with the rows the grid shows.
-    _intRecords = CInt(Val(c.ExecuteScalar))
-
-    adp = pf.CreateCommand
-
-    ' SqlOrderBy
-    If CBool(StA("SqlOrderBy", False)) Then
-      Dim strSqlOrderBy As String = GetSqlOrderBy(GetPfType(adp.GetType.ToString))
-      If strSqlOrderBy.Length > 0 Then
-        strAdpCmd &= " ORDER BY " & strSqlOrderBy
+      ' DataAdd
+      Dim strCols As String = GetSqlCols()
+      ' The count and the select use the same filter, so _intRecords matches what a complete load
+      ' returns.
+      If _NstSelFlagPrtAsm = 0 Then
+        strCntCmd = "SELECT COUNT(*) FROM NcData WHERE DataType = @DataType"
+        strAdpCmd = "SELECT " & strCols & " FROM NcData WHERE DataType = @DataType"
+      Else
+        strCntCmd = "SELECT COUNT(*) FROM NcData WHERE DataType = @DataType AND DataArchive = 0"
+        strAdpCmd = "SELECT " & strCols & " FROM NcData WHERE DataType = @DataType AND DataArchive = 0"
       End If
-    End If
+      c = pf.CreateCommand
+      c.CommandText = strCntCmd
+      c.Parameters.Add(clsDbPf.CreateParameter(pf, "@DataType", DbType.Int16, enumCamDataType.Prt))
+      c.Connection = cnn
+      CommandFix(c)
+      ' The total count drives the status strip, which compares it with the rows the grid shows.
+      _intRecords = CInt(Val(c.ExecuteScalar))
 
-    adp.CommandText = strAdpCmd
-    ' The select is a separate command object, so it needs its own DataType parameter.
-    adp.Parameters.Add(clsDbPf.CreateParameter(pf, "@DataType", DbType.Int16, enumCamDataType.Prt))
+      adp = pf.CreateCommand
 
-    adp.Connection = cnn
-    CommandFix(adp)
-    Dim da As DbDataAdapter = pf.CreateDataAdapter
-    da.SelectCommand = adp
-    Dim blnOk As Boolean = MyTask.DataAdapterFill(objMyTask, da, _objDs.Tables("NcData"))
+      ' SqlOrderBy
+      If CBool(StA("SqlOrderBy", False)) Then
+        Dim strSqlOrderBy As String = GetSqlOrderBy(GetPfType(adp.GetType.ToString))
+        If strSqlOrderBy.Length > 0 Then
+          strAdpCmd &= " ORDER BY " & strSqlOrderBy
+        End If
+      End If
 
-    ' Conection schließen
-    If cnn.State = ConnectionState.Open Then cnn.Close()
+      adp.CommandText = strAdpCmd
+      ' The select is a separate command object, so it needs its own DataType parameter.
+      adp.Parameters.Add(clsDbPf.CreateParameter(pf, "@DataType", DbType.Int16, enumCamDataType.Prt))
+
+      adp.Connection = cnn
+      CommandFix(adp)
+      Dim da As DbDataAdapter = pf.CreateDataAdapter
+      da.SelectCommand = adp
+      blnOk = MyTask.DataAdapterFill(objMyTask, da, _objDs.Tables("NcData"))
+
+      ' Conection schließen
+    Finally
+      If cnn.State = ConnectionState.Open Then cnn.Close()
+      cnn.Dispose()
+    End Try
     _objDs.AcceptChanges()
 
     ' Icons und Strings initialisieren
@@ -723,11 +728,11 @@ Public Class dlgNstPrtSel
   Private Sub StatusStripText()
     Try
       Dim intRow As Integer = 0
-      If Not UltraGrid1.ActiveRow Is Nothing Then intRow = UltraGrid1.ActiveRow.VisibleIndex
+      If Not UltraGrid1.ActiveRow Is Nothing Then intRow = UltraGrid1.ActiveRow.VisibleIndex + 1
 
       With Me.StatusStrip1
         ' Fewer visible rows than counted records shows the three-number text in tomato, whether a
-        ' filter or an incomplete load caused it. Example: active index 5, 40 shown, 120 counted
+        ' filter or an incomplete load caused it. Example: active row 5, 40 shown, 120 counted
         ' gives "Datensatz: 5 von 40 abgerufenen von 120!".
         If UltraGrid1.Rows.FilteredInRowCount < Me._intRecords Then
           .Items("Status").ForeColor = Color.Tomato
@@ -805,6 +810,7 @@ Public Class dlgNstPrtSel
   End Sub
 
   Private Function NstPrtAddOrd() As Boolean
+    Dim cnn As DbConnection = Nothing
     Try
       ' With no visible rows, or no selection even after selecting the active row, this counts as
       ' success. OK then closes the dialog without writing anything.
@@ -863,7 +869,7 @@ Public Class dlgNstPrtSel
       _intPrtCount = vv
 
       Dim pf As DbProviderFactory = frmData.DbPf
-      Dim cnn As DbConnection = pf.CreateConnection
+      cnn = pf.CreateConnection
       cnn.ConnectionString = frmData.dbDc.CnnStr
 
       Dim prog As ToolStripProgressBar = CType(StatusStrip1.Items("Progress"), ToolStripProgressBar)
@@ -988,6 +994,7 @@ Public Class dlgNstPrtSel
       MsgBox(ex.ToString, MsgBoxStyle.Critical)
       Return False
     Finally
+      If cnn IsNot Nothing Then cnn.Dispose()
       UltraGrid1.EventManager.AllEventsEnabled = True
       Me.UseWaitCursor = False
     End Try
