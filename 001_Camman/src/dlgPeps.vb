@@ -274,6 +274,7 @@ Public Class dlgPeps
 
                 If _intProId = 0 Then
                     _intProId = Pro.GetProcessesByNames(_strPepsExes)
+                    _intCmdStatus = 0
                 End If
 
                 If _intProId = 0 Then
@@ -288,7 +289,7 @@ Public Class dlgPeps
                     ' Without a window the shutdown command is not sent, and the step stays at 0
                     ' so the next tick tries again.
                     If hwnd <> 0 Then
-                        clsPeps.PepsAppActivate(_ProId)
+                        clsPeps.PepsAppActivate(_intProId)
                         MelneNor.WinApi.PostMessageEsc(hwnd, WinApiPostMessageSleep, WinApiPostMessageDoEvents)
                         MelneNor.WinApi.PostMessageEsc(hwnd, WinApiPostMessageSleep, WinApiPostMessageDoEvents)
                         If WinApiPostMessageSleep > 0 Then Thread.Sleep(WinApiPostMessageSleep)
