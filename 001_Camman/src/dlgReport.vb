@@ -44,7 +44,7 @@ Public Class dlgReport
     ''' Set by Escape in the grid and cleared at the start of each DataLoad.
     ''' </summary>
     Private _bolIsEscape As Boolean                 ' Escape
-    Private _lstFile As List(Of String)
+    Private _lstFile As New List(Of String)
 
     Private _UgFilenameT As String = "Ug_Report"
     ''' <summary>
@@ -505,6 +505,7 @@ Public Class dlgReport
     End Function
 
     Private Sub DataLoad()
+        Dim eAllowDelete As DefaultableBoolean = _ug.DisplayLayout.Override.AllowDelete
         Try
 
             UltraGrid1.Refresh()
@@ -558,6 +559,7 @@ Public Class dlgReport
             MsgBox(ex.ToString, MsgBoxStyle.Critical)
         Finally
             _ug.EventManager.AllEventsEnabled = True
+            _ug.DisplayLayout.Override.AllowDelete = eAllowDelete
             Me.UseWaitCursor = False
         End Try
     End Sub
@@ -608,7 +610,9 @@ Public Class dlgReport
                         ' Only the first picture that GetdicFileLikeSort returns is used. Any
                         ' error while reading it leaves Image empty for this row, and loading goes
                         ' on with the next row.
-                        drwN.Item("Image") = clsImage.BitmapToByteArray(New System.Drawing.Bitmap(dicCamFile.First.Value.FullName))
+                        Using bmp As New System.Drawing.Bitmap(dicCamFile.First.Value.FullName)
+                            drwN.Item("Image") = clsImage.BitmapToByteArray(bmp)
+                        End Using
                     Catch
                     End Try
                 End If
