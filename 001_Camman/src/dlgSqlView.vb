@@ -231,6 +231,7 @@ Public Class dlgSqlView
 
 #Region "DS Methods"
   Private Sub DataLoad()
+    Dim objDbCnn As System.Data.Common.DbConnection = Nothing
     Try
       Me.UseWaitCursor = True
       _objDs.Clear()
@@ -238,7 +239,7 @@ Public Class dlgSqlView
       _dbDc = New BrariTro.BrariTroCls(strCnnStr)
       _dbDc.Init()
 
-      Dim objDbCnn As System.Data.Common.DbConnection = _dbDc.Pf.CreateConnection()
+      objDbCnn = _dbDc.Pf.CreateConnection()
       objDbCnn.ConnectionString = _dbDc.CnnStr
       If objDbCnn.State = ConnectionState.Closed Then objDbCnn.Open()
       Dim objDbCmd As System.Data.Common.DbCommand = _dbDc.Pf.CreateCommand()
@@ -298,16 +299,18 @@ Public Class dlgSqlView
     Catch ex As Exception
       MsgBox(ex.ToString, MsgBoxStyle.Critical)
     Finally
+      If objDbCnn IsNot Nothing Then objDbCnn.Dispose()
       Me.UseWaitCursor = False
     End Try
   End Sub
   Private Sub DataSave()
+    Dim objDbCnn As System.Data.Common.DbConnection = Nothing
     Try
       If Me._objDs Is Nothing Then Exit Sub
       ' GetChanges returns Nothing when nothing was edited, so no connection is opened.
       If Me._objDs.GetChanges Is Nothing Then Exit Sub
       If Me._objDs.PrimaryKey.Length = 0 Then Exit Sub
-      Dim objDbCnn As System.Data.Common.DbConnection = _dbDc.Pf.CreateConnection()
+      objDbCnn = _dbDc.Pf.CreateConnection()
       objDbCnn.ConnectionString = _dbDc.CnnStr
       If objDbCnn.State = ConnectionState.Closed Then objDbCnn.Open()
       With Me._objDa
@@ -330,6 +333,8 @@ Public Class dlgSqlView
       ' closing.
       Throw
 
+    Finally
+      If objDbCnn IsNot Nothing Then objDbCnn.Dispose()
     End Try
   End Sub
 
