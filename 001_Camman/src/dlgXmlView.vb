@@ -430,10 +430,10 @@ Public Class dlgXmlView
             While objUltraGridRowEnumerator.MoveNext()
                 Dim objUltraGridRow As UltraGridRow = objUltraGridRowEnumerator.Current
                 With objDsChanges
-                    ' ListIndex points into _objDs.Rows, so rows are written in the order the grid
-                    ' shows them, for example after sorting by a header. Rows deleted in the grid
-                    ' are not written.
-                    .Rows.Add(_objDs.Rows(objUltraGridRow.ListIndex).ItemArray)
+                    ' ListObject is the table row behind each grid row, so rows are written in the
+                    ' order the grid shows them, for example after sorting by a header. Rows deleted
+                    ' in the grid are not written.
+                    .Rows.Add(CType(objUltraGridRow.ListObject, DataRowView).Row.ItemArray)
                 End With
             End While
 
@@ -442,7 +442,7 @@ Public Class dlgXmlView
             objDsChanges.WriteXml(_strDataSource, XmlWriteMode.WriteSchema)
 
         Catch ex As Exception
-            MsgBox(ex.ToString, MsgBoxStyle.Critical)
+            Throw
         Finally
             Me.UseWaitCursor = False
         End Try
@@ -456,11 +456,11 @@ Public Class dlgXmlView
                 UltraToolbarsManager1.Customize()
             ElseIf e.Tool.Key = "ToolValueMember" Then
                 ' _strLastColumnName is empty until a column header has been right-clicked. While
-                ' it is empty, no caption gets the member marker.
-                _strValueMember = _strLastColumnName
+                ' it is empty, the members stay as they are.
+                If _strLastColumnName <> "" Then _strValueMember = _strLastColumnName
                 Call UltraGridSetMember()
             ElseIf e.Tool.Key = "ToolDisplayMember" Then
-                _strDisplayMember = _strLastColumnName
+                If _strLastColumnName <> "" Then _strDisplayMember = _strLastColumnName
                 Call UltraGridSetMember()
             ElseIf e.Tool.Key = "ToolDescShow" Then
                 If Not _objDs.Columns.Contains("Desc") Then
@@ -475,10 +475,14 @@ Public Class dlgXmlView
                     ' from the file after the next save.
                     _objDs.Columns.Remove("Desc")
 
-                    ' The comparison ignores case. The display member falls back to "Id", which is
+                    ' The comparison ignores case. Each member falls back to "Id", which is
                     ' the key column of a newly created list.
                     If _strDisplayMember.ToLower = "Desc".ToLower Then
                         _strDisplayMember = "Id"
+                        Call UltraGridSetMember()
+                    End If
+                    If _strValueMember.ToLower = "Desc".ToLower Then
+                        _strValueMember = "Id"
                         Call UltraGridSetMember()
                     End If
                 End If
