@@ -33,6 +33,11 @@ Public Class frmAddins
     Try
       ' Saving runs first, while the grid and dataset are still alive.
       DataSave()
+      ' Changes still pending after DataSave mean the prompt was cancelled, so the form stays open.
+      If _objDs IsNot Nothing AndAlso _objDs.HasChanges Then
+        e.Cancel = True
+        Exit Sub
+      End If
       ' FormClosing: ja; Designer: nein
       If clsGlobal.bolLayoutRemove = False AndAlso _
           clsGlobal.LayoutSave Then
@@ -578,11 +583,11 @@ Public Class frmAddins
 
   Private Sub StatusStripText()
     Try
-      ' The displayed position is the zero-based VisibleIndex, and 0 also stands for no active
-      ' row.
+      ' VisibleIndex is zero-based, so one is added and the first row shows as 1. With no active
+      ' row the value is 0.
       Dim a As Integer = 0
       If UltraGrid1.ActiveRow IsNot Nothing Then
-        a = UltraGrid1.ActiveRow.VisibleIndex
+        a = UltraGrid1.ActiveRow.VisibleIndex + 1
       End If
       With StatusStrip1
         .Items("Status").Text = clsGlobal.Rm.GetString("Status_Status", "Datensatz: {0} von {1}", _
@@ -743,6 +748,7 @@ Public Class frmAddins
           ' An empty name makes DataSave write to the default add-in file again.
           _XmlFile = ""
         End If
+        ofd.Dispose()
         ofd = Nothing
       End If
     Catch ex As Exception
@@ -819,6 +825,7 @@ Public Class frmAddins
         If .ShowDialog() = Windows.Forms.DialogResult.OK Then
           strF = .FileName
         Else
+          ofd.Dispose()
           Exit Sub
         End If
       End With
@@ -860,6 +867,7 @@ Public Class frmAddins
         If .ShowDialog() = Windows.Forms.DialogResult.OK Then
           strF = .FileName
         Else
+          sfd.Dispose()
           Exit Sub
         End If
       End With
@@ -874,17 +882,16 @@ Public Class frmAddins
           For Each r As UltraWinGrid.UltraGridRow In .Rows.GetFilteredInNonGroupByRows
             If r.IsDataRow And Not r.IsFilteredOut Then
               Dim dr As DataRow = ds.Tables(0).NewRow
-              ' ListIndex is the row's position in the bound list and is used as an index into
-              ' Tables(0).Rows. Both must therefore keep the same order. ItemArray copies the
-              ' values, not the row.
-              dr.ItemArray = _objDs.Tables(0).Rows(r.ListIndex).ItemArray
+              ' ListObject is the bound DataRowView, whose Row is the table row shown in the
+              ' grid. ItemArray copies the values, not the row.
+              dr.ItemArray = DirectCast(r.ListObject, DataRowView).Row.ItemArray
               ds.Tables(0).Rows.Add(dr)
             End If
           Next
         Else
           For Each r As UltraWinGrid.UltraGridRow In .Selected.Rows
             Dim dr As DataRow = ds.Tables(0).NewRow
-            dr.ItemArray = _objDs.Tables(0).Rows(r.ListIndex).ItemArray
+            dr.ItemArray = DirectCast(r.ListObject, DataRowView).Row.ItemArray
             ds.Tables(0).Rows.Add(dr)
           Next
         End If
@@ -1099,7 +1106,7 @@ Public Class frmAddins
     Try
       If pane.Control IsNot Nothing Then
         Dim p As Panel = CType(pane.Control, Panel)
-        For Each ctrl As Control In p.Controls
+        For Each ctrl As Control In New System.Collections.ArrayList(p.Controls)
           ' Layout is saved before the control is removed and disposed, while its state still
           ' exists.
           CtrlLayoutSave(ctrl)
@@ -1188,7 +1195,7 @@ Public Class frmAddins
           -(ugr.IsDataRow) = False Then
         Exit Sub
       End If
-      Dim path As String = CStr(ugr.Cells("Path").Value)
+      Dim path As String = Convert.ToString(ugr.Cells("Path").Value)
       ' Placeholders are replaced before the existence check. If no file is found, the image stays
       ' as it is.
       path = PathReplacePlaceholder(path)

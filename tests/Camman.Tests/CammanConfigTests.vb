@@ -46,7 +46,8 @@ Public Class CammanConfigTests
 
     ''' <summary>
     ''' Config → Addins as CAMMAN opens it: Save with nothing changed asks nothing (the grid's cell edit, ended
-    ''' unchanged when the window was activated, marked its row changed); a typed caption is asked about and saved.
+    ''' unchanged when the window was activated, marked its row changed); a typed caption is asked about and saved;
+    ''' closing with an edit asks too, and Cancel keeps the window and the edit.
     ''' </summary>
     <Fact>
     Public Sub AddinsWindowAsksToSaveOnlyAnEdit()
@@ -62,11 +63,12 @@ Public Class CammanConfigTests
                                       Return child IsNot Nothing AndAlso child.Visible
                                   End Function, 60000))
             Dim asked As Integer = 0
+            Dim answer As DialogResult = DialogResult.Yes
             Using t As New Timer With {.Interval = 200}
                 AddHandler t.Tick, Sub()
                                        For Each f As Form In Application.OpenForms.Cast(Of Form).Where(Function(o) o.Modal).ToList
                                            asked += 1
-                                           f.DialogResult = DialogResult.Yes
+                                           f.DialogResult = answer
                                        Next
                                    End Sub
                 t.Start()
@@ -79,8 +81,20 @@ Public Class CammanConfigTests
                 grid.ActiveCell.EditorResolved.Value = "Addin CT"
                 ToolClick(child, "ToolSave")
                 Assert.Equal(1, asked)
+                Assert.Contains("<Caption>Addin CT</Caption>", File.ReadAllText(Path.Combine(EvteVik.EvteVik.ComDocsAppDir(), "Addins.xml")))
+
+                ' Closing with an edit asks too; Cancel keeps the window and its edit.
+                grid.ActiveCell = grid.Rows(0).Cells("Caption")
+                grid.PerformAction(UltraGridAction.EnterEditMode)
+                grid.ActiveCell.EditorResolved.Value = "Addin CT2"
+                answer = DialogResult.Cancel
+                child.Close()
+                Assert.Equal(2, asked)
+                Assert.False(child.IsDisposed)
+                answer = DialogResult.Yes
+                ToolClick(child, "ToolSave")
             End Using
-            Assert.Contains("<Caption>Addin CT</Caption>", File.ReadAllText(Path.Combine(EvteVik.EvteVik.ComDocsAppDir(), "Addins.xml")))
+            Assert.Contains("<Caption>Addin CT2</Caption>", File.ReadAllText(Path.Combine(EvteVik.EvteVik.ComDocsAppDir(), "Addins.xml")))
             frm.Close()
         End Using
     End Sub
