@@ -27,6 +27,12 @@ Public Class frmCtlFileDirSettings
             ' Daten speichern 
             Call DataSave()
 
+            ' Changes still pending after the question (Cancel) keep the form open.
+            If Me._objDs Is Nothing = False AndAlso Me._objDs.HasChanges() Then
+                e.Cancel = True
+                Exit Sub
+            End If
+
             ' When set, no layout file is written, so files from earlier sessions stay as they
             ' are.
             If clsGlobal.bolLayoutRemove Then
@@ -582,12 +588,12 @@ Public Class frmCtlFileDirSettings
 
             'Visible Index der aktiven Zeile ermitteln
             If Me.UltraGrid1.ActiveRow Is Nothing = False Then
-                iActRowVisibleIndex = Me.UltraGrid1.ActiveRow.VisibleIndex
+                iActRowVisibleIndex = Me.UltraGrid1.ActiveRow.VisibleIndex + 1
             End If
 
             stsbar = Me.StatusStrip1
-            ' VisibleIndex is zero-based and stays 0 when no row is active, so the first row shows
-            ' "0 of N". FilteredInRowCount counts only rows that pass the filter.
+            ' VisibleIndex is zero-based, so one is added and the first row shows "1 of N"; with no
+            ' active row the value is 0. FilteredInRowCount counts only rows that pass the filter.
             stsbar.Items.Item("Status").Text = clsGlobal.Rm.GetString("Status_Status", "Datensatz: {0} von {1}", iActRowVisibleIndex, Me.UltraGrid1.Rows.FilteredInRowCount)
             stsbar.Items.Item("Select").Text = clsGlobal.Rm.GetString("Status_Select", "Markiert: {0}", Me.UltraGrid1.Selected.Rows.Count)
             ' Shows True when at least one row is filtered out. Example: 10 rows with 7 shown
@@ -811,6 +817,7 @@ Public Class frmCtlFileDirSettings
                 If .ShowDialog = Windows.Forms.DialogResult.OK Then
                     strFile = .FileName
                 Else
+                    ofd.Dispose()
                     Exit Sub
                 End If
             End With
@@ -901,6 +908,7 @@ Public Class frmCtlFileDirSettings
                 If .ShowDialog = Windows.Forms.DialogResult.OK Then
                     strFile = .FileName
                 Else
+                    ofd.Dispose()
                     Exit Sub
                 End If
             End With
@@ -911,23 +919,24 @@ Public Class frmCtlFileDirSettings
 
             With Me.UltraGrid1
                 ' Without a selection, every visible data row is exported. With a selection, only
-                ' the selected rows are exported, whether or not they are filtered out.
+                ' the selected filtered-in data rows are exported, without the add row.
                 If .Selected.Rows.Count = 0 Then
                     For Each ugr As Infragistics.Win.UltraWinGrid.UltraGridRow In .Rows.GetFilteredInNonGroupByRows
                         If ugr.IsDataRow = True And ugr.IsFilteredOut = False Then
                             dataRow = objDs.Tables(0).NewRow()
-                            ' ListIndex is used as the row position in Tables(0). This relies on
-                            ' the grid being bound to that table, with rows in the same order as
-                            ' its Rows collection.
-                            dataRow.ItemArray = Me._objDs.Tables(0).Rows(ugr.ListIndex).ItemArray
+                            ' The values are taken from the data row bound to the grid row. This
+                            ' relies on the grid being bound to Tables(0).
+                            dataRow.ItemArray = CType(ugr.ListObject, DataRowView).Row.ItemArray
                             objDs.Tables(0).Rows.Add(dataRow)
                         End If
                     Next
                 Else
                     For Each ugr As Infragistics.Win.UltraWinGrid.UltraGridRow In .Selected.Rows
-                        dataRow = objDs.Tables(0).NewRow()
-                        dataRow.ItemArray = Me._objDs.Tables(0).Rows(ugr.ListIndex).ItemArray
-                        objDs.Tables(0).Rows.Add(dataRow)
+                        If ugr.IsDataRow = True AndAlso ugr.IsAddRow = False AndAlso ugr.IsFilteredOut = False Then
+                            dataRow = objDs.Tables(0).NewRow()
+                            dataRow.ItemArray = CType(ugr.ListObject, DataRowView).Row.ItemArray
+                            objDs.Tables(0).Rows.Add(dataRow)
+                        End If
                     Next
                 End If
             End With
@@ -1157,7 +1166,7 @@ Public Class frmCtlFileDirSettings
         Try
             If pane.Control Is Nothing = False Then
                 Dim cpnl As Panel = CType(pane.Control, Panel)
-                For Each ctrl As Control In cpnl.Controls
+                For Each ctrl As Control In New System.Collections.ArrayList(cpnl.Controls)
                     Call CtrlLayoutSave(ctrl)
                     cpnl.Controls.Remove(ctrl)
                     ctrl.Dispose()
