@@ -28,6 +28,10 @@ Public Class frmCtlFilesLayout
   Private Sub frmCtlFilesLayout_FormClosing(ByVal sender As Object, ByVal e As FormClosingEventArgs) Handles Me.FormClosing
     Try
       DataSave()
+      If _objDs IsNot Nothing AndAlso _objDs.HasChanges Then
+        e.Cancel = True
+        Exit Sub
+      End If
 
       ' Layouts are written only when bolLayoutRemove is False and LayoutSave is True.
       If bolLayoutRemove = False Then
@@ -584,9 +588,9 @@ Public Class frmCtlFilesLayout
   Private Sub StatusStripText()
     Try
       Dim RowVisInd As Integer = 0
-      ' VisibleIndex is zero-based, so the first row shows as 0. With no active row the value is
-      ' also 0.
-      If UltraGrid1.ActiveRow IsNot Nothing Then RowVisInd = UltraGrid1.ActiveRow.VisibleIndex
+      ' VisibleIndex is zero-based, so one is added and the first row shows as 1. With no active
+      ' row the value is 0.
+      If UltraGrid1.ActiveRow IsNot Nothing Then RowVisInd = UltraGrid1.ActiveRow.VisibleIndex + 1
 
       With Me.StatusStrip1
         .Items("Status").Text = Rm.GetString("Status_Status", "Datensatz: {0} von {1}", RowVisInd, UltraGrid1.Rows.FilteredInRowCount)
@@ -769,6 +773,7 @@ Public Class frmCtlFilesLayout
         If .ShowDialog = DialogResult.OK Then
           sFileName = .FileName
         Else
+          .Dispose()
           Exit Sub
         End If
       End With
@@ -810,6 +815,7 @@ Public Class frmCtlFilesLayout
         If .ShowDialog = DialogResult.OK Then
           sFileName = .FileName
         Else
+          .Dispose()
           Exit Sub
         End If
       End With
@@ -822,24 +828,24 @@ Public Class frmCtlFilesLayout
       ' XmlWriteMode.WriteSchema.
       With UltraGrid1
         ' With no selection, every filtered-in data row is exported. With a selection, only the
-        ' selected rows are exported, and they are not checked for filter state or IsDataRow.
+        ' selected filtered-in data rows are exported, without the add row.
         If .Selected.Rows.Count = 0 Then
           For Each Row As Infragistics.Win.UltraWinGrid.UltraGridRow In .Rows.GetFilteredInNonGroupByRows
             If Row.IsDataRow And Row.IsFilteredOut = False Then
               Dim dr As DataRow = DsCtlFilesLayout.Tables(0).NewRow
-              ' Row.ListIndex is used as a position in _objDs.Tables(0).Rows. This requires
-              ' Tables(0) to be the bound table DtNodeAppearance, in the same row order the grid
-              ' lists.
-              dr.ItemArray = _objDs.Tables(0).Rows(Row.ListIndex).ItemArray
+              ' The values are taken from the DataRow behind the grid row.
+              dr.ItemArray = DirectCast(Row.ListObject, DataRowView).Row.ItemArray
               DsCtlFilesLayout.Tables(0).Rows.Add(dr)
             End If
           Next
 
         Else
           For Each Row As Infragistics.Win.UltraWinGrid.UltraGridRow In .Selected.Rows
-            Dim dr As DataRow = DsCtlFilesLayout.Tables(0).NewRow
-            dr.ItemArray = _objDs.Tables(0).Rows(Row.ListIndex).ItemArray
-            DsCtlFilesLayout.Tables(0).Rows.Add(dr)
+            If Row.IsDataRow AndAlso Not Row.IsAddRow AndAlso Not Row.IsFilteredOut Then
+              Dim dr As DataRow = DsCtlFilesLayout.Tables(0).NewRow
+              dr.ItemArray = DirectCast(Row.ListObject, DataRowView).Row.ItemArray
+              DsCtlFilesLayout.Tables(0).Rows.Add(dr)
+            End If
           Next
         End If
       End With
@@ -1058,7 +1064,7 @@ Public Class frmCtlFilesLayout
     Try
       If pane.Control IsNot Nothing Then
         Dim ctl As System.Windows.Forms.Panel = pane.Control
-        For Each ctrl As System.Windows.Forms.Control In ctl.Controls
+        For Each ctrl As System.Windows.Forms.Control In New System.Collections.ArrayList(ctl.Controls)
           CtrlLayoutSave(ctrl)
           ctl.Controls.Remove(ctrl)
           ctrl.Dispose()
