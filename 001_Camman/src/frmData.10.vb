@@ -56,211 +56,217 @@ Partial Public Class frmData
                 ' column key.
                 Dim ddsCol As UltraDropDown = CType(_colUDropDown(ugCol.Key), UltraDropDown)
                 ddsCol.BeginUpdate()
+                Try
 
-                ' nicht mehrere Grids auf einem dds
-                Dim dt As DataTable = _objDsDropDown.Tables(ugCol.Key)
-                ' The table is emptied before every load, so a dropdown serves one grid at a time
-                ' and its old entries never mix with new ones.
-                dt.Clear()
-                Dim dtItem = MyData.DtExtendedPropertiesItem(dt, "ERROR")
+                    ' nicht mehrere Grids auf einem dds
+                    Dim dt As DataTable = _objDsDropDown.Tables(ugCol.Key)
+                    ' The table is emptied before every load, so a dropdown serves one grid at a time
+                    ' and its old entries never mix with new ones.
+                    dt.Clear()
+                    Dim dtItem = MyData.DtExtendedPropertiesItem(dt, "ERROR")
 
-                Dim strDataSource As String = ""
-                Dim ValueMember As String = ""
-                Dim ordinarySource As Boolean = False
+                    Dim strDataSource As String = ""
+                    Dim ValueMember As String = ""
+                    Dim ordinarySource As Boolean = False
 
-                If ugCol.Key.ToLower = "machine" Then
-                    ValueMember = ugCol.Key
-                    Dim DisplayMember As String = ugCol.Key
-                    ' ordinarySource stays False here, so no blank entry is added to the machine
-                    ' list.
-                    ordinarySource = False
-                    strSQL = String.Format("SELECT DISTINCT {0} FROM MACHINE WHERE NOT({0} IS NULL) ORDER BY {0}", ValueMember)
-
-                    cmd = cnn.CreateCommand()
-                    cmd.CommandType = CommandType.Text
-                    cmd.CommandText = strSQL
-                    cmd.Connection = cnn
-
-                ElseIf ugCol.Key.ToLower = "datatype" Then
-                    cmd = Nothing
-                    ' The data types come from code rather than the database, so there is no
-                    ' command and progress is reported as complete at once.
-                    dt.Merge(clsCamman.GetDtCamDataType(ugCol.Key))
-                    dt.AcceptChanges()
-                    ValueMember = ugCol.Key
-                    Dim DisplayMember As String = String.Concat(ugCol.Key, "_Desc")
-                    ordinarySource = False
-                    'set die Anzahl der Work Steps
-                    If pro IsNot Nothing Then
-                        pro.ProgressMax = dt.Rows.Count
-                        pro.ProgressValue = pro.ProgressMax
-                    End If
-
-                ElseIf ugCol.Key.ToLower = "partnumber" And intDataType = enumCamDataType.Elc Then
-                    ValueMember = ugCol.Key
-                    Dim DisplayMember As String = ugCol.Key
-                    ordinarySource = False
-                    strSQL = "SELECT DISTINCT PartNumber FROM NcData WHERE DataType = @DataType AND NOT(PartNumber IS NULL) ORDER BY PartNumber"
-
-                    cmd = cnn.CreateCommand()
-                    cmd.CommandType = CommandType.Text
-                    cmd.CommandText = strSQL
-                    cmd.Parameters.Add(BrariTro.clsDbPf.CreateParameter(_dbDc.Pf, "@DataType", DbType.Int16, enumCamDataType.Elc))
-
-                ElseIf ugCol.Key.ToLower = "elecreffilename" And intDataType = enumCamDataType.Elc Then
-                    ValueMember = ugCol.Key
-                    Dim DisplayMember As String = ugCol.Key
-                    ordinarySource = True
-
-                    cmd = cnn.CreateCommand()
-                    cmd.CommandType = CommandType.Text
-
-                    ' From here on dt is a new table outside _objDsDropDown, so the load and the
-                    ' blank row below go into this table.
-                    dt = New DataTable
-                    Dim AktRow As UltraGridRow = ugCol.Layout.ActiveRow
-                    If AktRow Is Nothing Then
-                        strSQL = "SELECT DISTINCT FileName as ElecRefFilename FROM NcData WHERE ElecRefFilename IS NULL AND DataType = @DataType ORDER BY FileName ASC"
-                        cmd.Parameters.Add(BrariTro.clsDbPf.CreateParameter(_pf, "@DataType", DbType.Int16, CInt(enumCamDataType.Elc)))
-                    Else
-                        strSQL = "SELECT DISTINCT FileName as ElecRefFilename FROM NcData WHERE ElecRefFilename IS NULL AND DataType = @DataType AND PartNumber = @PartNumber ORDER BY FileName ASC"
-                        cmd.Parameters.Add(BrariTro.clsDbPf.CreateParameter(_pf, "@DataType", DbType.Int16, CInt(enumCamDataType.Elc)))
-                        ' The list is narrowed to files of the active row's part number. The
-                        ' parameter is sized to 50 characters.
-                        cmd.Parameters.Add(BrariTro.clsDbPf.CreateParameter(_pf, "@PartNumber", DbType.String, 50, AktRow.Cells("PartNumber").Value.ToString))
-                    End If
-                    cmd.CommandText = strSQL
-
-                ElseIf ugCol.Key.ToLower = "elecfamily" And intDataType = enumCamDataType.Elc Then
-                    ValueMember = ugCol.Key
-                    Dim DisplayMember As String = ugCol.Key
-                    ordinarySource = True
-
-                    cmd = cnn.CreateCommand()
-                    cmd.CommandType = CommandType.Text
-
-                    dt = New DataTable
-                    Dim AktRow As UltraGridRow = ugCol.Layout.ActiveRow
-                    If AktRow Is Nothing Then
-                        strSQL = "SELECT DISTINCT ElecFamily FROM NcData WHERE NOT(ElecFamily IS NULL) AND DataType = @DataType ORDER BY ElecFamily ASC"
-                        cmd.Parameters.Add(BrariTro.clsDbPf.CreateParameter(_pf, "@DataType", DbType.Int16, CInt(enumCamDataType.Elc)))
-                    Else
-                        strSQL = "SELECT DISTINCT ElecFamily FROM NcData WHERE NOT(ElecFamily IS NULL) AND DataType = @DataType AND PartNumber = @PartNumber ORDER BY ElecFamily ASC"
-                        cmd.Parameters.Add(BrariTro.clsDbPf.CreateParameter(_pf, "@DataType", DbType.Int16, CInt(enumCamDataType.Elc)))
-                        cmd.Parameters.Add(BrariTro.clsDbPf.CreateParameter(_pf, "@PartNumber", DbType.String, 50, AktRow.Cells("PartNumber").Value.ToString))
-                    End If
-                    cmd.CommandText = strSQL
-
-                ElseIf ugCol.Key.ToLower = "nestmode" Then
-                    ValueMember = ugCol.Key
-                    Dim DisplayMember As String = ugCol.Key
-                    ordinarySource = True
-                    strSQL = String.Format("SELECT DISTINCT {0} FROM NESTMODE WHERE NOT({0} IS NULL) ORDER BY {0}", ValueMember)
-
-                    cmd = cnn.CreateCommand()
-                    cmd.CommandType = CommandType.Text
-                    cmd.CommandText = strSQL
-                    cmd.Connection = cnn
-
-                ElseIf clsGlobal.DsLayCols.Tables("LayCol").Rows.Contains(ugCol.Key) Then
-                    Dim row As DataRow = clsGlobal.DsLayCols.Tables("LayCol").Rows.Find(ugCol.Key)
-
-                    Dim intStyleEdit As Integer = CInt(row.Item("StyleEdit"))
-                    strDataSource = row.Item("DataSource").ToString
-                    ValueMember = row.Item("ValueMember").ToString
-                    Dim DisplayMember As String = row.Item("DisplayMember").ToString
-                    ordinarySource = True
-
-                    ' An empty DataSource means the list holds the column's own distinct values
-                    ' from NcData.
-                    If strDataSource.Length = 0 Then
+                    If ugCol.Key.ToLower = "machine" Then
                         ValueMember = ugCol.Key
-                        DisplayMember = ugCol.Key
-                        ' Columns longer than 255 characters are listed by their first 255
-                        ' characters only. The alias keeps the column name so ValueMember still
-                        ' matches.
-                        If ugCol.MaxLength <= 255 Then
-                            strSQL = String.Format("SELECT DISTINCT {0} FROM NcData WHERE NOT({0} IS NULL) ORDER BY {0}", ValueMember)
-                        Else
-                            strSQL = String.Format("SELECT DISTINCT SUBSTRING({0}, 1, 255) as {0} FROM NcData WHERE NOT({0} IS NULL) ORDER BY SUBSTRING({0}, 1, 255)", ValueMember)
-                        End If
+                        Dim DisplayMember As String = ugCol.Key
+                        ' ordinarySource stays False here, so no blank entry is added to the machine
+                        ' list.
+                        ordinarySource = False
+                        strSQL = String.Format("SELECT DISTINCT {0} FROM MACHINE WHERE NOT({0} IS NULL) ORDER BY {0}", ValueMember)
 
                         cmd = cnn.CreateCommand()
                         cmd.CommandType = CommandType.Text
                         cmd.CommandText = strSQL
+                        cmd.Connection = cnn
 
-                    ElseIf System.IO.Path.GetExtension(strDataSource).ToLower = ".xml" Then
+                    ElseIf ugCol.Key.ToLower = "datatype" Then
                         cmd = Nothing
-
-                        strDataSource = EvteVik.EvteVik.PathReplacePlaceholder(strDataSource)
-                        Dim dta As New DataTable("Item")
-                        dta.ReadXmlSchema(strDataSource) 'liest das Schema der XML-Datei
-                        dta.ReadXml(strDataSource) 'lädt Daten aus der XML-Datei
-                        ' Without a primary key, Merge appends the XML rows instead of matching
-                        ' them by key. The first column is allowed to hold null.
-                        dta.PrimaryKey = Nothing
-                        dta.Columns(0).AllowDBNull = True
-                        dta.AcceptChanges()
-                        dt.Merge(dta)
+                        ' The data types come from code rather than the database, so there is no
+                        ' command and progress is reported as complete at once.
+                        dt.Merge(clsCamman.GetDtCamDataType(ugCol.Key))
                         dt.AcceptChanges()
+                        ValueMember = ugCol.Key
+                        Dim DisplayMember As String = String.Concat(ugCol.Key, "_Desc")
+                        ordinarySource = False
                         'set die Anzahl der Work Steps
                         If pro IsNot Nothing Then
                             pro.ProgressMax = dt.Rows.Count
                             pro.ProgressValue = pro.ProgressMax
                         End If
-                    Else
+
+                    ElseIf ugCol.Key.ToLower = "partnumber" And intDataType = enumCamDataType.Elc Then
+                        ValueMember = ugCol.Key
+                        Dim DisplayMember As String = ugCol.Key
+                        ordinarySource = False
+                        strSQL = "SELECT DISTINCT PartNumber FROM NcData WHERE DataType = @DataType AND NOT(PartNumber IS NULL) ORDER BY PartNumber"
+
                         cmd = cnn.CreateCommand()
-                        ' Only text that begins with "Select " runs as SQL. Leading blanks or a
-                        ' line break after Select make it a table name for TableDirect.
-                        If strDataSource.IndexOf("Select ", StringComparison.CurrentCultureIgnoreCase) = 0 Then
+                        cmd.CommandType = CommandType.Text
+                        cmd.CommandText = strSQL
+                        cmd.Parameters.Add(BrariTro.clsDbPf.CreateParameter(_dbDc.Pf, "@DataType", DbType.Int16, enumCamDataType.Elc))
+
+                    ElseIf ugCol.Key.ToLower = "elecreffilename" And intDataType = enumCamDataType.Elc Then
+                        ValueMember = ugCol.Key
+                        Dim DisplayMember As String = ugCol.Key
+                        ordinarySource = True
+
+                        cmd = cnn.CreateCommand()
+                        cmd.CommandType = CommandType.Text
+
+                        ' dt stays the table of _objDsDropDown, so the load and the blank row below go
+                        ' into the bound list.
+                        dt = _objDsDropDown.Tables(ugCol.Key)
+                        Dim AktRow As UltraGridRow = ugCol.Layout.ActiveRow
+                        If AktRow Is Nothing Then
+                            strSQL = "SELECT DISTINCT FileName as ElecRefFilename FROM NcData WHERE ElecRefFilename IS NULL AND DataType = @DataType ORDER BY FileName ASC"
+                            cmd.Parameters.Add(BrariTro.clsDbPf.CreateParameter(_pf, "@DataType", DbType.Int16, CInt(enumCamDataType.Elc)))
+                        Else
+                            strSQL = "SELECT DISTINCT FileName as ElecRefFilename FROM NcData WHERE ElecRefFilename IS NULL AND DataType = @DataType AND PartNumber = @PartNumber ORDER BY FileName ASC"
+                            cmd.Parameters.Add(BrariTro.clsDbPf.CreateParameter(_pf, "@DataType", DbType.Int16, CInt(enumCamDataType.Elc)))
+                            ' The list is narrowed to files of the active row's part number. The
+                            ' parameter is sized to 50 characters.
+                            cmd.Parameters.Add(BrariTro.clsDbPf.CreateParameter(_pf, "@PartNumber", DbType.String, 50, AktRow.Cells("PartNumber").Value.ToString))
+                        End If
+                        cmd.CommandText = strSQL
+
+                    ElseIf ugCol.Key.ToLower = "elecfamily" And intDataType = enumCamDataType.Elc Then
+                        ValueMember = ugCol.Key
+                        Dim DisplayMember As String = ugCol.Key
+                        ordinarySource = True
+
+                        cmd = cnn.CreateCommand()
+                        cmd.CommandType = CommandType.Text
+
+                        dt = _objDsDropDown.Tables(ugCol.Key)
+                        Dim AktRow As UltraGridRow = ugCol.Layout.ActiveRow
+                        If AktRow Is Nothing Then
+                            strSQL = "SELECT DISTINCT ElecFamily FROM NcData WHERE NOT(ElecFamily IS NULL) AND DataType = @DataType ORDER BY ElecFamily ASC"
+                            cmd.Parameters.Add(BrariTro.clsDbPf.CreateParameter(_pf, "@DataType", DbType.Int16, CInt(enumCamDataType.Elc)))
+                        Else
+                            strSQL = "SELECT DISTINCT ElecFamily FROM NcData WHERE NOT(ElecFamily IS NULL) AND DataType = @DataType AND PartNumber = @PartNumber ORDER BY ElecFamily ASC"
+                            cmd.Parameters.Add(BrariTro.clsDbPf.CreateParameter(_pf, "@DataType", DbType.Int16, CInt(enumCamDataType.Elc)))
+                            cmd.Parameters.Add(BrariTro.clsDbPf.CreateParameter(_pf, "@PartNumber", DbType.String, 50, AktRow.Cells("PartNumber").Value.ToString))
+                        End If
+                        cmd.CommandText = strSQL
+
+                    ElseIf ugCol.Key.ToLower = "nestmode" Then
+                        ValueMember = ugCol.Key
+                        Dim DisplayMember As String = ugCol.Key
+                        ordinarySource = True
+                        strSQL = String.Format("SELECT DISTINCT {0} FROM NESTMODE WHERE NOT({0} IS NULL) ORDER BY {0}", ValueMember)
+
+                        cmd = cnn.CreateCommand()
+                        cmd.CommandType = CommandType.Text
+                        cmd.CommandText = strSQL
+                        cmd.Connection = cnn
+
+                    ElseIf clsGlobal.DsLayCols.Tables("LayCol").Rows.Contains(ugCol.Key) Then
+                        Dim row As DataRow = clsGlobal.DsLayCols.Tables("LayCol").Rows.Find(ugCol.Key)
+
+                        Dim intStyleEdit As Integer = CInt(row.Item("StyleEdit"))
+                        strDataSource = row.Item("DataSource").ToString
+                        ValueMember = row.Item("ValueMember").ToString
+                        Dim DisplayMember As String = row.Item("DisplayMember").ToString
+                        ordinarySource = True
+
+                        ' An empty DataSource means the list holds the column's own distinct values
+                        ' from NcData.
+                        If strDataSource.Length = 0 Then
+                            ValueMember = ugCol.Key
+                            DisplayMember = ugCol.Key
+                            ' Columns longer than 255 characters are listed by their first 255
+                            ' characters only. The alias keeps the column name so ValueMember still
+                            ' matches.
+                            If ugCol.MaxLength <= 255 Then
+                                strSQL = String.Format("SELECT DISTINCT {0} FROM NcData WHERE NOT({0} IS NULL) ORDER BY {0}", ValueMember)
+                            Else
+                                strSQL = String.Format("SELECT DISTINCT SUBSTRING({0}, 1, 255) as {0} FROM NcData WHERE NOT({0} IS NULL) ORDER BY SUBSTRING({0}, 1, 255)", ValueMember)
+                            End If
+
+                            cmd = cnn.CreateCommand()
                             cmd.CommandType = CommandType.Text
+                            cmd.CommandText = strSQL
+
+                        ElseIf System.IO.Path.GetExtension(strDataSource).ToLower = ".xml" Then
+                            cmd = Nothing
+
+                            strDataSource = EvteVik.EvteVik.PathReplacePlaceholder(strDataSource)
+                            Dim dta As New DataTable("Item")
+                            dta.ReadXmlSchema(strDataSource) 'liest das Schema der XML-Datei
+                            dta.ReadXml(strDataSource) 'lädt Daten aus der XML-Datei
+                            ' Without a primary key, Merge appends the XML rows instead of matching
+                            ' them by key. The first column is allowed to hold null.
+                            dta.PrimaryKey = Nothing
+                            dta.Columns(0).AllowDBNull = True
+                            dta.AcceptChanges()
+                            dt.Merge(dta)
+                            dt.AcceptChanges()
+                            'set die Anzahl der Work Steps
+                            If pro IsNot Nothing Then
+                                pro.ProgressMax = dt.Rows.Count
+                                pro.ProgressValue = pro.ProgressMax
+                            End If
                         Else
-                            cmd.CommandType = CommandType.TableDirect
+                            cmd = cnn.CreateCommand()
+                            ' Only text that begins with "Select " runs as SQL. Leading blanks or a
+                            ' line break after Select make it a table name for TableDirect.
+                            If strDataSource.IndexOf("Select ", StringComparison.CurrentCultureIgnoreCase) = 0 Then
+                                cmd.CommandType = CommandType.Text
+                            Else
+                                cmd.CommandType = CommandType.TableDirect
+                            End If
+                            cmd.CommandText = strDataSource
                         End If
-                        cmd.CommandText = strDataSource
+
                     End If
 
-                End If
+                    If cmd IsNot Nothing Then
+                        ' The connection is opened only when a command exists and is closed again
+                        ' right after the load.
+                        If cnn.State = System.Data.ConnectionState.Closed Then cnn.Open()
+                        cmd.Connection = cnn
 
-                If cmd IsNot Nothing Then
-                    ' The connection is opened only when a command exists and is closed again
-                    ' right after the load.
-                    If cnn.State = System.Data.ConnectionState.Closed Then cnn.Open()
-                    cmd.Connection = cnn
+                        BrariTro.clsDbPf.CommandFix(cmd)
 
-                    BrariTro.clsDbPf.CommandFix(cmd)
+                        Try
+                            f = MyTask.DataTableLoad(objMyTask, cmd, dt)
+                        Finally
+                            If cnn.State = System.Data.ConnectionState.Open Then cnn.Close()
+                        End Try
 
-                    f = MyTask.DataTableLoad(objMyTask, cmd, dt)
-                    If cnn.State = System.Data.ConnectionState.Open Then cnn.Close()
+                    Else
+                        'cmd kann Nothing sein
+                        f = True
+                    End If
 
-                Else
-                    'cmd kann Nothing sein
-                    f = True
-                End If
-
-                ' DropDownList and DropDownValidate accept only list entries, so an empty row is
-                ' added to let the user clear the cell. It is skipped when a null entry already
-                ' exists.
-                If ordinarySource And (ugCol.Style = ColumnStyle.DropDownList Or ugCol.Style = ColumnStyle.DropDownValidate) Then
-                    If dt.Select(String.Format("{0} IS NULL", ValueMember)).Count = 0 Then
-                        For Each col As DataColumn In dt.Columns
-                            ' ordinarySource is True here, so every column is opened to null
-                            ' before the empty row goes in.
-                            If col.AllowDBNull = False Then col.AllowDBNull = ordinarySource
-                        Next
-                        ' The empty row sits where nulls sort: last for a DESC query, otherwise
-                        ' first. XML and TableDirect sources leave strSQL empty, so they get it
-                        ' first.
-                        Dim TrackSQLOBD As Boolean = BrariTro.clsDbPf.IsSqlOrderByDesc(strSQL)
-                        If TrackSQLOBD Then
-                            dt.Rows.Add(dt.NewRow)
-                        Else
-                            dt.Rows.InsertAt(dt.NewRow, 0)
+                    ' DropDownList and DropDownValidate accept only list entries, so an empty row is
+                    ' added to let the user clear the cell. It is skipped when a null entry already
+                    ' exists.
+                    If ordinarySource And (ugCol.Style = ColumnStyle.DropDownList Or ugCol.Style = ColumnStyle.DropDownValidate) Then
+                        If dt.Select(String.Format("{0} IS NULL", ValueMember)).Count = 0 Then
+                            For Each col As DataColumn In dt.Columns
+                                ' ordinarySource is True here, so every column is opened to null
+                                ' before the empty row goes in.
+                                If col.AllowDBNull = False Then col.AllowDBNull = ordinarySource
+                            Next
+                            ' The empty row sits where nulls sort: last for a DESC query, otherwise
+                            ' first. XML and TableDirect sources leave strSQL empty, so they get it
+                            ' first.
+                            Dim TrackSQLOBD As Boolean = BrariTro.clsDbPf.IsSqlOrderByDesc(strSQL)
+                            If TrackSQLOBD Then
+                                dt.Rows.Add(dt.NewRow)
+                            Else
+                                dt.Rows.InsertAt(dt.NewRow, 0)
+                            End If
                         End If
                     End If
-                End If
 
-                ddsCol.EndUpdate()
+                Finally
+                    ddsCol.EndUpdate()
+                End Try
             End If
 
             Return f
