@@ -383,6 +383,9 @@ Partial Public Class frmData
                 _objDs.Tables("NcData").RejectChanges()
                 DataUpdateToDb = 2
                 Throw
+            Finally
+                objTrans.Dispose()
+                Connection.Close()
             End Try
 
             If Connection.State = ConnectionState.Open Then Connection.Close()
@@ -509,7 +512,7 @@ Partial Public Class frmData
     Public Sub DataReadOnlyOn() Implements PluginIface.IFrmData.DataReadOnlyOn                   'Datenänderungen speichern
         Try
             'Datensatz speichern und FilesUnlock alle
-            If DataUpdate() <> 0 Then
+            If DataUpdate() > 0 Then
                 'aktion ist beendet und kein Error
                 DataReadOnly = True
             Else
