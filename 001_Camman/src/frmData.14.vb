@@ -143,20 +143,22 @@ Partial Public Class frmData
                 ' When SqlSelectVisibleColumns returns True, the current row is reloaded before
                 ' the dialog opens, so the dialog starts from the refreshed row.
                 If SqlSelectVisibleColumns() Then DataRowRefresh2()
-                Dim frmDataRowAdd As New dlgDataAdd(Me, dlgDataAdd.enumDataMode.Add)
-                If frmDataRowAdd.ShowDialog(Me) = System.Windows.Forms.DialogResult.OK Then
-                    ' After OK, InitializeRow fires again for all rows so the added row is set up
-                    ' like the others.
-                    UltraGrid1.Rows.Refresh(RefreshRow.FireInitializeRow)
-                End If
+                Using frmDataRowAdd As New dlgDataAdd(Me, dlgDataAdd.enumDataMode.Add)
+                    If frmDataRowAdd.ShowDialog(Me) = System.Windows.Forms.DialogResult.OK Then
+                        ' After OK, InitializeRow fires again for all rows so the added row is set up
+                        ' like the others.
+                        UltraGrid1.Rows.Refresh(RefreshRow.FireInitializeRow)
+                    End If
+                End Using
 
             ElseIf e.Tool.Key = "ToolRowCopy" Then
 
                 If SqlSelectVisibleColumns() Then DataRowRefresh2()
-                Dim frmDataRowCopy As New dlgDataAdd(Me, dlgDataAdd.enumDataMode.Copy)
-                If frmDataRowCopy.ShowDialog(Me) = System.Windows.Forms.DialogResult.OK Then
-                    UltraGrid1.Rows.Refresh(RefreshRow.FireInitializeRow)
-                End If
+                Using frmDataRowCopy As New dlgDataAdd(Me, dlgDataAdd.enumDataMode.Copy)
+                    If frmDataRowCopy.ShowDialog(Me) = System.Windows.Forms.DialogResult.OK Then
+                        UltraGrid1.Rows.Refresh(RefreshRow.FireInitializeRow)
+                    End If
+                End Using
 
             ElseIf e.Tool.Key = "ToolRowRefresh" Then
                 DataRowRefresh2()
