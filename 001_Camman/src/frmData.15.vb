@@ -94,7 +94,7 @@ Partial Public Class frmData
                             ' Turns the culture's decimal separator into a point for the readable
                             ' text, e.g. "3,5" becomes 3.5 under a comma culture; the parameter
                             ' keeps the raw value.
-                            strFilterColumnCompareValueDes = strFilterColumnCompareValueDes.Replace(Globalization.NumberFormatInfo.CurrentInfo.CurrencyDecimalSeparator, ".")
+                            strFilterColumnCompareValueDes = strFilterColumnCompareValueDes.Replace(Globalization.NumberFormatInfo.CurrentInfo.NumberDecimalSeparator, ".")
                         ElseIf cfoCon.Column.DataType Is GetType(String) Then
                             ' Quotes are doubled so the literal stays one string, e.g. it's
                             ' becomes 'it''s'.
@@ -111,7 +111,8 @@ Partial Public Class frmData
                                 ' Val reads only the leading number and gives 0 when there is
                                 ' none, so "12abc" becomes 12 and "abc" becomes 0 before the value
                                 ' reaches SQL.
-                                Dim lngValue As Int64 = Int64.Parse(CStr(Val(strText)))
+                                Dim lngValue As Int64 = 0
+                                If Not Int64.TryParse(Fix(Val(strText)).ToString("F0", Globalization.CultureInfo.InvariantCulture), Globalization.NumberStyles.AllowLeadingSign, Globalization.CultureInfo.InvariantCulture, lngValue) Then lngValue = 0
                                 Dim strModified As String = lngValue.ToString()
 
                                 ' A value that fits Int64 but not the column type falls back to
@@ -189,7 +190,7 @@ Partial Public Class frmData
                 If _strFilterDesR.IndexOf(" LIKE ", StringComparison.CurrentCultureIgnoreCase) > 1 Then
                     _strFilterDesR = MelneNor.Text.Vb6Replace(_strFilterDesR, " LIKE ", " " & clsGlobal.Rm.GetString("FilterComparisionOperator_Like", "like") & " ", 1, -1, StringComparison.CurrentCultureIgnoreCase)
                 End If
-                If _strFilterDesR.IndexOf("NOT(", StringComparison.CurrentCultureIgnoreCase) > 1 Then
+                If _strFilterDesR.IndexOf("NOT(", StringComparison.CurrentCultureIgnoreCase) > -1 Then
                     _strFilterDesR = MelneNor.Text.Vb6Replace(_strFilterDesR, "NOT(", clsGlobal.Rm.GetString("FilterComparisionOperator_Not", "Not") & "(", 1, -1, StringComparison.CurrentCultureIgnoreCase)
                 End If
             End If
@@ -283,10 +284,11 @@ Partial Public Class frmData
     End Sub
 
     Private Sub _PrilaTix_FilterFillDropDown(sender As Object, e As PrilaTix.FilterFillDropDownEventArgs) Handles _PrilaTix.FilterFillDropDown
+        Dim cnn As System.Data.Common.DbConnection = Nothing
         Try
             Me.UseWaitCursor = True
 
-            Dim cnn As System.Data.Common.DbConnection = _pf.CreateConnection
+            cnn = _pf.CreateConnection
             cnn.ConnectionString = _cnnStr
             Dim cmdLoad As System.Data.Common.DbCommand = _pf.CreateCommand
 
@@ -438,6 +440,7 @@ Partial Public Class frmData
         Catch ex As Exception
             MsgBox(ex.ToString, MsgBoxStyle.Critical)
         Finally
+            If cnn IsNot Nothing Then cnn.Dispose()
             Me.UseWaitCursor = False
         End Try
     End Sub

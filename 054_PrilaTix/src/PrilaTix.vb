@@ -814,8 +814,8 @@ Public Class PrilaTix
 		ElseIf FieldType Is GetType(DateTime) Then
 			_dic.Add(ParameterName, CType(ParameterValue, DateTime))
 		ElseIf FieldType Is GetType(Double) Then
-			ParameterValue = ParameterValue.Replace(".", NumberFormatInfo.CurrentInfo.CurrencyDecimalSeparator)
-			ParameterValue = ParameterValue.Replace(",", NumberFormatInfo.CurrentInfo.CurrencyDecimalSeparator) 'To deck with unpermitted value 279,3 and return 279.3
+			ParameterValue = ParameterValue.Replace(".", NumberFormatInfo.CurrentInfo.NumberDecimalSeparator)
+			ParameterValue = ParameterValue.Replace(",", NumberFormatInfo.CurrentInfo.NumberDecimalSeparator) 'To deck with unpermitted value 279,3 and return 279.3
 			_dic.Add(ParameterName, CType(ParameterValue, Double))
 		ElseIf FieldType Is GetType(Int16) Then
 			_dic.Add(ParameterName, CType(ParameterValue, Int16))
@@ -836,7 +836,7 @@ Public Class PrilaTix
 			ParameterValue = "'" & ParameterValue.Replace("'", "''") & "'"
 		Else
 			If FieldType Is GetType(Double) Then
-				ParameterValue = ParameterValue.Replace(NumberFormatInfo.CurrentInfo.CurrencyDecimalSeparator, ".")
+				ParameterValue = ParameterValue.Replace(NumberFormatInfo.CurrentInfo.NumberDecimalSeparator, ".")
 			ElseIf FieldType Is GetType(DateTime) Then
 				ParameterValue = "#" & CDate(ParameterValue).ToString("MM\/dd\/yyyy") & "#"
 			ElseIf FieldType Is GetType(String) Then
@@ -967,26 +967,26 @@ Public Class PrilaTix
 
 	Private Sub FilterApplyToGrid()
 		Try
-			Dim iRowListIndex As Integer = 0
+			Dim ugrFilter As UltraGridRow = Nothing
 			With UltraGrid1
 				If .Rows.Count = 0 Then Exit Sub
 				If .Rows.Count = 1 Then
-					iRowListIndex = .Rows(0).ListIndex
+					ugrFilter = .Rows(0)
 				Else
 					If .ActiveRow Is Nothing Then
-						iRowListIndex = .Rows(0).ListIndex
+						ugrFilter = .Rows(0)
 					ElseIf .ActiveRow.IsFilterRow Then
-						iRowListIndex = .Rows(0).ListIndex
+						ugrFilter = .Rows(0)
 					Else
 						Dim uGridRow0 As UltraGridRow = .ActiveRow
 						Do While uGridRow0.Band.Index <> 0
 							uGridRow0 = uGridRow0.ParentRow
 						Loop
-						iRowListIndex = uGridRow0.ListIndex
+						ugrFilter = uGridRow0
 					End If
 				End If
 			End With
-			Dim dr As DataRow = _ds.Tables(0).Rows(iRowListIndex)
+			Dim dr As DataRow = CType(ugrFilter.ListObject, DataRowView).Row
 			Dim strFilterName As String = CType(dr("FilterName"), String)
 			UltraGrid1.UpdateData()
 			Dim ds As Data.DataSet
