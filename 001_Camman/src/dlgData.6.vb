@@ -16,6 +16,8 @@ Imports System.Data.SqlClient
 Partial Public Class dlgData
 	Inherits System.Windows.Forms.Form
 
+	Private Declare Function DestroyIcon Lib "user32" (hIcon As IntPtr) As Boolean
+
 #Region "Import Properties"
 #End Region
 
@@ -335,8 +337,8 @@ Partial Public Class dlgData
 			Dim intIndex As Integer = 0
 
 			If UltraGrid1.ActiveRow IsNot Nothing Then
-				' VisibleIndex is zero-based, and 0 is also shown when no row is active.
-				intIndex = UltraGrid1.ActiveRow.VisibleIndex
+				' VisibleIndex is zero-based, so one is added; 0 means no active row.
+				intIndex = UltraGrid1.ActiveRow.VisibleIndex + 1
 			End If
 
 			With StatusStrip1
@@ -439,7 +441,10 @@ Partial Public Class dlgData
 					.Text = Rm.GetString("CtlFiles_Text", "Dateien")
 				ElseIf .Key.StartsWith("PluginCtl") Then
 					If _pluginCtlServices.PluginCtlInfos.ContainsKey(.Key) Then
-						.MdiChildIcon = Icon.FromHandle(CType(_pluginCtlServices.PluginCtlInfos(.Key).Image.GetHicon(), IntPtr))
+						Dim hIcon As IntPtr = CType(_pluginCtlServices.PluginCtlInfos(.Key).Image.GetHicon(), IntPtr)
+						.MdiChildIcon = CType(System.Drawing.Icon.FromHandle(hIcon).Clone, System.Drawing.Icon)
+						' Off Windows the handle is no user32 icon and there is no DestroyIcon.
+						If Environment.OSVersion.Platform = PlatformID.Win32NT Then DestroyIcon(hIcon)
 						.Text = _pluginCtlServices.PluginCtlInfos(.Key).Caption
 					Else
 						.MdiChildIcon = Nothing
@@ -536,7 +541,7 @@ Partial Public Class dlgData
 				' The layout is saved before the control is removed and disposed. Plugin controls
 				' are also closed through the plugin services first.
 				If objPanel.Name.StartsWith("Panel_PluginCtl") Then
-					For Each ctrl As Control In objPanel.Controls
+					For Each ctrl As Control In New System.Collections.ArrayList(objPanel.Controls)
 						CtrlLayoutSave(ctrl)
 
 						objPanel.Controls.Remove(ctrl)
@@ -544,7 +549,7 @@ Partial Public Class dlgData
 						ctrl.Dispose()
 					Next
 				Else
-					For Each ctrl As Control In objPanel.Controls
+					For Each ctrl As Control In New System.Collections.ArrayList(objPanel.Controls)
 						CtrlLayoutSave(ctrl)
 
 						objPanel.Controls.Remove(ctrl)

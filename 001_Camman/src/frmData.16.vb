@@ -10,6 +10,8 @@ Partial Public Class frmData
     Inherits System.Windows.Forms.Form
     Implements IFrmData
 
+    Private Declare Function DestroyIcon Lib "user32" (hIcon As IntPtr) As Boolean
+
 #Region "DsRowFilter"
 #End Region
 
@@ -73,8 +75,11 @@ Partial Public Class frmData
 
                 ElseIf (.Key.StartsWith("PluginCtl")) Then
                     If (_pluginCtlServices.PluginCtlInfos.ContainsKey(.Key)) Then
-                        .MdiChildIcon = System.Drawing.Icon.FromHandle(_pluginCtlServices.
-                                             PluginCtlInfos.Item(.Key).Image.GetHicon)
+                        Dim hIcon As IntPtr = _pluginCtlServices.
+                                             PluginCtlInfos.Item(.Key).Image.GetHicon
+                        .MdiChildIcon = CType(System.Drawing.Icon.FromHandle(hIcon).Clone, System.Drawing.Icon)
+                        ' Off Windows the handle is no user32 icon and there is no DestroyIcon.
+                        If Environment.OSVersion.Platform = PlatformID.Win32NT Then DestroyIcon(hIcon)
                         .Text = _pluginCtlServices.PluginCtlInfos.Item(.Key).Caption
 
                     Else
@@ -308,7 +313,7 @@ Partial Public Class frmData
 
             pnl = CType(pane.Control, Panel)
             If (pnl.Name.StartsWith("Panel_PluginCtl")) Then
-                For Each ctrl As Control In pnl.Controls
+                For Each ctrl As Control In New System.Collections.ArrayList(pnl.Controls)
                     CtrlLayoutSave(ctrl)
                     pnl.Controls.Remove(ctrl)
                     ' Plug-ins are closed by control name, which CtrlCreate set to the registry
@@ -317,7 +322,7 @@ Partial Public Class frmData
                     ctrl.Dispose()
                 Next
             Else
-                For Each ctrl As Control In pnl.Controls
+                For Each ctrl As Control In New System.Collections.ArrayList(pnl.Controls)
                     CtrlLayoutSave(ctrl)
                     pnl.Controls.Remove(ctrl)
                     ctrl.Dispose()
@@ -369,10 +374,9 @@ Partial Public Class frmData
 
             ElseIf (TypeOf ctrl Is ctlData) Then
                 If (LayoutSave) Then
-                    ' The file name is read from the _CtlData field, so it must be built before
-                    ' that field is cleared below. A form named "frmData" gives
-                    ' "frmData_CtlData.xml" in ComDocsAppUserDir.
-                    strFileName = PathCombine(ComDocsAppUserDir, String.Format("{0}_{1}.xml", Me.Name, _CtlData.Name))
+                    ' The file name is built from the removed control's own name. A form named
+                    ' "frmData" gives "frmData_CtlData.xml" in ComDocsAppUserDir.
+                    strFileName = PathCombine(ComDocsAppUserDir, String.Format("{0}_{1}.xml", Me.Name, CType(ctrl, ctlData).Name))
                     CType(ctrl, ctlData).UltraGrid1.DisplayLayout.SaveAsXml(strFileName)
                 End If
 
