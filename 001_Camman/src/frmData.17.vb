@@ -291,7 +291,7 @@ Partial Public Class frmData
                 If IsNothing(_objCamFiles) Then
                     CtrlCaption(ctrl.Name, Rm.GetString("CtlDnc_Text", "DNC"))
                 Else
-                    CtrlCaption(ctrl.Name, Rm.GetString("CtlDnc_Text", "DNC") & " - " & String.Format(" - [{0}]", _objCamFiles.Filename))
+                    CtrlCaption(ctrl.Name, Rm.GetString("CtlDnc_Text", "DNC") & String.Format(" - [{0}]", _objCamFiles.Filename))
                 End If
 
                 ' Without files DataLoad is skipped and the pane keeps its previous content.
@@ -452,6 +452,11 @@ Partial Public Class frmData
                         ctl.Clear()
                         Continue For
                     End If
+                    If TypeOf ctrl Is ctlNstPrt Then
+                        Dim ctl = DirectCast(ctrl, ctlNstPrt)
+                        ctl.Clear()
+                        Continue For
+                    End If
                     If TypeOf ctrl Is ctlNstRel Then
                         Dim ctl = DirectCast(ctrl, ctlNstRel)
 
@@ -494,11 +499,11 @@ Partial Public Class frmData
                     .CamFiles = objCamFiles
                     .SetFilenamePrefix(objCamData)
                 End With
-            End If
-            If IsNothing(objCamFiles) Then
-                CtrlCaption(_CtlFiles.Name, strText & "/" & Rm.GetString("CtlFiles_Text", "Dateien"))
-            Else
-                CtrlCaption(_CtlFiles.Name, strText & "/" & Rm.GetString("CtlFiles_Text", "Dateien") & String.Format(" - [{0}]", objCamFiles.Filename))
+                If IsNothing(objCamFiles) Then
+                    CtrlCaption(_CtlFiles.Name, strText & "/" & Rm.GetString("CtlFiles_Text", "Dateien"))
+                Else
+                    CtrlCaption(_CtlFiles.Name, strText & "/" & Rm.GetString("CtlFiles_Text", "Dateien") & String.Format(" - [{0}]", objCamFiles.Filename))
+                End If
             End If
             If _WebBrowser IsNot Nothing Then
                 If IsNothing(objCamFiles) Then
@@ -512,9 +517,11 @@ Partial Public Class frmData
                     Dim strWebBroserExts As String = CStr(StA("WebBrowserExts", Nothing))
                     ' The second argument is True here, where CtrlUpdate passes False; only the
                     ' first matching file is shown, without stepping through Tag.
-                    Dim dicCamFilesWebBrowser = objCamFiles.GetdicFileLikeSort(strWebBroserExts, True)
-                    If dicCamFilesWebBrowser.Count > 0 Then
-                        .Navigate(MelneNor.MyWebBrowser.GetWebBrowserFile(dicCamFilesWebBrowser.First.Value.FullName, _WebBrowserFileCopyTimeout, False))
+                    If Not IsNothing(objCamFiles) Then
+                        Dim dicCamFilesWebBrowser = objCamFiles.GetdicFileLikeSort(strWebBroserExts, True)
+                        If dicCamFilesWebBrowser.Count > 0 Then
+                            .Navigate(MelneNor.MyWebBrowser.GetWebBrowserFile(dicCamFilesWebBrowser.First.Value.FullName, _WebBrowserFileCopyTimeout, False))
+                        End If
                     End If
                 End With
             End If
@@ -531,9 +538,11 @@ Partial Public Class frmData
                 ' Extensions are read from the plugin instance here, whereas CtrlUpdate reads them
                 ' from PluginCtlInfos.
                 Dim strHack = kvp.Value.Instance.Extentions
-                Dim dicCamFiles = objCamFiles.GetdicFileLikeSort(strHack, True)
-                If dicCamFiles.Count > 0 Then
-                    strFullFilename = dicCamFiles.First.Value.FullName
+                If Not IsNothing(objCamFiles) Then
+                    Dim dicCamFiles = objCamFiles.GetdicFileLikeSort(strHack, True)
+                    If dicCamFiles.Count > 0 Then
+                        strFullFilename = dicCamFiles.First.Value.FullName
+                    End If
                 End If
 
                 With kvp.Value
