@@ -897,7 +897,8 @@ Public Class dlgNstCfgPrg
             'Select row if not already selected
             Dim objUc As UltraGridCell = objUEl.GetContext(GetType(Infragistics.Win.UltraWinGrid.UltraGridCell))
             If objUc Is Nothing Then
-                objUg.PerformAction(Infragistics.Win.UltraWinGrid.UltraGridAction.EnterEditMode)
+                ' A click outside any cell ends a running cell edit.
+                objUg.PerformAction(Infragistics.Win.UltraWinGrid.UltraGridAction.ExitEditMode)
             End If
 
             If Not IsNothing(objUg.ActiveCell) AndAlso objUg.ActiveCell.IsDataCell AndAlso objUg.ActiveCell.IsInEditMode Then
@@ -1061,7 +1062,7 @@ Public Class dlgNstCfgPrg
     Private Sub StatusStripText()
         Try
             Dim intRowIndex As Integer = 0
-            If UltraGrid1.ActiveRow IsNot Nothing Then intRowIndex = UltraGrid1.ActiveRow.VisibleIndex
+            If UltraGrid1.ActiveRow IsNot Nothing Then intRowIndex = UltraGrid1.ActiveRow.VisibleIndex + 1
 
             With StatusStrip1
                 .Items("Status").Text = Rm.GetString("Status_Status", "Datensatz: {0} von {1}", intRowIndex, UltraGrid1.Rows.FilteredInRowCount)

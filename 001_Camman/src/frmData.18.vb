@@ -22,8 +22,9 @@ Partial Public Class frmData
 
     Private Sub UltraDockManager1_InitializePane(ByVal sender As Object, ByVal e As Infragistics.Win.UltraWinDock.InitializePaneEventArgs) Handles UltraDockManager1.InitializePane
         Try
-            ' Only panes restored from the layout get a placeholder Panel. The real control is
-            ' built lazily when the pane is first shown.
+            ' Panes the dock manager creates on its own are left as they are; any other pane
+            ' without a control, such as one restored from the layout, gets a placeholder Panel.
+            ' The real control is built lazily when the pane is first shown.
             If e.CreatedAutomatically = True Then Exit Sub
             If TypeOf e.Pane Is Infragistics.Win.UltraWinDock.DockableControlPane Then
                 Dim pane As Infragistics.Win.UltraWinDock.DockableControlPane = CType(e.Pane, Infragistics.Win.UltraWinDock.DockableControlPane)
@@ -158,7 +159,7 @@ Partial Public Class frmData
                 If _CtlFiles IsNot Nothing OrElse
                     _WebBrowser IsNot Nothing OrElse
                     _CtlDnc IsNot Nothing OrElse
-                    _pluginCtlServices.PluginCtls.Count > 0 Then
+                    (_pluginCtlServices IsNot Nothing AndAlso _pluginCtlServices.PluginCtls.Count > 0) Then
                     GetCamFiles()
                 End If
             End If
@@ -173,9 +174,11 @@ Partial Public Class frmData
             CtrlUpdateByName("CtlNstOrd")
             CtrlUpdateByName("CtlNstPrt")
             CtrlUpdateByName("CtlNstRel")
-            For Each kvp As KeyValuePair(Of String, PluginCtl) In _pluginCtlServices.PluginCtls
-                CtrlUpdateByName(kvp.Key)
-            Next
+            If _pluginCtlServices IsNot Nothing Then
+                For Each kvp As KeyValuePair(Of String, PluginCtl) In _pluginCtlServices.PluginCtls
+                    CtrlUpdateByName(kvp.Key)
+                Next
+            End If
             CamCadLogUpdate("", "", False)
         Catch ex As Exception
             MsgBox(ex.ToString, MsgBoxStyle.Critical)
@@ -266,7 +269,8 @@ Partial Public Class frmData
             End If
             Dim activeCell As UltraGridCell = CType(element.GetContext(GetType(UltraGridCell)), UltraGridCell)
             If activeCell Is Nothing Then
-                ug.PerformAction(UltraGridAction.EnterEditMode)
+                ' A click outside any cell ends a running cell edit.
+                ug.PerformAction(UltraGridAction.ExitEditMode)
             End If
             If Not IsNothing(ug.ActiveCell) Then
                 ' Clicks inside an editing data cell are left to the editor.
@@ -419,18 +423,19 @@ Partial Public Class frmData
             If activeCell.Column.Style = ColumnStyle.DropDownValidate Then
 
                 Dim dropdown As UltraDropDown = CType(activeCell.ValueListResolved, UltraDropDown)
-                ' Option Compare Text makes this = case-insensitive. The key is dropped unless the
-                ' whole resulting text equals some row's second column, so every intermediate text
-                ' must itself be a complete entry.
+                ' The comparison is case-insensitive. The key is dropped unless some row's second
+                ' column starts with the resulting text, so partial entries can be typed on the way
+                ' to a complete one.
                 Dim drs = From row As DataRow In CType(dropdown.DataSource, DataTable)
-                           Where _UgEditText = CType(row.Item(1), String)
+                           Where CType(row.Item(1), String).StartsWith(_UgEditText, StringComparison.CurrentCultureIgnoreCase)
                            Where row.RowState <> DataRowState.Deleted
                            Select row
                 e.Handled = (drs.Count <= 0)
             ElseIf activeCell.Column.Style = ColumnStyle.Default Then
                 ' Columns with a Format are not checked here, and an empty result is always
-                ' allowed.
-                If IsNothing(activeCell.Column.Format) And _UgEditText.Length > 0 Then
+                ' allowed. A lone minus sign is let through so that a negative number can be
+                ' started.
+                If IsNothing(activeCell.Column.Format) And _UgEditText.Length > 0 And _UgEditText <> System.Globalization.NumberFormatInfo.CurrentInfo.NegativeSign Then
                     If activeCell.Column.DataType Is GetType(Short) Then
                         Dim valueShort As Short
                         ' TryParse also enforces the range. For example, "3276" plus "8" gives
