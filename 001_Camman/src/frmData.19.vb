@@ -393,9 +393,9 @@ Partial Public Class frmData
     ''' </summary>
     Private Sub ExportFilesToDir()
         Dim intRowCount As Integer = 0
+        Dim objDataExchange As ClsDataExchange = Nothing
 
         Try
-            Dim objDataExchange As ClsDataExchange
 
             ' An export is refused while a record is being edited.
             If _dataEditToggle Then
@@ -418,6 +418,7 @@ Partial Public Class frmData
                     New dlgDataExchangeExp(IClsDataExchange.enumExpCallMode.ToDir,
                                            UltraGrid1.Selected.Rows.Count)
             If objdlgDataExchangeExp.ShowDialog(Me) = Windows.Forms.DialogResult.Cancel Then
+                objdlgDataExchangeExp.Dispose()
                 Exit Sub
             End If
 
@@ -485,6 +486,7 @@ Partial Public Class frmData
         Catch ex As Exception
             MsgBox(ex.ToString, MsgBoxStyle.Critical)
         Finally
+            If objDataExchange IsNot Nothing Then objDataExchange.Dispose()
             Me.UltraGrid1.EventManager.AllEventsEnabled = True
             Me.UseWaitCursor = False
             If intRowCount = 1 Then
@@ -553,6 +555,7 @@ Partial Public Class frmData
     ''' </summary>
     Public Sub ExportFilesToDirNc()
         Dim intRowCount As Integer = 0
+        Dim objDataExchange As ClsDataExchange = Nothing
 
         Try
             If _dataEditToggle Then
@@ -568,7 +571,7 @@ Partial Public Class frmData
 
             ' The Finally block clears this wait cursor on every path.
             Me.UseWaitCursor = True
-            Dim objDataExchange As New ClsDataExchange
+            objDataExchange = New ClsDataExchange
             With objDataExchange
 
                 .DbDcSrc = New BrariTroCls(clsGlobal.StA("DcCnn"))
@@ -609,6 +612,7 @@ Partial Public Class frmData
         Catch ex As Exception
             MsgBox(ex.ToString, MsgBoxStyle.Critical)
         Finally
+            If objDataExchange IsNot Nothing Then objDataExchange.Dispose()
             Me.UltraGrid1.EventManager.AllEventsEnabled = True
             Me.UseWaitCursor = False
             If intRowCount = 1 Then
