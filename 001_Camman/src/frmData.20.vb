@@ -163,6 +163,7 @@ Partial Public Class frmData
                 End If
             End If
             dlg.Owner = Nothing
+            dlg.Dispose()
             dlg = Nothing
         Catch ex As Exception
             MsgBox(ex.ToString, MsgBoxStyle.Critical)
@@ -176,6 +177,7 @@ Partial Public Class frmData
             dlg.Owner = Me
             dlg.ShowDialog()
             dlg.Owner = Nothing
+            dlg.Dispose()
         Catch ex As Exception
             MsgBox(ex.ToString, MsgBoxStyle.Critical)
         End Try
@@ -191,6 +193,7 @@ Partial Public Class frmData
             End If
             Dim dlg As New dlgReport(UltraGrid1)
             dlg.ShowDialog(Me)
+            dlg.Dispose()
         Catch ex As Exception
             MsgBox(ex.ToString, MsgBoxStyle.Critical)
         End Try
