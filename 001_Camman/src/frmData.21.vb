@@ -345,13 +345,14 @@ Partial Public Class frmData
                     ' A nonzero process id counts as True.
                     If intProId Then
 
-                        Dim dlg As New dlgPeps
+                        Using dlg As New dlgPeps
 
-                        dlg.Mode = dlgPeps.enumMode.Close
+                            dlg.Mode = dlgPeps.enumMode.Close
 
-                        If dlg.ShowDialog(Me) = DialogResult.Cancel Then
-                            Exit Sub
-                        End If
+                            If dlg.ShowDialog(Me) = DialogResult.Cancel Then
+                                Exit Sub
+                            End If
+                        End Using
 
                         intProId = 0
 
@@ -447,7 +448,7 @@ Partial Public Class frmData
                                 Dim strPepsMacroImportFile As String
 
                                 strPepsMacroImportFile = EvteVik.EvteVik.PathCombine(Environment.GetEnvironmentVariable("Temp"), "CamFImp.kbf")
-                                TxtFile.Write(strPepsMacroImportFile, strPepsMacroImport, False)
+                                TxtFile.Write(strPepsMacroImportFile, strPepsMacroImport, False, en)
                                 strPepsCall &= " -k """ & strPepsMacroImportFile & """"
                                 dicPrgCall = clsPeps.GetPrgCallDic(strPepsCall)
 
@@ -457,18 +458,19 @@ Partial Public Class frmData
 
                     End If
 
-                    Dim dlg As New dlgPeps
+                    Using dlg As New dlgPeps
 
-                    dlg.Mode = dlgPeps.enumMode.ChangeStart
-                    dlg.ExeFile = dicPrgCall("filename")
-                    dlg.Args = dicPrgCall("args")
-                    dlg.FullFile = strFullFile
+                        dlg.Mode = dlgPeps.enumMode.ChangeStart
+                        dlg.ExeFile = dicPrgCall("filename")
+                        dlg.Args = dicPrgCall("args")
+                        dlg.FullFile = strFullFile
 
-                    If dlg.ShowDialog(Me) = DialogResult.Cancel Then
-                        Exit Sub
-                    End If
+                        If dlg.ShowDialog(Me) = DialogResult.Cancel Then
+                            Exit Sub
+                        End If
 
-                    intProId = dlg.ProId
+                        intProId = dlg.ProId
+                    End Using
                     Pro(dicPrgCall("-s")) = intProId
                     hwndProcess = Pro.GetProcessIdHwnd(intProId)
 
@@ -480,17 +482,18 @@ Partial Public Class frmData
                     bolPepsMacroKbf = False
                     bolPepsMacroImportKbf = False
 
-                    Dim dlg As New dlgPeps
+                    Using dlg As New dlgPeps
 
-                    dlg.Mode = dlgPeps.enumMode.Change
-                    dlg.ProId = intProId
-                    dlg.FullFile = strFullFile
+                        dlg.Mode = dlgPeps.enumMode.Change
+                        dlg.ProId = intProId
+                        dlg.FullFile = strFullFile
 
-                    If dlg.ShowDialog(Me) = DialogResult.Cancel Then
-                        Exit Sub
-                    End If
+                        If dlg.ShowDialog(Me) = DialogResult.Cancel Then
+                            Exit Sub
+                        End If
 
-                    intProId = dlg.ProId
+                        intProId = dlg.ProId
+                    End Using
                     hwndProcess = Pro.GetProcessIdHwnd(intProId)
 
                 End If
@@ -566,13 +569,14 @@ Partial Public Class frmData
 
                     If intProId Then
 
-                        Dim dlg As New dlgPeps
+                        Using dlg As New dlgPeps
 
-                        dlg.Mode = dlgPeps.enumMode.Close
+                            dlg.Mode = dlgPeps.enumMode.Close
 
-                        If dlg.ShowDialog(Me) = DialogResult.Cancel Then
-                            Exit Sub
-                        End If
+                            If dlg.ShowDialog(Me) = DialogResult.Cancel Then
+                                Exit Sub
+                            End If
+                        End Using
 
                         intProId = 0
 
@@ -627,18 +631,19 @@ Partial Public Class frmData
 
                     End If
 
-                    Dim dlg As New dlgPeps
+                    Using dlg As New dlgPeps
 
-                    dlg.Mode = dlgPeps.enumMode.ChangeStart
-                    dlg.ExeFile = dicPrgCall("filename")
-                    dlg.Args = dicPrgCall("args")
-                    dlg.FullFile = strFullFile
+                        dlg.Mode = dlgPeps.enumMode.ChangeStart
+                        dlg.ExeFile = dicPrgCall("filename")
+                        dlg.Args = dicPrgCall("args")
+                        dlg.FullFile = strFullFile
 
-                    If dlg.ShowDialog(Me) = DialogResult.Cancel Then
-                        Exit Sub
-                    End If
+                        If dlg.ShowDialog(Me) = DialogResult.Cancel Then
+                            Exit Sub
+                        End If
 
-                    intProId = dlg.ProId
+                        intProId = dlg.ProId
+                    End Using
                     Pro(dicPrgCall("-s")) = intProId
                     hwndProcess = Pro.GetProcessIdHwnd(intProId)
 
@@ -646,17 +651,18 @@ Partial Public Class frmData
 
                     bolPepsMacroImportKbf = False
 
-                    Dim dlg As New dlgPeps
+                    Using dlg As New dlgPeps
 
-                    dlg.Mode = dlgPeps.enumMode.Change
-                    dlg.ProId = intProId
-                    dlg.FullFile = strFullFile
+                        dlg.Mode = dlgPeps.enumMode.Change
+                        dlg.ProId = intProId
+                        dlg.FullFile = strFullFile
 
-                    If dlg.ShowDialog(Me) = DialogResult.Cancel Then
-                        Exit Sub
-                    End If
+                        If dlg.ShowDialog(Me) = DialogResult.Cancel Then
+                            Exit Sub
+                        End If
 
-                    intProId = dlg.ProId
+                        intProId = dlg.ProId
+                    End Using
                     hwndProcess = Pro.GetProcessIdHwnd(intProId)
 
                 End If
@@ -837,7 +843,7 @@ Partial Public Class frmData
                     If MelneNor.Text.StrLikeVal(strExt, strExts) Then
 
                         If ctl.Tag.ToString.Length = 0 Or
-                            (ctl.Tag = e.File AndAlso Not _objCamFiles.dicFile.ContainsKey(ctl.Tag)) Then
+                            (ctl.Tag = e.File AndAlso Not _objCamFiles Is Nothing AndAlso Not _objCamFiles.dicFile.ContainsKey(ctl.Tag)) Then
 
                             CtrlUpdate(ctl)
 
