@@ -37,60 +37,63 @@ Partial Public Class frmData
     Try
       If _pluginDllServices.PluginDllInfos.ContainsKey(key) Then
         Dim objPlugin As PluginDll = _pluginDllServices.PluginDllGet(key)
+        Try
 
-        ' With no "check" entry, iChecks stays 0 and the add-in runs without any lock, archive or
-        ' release test.
-        Dim iChecks As Integer = 0
-        If objPlugin.Instance.Parameters(key).ContainsKey("check") Then _
-          iChecks = CType(objPlugin.Instance.Parameters(key)("check"), Integer)
-        Dim bolStop As Boolean = False
-        If iChecks > 0 Then
-          If _objCamData IsNot Nothing Then
+          ' With no "check" entry, iChecks stays 0 and the add-in runs without any lock, archive or
+          ' release test.
+          Dim iChecks As Integer = 0
+          If objPlugin.Instance.Parameters(key).ContainsKey("check") Then _
+            iChecks = CType(objPlugin.Instance.Parameters(key)("check"), Integer)
+          Dim bolStop As Boolean = False
+          If iChecks > 0 Then
+            If _objCamData IsNot Nothing Then
 
-            ' The checks run in the order lock, archive, release, and each one is skipped once an
-            ' earlier one has stopped the run.
-            If bolStop = False AndAlso (iChecks And 4) = 4 Then
-              Select Case _objDataEdit.FileLockGet(_objCamData.Filename, True, "")
-                Case enumFileLock.Fault, enumFileLock.OtherUser
+              ' The checks run in the order lock, archive, release, and each one is skipped once an
+              ' earlier one has stopped the run.
+              If bolStop = False AndAlso (iChecks And 4) = 4 Then
+                Select Case _objDataEdit.FileLockGet(_objCamData.Filename, True, "")
+                  Case enumFileLock.Fault, enumFileLock.OtherUser
+                    bolStop = True
+                End Select
+              End If
+              If bolStop = False AndAlso (iChecks And 1) = 1 AndAlso
+               CBool(clsGlobal.StA($"DataArchive", False)) AndAlso CInt(_objCamData.GetVal($"DataArchive", 0)) Then
+                If MyMsgBox.Show(clsGlobal.Rm.GetString($"Msg_DataArchiveStatusEdit", "Der Datensatz ({1}) ist {2}!{0}Trotzdem bearbeiten?", vbCrLf, _objCamData.Filename, clsGlobal.GetLayColCaption($"DataArchive")), MsgBoxStyle.Question Or MsgBoxStyle.DefaultButton2 Or MsgBoxStyle.OkCancel, clsGlobal.Rm.GetString($"Msg_Question", "Frage")) = MsgBoxResult.Cancel Then
                   bolStop = True
-              End Select
-            End If
-            If bolStop = False AndAlso (iChecks And 1) = 1 AndAlso
-             CBool(clsGlobal.StA($"DataArchive", False)) AndAlso CInt(_objCamData.GetVal($"DataArchive", 0)) Then
-              If MyMsgBox.Show(clsGlobal.Rm.GetString($"Msg_DataArchiveStatusEdit", "Der Datensatz ({1}) ist {2}!{0}Trotzdem bearbeiten?", vbCrLf, _objCamData.Filename, clsGlobal.GetLayColCaption($"DataArchive")), MsgBoxStyle.Question Or MsgBoxStyle.DefaultButton2 Or MsgBoxStyle.OkCancel, clsGlobal.Rm.GetString($"Msg_Question", "Frage")) = MsgBoxResult.Cancel Then
-                bolStop = True
+                End If
               End If
-            End If
-            If bolStop = False AndAlso (iChecks And 2) = 2 AndAlso
-             CBool(clsGlobal.StA($"DataReleased", False)) AndAlso CInt(_objCamData.GetVal($"Released", 0)) = 0 Then
-              If MyMsgBox.Show(clsGlobal.Rm.GetString($"Msg_DataReleased", "Datensatz ist nicht freigegeben!", vbCrLf, _objCamData.Filename), MsgBoxStyle.Question Or MsgBoxStyle.DefaultButton2 Or MsgBoxStyle.OkCancel, clsGlobal.Rm.GetString($"Msg_Question", "Frage")) = MsgBoxResult.Cancel Then
-                bolStop = True
+              If bolStop = False AndAlso (iChecks And 2) = 2 AndAlso
+               CBool(clsGlobal.StA($"DataReleased", False)) AndAlso CInt(_objCamData.GetVal($"Released", 0)) = 0 Then
+                If MyMsgBox.Show(clsGlobal.Rm.GetString($"Msg_DataReleased", "Datensatz ist nicht freigegeben!", vbCrLf, _objCamData.Filename), MsgBoxStyle.Question Or MsgBoxStyle.DefaultButton2 Or MsgBoxStyle.OkCancel, clsGlobal.Rm.GetString($"Msg_Question", "Frage")) = MsgBoxResult.Cancel Then
+                  bolStop = True
+                End If
               End If
+            Else
+              bolStop = False
             End If
-          Else
-            bolStop = False
           End If
-        End If
 
-        If bolStop = False Then
-          If SqlSelectVisibleColumns() Then
-            DataRowRefresh2()
+          If bolStop = False Then
+            If SqlSelectVisibleColumns() Then
+              DataRowRefresh2()
+            End If
+            ' When the add-in has no Parameter, Main gets Nothing. Otherwise it gets a one-element
+            ' array holding the whole parameter string.
+            Dim args As Object() = Nothing
+            If _pluginDllServices.PluginDllInfos(key).Parameter.Length > 0 Then args = {_pluginDllServices.PluginDllInfos(key).Parameter}
+            objPlugin.Instance.Main(args)
+
+            'eigene Referenzen an Plugin übergeben
+            objPlugin.Instance.Parent = Me
+            objPlugin.Instance.CalledBy = calledBy
+
+            objPlugin.Instance.MainInterface.ShowDialog(Me)
           End If
-          ' When the add-in has no Parameter, Main gets Nothing. Otherwise it gets a one-element
-          ' array holding the whole parameter string.
-          Dim args As Object() = Nothing
-          If _pluginDllServices.PluginDllInfos(key).Parameter.Length > 0 Then args = {_pluginDllServices.PluginDllInfos(key).Parameter}
-          objPlugin.Instance.Main(args)
 
-          'eigene Referenzen an Plugin übergeben
-          objPlugin.Instance.Parent = Me
-          objPlugin.Instance.CalledBy = calledBy
-
-          objPlugin.Instance.MainInterface.ShowDialog(Me)
-        End If
-
-        ' The add-in is closed whether it ran or was stopped by a check.
-        _pluginDllServices.PluginDllClose(key)
+        Finally
+          ' The add-in is closed whether it ran or was stopped by a check.
+          _pluginDllServices.PluginDllClose(key)
+        End Try
       End If
     Catch ex As Exception
       MsgBox(ex.ToString(), MsgBoxStyle.Critical)
