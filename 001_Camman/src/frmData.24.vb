@@ -201,6 +201,7 @@ Partial Public Class frmData
         _PreFilterFirtsX = dlg.PreFilterFirtsX
         DataLoad()
       End If
+      dlg.Dispose()
       dlg = Nothing
     Catch ex As Exception
       MsgBox(ex.ToString, MsgBoxStyle.Critical)
@@ -348,38 +349,39 @@ Partial Public Class frmData
       End If
 
       ' This uses its own connection, opened and closed here, not the shared DbCnn.
-      Dim DbCnnMax As DbConnection = _pf.CreateConnection
-      DbCnnMax.ConnectionString = _cnnStr
-      If DbCnnMax.State = ConnectionState.Closed Then
-        DbCnnMax.Open()
-      End If
+      Using DbCnnMax As DbConnection = _pf.CreateConnection
+        DbCnnMax.ConnectionString = _cnnStr
+        If DbCnnMax.State = ConnectionState.Closed Then
+          DbCnnMax.Open()
+        End If
 
-      Dim DbCmdMax As DbCommand = DbCnnMax.CreateCommand
-      ' The next number is MAX + 1 but never below the configured start. With start 100: max 41
-      ' gives 100, max 150 gives 151, and a column with no values gives 100.
-      DbCmdMax.CommandText = String.Format("SELECT MAX({0}) as MAXVAL FROM NCDATA WHERE NOT({0} IS NULL)", strField)
-      clsDbPf.CommandFix(DbCmdMax)
-      Dim objValue As Object = DbCmdMax.ExecuteScalar
-      Dim lngOut As Long = 0
+        Dim DbCmdMax As DbCommand = DbCnnMax.CreateCommand
+        ' The next number is MAX + 1 but never below the configured start. With start 100: max 41
+        ' gives 100, max 150 gives 151, and a column with no values gives 100.
+        DbCmdMax.CommandText = String.Format("SELECT MAX({0}) as MAXVAL FROM NCDATA WHERE NOT({0} IS NULL)", strField)
+        clsDbPf.CommandFix(DbCmdMax)
+        Dim objValue As Object = DbCmdMax.ExecuteScalar
+        Dim lngOut As Long = 0
 
-      If IsDBNull(objValue) = False Then
-        lngOut = Val(objValue)
-        lngOut = lngOut + 1
-      End If
+        If IsDBNull(objValue) = False Then
+          lngOut = Val(objValue)
+          lngOut = lngOut + 1
+        End If
 
-      If lngOut < lngStart Then
-        lngOut = lngStart
-      End If
+        If lngOut < lngStart Then
+          lngOut = lngStart
+        End If
 
-      If DbCnnMax.State = ConnectionState.Open Then
-        DbCnnMax.Close()
-      End If
-      If strFormat.Length = 0 Then
-        Return CStr(lngOut)
-      End If
+        If DbCnnMax.State = ConnectionState.Open Then
+          DbCnnMax.Close()
+        End If
+        If strFormat.Length = 0 Then
+          Return CStr(lngOut)
+        End If
 
-      ' Any other format is a numeric format string, e.g. "0000" turns 151 into "0151".
-      Return lngOut.ToString(strFormat)
+        ' Any other format is a numeric format string, e.g. "0000" turns 151 into "0151".
+        Return lngOut.ToString(strFormat)
+      End Using
     Catch ex As Exception
       MsgBox(ex.Message, MsgBoxStyle.Critical)
       Return ""
@@ -421,18 +423,22 @@ Partial Public Class frmData
       End If
 
 
-      If DbCnn.State = ConnectionState.Closed Then
-        DbCnn.Open()
-      End If
-      Dim cmd As DbCommand = DbCnn.CreateCommand
-      cmd.CommandText = String.Format("UPDATE NCDATA SET {0}=@{0} WHERE FILENAME=@FILENAME", strField)
-      cmd.Parameters.Add(clsDbPf.CreateParameter(_dbDc.Pf, "@" & strField, lngNewValue))
-      cmd.Parameters.Add(clsDbPf.CreateParameter(_dbDc.Pf, "@FILENAME", DbType.String, 225, strFile))
-      clsDbPf.CommandFix(cmd)
-      Dim intResult As Long = cmd.ExecuteNonQuery
-      If DbCnn.State = ConnectionState.Open Then
-        DbCnn.Close()
-      End If
+      Dim intResult As Long
+      Try
+        If DbCnn.State = ConnectionState.Closed Then
+          DbCnn.Open()
+        End If
+        Dim cmd As DbCommand = DbCnn.CreateCommand
+        cmd.CommandText = String.Format("UPDATE NCDATA SET {0}=@{0} WHERE FILENAME=@FILENAME", strField)
+        cmd.Parameters.Add(clsDbPf.CreateParameter(_dbDc.Pf, "@" & strField, lngNewValue))
+        cmd.Parameters.Add(clsDbPf.CreateParameter(_dbDc.Pf, "@FILENAME", DbType.String, 225, strFile))
+        clsDbPf.CommandFix(cmd)
+        intResult = cmd.ExecuteNonQuery
+      Finally
+        If DbCnn.State = ConnectionState.Open Then
+          DbCnn.Close()
+        End If
+      End Try
 
       ' The row is set to match the database and accepted, so the grid does not treat the value as
       ' a pending edit to save again.
@@ -490,18 +496,22 @@ Partial Public Class frmData
       strValue = NZ(Join(lst.ToArray, ";"), "")
 
 
-      If DbCnn.State = ConnectionState.Closed Then
-        DbCnn.Open()
-      End If
-      Dim cmd As DbCommand = DbCnn.CreateCommand
-      cmd.CommandText = String.Format("UPDATE NCDATA SET {0}=@{0} WHERE FILENAME=@FILENAME", strField)
-      cmd.Parameters.Add(clsDbPf.CreateParameter(_dbDc.Pf, "@" & strField, strValue))
-      cmd.Parameters.Add(clsDbPf.CreateParameter(_dbDc.Pf, "@FILENAME", DbType.String, 225, strFilename))
-      clsDbPf.CommandFix(cmd)
-      Dim intResult As Long = cmd.ExecuteNonQuery
-      If DbCnn.State = ConnectionState.Open Then
-        DbCnn.Close()
-      End If
+      Dim intResult As Long
+      Try
+        If DbCnn.State = ConnectionState.Closed Then
+          DbCnn.Open()
+        End If
+        Dim cmd As DbCommand = DbCnn.CreateCommand
+        cmd.CommandText = String.Format("UPDATE NCDATA SET {0}=@{0} WHERE FILENAME=@FILENAME", strField)
+        cmd.Parameters.Add(clsDbPf.CreateParameter(_dbDc.Pf, "@" & strField, strValue))
+        cmd.Parameters.Add(clsDbPf.CreateParameter(_dbDc.Pf, "@FILENAME", DbType.String, 225, strFilename))
+        clsDbPf.CommandFix(cmd)
+        intResult = cmd.ExecuteNonQuery
+      Finally
+        If DbCnn.State = ConnectionState.Open Then
+          DbCnn.Close()
+        End If
+      End Try
 
       ' The row is updated even when no database row matched, and False is returned in that case.
       dr.Item(strField) = strValue
