@@ -65,21 +65,27 @@ Partial Public Class frmData
             ' written.
             If strNewVal = strOldValue Then Return False
 
-            If DbCnn.State = ConnectionState.Closed Then DbCnn.Open()
-            Dim dbCmd As DbCommand = DbCnn.CreateCommand
-            ' The column name from the setting goes into the statement text. The parameter name is
-            ' built from it, so the two CreateParameter calls must use the same "@" & column form.
-            dbCmd.CommandText = String.Format("UPDATE NCDATA SET {0}=@{0} WHERE FILENAME=@FILENAME", strMultiProgramCallValuesField)
-            ' An empty list is stored as NULL, not as an empty string.
-            If strNewVal.Trim.Length = 0 Then
-                dbCmd.Parameters.Add(clsDbPf.CreateParameter(_dbDc.Pf, "@" & strMultiProgramCallValuesField, DBNull.Value))
-            Else
-                dbCmd.Parameters.Add(clsDbPf.CreateParameter(_dbDc.Pf, "@" & strMultiProgramCallValuesField, strNewVal))
-            End If
-            dbCmd.Parameters.Add(clsDbPf.CreateParameter(_dbDc.Pf, "@FILENAME", DbType.String, 225, strDrvv1))
-            clsDbPf.CommandFix(dbCmd)
-            Dim n As Long = CType(dbCmd.ExecuteNonQuery(), Long)
-            If (DbCnn.State = ConnectionState.Open) Then DbCnn.Close()
+            Dim dbCmd As DbCommand = Nothing
+            Dim n As Long
+            Try
+                If DbCnn.State = ConnectionState.Closed Then DbCnn.Open()
+                dbCmd = DbCnn.CreateCommand
+                ' The column name from the setting goes into the statement text. The parameter name is
+                ' built from it, so the two CreateParameter calls must use the same "@" & column form.
+                dbCmd.CommandText = String.Format("UPDATE NCDATA SET {0}=@{0} WHERE FILENAME=@FILENAME", strMultiProgramCallValuesField)
+                ' An empty list is stored as NULL, not as an empty string.
+                If strNewVal.Trim.Length = 0 Then
+                    dbCmd.Parameters.Add(clsDbPf.CreateParameter(_dbDc.Pf, "@" & strMultiProgramCallValuesField, DBNull.Value))
+                Else
+                    dbCmd.Parameters.Add(clsDbPf.CreateParameter(_dbDc.Pf, "@" & strMultiProgramCallValuesField, strNewVal))
+                End If
+                dbCmd.Parameters.Add(clsDbPf.CreateParameter(_dbDc.Pf, "@FILENAME", DbType.String, 225, strDrvv1))
+                clsDbPf.CommandFix(dbCmd)
+                n = CType(dbCmd.ExecuteNonQuery(), Long)
+            Finally
+                If dbCmd IsNot Nothing Then dbCmd.Dispose()
+                If (DbCnn.State = ConnectionState.Open) Then DbCnn.Close()
+            End Try
 
             If strNewVal.Length = 0 Then
                 drRow(strMultiProgramCallValuesField) = DBNull.Value
@@ -138,18 +144,24 @@ Partial Public Class frmData
 
             If strNewVal = strOldValue Then Return False
 
-            If DbCnn.State = ConnectionState.Closed Then DbCnn.Open()
-            Dim dbCmd As DbCommand = DbCnn.CreateCommand
-            dbCmd.CommandText = String.Format("UPDATE NCDATA SET {0}=@{0} WHERE FILENAME=@FILENAME", strMultiProgramCallImportFileDirValues)
-            If strNewVal.Trim.Length = 0 Then
-                dbCmd.Parameters.Add(clsDbPf.CreateParameter(_dbDc.Pf, "@" & strMultiProgramCallImportFileDirValues, DBNull.Value))
-            Else
-                dbCmd.Parameters.Add(clsDbPf.CreateParameter(_dbDc.Pf, "@" & strMultiProgramCallImportFileDirValues, strNewVal))
-            End If
-            dbCmd.Parameters.Add(clsDbPf.CreateParameter(_dbDc.Pf, "@FILENAME", DbType.String, 225, filename))
-            clsDbPf.CommandFix(dbCmd)
-            Dim n As Long = CType(dbCmd.ExecuteNonQuery(), Long)
-            If (DbCnn.State = ConnectionState.Open) Then DbCnn.Close()
+            Dim dbCmd As DbCommand = Nothing
+            Dim n As Long
+            Try
+                If DbCnn.State = ConnectionState.Closed Then DbCnn.Open()
+                dbCmd = DbCnn.CreateCommand
+                dbCmd.CommandText = String.Format("UPDATE NCDATA SET {0}=@{0} WHERE FILENAME=@FILENAME", strMultiProgramCallImportFileDirValues)
+                If strNewVal.Trim.Length = 0 Then
+                    dbCmd.Parameters.Add(clsDbPf.CreateParameter(_dbDc.Pf, "@" & strMultiProgramCallImportFileDirValues, DBNull.Value))
+                Else
+                    dbCmd.Parameters.Add(clsDbPf.CreateParameter(_dbDc.Pf, "@" & strMultiProgramCallImportFileDirValues, strNewVal))
+                End If
+                dbCmd.Parameters.Add(clsDbPf.CreateParameter(_dbDc.Pf, "@FILENAME", DbType.String, 225, filename))
+                clsDbPf.CommandFix(dbCmd)
+                n = CType(dbCmd.ExecuteNonQuery(), Long)
+            Finally
+                If dbCmd IsNot Nothing Then dbCmd.Dispose()
+                If (DbCnn.State = ConnectionState.Open) Then DbCnn.Close()
+            End Try
 
             If strNewVal.Trim.Length = 0 Then
                 drRow(strMultiProgramCallImportFileDirValues) = DBNull.Value
@@ -275,14 +287,20 @@ Partial Public Class frmData
             hsMemo.Remove("")
             Dim strMemoNewVal As String = NZ(Join(hsMemo.ToArray(), vbNewLine), "")
 
-            If DbCnn.State = ConnectionState.Closed Then DbCnn.Open()
-            Dim dbCmd As DbCommand = DbCnn.CreateCommand
-            dbCmd.CommandText = String.Format("UPDATE NCDATA SET {0}=@{0} WHERE FILENAME=@FILENAME", strMultiProgramCallImportFileDirValues)
-            dbCmd.Parameters.Add(clsDbPf.CreateParameter(_dbDc.Pf, "@" & strMultiProgramCallImportFileDirValues, strMemoNewVal))
-            dbCmd.Parameters.Add(clsDbPf.CreateParameter(_dbDc.Pf, "@FILENAME", DbType.String, 225, strDrvv1))
-            clsDbPf.CommandFix(dbCmd)
-            Dim n As Long = CType(dbCmd.ExecuteNonQuery(), Long)
-            If (DbCnn.State = ConnectionState.Open) Then DbCnn.Close()
+            Dim dbCmd As DbCommand = Nothing
+            Dim n As Long
+            Try
+                If DbCnn.State = ConnectionState.Closed Then DbCnn.Open()
+                dbCmd = DbCnn.CreateCommand
+                dbCmd.CommandText = String.Format("UPDATE NCDATA SET {0}=@{0} WHERE FILENAME=@FILENAME", strMultiProgramCallImportFileDirValues)
+                dbCmd.Parameters.Add(clsDbPf.CreateParameter(_dbDc.Pf, "@" & strMultiProgramCallImportFileDirValues, strMemoNewVal))
+                dbCmd.Parameters.Add(clsDbPf.CreateParameter(_dbDc.Pf, "@FILENAME", DbType.String, 225, strDrvv1))
+                clsDbPf.CommandFix(dbCmd)
+                n = CType(dbCmd.ExecuteNonQuery(), Long)
+            Finally
+                If dbCmd IsNot Nothing Then dbCmd.Dispose()
+                If (DbCnn.State = ConnectionState.Open) Then DbCnn.Close()
+            End Try
             drRow(strMultiProgramCallImportFileDirValues) = strMemoNewVal
             drRow.AcceptChanges()
 
