@@ -58,60 +58,61 @@ Partial Public Class frmData
             If listOfFiles.Count = 0 Then Exit Sub
 
             'Nach ausgewählten Filenames suchen
-            Dim cnn As DbConnection = _pf.CreateConnection
-            cnn.ConnectionString = _cnnStr
-            Dim cmd As DbCommand = DbCnn.CreateCommand
-            cmd.CommandText = "SELECT " &
-                              objDs.GetStrDataColumns("NCDATA", "") &
-                              " FROM NCDATA"
-            Dim paramIndex As Integer = 0
-            Dim listOfParameters As New List(Of String)
-            ' There is one bound parameter per filename. For example, three files give " WHERE
-            ' FILENAME IN(@P1, @P2, @P3)".
-            For Each file In listOfFiles
-                paramIndex += 1
-                listOfParameters.Add("@P" & paramIndex.ToString)
-                cmd.Parameters.Add(clsDbPf.CreateParameter(dbDc.Pf, listOfParameters(listOfParameters.Count - 1), DbType.String, 225, file))
-            Next
-            Dim cmdText As String = " WHERE FILENAME IN(" & String.Join(", ", listOfParameters.ToArray()) & ")"
-            cmd.CommandText &= cmdText
-            cmd.Connection = cnn
-            If cnn.State = ConnectionState.Closed Then
-                cnn.Open()
-            End If
-            clsDbPf.CommandFix(cmd)
-
-            Dim tblDataSql As New DataTable
-            ' All rows are read before the connection is closed.
-            tblDataSql.Load(cmd.ExecuteReader())
-            If (cnn.State = ConnectionState.Open) Then
-                cnn.Close()
-            End If
-            For Each dr As DataRow In tblDataSql.Rows
-                file = CStr(dr.Item("Filename"))
-                ' Rows.Find needs a primary key on NCDATA and throws without one. Rows are matched
-                ' by Filename.
-                Dim row As DataRow = _objDs.Tables("NCDATA").Rows.Find(file)
-                If row Is Nothing Then
-                    'Neuen Datensatz erzeugen
-                    _objDs.Tables("NCDATA").BeginLoadData()
-                    _objDs.Tables("NCDATA").LoadDataRow(dr.ItemArray, True)
-                    _objDs.Tables("NCDATA").EndLoadData()
-                    ' Table-wide AcceptChanges also commits pending changes in every other NCDATA
-                    ' row.
-                    _objDs.Tables("NCDATA").AcceptChanges()
-                Else
-                    ' Only rows whose values differ are overwritten, so unchanged rows raise no
-                    ' change events.
-                    If Not DataRowComparer.Default.Equals(row, dr) Then
-                        'Datensatz aktualisieren
-                        row.ItemArray = dr.ItemArray
-                        ' The reloaded row is marked unchanged, so the refresh is not later taken
-                        ' for a user edit.
-                        row.AcceptChanges()
-                    End If
+            Using cnn As DbConnection = _pf.CreateConnection
+                cnn.ConnectionString = _cnnStr
+                Dim cmd As DbCommand = DbCnn.CreateCommand
+                cmd.CommandText = "SELECT " &
+                                  objDs.GetStrDataColumns("NCDATA", "") &
+                                  " FROM NCDATA"
+                Dim paramIndex As Integer = 0
+                Dim listOfParameters As New List(Of String)
+                ' There is one bound parameter per filename. For example, three files give " WHERE
+                ' FILENAME IN(@P1, @P2, @P3)".
+                For Each file In listOfFiles
+                    paramIndex += 1
+                    listOfParameters.Add("@P" & paramIndex.ToString)
+                    cmd.Parameters.Add(clsDbPf.CreateParameter(dbDc.Pf, listOfParameters(listOfParameters.Count - 1), DbType.String, 225, file))
+                Next
+                Dim cmdText As String = " WHERE FILENAME IN(" & String.Join(", ", listOfParameters.ToArray()) & ")"
+                cmd.CommandText &= cmdText
+                cmd.Connection = cnn
+                If cnn.State = ConnectionState.Closed Then
+                    cnn.Open()
                 End If
-            Next
+                clsDbPf.CommandFix(cmd)
+
+                Dim tblDataSql As New DataTable
+                ' All rows are read before the connection is closed.
+                tblDataSql.Load(cmd.ExecuteReader())
+                If (cnn.State = ConnectionState.Open) Then
+                    cnn.Close()
+                End If
+                For Each dr As DataRow In tblDataSql.Rows
+                    file = CStr(dr.Item("Filename"))
+                    ' Rows.Find needs a primary key on NCDATA and throws without one. Rows are matched
+                    ' by Filename.
+                    Dim row As DataRow = _objDs.Tables("NCDATA").Rows.Find(file)
+                    If row Is Nothing Then
+                        'Neuen Datensatz erzeugen
+                        _objDs.Tables("NCDATA").BeginLoadData()
+                        row = _objDs.Tables("NCDATA").LoadDataRow(dr.ItemArray, True)
+                        _objDs.Tables("NCDATA").EndLoadData()
+                        ' Only the loaded row is committed, so pending changes in other NCDATA rows
+                        ' stay.
+                        row.AcceptChanges()
+                    Else
+                        ' Only rows whose values differ are overwritten, so unchanged rows raise no
+                        ' change events.
+                        If Not DataRowComparer.Default.Equals(row, dr) Then
+                            'Datensatz aktualisieren
+                            row.ItemArray = dr.ItemArray
+                            ' The reloaded row is marked unchanged, so the refresh is not later taken
+                            ' for a user edit.
+                            row.AcceptChanges()
+                        End If
+                    End If
+                Next
+            End Using
 
             If objGrid.Rows IsNot Nothing Then
                 ' FireInitializeRow lets row initialization run again on the updated data.
@@ -248,6 +249,7 @@ Partial Public Class frmData
             _objTaskDvrr = Nothing
 
         Catch ex As Exception
+            _objTaskDvrr = Nothing
 
         Finally
             ' This runs even when the refresh was skipped or failed. The timer restarts only if
