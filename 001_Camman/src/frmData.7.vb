@@ -41,7 +41,7 @@ Partial Public Class frmData
             Dim intRow As Integer
             intRow = 0
             If UltraGrid1.ActiveRow IsNot Nothing Then
-                intRow = UltraGrid1.ActiveRow.VisibleIndex
+                intRow = UltraGrid1.ActiveRow.VisibleIndex + 1
             End If
             With StatusStrip1
                 Dim intRowCount As Integer = _objDs.Tables("NcData").Rows.Count
