@@ -197,17 +197,21 @@ Partial Public Class frmData
 						objCmd.CommandText = strDataSource
 						objCmd.Connection = objCnn
 
-						If objCnn.State = ConnectionState.Closed Then
-							objCnn.Open()
-						End If
-						' SchemaOnly makes the reader return column metadata only, so the loaded
-						' table gets the query's columns and no rows.
-						Dim RdDataPack As Data.Common.DbDataReader = objCmd.ExecuteReader(CommandBehavior.SchemaOnly)
-						objDt.Load(RdDataPack)
-						RdDataPack.Close()
-						If objCnn.State = ConnectionState.Open Then
-							objCnn.Close()
-						End If
+						Try
+							If objCnn.State = ConnectionState.Closed Then
+								objCnn.Open()
+							End If
+							' SchemaOnly makes the reader return column metadata only, so the loaded
+							' table gets the query's columns and no rows.
+							Using RdDataPack As Data.Common.DbDataReader = objCmd.ExecuteReader(CommandBehavior.SchemaOnly)
+								objDt.Load(RdDataPack)
+								RdDataPack.Close()
+							End Using
+						Finally
+							If objCnn.State = ConnectionState.Open Then
+								objCnn.Close()
+							End If
+						End Try
 
 						objDt.TableName = ugCol.Key
 						Me._objDsDropDown.Tables.Add(objDt)
