@@ -27,7 +27,8 @@ Partial Public Class frmData
                                                    ByRef ugValueList As Infragistics.Win.ValueList) As Boolean
     Dim ii As Integer
     Dim prgInfo As LorvotroProgressChangedEventArgs
-    Dim cnn As Common.DbConnection
+    Dim cnn As Common.DbConnection = Nothing
+    Dim timer As Threading.Timer = Nothing
     Dim strSql As String = ""
     Dim cmd As Common.DbCommand = Nothing
     Dim intRowsAffected As Integer = 0
@@ -42,7 +43,7 @@ Partial Public Class frmData
 
       ' The progress entry is looked up by the running task's id, so with objMyTask set this must
       ' run inside a task it tracks.
-      ii = Task.CurrentId
+      ii = Task.CurrentId.GetValueOrDefault()
       prgInfo = Nothing
       If objMyTask IsNot Nothing Then
         prgInfo = objMyTask(ii)
@@ -157,11 +158,11 @@ Partial Public Class frmData
             dicFilterSp.Add(strPhpName, objFC.CompareValue)
 
             strValue = CStr(objFC.CompareValue)
-            If objFC.CompareValue.GetType Is GetType(DateTime) Then
+            If TypeOf objFC.CompareValue Is DateTime Then
               strValue = "#" & CDate(objFC.CompareValue).ToString("MM\/dd\/yyyy") & "#"
-            ElseIf objFC.CompareValue.GetType Is GetType(Double) Then
-              strValue = strValue.Replace(Globalization.NumberFormatInfo.CurrentInfo.CurrencyDecimalSeparator, ".")
-            ElseIf objFC.CompareValue.GetType Is GetType(String) Then
+            ElseIf TypeOf objFC.CompareValue Is Double Then
+              strValue = strValue.Replace(Globalization.NumberFormatInfo.CurrentInfo.NumberDecimalSeparator, ".")
+            ElseIf TypeOf objFC.CompareValue Is String Then
               strValue = "'" & strValue.Replace("'", "''") & "'"
             End If
 
@@ -313,7 +314,6 @@ Partial Public Class frmData
 
       Dim inti As Integer = 0
 
-      Dim timer As Threading.Timer = Nothing
       If objMyTask IsNot Nothing Then
         timer = New Threading.Timer(New Threading.TimerCallback(Sub() objMyTask.FillProgress(prgInfo)), Nothing, objMyTask.DueTime, objMyTask.Periode)
       End If
@@ -350,9 +350,13 @@ Partial Public Class frmData
         prgInfo.ProgressMax = prgInfo.ProgressValue
         objMyTask.Prog.Report(prgInfo)
       End If
+      Return True
 
     Catch ex As Exception
       MsgBox(ex.ToString, MsgBoxStyle.Critical)
+    Finally
+      If timer IsNot Nothing Then timer.Dispose()
+      If cnn IsNot Nothing Then cnn.Dispose()
     End Try
   End Function
   Public Sub DataRowsRefresh() Implements IFrmData.DataRowsRefresh
@@ -444,16 +448,20 @@ Partial Public Class frmData
     cmd.Parameters.Add(clsDbPf.CreateParameter(dbPf, "@FILENAME", DbType.String, 225, strFilename))
     Dim objValues() As Object = Nothing
 
-    If cnn.State = ConnectionState.Closed Then cnn.Open()
-    clsDbPf.CommandFix(cmd)
-    Dim reader As Data.Common.DbDataReader = cmd.ExecuteReader
-    ' FILENAME is the key, so at most one row is expected; with more, the last one read wins.
-    Do While reader.Read
-      ReDim objValues(reader.FieldCount - 1)
-      reader.GetValues(objValues)
-    Loop
-    reader.Close()
-    If cnn.State = ConnectionState.Open Then cnn.Close()
+    Dim reader As Data.Common.DbDataReader = Nothing
+    Try
+      If cnn.State = ConnectionState.Closed Then cnn.Open()
+      clsDbPf.CommandFix(cmd)
+      reader = cmd.ExecuteReader
+      ' FILENAME is the key, so at most one row is expected; with more, the last one read wins.
+      Do While reader.Read
+        ReDim objValues(reader.FieldCount - 1)
+        reader.GetValues(objValues)
+      Loop
+    Finally
+      If reader IsNot Nothing Then reader.Close()
+      If cnn.State = ConnectionState.Open Then cnn.Close()
+    End Try
 
     ' If the file is no longer in the database, the local row is left as it is.
     If objValues Is Nothing Then
@@ -470,7 +478,6 @@ Partial Public Class frmData
       ' as an insert.
       _objDs.Tables("NCDATA").LoadDataRow(objValues, True)
       _objDs.Tables("NCDATA").EndLoadData()
-      _objDs.Tables("NCDATA").AcceptChanges()
     Else
       ' The row is overwritten only when a value differs, so an unchanged row does not trigger
       ' grid updates.
@@ -501,18 +508,21 @@ Partial Public Class frmData
       Dim cnn As System.Data.Common.DbConnection = _pf.CreateConnection
       cnn.ConnectionString = _cnnStr
 
-      If cnn.State = ConnectionState.Closed Then cnn.Open()
-      Dim cmd As Common.DbCommand = cnn.CreateCommand
-      cmd.CommandText = "UPDATE NCDATA" &
-          " SET" &
-          " PROGRAMMER=@PROGRAMMER, LastEditDate=@LastEditDate" &
-          " WHERE FILENAME=@FILENAME"
-      cmd.Parameters.Add(clsDbPf.CreateParameter(_dbDc.Pf, "@PROGRAMMER", DbType.String, 50, strProgrammer))
-      cmd.Parameters.Add(clsDbPf.CreateParameter(_dbDc.Pf, "@LASTEDITDATE", DbType.DateTime, datLastEditDate))
-      cmd.Parameters.Add(clsDbPf.CreateParameter(_dbDc.Pf, "@FILENAME", DbType.String, 225, strFilename))
-      clsDbPf.CommandFix(cmd)
-      Dim intRowsAffected As Long = cmd.ExecuteNonQuery
-      If cnn.State = ConnectionState.Open Then cnn.Close()
+      Try
+        If cnn.State = ConnectionState.Closed Then cnn.Open()
+        Dim cmd As Common.DbCommand = cnn.CreateCommand
+        cmd.CommandText = "UPDATE NCDATA" &
+            " SET" &
+            " PROGRAMMER=@PROGRAMMER, LastEditDate=@LastEditDate" &
+            " WHERE FILENAME=@FILENAME"
+        cmd.Parameters.Add(clsDbPf.CreateParameter(_dbDc.Pf, "@PROGRAMMER", DbType.String, 50, strProgrammer))
+        cmd.Parameters.Add(clsDbPf.CreateParameter(_dbDc.Pf, "@LASTEDITDATE", DbType.DateTime, datLastEditDate))
+        cmd.Parameters.Add(clsDbPf.CreateParameter(_dbDc.Pf, "@FILENAME", DbType.String, 225, strFilename))
+        clsDbPf.CommandFix(cmd)
+        Dim intRowsAffected As Long = cmd.ExecuteNonQuery
+      Finally
+        If cnn.State = ConnectionState.Open Then cnn.Close()
+      End Try
 
       ' The local row is updated the same way and accepted, so it does not count as a pending
       ' change afterwards.
@@ -527,14 +537,18 @@ Partial Public Class frmData
   Friend Function DataRowExists(ByVal strFilename As String) As Boolean
     Dim cnn As Common.DbConnection = _dbDc.Pf.CreateConnection
     cnn.ConnectionString = _dbDc.CnnStr
-    If cnn.State = ConnectionState.Closed Then cnn.Open()
-    Dim cmd As Common.DbCommand = _dbDc.Pf.CreateCommand
-    cmd.Connection = cnn
-    cmd.CommandText = "SELECT COUNT(*) FROM NCDATA WHERE FILENAME=@FILENAME"
-    cmd.Parameters.Add(clsDbPf.CreateParameter(_dbDc.Pf, "@FILENAME", DbType.String, 225, strFilename))
-    clsDbPf.CommandFix(cmd)
-    Dim intCount As Integer = CInt(cmd.ExecuteScalar)
-    If cnn.State = ConnectionState.Open Then cnn.Close()
+    Dim intCount As Integer
+    Try
+      If cnn.State = ConnectionState.Closed Then cnn.Open()
+      Dim cmd As Common.DbCommand = _dbDc.Pf.CreateCommand
+      cmd.Connection = cnn
+      cmd.CommandText = "SELECT COUNT(*) FROM NCDATA WHERE FILENAME=@FILENAME"
+      cmd.Parameters.Add(clsDbPf.CreateParameter(_dbDc.Pf, "@FILENAME", DbType.String, 225, strFilename))
+      clsDbPf.CommandFix(cmd)
+      intCount = CInt(cmd.ExecuteScalar)
+    Finally
+      If cnn.State = ConnectionState.Open Then cnn.Close()
+    End Try
     ' Any count above zero means the filename exists.
     If intCount = 0 Then
       Return False
