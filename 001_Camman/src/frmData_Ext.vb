@@ -223,6 +223,7 @@ Partial Public Class frmData
 			Dim dlgDbExp As New dlgDataExchangeExp(enumExpCallMode.ToDb, UltraGrid1.Selected.Rows.Count)
 
 			If (dlgDbExp.ShowDialog(Me) = DialogResult.Cancel) Then
+				dlgDbExp.Dispose()
 				Exit Sub
 			End If
 
@@ -241,6 +242,8 @@ Partial Public Class frmData
 				' If the destination lacks the required tables, the export stops here. Finally
 				' still re-enables grid events and clears InAction.
 				If Not .DbDcDst.CheckCnnTables(True) Then
+					dlgDbExp.Dispose()
+					.Dispose()
 					Exit Sub
 				End If
 
@@ -290,6 +293,7 @@ Partial Public Class frmData
 			' refused.
 			If objDataExchange.DbDcSrc.DataCnnKey.ToLower = objDataExchange.DbDcDst.DataCnnKey.ToLower Then
 				MyMsgBox.Show(Rm.GetString("Msg_DataExchangeToDbSourceEqualDestination", "Quelle = Ziel!"), MsgBoxStyle.Information)
+				objDataExchange.Dispose()
 				Exit Sub
 			End If
 
@@ -436,6 +440,7 @@ Partial Public Class frmData
 			Dim dlgZipExp As New dlgDataExchangeExp(enumExpCallMode.ToZip, UltraGrid1.Selected.Rows.Count)
 
 			If (dlgZipExp.ShowDialog(Me) = DialogResult.Cancel) Then
+				dlgZipExp.Dispose()
 				Exit Sub
 			End If
 
@@ -596,6 +601,7 @@ Partial Public Class frmData
 				DataRowsRefresh()
 			End If
 			dlgImpZip.Owner = Nothing
+			dlgImpZip.Dispose()
 
 		Catch ex As Exception
 			MsgBox(ex.ToString, vbCritical)
@@ -618,6 +624,7 @@ Partial Public Class frmData
 			End If
 
 			dlgImpFiles.Owner = Nothing
+			dlgImpFiles.Dispose()
 
 		Catch ex As Exception
 			MsgBox(ex.ToString, vbCritical)
@@ -644,6 +651,7 @@ Partial Public Class frmData
 			End If
 
 			dlgImpDb.Owner = Nothing
+			dlgImpDb.Dispose()
 
 		Catch ex As Exception
 			MsgBox(ex.ToString, vbCritical)
