@@ -31,11 +31,16 @@ Public Class frmLayCols
     Private Sub frmLayCols_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
 
         ' DataSave runs first, so the save prompt appears while the grid and dataset are still
-        ' intact. Exceptions only show a message; closing is never cancelled.
+        ' intact. Exceptions only show a message; closing is cancelled only when changes are
+        ' still pending after the save prompt.
         Try
 
             'Save data ------------------------------------------------------------------
             DataSave()
+            If _objDs IsNot Nothing AndAlso _objDs.HasChanges Then
+                e.Cancel = True
+                Exit Sub
+            End If
 
             '--- Save layout ------
             If Not (bolLayoutRemove) AndAlso LayoutSave Then
@@ -589,11 +594,11 @@ Public Class frmLayCols
 
             Dim intActiveRowVisibleIndex As Integer = 0
             If Not (UltraGrid1.ActiveRow Is Nothing) Then
-                intActiveRowVisibleIndex = UltraGrid1.ActiveRow.VisibleIndex
+                intActiveRowVisibleIndex = UltraGrid1.ActiveRow.VisibleIndex + 1
             End If
             With StatusStrip1
-                ' {0} is the zero-based visible index of the active row, or 0 when no row is
-                ' active. {1} counts only filtered-in rows.
+                ' {0} is the one-based position of the active row, or 0 when no row is active.
+                ' {1} counts only filtered-in rows.
                 .Items("Status").Text = Rm.GetString("Status_Status", "Datensatz: {0} von {1}", intActiveRowVisibleIndex, UltraGrid1.Rows.FilteredInRowCount)
                 .Items("Select").Text = Rm.GetString("Status_Select", "Markiert: {0}", UltraGrid1.Selected.Rows.Count)
                 ' The count of filtered-out rows is cast to Boolean, so any non-zero count shows
@@ -888,6 +893,7 @@ Public Class frmLayCols
                 If .ShowDialog() = Windows.Forms.DialogResult.OK Then
                     strXmlFile = .FileName
                 Else
+                    .Dispose()
                     Exit Sub
                 End If
             End With
@@ -1058,6 +1064,7 @@ Public Class frmLayCols
 
             '--- Foreach table row: if ModeAdd or ModeCopy null, set 0 ---
             For Each dr As DataRow In _objDs.Tables("LayCol").Rows
+                If dr.RowState = DataRowState.Deleted Then Continue For
                 If dr("ModeAdd") Is DBNull.Value Then
                     dr("ModeAdd") = 0
                 End If
@@ -1097,6 +1104,7 @@ Public Class frmLayCols
                 If .ShowDialog() = Windows.Forms.DialogResult.OK Then
                     strXmlFile = .FileName
                 Else
+                    .Dispose()
                     Exit Sub
                 End If
             End With
@@ -1114,9 +1122,9 @@ Public Class frmLayCols
                 If .Selected.Rows.Count = 0 Then
                     For Each rowCurrent As UltraGridRow In .Rows.GetFilteredInNonGroupByRows
                         If rowCurrent.IsDataRow And Not rowCurrent.IsFilteredOut Then
-                            Dim drParent As DataRow = _objDs.Tables(0).Rows(rowCurrent.ListIndex)
+                            Dim drParent As DataRow = CType(rowCurrent.ListObject, DataRowView).Row
                             Dim dr As DataRow = ds.Tables(0).NewRow
-                            dr.ItemArray = _objDs.Tables(0).Rows(rowCurrent.ListIndex).ItemArray
+                            dr.ItemArray = drParent.ItemArray
                             ds.Tables(0).Rows.Add(dr)
                             ' The cell appearance rules of each exported row travel with it
                             ' through the relation.
@@ -1129,9 +1137,10 @@ Public Class frmLayCols
                     Next
                 Else
                     For Each rowCurrent As UltraGridRow In .Selected.Rows
-                        Dim drParent As DataRow = _objDs.Tables(0).Rows(rowCurrent.ListIndex)
+                        If rowCurrent.Band.Index <> 0 Then Continue For
+                        Dim drParent As DataRow = CType(rowCurrent.ListObject, DataRowView).Row
                         Dim dr As DataRow = ds.Tables(0).NewRow
-                        dr.ItemArray = _objDs.Tables(0).Rows(rowCurrent.ListIndex).ItemArray
+                        dr.ItemArray = drParent.ItemArray
                         ds.Tables(0).Rows.Add(dr)
                         For Each drChild As DataRow In drParent.GetChildRows("FK_LayColCellAppearance_LayCol")
                             Dim drC As DataRow = ds.Tables(1).NewRow
@@ -1373,7 +1382,7 @@ Public Class frmLayCols
             '--- Layout ---
             If Not (pane.Control Is Nothing) Then
                 myCtrlPanel = CType(pane.Control, Panel)
-                For Each ctrl As System.Windows.Forms.Control In myCtrlPanel.Controls
+                For Each ctrl As System.Windows.Forms.Control In New System.Collections.ArrayList(myCtrlPanel.Controls)
                     ' The layout is saved before the control is removed and disposed.
                     CtrlLayoutSave(ctrl)
                     myCtrlPanel.Controls.Remove(ctrl)
