@@ -201,36 +201,44 @@ Partial Public Class frmMachine
                     ' Connection erstellen
                     Dim cn As DbConnection
                     cn = _dbDc.Pf.CreateConnection
-                    cn.ConnectionString = _dbDc.CnnStr
-                    If cn.State = ConnectionState.Closed Then cn.Open()
-                    Dim en = ugd.Selected.Rows.GetEnumerator
-                    While en.MoveNext
-                        Dim r As UltraWinGrid.UltraGridRow
-                        Dim cmd As DbCommand
-                        Dim value As Integer
-                        r = CType(en.Current, UltraWinGrid.UltraGridRow)
-                        ' The cell's display text is used as the lookup key, so it must match the
-                        ' Machine value stored in NCDATA.
-                        Dim MachineValue As String = r.Cells("Machine").Text
-                        cmd = _dbDc.Pf.CreateCommand
-                        With cmd
-                            .Connection = cn
-                            .CommandText = "SELECT COUNT(*) FROM NCDATA WHERE Machine = @Machine"
-                            ' The name is passed as a parameter of size 100, not built into the
-                            ' SQL text.
-                            .Parameters.Add(CreateParameter(_dbDc.Pf, "@Machine", DbType.String, 100, MachineValue))
-                            CommandFix(cmd)
-                            value = CInt(cmd.ExecuteScalar)
-                        End With
-                        ' A count above zero blocks this machine. The list line reads as name and
-                        ' count, e.g. "M1 (3)".
-                        If value > 0 Then
-                            ' Maschine darf nicht gelöscht werden, weil die Tabelle NCDATA in Beziehung stehende Datensätze enthält
-                            r.Selected = False
-                            sb.AppendLine(String.Format("{0} ({1})", MachineValue, value))
-                        End If
-                    End While
-                    If cn.State = ConnectionState.Open Then cn.Close()
+                    Try
+                        cn.ConnectionString = _dbDc.CnnStr
+                        If cn.State = ConnectionState.Closed Then cn.Open()
+                        Dim en = ugd.Selected.Rows.GetEnumerator
+                        While en.MoveNext
+                            Dim r As UltraWinGrid.UltraGridRow
+                            Dim cmd As DbCommand
+                            Dim value As Integer
+                            r = CType(en.Current, UltraWinGrid.UltraGridRow)
+                            ' The cell's display text is used as the lookup key, so it must match the
+                            ' Machine value stored in NCDATA.
+                            Dim MachineValue As String = r.Cells("Machine").Text
+                            cmd = _dbDc.Pf.CreateCommand
+                            Try
+                                With cmd
+                                    .Connection = cn
+                                    .CommandText = "SELECT COUNT(*) FROM NCDATA WHERE Machine = @Machine"
+                                    ' The name is passed as a parameter of size 100, not built into the
+                                    ' SQL text.
+                                    .Parameters.Add(CreateParameter(_dbDc.Pf, "@Machine", DbType.String, 100, MachineValue))
+                                    CommandFix(cmd)
+                                    value = CInt(cmd.ExecuteScalar)
+                                End With
+                            Finally
+                                cmd.Dispose()
+                            End Try
+                            ' A count above zero blocks this machine. The list line reads as name and
+                            ' count, e.g. "M1 (3)".
+                            If value > 0 Then
+                                ' Maschine darf nicht gelöscht werden, weil die Tabelle NCDATA in Beziehung stehende Datensätze enthält
+                                r.Selected = False
+                                sb.AppendLine(String.Format("{0} ({1})", MachineValue, value))
+                            End If
+                        End While
+                        If cn.State = ConnectionState.Open Then cn.Close()
+                    Finally
+                        cn.Dispose()
+                    End Try
                     ' The message is shown once for all blocked machines, and only if at least one
                     ' was blocked.
                     If sb.Length > 0 Then
@@ -240,6 +248,7 @@ Partial Public Class frmMachine
             End If
 
         Catch ex As Exception
+            If e.UltraGridAction = UltraGridAction.DeleteRows Then e.Cancel = True
             MsgBox(ex.ToString, MsgBoxStyle.Critical)
         End Try
     End Sub
