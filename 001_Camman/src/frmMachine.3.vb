@@ -68,7 +68,7 @@ Partial Public Class frmMachine
                             Else
                                 PepsExecFileName = Path.Combine(strPeps, "System\solidcut.exe")
                                 If File.Exists(PepsExecFileName) Then
-                                    PepsExecFileName = "System\solidcut.exe"
+                                    PepsExecFileName = "solidcut.exe"
                                 Else
                                     PepsExecFileName = ""
                                 End If
