@@ -444,6 +444,11 @@ Partial Public Class frmMachine
               ' goes to the outer handler, so none of the local XML files below are written.
               _objDs.Tables("Machine").RejectChanges()
               Throw
+            Finally
+              oTran.Dispose()
+              If (oCnn1.State = ConnectionState.Open) Then
+                oCnn1.Close()
+              End If
             End Try
 
             If (oCnn1.State = ConnectionState.Open) Then
@@ -597,7 +602,8 @@ Partial Public Class frmMachine
       Dim strXmlLayout As String = clsIo.PathCombine(clsIo.ComDocsAppUserDir(), String.Format("{0}_{1}.xml", Name, oUg.Name))
       ' The import grid layout is saved whether or not the dialog was confirmed.
       oUg.DisplayLayout.SaveAsXml(strXmlLayout)
-      StU(Name & ".UltraGrid1.RowHeight", Nothing) = oUg.DisplayLayout.Rows.FilterRow.Height
+      StU(Name & "." & oUg.Name & ".RowHeight", Nothing) = oUg.DisplayLayout.Rows.FilterRow.Height
+      dlg.Dispose()
 
       'Delete Import data table 
       clsPeps.DtCamMachine = Nothing
