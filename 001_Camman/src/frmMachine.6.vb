@@ -38,7 +38,7 @@ Partial Public Class frmMachine
                         Dim filterRow As UltraGridRow = CType(.DisplayLayout.Rows.FilterRow, UltraGridRow)
                         filterRow.Height = height
                     End If
-                    DefaultRowAppearanceGeneral(UltraGrid1, StA)
+                    DefaultRowAppearanceGeneral(ug, StA)
                     UseFixedHeaders(ug)
                     .DisplayLayout.Override.CellMultiLine = DefaultableBoolean.True
                 End With
@@ -141,6 +141,7 @@ Partial Public Class frmMachine
                     sFileName = .FileName
                 Else
                     ' Cancelling leaves the data unchanged.
+                    dlg.Dispose()
                     Return
                 End If
             End With
@@ -181,6 +182,7 @@ Partial Public Class frmMachine
                 If .ShowDialog = Windows.Forms.DialogResult.OK Then
                     sFileName = .FileName
                 Else
+                    dlg.Dispose()
                     Return
                 End If
             End With
