@@ -218,7 +218,7 @@ Partial Public Class frmMachine
 		Try
 			If pane.Control IsNot Nothing Then
 				objPanel = pane.Control
-				For Each ctrl As Control In objPanel.Controls
+				For Each ctrl As Control In New System.Collections.ArrayList(objPanel.Controls)
 					' The layout is saved before the control is removed and disposed, while it is
 					' still alive.
 					CtrlLayoutSave(ctrl)
@@ -320,6 +320,7 @@ Partial Public Class frmMachine
 				grid.DisplayLayout.Override.AllowDelete = Infragistics.Win.DefaultableBoolean.False
 				grid.DisplayLayout.Override.AllowUpdate = Infragistics.Win.DefaultableBoolean.False
 				form.ShowDialog(Me)
+				form.Dispose()
 			ElseIf strPrg.IndexOf("PluginExe", StringComparison.CurrentCultureIgnoreCase) > -1 Then
 				Dim strPar As String = "/hwnd $(hwnd) /cmd settings"
 				Dim ptr As IntPtr = ParentForm.Handle
@@ -487,6 +488,7 @@ Partial Public Class frmMachine
 
 				' ChildRowLoop
 				For Each drMachineLocal As DataRow In drMachine.GetChildRows("FK_MachineLocal_Machine")
+					drMachineLocal.ClearErrors()
 					' The sub-buffer is reset per child row so that one child's errors are not
 					' written to the next one.
 					strErrorSub.Clear()
@@ -522,6 +524,7 @@ Partial Public Class frmMachine
 
 				' ChildRowLoop
 				For Each drMachineLocalDnc As DataRow In drMachine.GetChildRows("FK_MachineLocalDnc_Machine")
+					drMachineLocalDnc.ClearErrors()
 					strErrorSub.Clear()
 					' DncCall
 					cole = "DncCall" : strMsg = clsGlobal.CheckPrg(drMachineLocalDnc(cole).ToString)
@@ -540,6 +543,7 @@ Partial Public Class frmMachine
 
 				' ChildRowLoop
 				For Each drMachineDirJob As DataRow In drMachine.GetChildRows("FK_MachineDirJob_Machine")
+					drMachineDirJob.ClearErrors()
 					strErrorSub.Clear()
 					' Dir
 					cole = "Dir" : strMsg = clsGlobal.CheckDirSub(drMachineDirJob(cole).ToString)
@@ -558,6 +562,7 @@ Partial Public Class frmMachine
 
 				' ChildRowLoop
 				For Each drMachineDirNc As DataRow In drMachine.GetChildRows("FK_MachineDirNc_Machine")
+					drMachineDirNc.ClearErrors()
 					strErrorSub.Clear()
 					' Dir
 					cole = "Dir" : strMsg = clsGlobal.CheckDirSub(drMachineDirNc(cole).ToString)
@@ -576,6 +581,7 @@ Partial Public Class frmMachine
 
 				' ChildRowLoop
 				For Each drMachineDirOpt As DataRow In drMachine.GetChildRows("FK_MachineDirOpt_Machine")
+					drMachineDirOpt.ClearErrors()
 					strErrorSub.Clear()
 					' Dir
 					cole = "Dir" : strMsg = clsGlobal.CheckDirSub(drMachineDirOpt(cole).ToString)
