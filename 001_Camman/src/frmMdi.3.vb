@@ -194,6 +194,7 @@ Partial Public Class frmMdi
             ug.DisplayLayout.Override.AllowUpdate = Infragistics.Win.DefaultableBoolean.False
 
             dlg.ShowDialog(Me)
+            dlg.Dispose()
         Catch ex As Exception
             MsgBox(ex.ToString(), MsgBoxStyle.OkOnly + MsgBoxStyle.Critical)
         Finally
@@ -216,7 +217,7 @@ Partial Public Class frmMdi
             With dlg
                 .Title = Rm.GetString("SFD_Text", "{0}- Datei speichern", "XML")
                 .Filter = Rm.GetString("SFD_Filter", "Datei (*.{0})|*.{0}", "xml")
-                If .ShowDialog() = DialogResult.Cancel Then Return
+                If .ShowDialog() = DialogResult.Cancel Then dlg.Dispose() : Return
                 xmlFile = .FileName
             End With
             dlg.Dispose()
@@ -224,16 +225,20 @@ Partial Public Class frmMdi
             ' Write XML
             If _objTask Is Nothing Then
                 _objTask = New MyTask(Me, MyTask.enumMyTask.mtForm, Rm.GetString("msg_DataSave", "Daten sichern"))
-                _objTask.TaskAdd(New Task(Sub() DsToXml(_objTask, xmlFile, True)))
-                _objTask.Run(Me, TaskTimeoutTask)
-                ' An empty ErrMsg means every task succeeded.
-                If _objTask.ErrMsg.Length = 0 Then
-                    MyMsgBox.Show(Rm.GetString("Msg_Ready", "Fertig"), MsgBoxStyle.Information, Nothing)
-                Else
-                    MyMsgBox.Show(_objTask.ErrMsg, MsgBoxStyle.Critical, Nothing)
-                End If
-                ' Clearing the field lets the next export or import start.
-                _objTask = Nothing
+                Try
+                    _objTask.TaskAdd(New Task(Sub() DsToXml(_objTask, xmlFile, True)))
+                    _objTask.Run(Me, TaskTimeoutTask)
+                    ' An empty ErrMsg means every task succeeded.
+                    If _objTask.ErrMsg.Length = 0 Then
+                        MyMsgBox.Show(Rm.GetString("Msg_Ready", "Fertig"), MsgBoxStyle.Information, Nothing)
+                    Else
+                        MyMsgBox.Show(_objTask.ErrMsg, MsgBoxStyle.Critical, Nothing)
+                    End If
+                Finally
+                    ' Clearing the field, also when Run throws, lets the next export, import or
+                    ' save start.
+                    _objTask = Nothing
+                End Try
             End If
 
         Catch ex As Exception
@@ -261,69 +266,72 @@ Partial Public Class frmMdi
 
         ' Db Open
         Dim cnn As DbConnection = _dbDc.Pf.CreateConnection()
-        cnn.ConnectionString = _dbDc.CnnStr
-        If cnn.State = ConnectionState.Closed Then
-            cnn.Open()
-        End If
-        Dim cmd As DbCommand = _dbDc.Pf.CreateCommand()
-
-        ' One open connection is reused for all tables, which are loaded in this order.
-        For Each strTableName As String In New String() {
-                "MACHINE",
-                "NCDATA",
-                "NESTASM",
-                "NESTCUT",
-                "NESTORD",
-                "NESTPRG",
-                "NESTPRGPRT",
-                "NESTMODE",
-                "SERIALNUMBER"
-            }
-            If Not e Is Nothing Then
-                e.ProgressText = String.Format("{0}_{1}", NameOf(GetDsFromDb), strTableName)
-                e.ProgressValue = 0
+        Try
+            cnn.ConnectionString = _dbDc.CnnStr
+            If cnn.State = ConnectionState.Closed Then
+                cnn.Open()
             End If
+            Dim cmd As DbCommand = _dbDc.Pf.CreateCommand()
 
-            Dim strCommandText = $"SELECT COUNT(*) FROM {strTableName}"
-            ' NESTMODE rows whose NESTMODE is NULL are excluded from both the count and the
-            ' select, so ProgressMax matches the number of rows actually loaded.
-            If strTableName = "NESTMODE" Then
-                strCommandText = strCommandText & $" WHERE NOT(NESTMODE IS NULL)"
-            End If
+            ' One open connection is reused for all tables, which are loaded in this order.
+            For Each strTableName As String In New String() {
+                    "MACHINE",
+                    "NCDATA",
+                    "NESTASM",
+                    "NESTCUT",
+                    "NESTORD",
+                    "NESTPRG",
+                    "NESTPRGPRT",
+                    "NESTMODE",
+                    "SERIALNUMBER"
+                }
+                If Not e Is Nothing Then
+                    e.ProgressText = String.Format("{0}_{1}", NameOf(GetDsFromDb), strTableName)
+                    e.ProgressValue = 0
+                End If
 
-            cmd.CommandText = strCommandText
-            cmd.Connection = cnn
-            clsDbPf.CommandFix(cmd)
+                Dim strCommandText = $"SELECT COUNT(*) FROM {strTableName}"
+                ' NESTMODE rows whose NESTMODE is NULL are excluded from both the count and the
+                ' select, so ProgressMax matches the number of rows actually loaded.
+                If strTableName = "NESTMODE" Then
+                    strCommandText = strCommandText & $" WHERE NOT(NESTMODE IS NULL)"
+                End If
 
-            ' Progress Init
-            Dim intCount As Integer = CInt(Val(cmd.ExecuteScalar()))
-            If Not e Is Nothing Then
-                e.ProgressMax = intCount
-            End If
+                cmd.CommandText = strCommandText
+                cmd.Connection = cnn
+                clsDbPf.CommandFix(cmd)
 
-            ' The column list comes from the DataSet schema, so only columns defined in DsNcData
-            ' are selected.
-            strCommandText = $"SELECT {ds.GetStrDataColumns(strTableName, "")} FROM {strTableName}"
-            If strTableName = "NESTMODE" Then
-                strCommandText = strCommandText & $" WHERE NOT(NESTMODE IS NULL)"
+                ' Progress Init
+                Dim intCount As Integer = CInt(Val(cmd.ExecuteScalar()))
+                If Not e Is Nothing Then
+                    e.ProgressMax = intCount
+                End If
+
+                ' The column list comes from the DataSet schema, so only columns defined in DsNcData
+                ' are selected.
+                strCommandText = $"SELECT {ds.GetStrDataColumns(strTableName, "")} FROM {strTableName}"
+                If strTableName = "NESTMODE" Then
+                    strCommandText = strCommandText & $" WHERE NOT(NESTMODE IS NULL)"
+                End If
+                Dim da As DbDataAdapter = _dbDc.Pf.CreateDataAdapter()
+                cmd = _dbDc.Pf.CreateCommand()
+                cmd.CommandText = strCommandText
+                cmd.Connection = cnn
+                clsDbPf.CommandFix(cmd)
+                da.SelectCommand = cmd
+                ' If a fill fails, the remaining tables are skipped and Nothing is returned; callers
+                ' treat Nothing as "nothing loaded" and stop.
+                If MyTask.DataAdapterFill(objMyTask, da, ds.Tables(strTableName)) = False Then
+                    ds = Nothing
+                    Exit For
+                End If
+            Next strTableName
+        Finally
+            ' This also closes the connection after an early exit from the loop.
+            If cnn.State = ConnectionState.Open Then
+                cnn.Close()
             End If
-            Dim da As DbDataAdapter = _dbDc.Pf.CreateDataAdapter()
-            cmd = _dbDc.Pf.CreateCommand()
-            cmd.CommandText = strCommandText
-            cmd.Connection = cnn
-            clsDbPf.CommandFix(cmd)
-            da.SelectCommand = cmd
-            ' If a fill fails, the remaining tables are skipped and Nothing is returned; callers
-            ' treat Nothing as "nothing loaded" and stop.
-            If MyTask.DataAdapterFill(objMyTask, da, ds.Tables(strTableName)) = False Then
-                ds = Nothing
-                Exit For
-            End If
-        Next strTableName
-        ' This also closes the connection after an early exit from the loop.
-        If cnn.State = ConnectionState.Open Then
-            cnn.Close()
-        End If
+        End Try
 
         If Not ds Is Nothing Then
             ' Normalising and then AcceptChanges marks every loaded row as unchanged, so only
@@ -377,21 +385,24 @@ Partial Public Class frmMdi
                 .Title = Rm.GetString("OFD_Text", "{0}- Datei wählen", "XML")
                 .Filter = Rm.GetString("OFD_Filter", "Datei (*.{0})|*.{0}", "xml")
                 .CheckFileExists = True
-                If .ShowDialog() = DialogResult.Cancel Then Return
+                If .ShowDialog() = DialogResult.Cancel Then dlg.Dispose() : Return
                 xmlFile = .FileName
             End With
             dlg.Dispose()
 
             If _objTask Is Nothing Then
                 _objTask = New MyTask(Me, MyTask.enumMyTask.mtForm, Rm.GetString("msg_DataSave", "Daten sichern"))
-                _objTask.TaskAdd(New Task(Sub() DsFromXml(_objTask, xmlFile)))
-                _objTask.Run(Me, TaskTimeoutTask)
-                If _objTask.ErrMsg.Length = 0 Then
-                    MyMsgBox.Show(Rm.GetString("Msg_Ready", "Fertig"), MsgBoxStyle.Information, Nothing)
-                Else
-                    MyMsgBox.Show(_objTask.ErrMsg, MsgBoxStyle.Critical, Nothing)
-                End If
-                _objTask = Nothing
+                Try
+                    _objTask.TaskAdd(New Task(Sub() DsFromXml(_objTask, xmlFile)))
+                    _objTask.Run(Me, TaskTimeoutTask)
+                    If _objTask.ErrMsg.Length = 0 Then
+                        MyMsgBox.Show(Rm.GetString("Msg_Ready", "Fertig"), MsgBoxStyle.Information, Nothing)
+                    Else
+                        MyMsgBox.Show(_objTask.ErrMsg, MsgBoxStyle.Critical, Nothing)
+                    End If
+                Finally
+                    _objTask = Nothing
+                End Try
             End If
 
             ' Refresh
