@@ -45,6 +45,7 @@ Partial Public Class frmMdi
             _objTask = Nothing
         Catch ex As Exception
             ' ohnehin beenden
+            _objTask = Nothing
         Finally
             ' Finally also runs after the early Exit Sub lines, so a skipped save still
             ' restarts the timer when its Tag is 1.
