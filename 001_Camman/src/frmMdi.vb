@@ -353,15 +353,18 @@ Partial Public Class frmMdi
                         clsGlobal.StA("LoginUser", Nothing) = Environment.UserName
                     End If
                     dlg = New dlgLogin()
-                    dlg.TopMost = True
-                    ' Exit before StU is created. The closing handlers rely on _Cancel to skip
-                    ' saving.
-                    If dlg.ShowDialog() = DialogResult.Cancel Then
-                        _Cancel = True
-                        Me.Close()
-                        Exit Sub
-                    End If
-                    dlg.Dispose()
+                    Try
+                        dlg.TopMost = True
+                        ' Exit before StU is created. The closing handlers rely on _Cancel to skip
+                        ' saving.
+                        If dlg.ShowDialog() = DialogResult.Cancel Then
+                            _Cancel = True
+                            Me.Close()
+                            Exit Sub
+                        End If
+                    Finally
+                        dlg.Dispose()
+                    End Try
             End Select
             strLoginUserNew = CStr(clsGlobal.StA("LoginUser", ""))
             ' The all-user settings are written only when the login user actually changed.
