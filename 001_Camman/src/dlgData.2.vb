@@ -277,8 +277,9 @@ Partial Public Class dlgData
             _objTask = New SolmeFen.MyTask(Me, SolmeFen.MyTask.enumMyTask.mtForm, Rm.GetString("msg_GetCamFiles", "Dateien laden"))
             Me._objTask.TaskAdd(New Task(Sub() GetCamFilesAction(_objTask)))
             _objTask.Run(Me, TaskTimeoutCamFiles)
-            ' This relies on GetCamFilesAction having assigned _objCamFiles during Run.
-            _objCamFiles.ErrMsg = _objTask.ErrMsg
+            ' _objCamFiles stays Nothing when the load times out or fails before
+            ' GetCamFilesAction assigns it.
+            If _objCamFiles IsNot Nothing Then _objCamFiles.ErrMsg = _objTask.ErrMsg
             ' Clearing the task lets the next call's check at the top see no load in progress.
             _objTask = Nothing
         End If

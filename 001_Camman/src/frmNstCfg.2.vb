@@ -221,7 +221,9 @@ Partial Public Class frmNstCfg
       ' Run blocks until the task ends or the timeout passes, so the caller waits for the file
       ' list.
       _objTask.Run(Me, clsGlobal.TaskTimeoutCamFiles)
-      _objCamFiles.ErrMsg = _objTask.ErrMsg
+      If Not _objCamFiles Is Nothing Then
+        _objCamFiles.ErrMsg = _objTask.ErrMsg
+      End If
       _objTask = Nothing
     End If
   End Sub
