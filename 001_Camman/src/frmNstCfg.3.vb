@@ -289,9 +289,9 @@ Partial Public Class frmNstCfg
                         .Items("Sort").Text = clsGlobal.Rm.GetString("Status_Sort", "Sortiert: {0}", actualGridBand.SortedColumns.Count)
                     End With
                 Else
-                    ' For a child band the position is VisibleIndex taken as it is, without the +1
-                    ' used for band 0.
-                    actualRow = actualGridRow.VisibleIndex
+                    ' For a child band the position is VisibleIndex with the same +1 used for
+                    ' band 0.
+                    actualRow = actualGridRow.VisibleIndex + 1
                     Dim parentUltraGridRow As UltraGridRow = actualGridRow.ParentRow
                     With StatusStrip1
                         ' ChildBands(actualGridBand) on the parent row limits the total to the

@@ -629,7 +629,7 @@ Public Class frmMain
             Dim intRowVisibleIndex As Integer = 0
             'Error Cursor Activerow
             If UltraGrid1.ActiveRow IsNot Nothing Then
-                intRowVisibleIndex = UltraGrid1.ActiveRow.VisibleIndex
+                intRowVisibleIndex = UltraGrid1.ActiveRow.VisibleIndex + 1
             End If
             With Me.StatusStrip1
                 'Status Text

@@ -655,7 +655,7 @@ Public Class frmMain
         Try
             Dim intVisibleIndex As Integer = 0
             If UltraGrid1.ActiveRow IsNot Nothing Then
-                intVisibleIndex = UltraGrid1.ActiveRow.VisibleIndex
+                intVisibleIndex = UltraGrid1.ActiveRow.VisibleIndex + 1
             End If
 
 

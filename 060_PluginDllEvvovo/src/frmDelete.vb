@@ -513,9 +513,9 @@ Public Class frmDelete
         Try
             Dim intActPos As Integer = 0
 
-            ' VisibleIndex is zero-based, so the first row shows position 0.
+            ' VisibleIndex is zero-based, so one is added; no active row shows 0.
             If Not UltraGrid1.ActiveRow Is Nothing Then
-                intActPos = UltraGrid1.ActiveRow.VisibleIndex
+                intActPos = UltraGrid1.ActiveRow.VisibleIndex + 1
             End If
 
             With StatusStrip1
