@@ -22,6 +22,7 @@ Partial Public Class frmMdi
     ''' <param name="objMyTask">The object my task.</param>
     ''' <param name="objDs">The object ds.</param>
     Private Sub DsUpdate(objMyTask As MyTask, ByRef objDs As DsNcData)
+        Dim dbCnn As System.Data.Common.DbConnection = Nothing
         Try
             ' CurrentId is Nothing outside a running task, so .Value throws. This method must run
             ' inside a Task, whose id selects its progress arguments.
@@ -36,7 +37,7 @@ Partial Public Class frmMdi
             ClsDataExchange.DataSetSetDbNullAndDateTimeAndDatatype(objDs)
 
             Dim bolNcDataIsTable As Boolean = _dbDc.NcDataIsTable()
-            Dim dbCnn As System.Data.Common.DbConnection = _dbDc.Pf.CreateConnection
+            dbCnn = _dbDc.Pf.CreateConnection
             dbCnn.ConnectionString = _dbDc.CnnStr
             If dbCnn.State = ConnectionState.Closed Then dbCnn.Open()
 
@@ -311,6 +312,7 @@ Partial Public Class frmMdi
 
             If dbCnn.State = ConnectionState.Open Then dbCnn.Close()
         Catch
+            If dbCnn IsNot Nothing Then dbCnn.Close()
             Throw
         End Try
 

@@ -272,6 +272,7 @@ Partial Public Class frmNstCfg
 				' try.
 				_objDs.Tables("NestCfg").RejectChanges()
 				DataUpdate = 2
+				cnn.Close()
 				Throw
 			End Try
 			If cnn.State = ConnectionState.Open Then cnn.Close()
@@ -304,6 +305,7 @@ OrdUpdate:
 				trn.Rollback()
 				_objDs.Tables("NestCfgOrd").RejectChanges()
 				DataUpdate = 2
+				cnn.Close()
 				Throw
 			End Try
 			If cnn.State = ConnectionState.Open Then cnn.Close()
@@ -336,6 +338,7 @@ SheetUpdate:
 				trn.Rollback()
 				_objDs.Tables("NestCfgSheet").RejectChanges()
 				DataUpdate = 2
+				cnn.Close()
 				Throw
 			End Try
 			If cnn.State = ConnectionState.Open Then cnn.Close()
