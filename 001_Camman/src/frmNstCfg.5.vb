@@ -18,6 +18,8 @@ Partial Public Class frmNstCfg
 
 #Region "Fields"
 
+    Private Declare Function DestroyIcon Lib "user32.dll" (ByVal hIcon As IntPtr) As Boolean
+
 #End Region ' Fields
 
 #Region "Form Event Handlers Tool, Menu"
@@ -339,7 +341,12 @@ Partial Public Class frmNstCfg
                     .Text = clsGlobal.Rm.GetString("CtlFiles_Text", "Dateien")
                 ElseIf (.Key.StartsWith("PluginCtl")) Then
                     If _pluginCtlServices.PluginCtlInfos.ContainsKey(.Key) Then
-                        .MdiChildIcon = System.Drawing.Icon.FromHandle(_pluginCtlServices.PluginCtlInfos.Item(.Key).Image.GetHicon())
+                        Dim hIcon As IntPtr = _pluginCtlServices.PluginCtlInfos.Item(.Key).Image.GetHicon()
+                        Using tmpIcon As System.Drawing.Icon = System.Drawing.Icon.FromHandle(hIcon)
+                            .MdiChildIcon = CType(tmpIcon.Clone(), System.Drawing.Icon)
+                        End Using
+                        ' Off Windows the handle is no user32 icon and there is no DestroyIcon.
+                        If Environment.OSVersion.Platform = PlatformID.Win32NT Then DestroyIcon(hIcon)
                         .Text = _pluginCtlServices.PluginCtlInfos.Item(.Key).Caption
                     Else
                         ' An unregistered plugin key still gets a pane, captioned with an error
@@ -454,15 +461,17 @@ Partial Public Class frmNstCfg
         Try
             If (Not pane.Control Is Nothing) Then
                 Dim newPnl As System.Windows.Forms.Panel = CType(pane.Control, System.Windows.Forms.Panel)
+                Dim ctrls(newPnl.Controls.Count - 1) As Control
+                newPnl.Controls.CopyTo(ctrls, 0)
                 If newPnl.Name.StartsWith("Panel_PluginCtl") Then
-                    For Each newCtrl As Control In newPnl.Controls
+                    For Each newCtrl As Control In ctrls
                         CtrlLayoutSave(newCtrl)
                         newPnl.Controls.Remove(newCtrl)
                         _pluginCtlServices.PluginCtlClose(newCtrl.Name)
                         newCtrl.Dispose()
                     Next
                 Else
-                    For Each newCtrl As Control In newPnl.Controls
+                    For Each newCtrl As Control In ctrls
                         CtrlLayoutSave(newCtrl)
                         newPnl.Controls.Remove(newCtrl)
                         newCtrl.Dispose()
