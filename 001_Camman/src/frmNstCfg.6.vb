@@ -164,10 +164,10 @@ Partial Public Class frmNstCfg
         With _CtlFiles
           .CamFiles = nstCamFiles
           .SetFilenamePrefix(nstCamData)
-          If IsNothing(_objCamFiles) Then
+          If IsNothing(nstCamFiles) Then
             CtrlCaption(_CtlFiles.Name, strText & "/" & Rm.GetString("CtlFiles_Text", "Dateien"))
           Else
-            CtrlCaption(_CtlFiles.Name, strText & "/" & Rm.GetString("CtlFiles_Text", "Dateien") & String.Format(" - [{0}]", _objCamFiles.Filename))
+            CtrlCaption(_CtlFiles.Name, strText & "/" & Rm.GetString("CtlFiles_Text", "Dateien") & String.Format(" - [{0}]", nstCamFiles.Filename))
           End If
         End With
       End If
@@ -387,7 +387,7 @@ Partial Public Class frmNstCfg
   End Sub
   Private Sub DataRowRefresh(strFilename As String) Implements IFrmData.DataRowRefresh
     Dim dbCmd As DbCommand
-    Dim dbRead As DbDataReader
+    Dim dbRead As DbDataReader = Nothing
 
     Dim dbCnn As DbConnection = _pf.CreateConnection
     dbCnn.ConnectionString = _cnnStr
@@ -405,18 +405,21 @@ Partial Public Class frmNstCfg
     dbCmd.Parameters.Add(clsDbPf.CreateParameter(dbCmd, "@FILENAME", DbType.String, 225, strFilename))
 
     Dim objValues As Object() = Nothing
-    If dbCnn.State = ConnectionState.Closed Then dbCnn.Open()
-    clsDbPf.CommandFix(dbCmd)
-    dbRead = dbCmd.ExecuteReader
-    ' Each Read overwrites objValues, so when the filter matches several rows only the last one is
-    ' kept. With no match, objValues stays Nothing and the cached row is left as it is.
-    Do While dbRead.Read
+    Try
+      If dbCnn.State = ConnectionState.Closed Then dbCnn.Open()
+      clsDbPf.CommandFix(dbCmd)
+      dbRead = dbCmd.ExecuteReader
+      ' Each Read overwrites objValues, so when the filter matches several rows only the last one is
+      ' kept. With no match, objValues stays Nothing and the cached row is left as it is.
+      Do While dbRead.Read
 
-      ReDim objValues(dbRead.FieldCount - 1)
-      dbRead.GetValues(objValues)
-    Loop
-    dbRead.Close()
-    If dbCnn.State = ConnectionState.Open Then dbCnn.Close()
+        ReDim objValues(dbRead.FieldCount - 1)
+        dbRead.GetValues(objValues)
+      Loop
+    Finally
+      If dbRead IsNot Nothing Then dbRead.Close()
+      If dbCnn.State = ConnectionState.Open Then dbCnn.Close()
+    End Try
 
     If objValues Is Nothing = False Then
       Dim objRowNew As DataRow = _objDs.Tables("NestCfgOrd").NewRow
