@@ -527,8 +527,8 @@ Partial Public Class dlgData
 
       objFilterClearButtonUIElement = TryCast(uiElement.GetAncestor(GetType(Infragistics.Win.UltraWinGrid.FilterClearButtonUIElement)), Infragistics.Win.UltraWinGrid.FilterClearButtonUIElement)
       If Not objFilterClearButtonUIElement Is Nothing Then
-        ' 1 marks the clear-all button, 2 a column's clear button. The value stays until another
-        ' clear button is pressed.
+        ' 1 marks the clear-all button, 2 a column's clear button. UltraGrid1_MouseUp puts the
+        ' value back to 0 when the click ends.
         If IsNothing(objFilterClearButtonUIElement.Column) Then
           _intFilterClear = 1
         Else
