@@ -16,8 +16,6 @@ Imports System.Data.SqlClient
 Partial Public Class dlgData
 	Inherits System.Windows.Forms.Form
 
-	Private Declare Function DestroyIcon Lib "user32" (hIcon As IntPtr) As Boolean
-
 #Region "Import Properties"
 #End Region
 
@@ -444,7 +442,7 @@ Partial Public Class dlgData
 						Dim hIcon As IntPtr = CType(_pluginCtlServices.PluginCtlInfos(.Key).Image.GetHicon(), IntPtr)
 						.MdiChildIcon = CType(System.Drawing.Icon.FromHandle(hIcon).Clone, System.Drawing.Icon)
 						' Off Windows the handle is no user32 icon and there is no DestroyIcon.
-						If Environment.OSVersion.Platform = PlatformID.Win32NT Then DestroyIcon(hIcon)
+						If Environment.OSVersion.Platform = PlatformID.Win32NT Then clsIcon.NativeMethods.DestroyIcon(hIcon)
 						.Text = _pluginCtlServices.PluginCtlInfos(.Key).Caption
 					Else
 						.MdiChildIcon = Nothing

@@ -10,8 +10,6 @@ Partial Public Class frmData
     Inherits System.Windows.Forms.Form
     Implements IFrmData
 
-    Private Declare Function DestroyIcon Lib "user32" (hIcon As IntPtr) As Boolean
-
 #Region "DsRowFilter"
 #End Region
 
@@ -79,7 +77,7 @@ Partial Public Class frmData
                                              PluginCtlInfos.Item(.Key).Image.GetHicon
                         .MdiChildIcon = CType(System.Drawing.Icon.FromHandle(hIcon).Clone, System.Drawing.Icon)
                         ' Off Windows the handle is no user32 icon and there is no DestroyIcon.
-                        If Environment.OSVersion.Platform = PlatformID.Win32NT Then DestroyIcon(hIcon)
+                        If Environment.OSVersion.Platform = PlatformID.Win32NT Then clsIcon.NativeMethods.DestroyIcon(hIcon)
                         .Text = _pluginCtlServices.PluginCtlInfos.Item(.Key).Caption
 
                     Else

@@ -18,8 +18,6 @@ Partial Public Class frmNstCfg
 
 #Region "Fields"
 
-    Private Declare Function DestroyIcon Lib "user32.dll" (ByVal hIcon As IntPtr) As Boolean
-
 #End Region ' Fields
 
 #Region "Form Event Handlers Tool, Menu"
@@ -346,7 +344,7 @@ Partial Public Class frmNstCfg
                             .MdiChildIcon = CType(tmpIcon.Clone(), System.Drawing.Icon)
                         End Using
                         ' Off Windows the handle is no user32 icon and there is no DestroyIcon.
-                        If Environment.OSVersion.Platform = PlatformID.Win32NT Then DestroyIcon(hIcon)
+                        If Environment.OSVersion.Platform = PlatformID.Win32NT Then clsIcon.NativeMethods.DestroyIcon(hIcon)
                         .Text = _pluginCtlServices.PluginCtlInfos.Item(.Key).Caption
                     Else
                         ' An unregistered plugin key still gets a pane, captioned with an error
