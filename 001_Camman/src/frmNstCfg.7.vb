@@ -72,6 +72,7 @@ Partial Public Class frmNstCfg
     End Sub
 
     Private Sub NstCutSet()
+        Dim dbCnn As DbConnection = Nothing
         Try
             ' The values come from the grid's active row, not from the row passed to the event.
             Dim drv As UltraGridRow = CType(UltraGrid1, UltraGridBase).ActiveRow
@@ -87,7 +88,7 @@ Partial Public Class frmNstCfg
             ' distance are above zero, so a zero offset is never saved.
             If strMachine.Length = 0 Or strMaterial.Length = 0 Or dblMaterialThickness <= 0 Or dblOffset <= 0 Or dblPartdistance <= 0 Then Exit Sub
 
-            Dim dbCnn As DbConnection = _dbDc.Pf.CreateConnection
+            dbCnn = _dbDc.Pf.CreateConnection
             dbCnn.ConnectionString = _dbDc.CnnStr
             If dbCnn.State = ConnectionState.Closed Then dbCnn.Open()
 
@@ -136,10 +137,13 @@ Partial Public Class frmNstCfg
             If dbCnn.State = ConnectionState.Open Then dbCnn.Close()
         Catch ex As Exception
             MsgBox(ex.ToString, MsgBoxStyle.Critical)
+        Finally
+            If dbCnn IsNot Nothing Then dbCnn.Dispose()
         End Try
     End Sub
 
     Public Sub NstCutGet(strMachine As String, strMaterial As String, dblMaterialThickness As Double, ByRef dblOffset As Double, ByRef dblPartdistance As Double)
+        Dim dbCnn As DbConnection = Nothing
         Try
             ' Both outputs are zeroed first, so the caller gets zero for empty input, for no
             ' matching row, and for a caught database error.
@@ -150,7 +154,7 @@ Partial Public Class frmNstCfg
             ' touching the database.
             If strMachine.Length = 0 Or strMaterial.Length = 0 Or dblMaterialThickness <= 0 Then Exit Sub
 
-            Dim dbCnn As DbConnection = _dbDc.Pf.CreateConnection
+            dbCnn = _dbDc.Pf.CreateConnection
             dbCnn.ConnectionString = _dbDc.CnnStr
             If dbCnn.State = ConnectionState.Closed Then dbCnn.Open()
 
@@ -187,18 +191,23 @@ Partial Public Class frmNstCfg
             If dbCnn.State = ConnectionState.Open Then dbCnn.Close()
         Catch ex As Exception
             MsgBox(ex.ToString, MsgBoxStyle.Critical)
+        Finally
+            If dbCnn IsNot Nothing Then dbCnn.Dispose()
         End Try
     End Sub
 
     Private Sub NstCfgDel()
+        Dim dbCnn As DbConnection = Nothing
         Try
-            Dim dbCnn As DbConnection = _dbDc.Pf.CreateConnection
+            dbCnn = _dbDc.Pf.CreateConnection
             dbCnn.ConnectionString = _dbDc.CnnStr
 
             ' The delete is scoped to this workstation id and user id.
             clsNst.NstCfgOrdDel(dbCnn, _WsId, _UserId)
         Catch ex As Exception
             MsgBox(ex.ToString, MsgBoxStyle.Critical)
+        Finally
+            If dbCnn IsNot Nothing Then dbCnn.Dispose()
         End Try
     End Sub
 
