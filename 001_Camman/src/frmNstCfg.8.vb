@@ -51,7 +51,7 @@ Partial Public Class frmNstCfg
             If mNstCfg.Partdistance <= 0.0 Then mCNstCfg.Add(" - " & _objDs.Tables("NestCfg").Columns("CfgPartdistance").Caption)
 
             If mCNstCfg.Count > 0 Then
-                MyMsgBox.Show(Rm.GetString("Msg_InfoNestCfgCheckPara)") & vbNewLine & Join(mCNstCfg.ToArray, vbNewLine), MsgBoxStyle.Information, Rm.GetString("Msg_Info"))
+                MyMsgBox.Show(Rm.GetString("Msg_InfoNestCfgCheckPara") & vbNewLine & Join(mCNstCfg.ToArray, vbNewLine), MsgBoxStyle.Information, Rm.GetString("Msg_Info"))
                 Exit Sub
             End If
 
@@ -364,12 +364,13 @@ Partial Public Class frmNstCfg
             ' If the CAM program is already running, the user must confirm before a new instance
             ' is started.
             If lngPid <> 0 Then
-                Dim Dlg As New dlgPeps With {.Mode = 0}
-                If Dlg.ShowDialog(Me) = DialogResult.Cancel Then
-                    Exit Sub
-                Else
-                    lngPid = 0
-                End If
+                Using Dlg As New dlgPeps With {.Mode = 0}
+                    If Dlg.ShowDialog(Me) = DialogResult.Cancel Then
+                        Exit Sub
+                    Else
+                        lngPid = 0
+                    End If
+                End Using
             End If
 
             Dim strDefaultNestgap() As String
@@ -413,12 +414,13 @@ Partial Public Class frmNstCfg
 
                     Dim strArgs As String = CPrgCall("args") & " -k " & Chr(34) & strFilenameKbfStatements & Chr(34)
 
-                    Dim Dlg As New dlgPeps With {.Mode = 3, .ExeFile = CPrgCall("filename"), .Args = strArgs, .Filename = mNstCfg.Filename}
-                    If Dlg.ShowDialog(Me) = DialogResult.Cancel Then
-                        Exit Sub
-                    Else
-                        lngPid = Dlg.ProId
-                    End If
+                    Using Dlg As New dlgPeps With {.Mode = 3, .ExeFile = CPrgCall("filename"), .Args = strArgs, .Filename = mNstCfg.Filename}
+                        If Dlg.ShowDialog(Me) = DialogResult.Cancel Then
+                            Exit Sub
+                        Else
+                            lngPid = Dlg.ProId
+                        End If
+                    End Using
                     ' A process id of 0 or -1 means no CAM process was started. Otherwise the wait
                     ' gives it time to start (default 500 ms).
                     If lngPid = 0 Or lngPid = -1 Then
@@ -428,13 +430,14 @@ Partial Public Class frmNstCfg
                     End If
 
                 Case Else
-                    Dim Dlg As New dlgPeps With {.Mode = 4, .ExeFile = CPrgCall("filename"), .Args = CPrgCall("args"), .Filename = mNstCfg.Filename}
-                    Dlg.CfgFile = strFilenameCfg
-                    If Dlg.ShowDialog(Me) = DialogResult.Cancel Then
-                        Exit Sub
-                    Else
-                        lngPid = Dlg.ProId
-                    End If
+                    Using Dlg As New dlgPeps With {.Mode = 4, .ExeFile = CPrgCall("filename"), .Args = CPrgCall("args"), .Filename = mNstCfg.Filename}
+                        Dlg.CfgFile = strFilenameCfg
+                        If Dlg.ShowDialog(Me) = DialogResult.Cancel Then
+                            Exit Sub
+                        Else
+                            lngPid = Dlg.ProId
+                        End If
+                    End Using
 
             End Select
 
@@ -443,12 +446,13 @@ Partial Public Class frmNstCfg
             Dim boSaved As Boolean = LoadNstPrg(strFilenamePrg)
 
             If boSaved Then
-                Dim dlg As New dlgNstCfgPrg
-                dlg.Owner = Me
-                If dlg.ShowDialog = DialogResult.OK Then
-                    LoadDataRows(Me)
-                End If
-                dlg.Owner = Nothing
+                Using dlg As New dlgNstCfgPrg
+                    dlg.Owner = Me
+                    If dlg.ShowDialog = DialogResult.OK Then
+                        LoadDataRows(Me)
+                    End If
+                    dlg.Owner = Nothing
+                End Using
             End If
 
 
