@@ -371,9 +371,9 @@ NextRow:
             Dim hwnd As IntPtr = IntPtr.Zero
 
             ' The lock and archive checks run only when the parameters need file information.
-            If sParameter.IndexOf("CamInfo.xml", StringComparison.CurrentCultureIgnoreCase) > -1 _
+            If _objCamData IsNot Nothing AndAlso (sParameter.IndexOf("CamInfo.xml", StringComparison.CurrentCultureIgnoreCase) > -1 _
                 Or sParameter.IndexOf("$(FullFile", StringComparison.CurrentCultureIgnoreCase) > -1 _
-                Or sParameter.IndexOf("$(Filename)", StringComparison.CurrentCultureIgnoreCase) > -1 Then
+                Or sParameter.IndexOf("$(Filename)", StringComparison.CurrentCultureIgnoreCase) > -1) Then
                 'Also alles was Dateiinformationen braucht
                 Dim e = _objDataEdit.FileLockGet(_objCamData.Filename, True, "")
                 ' The tool is not started if the record's lock failed or is held by another user.
