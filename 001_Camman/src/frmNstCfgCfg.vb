@@ -238,214 +238,217 @@ Partial Public Class frmNstCfg
         ProviderFactoryInit()
         Dim cnn As DbConnection = _dbDc.Pf.CreateConnection
         cnn.ConnectionString = _dbDc.CnnStr
-        If cnn.State = ConnectionState.Closed Then cnn.Open()
+        Try
+            If cnn.State = ConnectionState.Closed Then cnn.Open()
 
-        '-- Declare Command
-        Dim cmd As DbCommand = Nothing
-        Dim strSql As String = ""
+            '-- Declare Command
+            Dim cmd As DbCommand = Nothing
+            Dim strSql As String = ""
 
-        '-- Fill MACHINE Table
-        ' damit wird kein DbDataAdapter benötigt!
-        _objDs.Tables("MACHINE").Merge(DsNcDataMachine.Tables("MACHINE"))
-        ' Merged rows keep their row state. AcceptChanges leaves MACHINE with no pending changes,
-        ' since no adapter exists for it.
-        _objDs.Tables("MACHINE").AcceptChanges()
+            '-- Fill MACHINE Table
+            ' damit wird kein DbDataAdapter benötigt!
+            _objDs.Tables("MACHINE").Merge(DsNcDataMachine.Tables("MACHINE"))
+            ' Merged rows keep their row state. AcceptChanges leaves MACHINE with no pending changes,
+            ' since no adapter exists for it.
+            _objDs.Tables("MACHINE").AcceptChanges()
 
-        '-- Prüfen ob Record in NESTCFG vorhanden
-        strSql = _
-            "SELECT COUNT(*) FROM NestCfg " & _
-            "WHERE CfgWsId=@CfgWsId AND CfgUserId=@CfgUserId"
-        cmd = _dbDc.Pf.CreateCommand
-        cmd.CommandText = strSql
-        cmd.Connection = cnn
-        cmd.Parameters.Add(CreateParameter(cmd, "@CfgWsId", DbType.String, 50, _WsId))
-        cmd.Parameters.Add(CreateParameter(cmd, "@CfgUserId", DbType.String, 50, _UserId))
-        CommandFix(cmd)
-        ' NZ turns a null scalar into 0. When no row exists, one is inserted, so the NestCfg band
-        ' always has a parent row for this workstation and user. A count above 1 inserts nothing.
-        If CInt(clsGlobal.NZ(cmd.ExecuteScalar, 0)) = 0 Then
+            '-- Prüfen ob Record in NESTCFG vorhanden
             strSql = _
-                "INSERT INTO NestCfg (CfgWsId, CfgUserId) " & _
-                "VALUES(@CfgWsId, @CfgUserId)"
-            ' A new command is created because the parameters above belong to the COUNT command.
+                "SELECT COUNT(*) FROM NestCfg " & _
+                "WHERE CfgWsId=@CfgWsId AND CfgUserId=@CfgUserId"
             cmd = _dbDc.Pf.CreateCommand
             cmd.CommandText = strSql
             cmd.Connection = cnn
             cmd.Parameters.Add(CreateParameter(cmd, "@CfgWsId", DbType.String, 50, _WsId))
             cmd.Parameters.Add(CreateParameter(cmd, "@CfgUserId", DbType.String, 50, _UserId))
             CommandFix(cmd)
-            cmd.ExecuteNonQuery()
-        End If
-
-        '------------------------- NESTCFG ------------------------------------------
-
-        '-- SELECT NESTCFG
-        strSql = _
-            "SELECT " & _objDs.GetStrDataColumns("NESTCFG", "") & " " & _
-            "FROM NestCfg " & _
-            "WHERE CfgWsId=@CfgWsId AND CfgUserId=@CfgUserId"
-        cmd = _dbDc.Pf.CreateCommand
-        cmd.CommandText = strSql
-        cmd.Connection = cnn
-        cmd.Parameters.Add(CreateParameter(cmd, "@CfgWsId", DbType.String, 50, _WsId))
-        cmd.Parameters.Add(CreateParameter(cmd, "@CfgUserId", DbType.String, 50, _UserId))
-        CommandFix(cmd)
-        MyTask.DataTableLoad(objMyTask, cmd, _objDs.Tables("NestCfg"))
-
-        '-- INSERT, UPDATE, DELETE NESTCFG
-        Dim cb As DbCommandBuilder = _dbDc.Pf.CreateCommandBuilder
-        cb.ConflictOption = clsGlobal.CbConflictOption
-        ' This single-table SELECT only gives the command builder a schema to generate
-        ' INSERT/UPDATE/DELETE. The joined load query cannot serve that purpose. The IS NULL
-        ' condition keeps it from matching this workstation's and user's rows.
-        strSql = _
-            "SELECT " & _objDs.GetStrDataColumns("NESTCFG", "") & " " & _
-            "FROM NestCfg " & _
-            "WHERE CfgWsId IS NULL AND CfgUserId IS NULL"
-        cmd = _dbDc.Pf.CreateCommand
-        cmd.CommandText = strSql
-        cmd.Connection = cnn
-        _objDaNstCfg = _dbDc.Pf.CreateDataAdapter
-        cb.DataAdapter = _objDaNstCfg
-        With _objDaNstCfg
-            .MissingSchemaAction = MissingSchemaAction.AddWithKey
-            .SelectCommand = cmd
-            .InsertCommand = cb.GetInsertCommand
-            .UpdateCommand = cb.GetUpdateCommand
-            .DeleteCommand = cb.GetDeleteCommand
-        End With
-
-        '------------------------- NESTCFGORD ---------------------------------------
-
-        '-- SELECT NESTCFGORD
-        Dim lst As New List(Of String)
-        ' The SELECT list is built from the grid's child band columns, so the grid must already be
-        ' bound (UltraGridInit2) before this runs. Bands(1) is taken to be the order band. Columns
-        ' starting with "cfg" come from NestCfgOrd through GetStrDataColumns with the alias "n",
-        ' so they are skipped here.
-        For Each c As UltraGridColumn In UltraGrid1.DisplayLayout.Bands(1).Columns
-            If Not c.Key.ToLower.StartsWith("cfg") Then 'Columns Table NestCfgOrd all "CfgOrd..." => Ohne Join nur Sortierinformationen
-                If c.Key.ToLower = "filename" Then
-                    lst.Add("d." & c.Key) 'Primary Table of FromTable
-                ElseIf c.Key.ToLower = "machine" Then
-                    lst.Add("d." & c.Key) 'Primary Table of FromTable
-                ElseIf c.Key.ToLower = "datatype" Then
-                    lst.Add("d." & c.Key) 'Primary Table of FromTable
-                ElseIf c.Key.ToLower = "nestrotation" Then
-                    lst.Add("d." & c.Key) 'Primary Table of FromTable
-                ElseIf c.Key.ToLower = "nestmode" Then
-                    lst.Add("d." & c.Key) 'Primary Table of FromTable
-                ElseIf c.Key.ToLower = "materialthickness" Then
-                    lst.Add("d." & c.Key) 'Primary Table of FromTable
-                ElseIf c.Key.ToLower = "xodate01" Then
-                    ' The "xo" prefix means the column is read from the order's NcData row ("o")
-                    ' with the prefix removed. For example, xoDate01 becomes "o.Date01 as
-                    ' xoDate01". xoDate01 and the named d-columns above are fetched even when
-                    ' hidden. Other hidden columns are left out of the query.
-                    lst.Add("o." & c.Key.Substring(2) & " as " & c.Key) 'Join Table
-                ElseIf c.Hidden Then
-                ElseIf Not c.Key.ToLower.StartsWith("xo") Then
-                    lst.Add("d." & c.Key) 'Primary Table of FromTable
-                Else
-                    lst.Add("o." & c.Key.Substring(2) & " as " & c.Key) 'Join Table
-                End If
+            ' NZ turns a null scalar into 0. When no row exists, one is inserted, so the NestCfg band
+            ' always has a parent row for this workstation and user. A count above 1 inserts nothing.
+            If CInt(clsGlobal.NZ(cmd.ExecuteScalar, 0)) = 0 Then
+                strSql = _
+                    "INSERT INTO NestCfg (CfgWsId, CfgUserId) " & _
+                    "VALUES(@CfgWsId, @CfgUserId)"
+                ' A new command is created because the parameters above belong to the COUNT command.
+                cmd = _dbDc.Pf.CreateCommand
+                cmd.CommandText = strSql
+                cmd.Connection = cnn
+                cmd.Parameters.Add(CreateParameter(cmd, "@CfgWsId", DbType.String, 50, _WsId))
+                cmd.Parameters.Add(CreateParameter(cmd, "@CfgUserId", DbType.String, 50, _UserId))
+                CommandFix(cmd)
+                cmd.ExecuteNonQuery()
             End If
-        Next
-        Dim strSelSub As String = Join(lst.ToArray, ", ")
-        strSql = _
-            "SELECT " & clsGlobal.DsNcData.GetStrDataColumns("NESTCFGORD", "n") & ", " & strSelSub & " " & _
-            "FROM (NestCfgOrd AS n INNER JOIN NcData AS d ON n.CfgOrdPrtFilename = d.Filename) INNER JOIN NcData AS o ON n.CfgOrdFilename = o.Filename " & _
-            "WHERE (((n.CfgOrdWsId)=@CfgOrdWsId) AND ((n.CfgOrdUserId)=@CfgOrdUserId))"
-        cmd = _dbDc.Pf.CreateCommand
-        cmd.CommandText = strSql
-        cmd.Connection = cnn
-        cmd.Parameters.Add(CreateParameter(cmd, "@CfgOrdWsId", DbType.String, 50, _WsId))
-        cmd.Parameters.Add(CreateParameter(cmd, "@CfgOrdUserId", DbType.String, 50, _UserId))
-        CommandFix(cmd)
-        MyTask.DataTableLoad(objMyTask, cmd, _objDs.Tables("NestCfgOrd"))
 
-        '-- INSERT, UPDATE, DELETE NESTCFGORD
-        cb = _dbDc.Pf.CreateCommandBuilder
-        cb.ConflictOption = clsGlobal.CbConflictOption
-        strSql = _
-            "SELECT " & clsGlobal.DsNcData.GetStrDataColumns("NESTCFGORD", "") & " " & _
-            "FROM NestCfgOrd " & _
-            "WHERE CfgOrdWsId IS NULL AND CfgOrdUserId IS NULL"
-        cmd = _dbDc.Pf.CreateCommand
-        cmd.CommandText = strSql
-        cmd.Connection = cnn
-        _objDaNstCfgOrd = _dbDc.Pf.CreateDataAdapter
-        cb.DataAdapter = _objDaNstCfgOrd
-        With _objDaNstCfgOrd
-            .MissingSchemaAction = MissingSchemaAction.AddWithKey
-            .SelectCommand = cmd
-            .InsertCommand = cb.GetInsertCommand
-            .UpdateCommand = cb.GetUpdateCommand
-            .DeleteCommand = cb.GetDeleteCommand
-        End With
+            '------------------------- NESTCFG ------------------------------------------
 
-        '------------------------- NESTCFGSHEET -------------------------------------
+            '-- SELECT NESTCFG
+            strSql = _
+                "SELECT " & _objDs.GetStrDataColumns("NESTCFG", "") & " " & _
+                "FROM NestCfg " & _
+                "WHERE CfgWsId=@CfgWsId AND CfgUserId=@CfgUserId"
+            cmd = _dbDc.Pf.CreateCommand
+            cmd.CommandText = strSql
+            cmd.Connection = cnn
+            cmd.Parameters.Add(CreateParameter(cmd, "@CfgWsId", DbType.String, 50, _WsId))
+            cmd.Parameters.Add(CreateParameter(cmd, "@CfgUserId", DbType.String, 50, _UserId))
+            CommandFix(cmd)
+            MyTask.DataTableLoad(objMyTask, cmd, _objDs.Tables("NestCfg"))
 
-        '-- SELECT NESTCFGSHEET
-        lst = New List(Of String)
-        ' Bands(2) is taken to be the sheet band. Its columns with the "cfg" prefix come from
-        ' NestCfgSheet through alias "s".
-        For Each c As UltraGridColumn In UltraGrid1.DisplayLayout.Bands(2).Columns
-            If Not c.Key.ToLower.StartsWith("cfg") Then 'Columns Table NestCfgSheet all "CfgSheet..." => Ohne Join nur Sortierinformationen
-                If c.Key.ToLower = "filename" Then
-                    lst.Add("d." & c.Key) 'Primary Table of FromTable
-                ElseIf c.Key.ToLower = "machine" Then
-                    lst.Add("d." & c.Key) 'Primary Table of FromTable
-                ElseIf c.Key.ToLower = "datatype" Then
-                    lst.Add("d." & c.Key) 'Primary Table of FromTable
-                ElseIf c.Key.ToLower = "nestshttype" Then
-                    lst.Add("d." & c.Key) 'Primary Table of FromTable
-                ElseIf c.Key.ToLower = "nestshtcount" Then
-                    lst.Add("d." & c.Key) 'Primary Table of FromTable
-                ElseIf c.Hidden Then
-                Else
-                    lst.Add("d." & c.Key) 'Primary Table of FromTable
+            '-- INSERT, UPDATE, DELETE NESTCFG
+            Dim cb As DbCommandBuilder = _dbDc.Pf.CreateCommandBuilder
+            cb.ConflictOption = clsGlobal.CbConflictOption
+            ' This single-table SELECT only gives the command builder a schema to generate
+            ' INSERT/UPDATE/DELETE. The joined load query cannot serve that purpose. The IS NULL
+            ' condition keeps it from matching this workstation's and user's rows.
+            strSql = _
+                "SELECT " & _objDs.GetStrDataColumns("NESTCFG", "") & " " & _
+                "FROM NestCfg " & _
+                "WHERE CfgWsId IS NULL AND CfgUserId IS NULL"
+            cmd = _dbDc.Pf.CreateCommand
+            cmd.CommandText = strSql
+            cmd.Connection = cnn
+            _objDaNstCfg = _dbDc.Pf.CreateDataAdapter
+            cb.DataAdapter = _objDaNstCfg
+            With _objDaNstCfg
+                .MissingSchemaAction = MissingSchemaAction.AddWithKey
+                .SelectCommand = cmd
+                .InsertCommand = cb.GetInsertCommand
+                .UpdateCommand = cb.GetUpdateCommand
+                .DeleteCommand = cb.GetDeleteCommand
+            End With
+
+            '------------------------- NESTCFGORD ---------------------------------------
+
+            '-- SELECT NESTCFGORD
+            Dim lst As New List(Of String)
+            ' The SELECT list is built from the grid's child band columns, so the grid must already be
+            ' bound (UltraGridInit2) before this runs. Bands(1) is taken to be the order band. Columns
+            ' starting with "cfg" come from NestCfgOrd through GetStrDataColumns with the alias "n",
+            ' so they are skipped here.
+            For Each c As UltraGridColumn In UltraGrid1.DisplayLayout.Bands(1).Columns
+                If Not c.Key.ToLower.StartsWith("cfg") Then 'Columns Table NestCfgOrd all "CfgOrd..." => Ohne Join nur Sortierinformationen
+                    If c.Key.ToLower = "filename" Then
+                        lst.Add("d." & c.Key) 'Primary Table of FromTable
+                    ElseIf c.Key.ToLower = "machine" Then
+                        lst.Add("d." & c.Key) 'Primary Table of FromTable
+                    ElseIf c.Key.ToLower = "datatype" Then
+                        lst.Add("d." & c.Key) 'Primary Table of FromTable
+                    ElseIf c.Key.ToLower = "nestrotation" Then
+                        lst.Add("d." & c.Key) 'Primary Table of FromTable
+                    ElseIf c.Key.ToLower = "nestmode" Then
+                        lst.Add("d." & c.Key) 'Primary Table of FromTable
+                    ElseIf c.Key.ToLower = "materialthickness" Then
+                        lst.Add("d." & c.Key) 'Primary Table of FromTable
+                    ElseIf c.Key.ToLower = "xodate01" Then
+                        ' The "xo" prefix means the column is read from the order's NcData row ("o")
+                        ' with the prefix removed. For example, xoDate01 becomes "o.Date01 as
+                        ' xoDate01". xoDate01 and the named d-columns above are fetched even when
+                        ' hidden. Other hidden columns are left out of the query.
+                        lst.Add("o." & c.Key.Substring(2) & " as " & c.Key) 'Join Table
+                    ElseIf c.Hidden Then
+                    ElseIf Not c.Key.ToLower.StartsWith("xo") Then
+                        lst.Add("d." & c.Key) 'Primary Table of FromTable
+                    Else
+                        lst.Add("o." & c.Key.Substring(2) & " as " & c.Key) 'Join Table
+                    End If
                 End If
-            End If
-        Next
-        strSelSub = Join(lst.ToArray, ", ")
-        strSql = _
-            "SELECT " & clsGlobal.DsNcData.GetStrDataColumns("NESTCFGSHEET", "s") & ", " & strSelSub & " " & _
-            "FROM NestCfgSheet AS s LEFT JOIN NcData AS d ON s.CfgSheetFilename = d.Filename " & _
-            "WHERE s.CfgSheetWsId=@CfgSheetWsId AND s.CfgSheetUserId=@CfgSheetUserId"
-        cmd = _dbDc.Pf.CreateCommand
-        cmd.CommandText = strSql
-        cmd.Connection = cnn
-        cmd.Parameters.Add(CreateParameter(cmd, "@CfgSheetWsId", DbType.String, 50, _WsId))
-        cmd.Parameters.Add(CreateParameter(cmd, "@CfgSheetUserId", DbType.String, 50, _UserId))
-        CommandFix(cmd)
-        DataLoadAction = MyTask.DataTableLoad(objMyTask, cmd, _objDs.Tables("NestCfgSheet"))
+            Next
+            Dim strSelSub As String = Join(lst.ToArray, ", ")
+            strSql = _
+                "SELECT " & clsGlobal.DsNcData.GetStrDataColumns("NESTCFGORD", "n") & ", " & strSelSub & " " & _
+                "FROM (NestCfgOrd AS n INNER JOIN NcData AS d ON n.CfgOrdPrtFilename = d.Filename) INNER JOIN NcData AS o ON n.CfgOrdFilename = o.Filename " & _
+                "WHERE (((n.CfgOrdWsId)=@CfgOrdWsId) AND ((n.CfgOrdUserId)=@CfgOrdUserId))"
+            cmd = _dbDc.Pf.CreateCommand
+            cmd.CommandText = strSql
+            cmd.Connection = cnn
+            cmd.Parameters.Add(CreateParameter(cmd, "@CfgOrdWsId", DbType.String, 50, _WsId))
+            cmd.Parameters.Add(CreateParameter(cmd, "@CfgOrdUserId", DbType.String, 50, _UserId))
+            CommandFix(cmd)
+            MyTask.DataTableLoad(objMyTask, cmd, _objDs.Tables("NestCfgOrd"))
 
-        '-- INSERT, UPDATE, DELETE NESTCFGSHEET
-        cb = _dbDc.Pf.CreateCommandBuilder
-        cb.ConflictOption = clsGlobal.CbConflictOption
-        strSql = _
-            "SELECT " & clsGlobal.DsNcData.GetStrDataColumns("NESTCFGSHEET", "") & " " & _
-            "FROM NestCfgSheet " & _
-            "WHERE CfgSheetWsId IS NULL AND CfgSheetUserId IS NULL"
-        cmd = _dbDc.Pf.CreateCommand
-        cmd.CommandText = strSql
-        cmd.Connection = cnn
-        _objDaNstCfgSht = _dbDc.Pf.CreateDataAdapter
-        cb.DataAdapter = _objDaNstCfgSht
-        With _objDaNstCfgSht
-            .MissingSchemaAction = MissingSchemaAction.AddWithKey
-            .SelectCommand = cmd
-            .InsertCommand = cb.GetInsertCommand
-            .UpdateCommand = cb.GetUpdateCommand
-            .DeleteCommand = cb.GetDeleteCommand
-        End With
+            '-- INSERT, UPDATE, DELETE NESTCFGORD
+            cb = _dbDc.Pf.CreateCommandBuilder
+            cb.ConflictOption = clsGlobal.CbConflictOption
+            strSql = _
+                "SELECT " & clsGlobal.DsNcData.GetStrDataColumns("NESTCFGORD", "") & " " & _
+                "FROM NestCfgOrd " & _
+                "WHERE CfgOrdWsId IS NULL AND CfgOrdUserId IS NULL"
+            cmd = _dbDc.Pf.CreateCommand
+            cmd.CommandText = strSql
+            cmd.Connection = cnn
+            _objDaNstCfgOrd = _dbDc.Pf.CreateDataAdapter
+            cb.DataAdapter = _objDaNstCfgOrd
+            With _objDaNstCfgOrd
+                .MissingSchemaAction = MissingSchemaAction.AddWithKey
+                .SelectCommand = cmd
+                .InsertCommand = cb.GetInsertCommand
+                .UpdateCommand = cb.GetUpdateCommand
+                .DeleteCommand = cb.GetDeleteCommand
+            End With
 
-        '-----------------------------------------------------------------------------------------------
-        _objDs.AcceptChanges()
+            '------------------------- NESTCFGSHEET -------------------------------------
 
-        '-- Close Connection
-        If cnn.State = ConnectionState.Open Then cnn.Close()
+            '-- SELECT NESTCFGSHEET
+            lst = New List(Of String)
+            ' Bands(2) is taken to be the sheet band. Its columns with the "cfg" prefix come from
+            ' NestCfgSheet through alias "s".
+            For Each c As UltraGridColumn In UltraGrid1.DisplayLayout.Bands(2).Columns
+                If Not c.Key.ToLower.StartsWith("cfg") Then 'Columns Table NestCfgSheet all "CfgSheet..." => Ohne Join nur Sortierinformationen
+                    If c.Key.ToLower = "filename" Then
+                        lst.Add("d." & c.Key) 'Primary Table of FromTable
+                    ElseIf c.Key.ToLower = "machine" Then
+                        lst.Add("d." & c.Key) 'Primary Table of FromTable
+                    ElseIf c.Key.ToLower = "datatype" Then
+                        lst.Add("d." & c.Key) 'Primary Table of FromTable
+                    ElseIf c.Key.ToLower = "nestshttype" Then
+                        lst.Add("d." & c.Key) 'Primary Table of FromTable
+                    ElseIf c.Key.ToLower = "nestshtcount" Then
+                        lst.Add("d." & c.Key) 'Primary Table of FromTable
+                    ElseIf c.Hidden Then
+                    Else
+                        lst.Add("d." & c.Key) 'Primary Table of FromTable
+                    End If
+                End If
+            Next
+            strSelSub = Join(lst.ToArray, ", ")
+            strSql = _
+                "SELECT " & clsGlobal.DsNcData.GetStrDataColumns("NESTCFGSHEET", "s") & ", " & strSelSub & " " & _
+                "FROM NestCfgSheet AS s LEFT JOIN NcData AS d ON s.CfgSheetFilename = d.Filename " & _
+                "WHERE s.CfgSheetWsId=@CfgSheetWsId AND s.CfgSheetUserId=@CfgSheetUserId"
+            cmd = _dbDc.Pf.CreateCommand
+            cmd.CommandText = strSql
+            cmd.Connection = cnn
+            cmd.Parameters.Add(CreateParameter(cmd, "@CfgSheetWsId", DbType.String, 50, _WsId))
+            cmd.Parameters.Add(CreateParameter(cmd, "@CfgSheetUserId", DbType.String, 50, _UserId))
+            CommandFix(cmd)
+            DataLoadAction = MyTask.DataTableLoad(objMyTask, cmd, _objDs.Tables("NestCfgSheet"))
+
+            '-- INSERT, UPDATE, DELETE NESTCFGSHEET
+            cb = _dbDc.Pf.CreateCommandBuilder
+            cb.ConflictOption = clsGlobal.CbConflictOption
+            strSql = _
+                "SELECT " & clsGlobal.DsNcData.GetStrDataColumns("NESTCFGSHEET", "") & " " & _
+                "FROM NestCfgSheet " & _
+                "WHERE CfgSheetWsId IS NULL AND CfgSheetUserId IS NULL"
+            cmd = _dbDc.Pf.CreateCommand
+            cmd.CommandText = strSql
+            cmd.Connection = cnn
+            _objDaNstCfgSht = _dbDc.Pf.CreateDataAdapter
+            cb.DataAdapter = _objDaNstCfgSht
+            With _objDaNstCfgSht
+                .MissingSchemaAction = MissingSchemaAction.AddWithKey
+                .SelectCommand = cmd
+                .InsertCommand = cb.GetInsertCommand
+                .UpdateCommand = cb.GetUpdateCommand
+                .DeleteCommand = cb.GetDeleteCommand
+            End With
+
+            '-----------------------------------------------------------------------------------------------
+            _objDs.AcceptChanges()
+
+        Finally
+            '-- Close Connection
+            If cnn.State = ConnectionState.Open Then cnn.Close()
+        End Try
     End Function
 
 End Class
