@@ -115,31 +115,34 @@ Public Class LorvotroFrmTask
 
         Dim oRDOSession As RDOSession = Redemption.RedemptionLoader.new_RDOSession()
         oRDOSession.Logon()
+        Try
 
-        Dim gtype As Integer = 0
-        With oRDOSession.AddressBook
-            Dim gal = .GAL
-            ' Without a global address list, the personal address book is used and the entry is
-            ' looked up by name resolution instead.
-            If gal Is Nothing Then
-                gal = .PAB
-                gtype = 1
-            End If
+            Dim gtype As Integer = 0
+            With oRDOSession.AddressBook
+                Dim gal = .GAL
+                ' Without a global address list, the personal address book is used and the entry is
+                ' looked up by name resolution instead.
+                If gal Is Nothing Then
+                    gal = .PAB
+                    gtype = 1
+                End If
 
-            Dim oRDOAddressEntry1 As RDOAddressEntry = Nothing
-            If gtype = 0 Then
-                oRDOAddressEntry1 = gal.AddressEntries.Item(strIndex1)
-            Else
-                oRDOAddressEntry1 = gal.ResolveNameEx(strIndex1)
-            End If
+                Dim oRDOAddressEntry1 As RDOAddressEntry = Nothing
+                If gtype = 0 Then
+                    oRDOAddressEntry1 = gal.AddressEntries.Item(strIndex1)
+                Else
+                    oRDOAddressEntry1 = gal.ResolveNameEx(strIndex1)
+                End If
 
-            '' to speed up avoid duplicate entryid
-            Dim hs As New HashSet(Of String)(StringComparer.OrdinalIgnoreCase)
+                '' to speed up avoid duplicate entryid
+                Dim hs As New HashSet(Of String)(StringComparer.OrdinalIgnoreCase)
 
-            DtAddressFillEntry(bw, oRDOAddressEntry1, dt, hs)
+                DtAddressFillEntry(bw, oRDOAddressEntry1, dt, hs)
 
-        End With
-        oRDOSession.Logoff()
+            End With
+        Finally
+            oRDOSession.Logoff()
+        End Try
 
     End Sub
 
@@ -153,8 +156,11 @@ Public Class LorvotroFrmTask
             Exit Sub
         End If
 
-        ' Entries already added are skipped by EntryID, case-insensitive, but their members are
-        ' still walked below.
+        ' Entries already added are skipped by EntryID, case-insensitive, together with their
+        ' members.
+        If hs.Contains(oRDOAddressEntry1.EntryID) Then
+            Exit Sub
+        End If
         If Not hs.Contains(oRDOAddressEntry1.EntryID) Then
 
             dr = dt.NewRow
