@@ -154,29 +154,32 @@ Partial Public Class clsMain
 
         Dim oSession As RDOSession = Redemption.RedemptionLoader.new_RDOSession()
         oSession.Logon()
+        Try
 
-        ' The item is created directly in the Outbox.
-        Dim rdoInbox As RDOFolder = oSession.GetDefaultFolder(rdoDefaultFolders.olFolderOutbox)
+            ' The item is created directly in the Outbox.
+            Dim rdoInbox As RDOFolder = oSession.GetDefaultFolder(rdoDefaultFolders.olFolderOutbox)
 
-        Dim oMailItem As RDOMail = rdoInbox.Items.Add()
-        oMailItem.SenderEmailAddress = strFrom
-        ' strTo is added as a single recipient entry; CC is only assigned when strCc is non-empty.
-        oMailItem.Recipients.Add(strTo)
-        If strCc.Length > 0 Then oMailItem.CC = strCc
-        oMailItem.Subject = strSubject
+            Dim oMailItem As RDOMail = rdoInbox.Items.Add()
+            oMailItem.SenderEmailAddress = strFrom
+            ' strTo is added as a single recipient entry; CC is only assigned when strCc is non-empty.
+            oMailItem.Recipients.Add(strTo)
+            If strCc.Length > 0 Then oMailItem.CC = strCc
+            oMailItem.Subject = strSubject
 
-        ' A body containing "<html" anywhere, in any case, is sent as HTML; otherwise it is plain
-        ' text.
-        If strBody.IndexOf("<html", StringComparison.CurrentCultureIgnoreCase) = -1 Then
-            oMailItem.Body = strBody
-        Else
-            oMailItem.HTMLBody = strBody
-        End If
+            ' A body containing "<html" anywhere, in any case, is sent as HTML; otherwise it is plain
+            ' text.
+            If strBody.IndexOf("<html", StringComparison.CurrentCultureIgnoreCase) = -1 Then
+                oMailItem.Body = strBody
+            Else
+                oMailItem.HTMLBody = strBody
+            End If
 
-        oMailItem.Save()
-        oMailItem.Send()
+            oMailItem.Save()
+            oMailItem.Send()
 
-        oSession.Logoff()
+        Finally
+            oSession.Logoff()
+        End Try
 
         ' Always True; any failure surfaces as an exception, which Main turns into Return 0.
         Return True
@@ -311,16 +314,17 @@ Partial Public Class clsMain
     ''' returns.
     ''' </summary>
     Public Shared Function GetDataTableAddressMembers(ByRef dt As DataTable, strIndex As String, ByRef strMsgError As String) As Boolean
-        Dim frm As New LorvotroFrmTask
-        frm._Dt = dt
-        frm._Index = strIndex
-        ' Any close other than OK counts as failure and takes the form's error message.
-        If frm.ShowDialog() <> DialogResult.OK Then
-            strMsgError = frm._MsgError
-            Return False
-        Else
-            Return True
-        End If
+        Using frm As New LorvotroFrmTask
+            frm._Dt = dt
+            frm._Index = strIndex
+            ' Any close other than OK counts as failure and takes the form's error message.
+            If frm.ShowDialog() <> DialogResult.OK Then
+                strMsgError = frm._MsgError
+                Return False
+            Else
+                Return True
+            End If
+        End Using
     End Function
 
 End Class
