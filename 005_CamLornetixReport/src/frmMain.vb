@@ -54,6 +54,7 @@ Public Class frmMain
         End Try
     End Sub
     Private Sub Run()
+        Dim cnn As System.Data.Common.DbConnection = Nothing
         Try
             Me.UseWaitCursor = True
             _CamCfg = PathCombine(EvteVik.EvteVik.ComDocsAppDir, "Camman.xml")
@@ -77,7 +78,7 @@ Public Class frmMain
             ' Rows.Find below needs this primary key on "Key".
             ds.Tables(0).PrimaryKey = New DataColumn() {ds.Tables(0).Columns("Key")}
 
-            Dim cnn As System.Data.Common.DbConnection = _dbPf.CreateConnection
+            cnn = _dbPf.CreateConnection
             cnn.ConnectionString = _CnnStr : If cnn.State = ConnectionState.Closed Then cnn.Open()
 
             Dim cmd As System.Data.Common.DbCommand = cnn.CreateCommand()
@@ -226,6 +227,7 @@ Public Class frmMain
         Finally
             ' Resets the wait cursor on success and on failure.
             Me.UseWaitCursor = False
+            If cnn IsNot Nothing Then cnn.Dispose()
         End Try
     End Sub
     ''' <summary>
