@@ -45,8 +45,9 @@ Public Class Plugin
     Sub AllUserSettingsShowDialog(owner As IWin32Window) Implements IPlugin.AllUserSettingsShowDialog
         ' Errors are shown in a message box instead of being passed back to the host.
         Try
-            Dim dlg As New dlgSettings
-            dlg.ShowDialog(owner)
+            Using dlg As New dlgSettings
+                dlg.ShowDialog(owner)
+            End Using
 
         Catch ex As System.Exception
             MsgBox(ex.Message, MsgBoxStyle.Critical, Nothing)
