@@ -61,40 +61,41 @@ Public Class dlgReplace
                 Dim Filename As String = ""
                 Dim mFilenames As New List(Of String)
                 Dim mDc As BrariTroCls = myPlugin.Parent.dbDc
-                Dim mCnn As IDbConnection = mDc.Pf.CreateConnection
-                mCnn.ConnectionString = mDc.CnnStr
-                If mCnn.State = ConnectionState.Closed Then mCnn.Open()
-                ' Maximum grows by the number of selected rows, and the loop adds one step per
-                ' row. For example, 5 selected rows give 5 steps.
-                mainForm.ProgressBar1.Maximum += mUltraGrid.Selected.Rows.Count
-                For Each mRow As Infragistics.Win.UltraWinGrid.UltraGridRow In mUltraGrid.Selected.Rows
-                    mainForm.Progress1BarNextValue()
-                    ' Filename is the only key in the WHERE clause, so every NCDATA row with that
-                    ' name gets the value.
-                    Filename = CType(mRow.Cells("Filename").Value, String)
-                    mFilenames.Add(Filename)
-                    Dim mCmd As System.Data.IDbCommand = mCnn.CreateCommand
-                    With mCmd
-                        .Connection = mCnn
-                        ' The column name goes into the SQL text and the parameter name. It must
-                        ' be a column of NCDATA, and only keys of visible grid columns reach this
-                        ' point.
-                        .CommandText = String.Format("UPDATE NCDATA SET {0}=@{0} WHERE Filename=@Filename", ColumnName)
-                        Dim p As System.Data.IDbDataParameter = mCmd.CreateParameter
-                        p.ParameterName = String.Format("@{0}", ColumnName)
-                        p.Value = NewValue
-                        mCmd.Parameters.Add(p)
-                        p = mCmd.CreateParameter
-                        p.ParameterName = "@Filename"
-                        p.Value = Filename
-                        mCmd.Parameters.Add(p)
-                        Dim cmd As DbCommand = CType(mCmd, DbCommand)
-                        Call clsDbPf.CommandFix(cmd)
-                        cmd.ExecuteNonQuery()
-                        myPlugin.Parent.DataRowRefresh(Filename)
-                    End With
-                Next
-                If mCnn.State = ConnectionState.Open Then mCnn.Close()
+                Using mCnn As IDbConnection = mDc.Pf.CreateConnection
+                    mCnn.ConnectionString = mDc.CnnStr
+                    If mCnn.State = ConnectionState.Closed Then mCnn.Open()
+                    ' Maximum is set to the number of selected rows, and the loop adds one step per
+                    ' row. For example, 5 selected rows give 5 steps.
+                    mainForm.ProgressBar1.Maximum = mUltraGrid.Selected.Rows.Count
+                    For Each mRow As Infragistics.Win.UltraWinGrid.UltraGridRow In mUltraGrid.Selected.Rows
+                        mainForm.Progress1BarNextValue()
+                        ' Filename is the only key in the WHERE clause, so every NCDATA row with that
+                        ' name gets the value.
+                        Filename = CType(mRow.Cells("Filename").Value, String)
+                        mFilenames.Add(Filename)
+                        Dim mCmd As System.Data.IDbCommand = mCnn.CreateCommand
+                        With mCmd
+                            .Connection = mCnn
+                            ' The column name goes into the SQL text and the parameter name. It must
+                            ' be a column of NCDATA, and only keys of visible grid columns reach this
+                            ' point.
+                            .CommandText = String.Format("UPDATE NCDATA SET {0}=@{0} WHERE Filename=@Filename", ColumnName)
+                            Dim p As System.Data.IDbDataParameter = mCmd.CreateParameter
+                            p.ParameterName = String.Format("@{0}", ColumnName)
+                            p.Value = NewValue
+                            mCmd.Parameters.Add(p)
+                            p = mCmd.CreateParameter
+                            p.ParameterName = "@Filename"
+                            p.Value = Filename
+                            mCmd.Parameters.Add(p)
+                            Dim cmd As DbCommand = CType(mCmd, DbCommand)
+                            Call clsDbPf.CommandFix(cmd)
+                            cmd.ExecuteNonQuery()
+                            myPlugin.Parent.DataRowRefresh(Filename)
+                        End With
+                    Next
+                    If mCnn.State = ConnectionState.Open Then mCnn.Close()
+                End Using
             End With
             ' The dialog closes as OK only after all rows are written. If a row fails, rows
             ' written before it keep the new value.
