@@ -301,239 +301,243 @@ Public Class frmMain
                 Progress1BarNextValue()
                 'Connect
                 Dim conn As IDbConnection = dccls.Pf.CreateConnection()
-                conn.ConnectionString = dccls.CnnStr
-                If conn.State = Data.ConnectionState.Closed Then
-                    conn.Open()
-                End If
-
-                cmdn.Connection = conn
-                BrariTro.clsDbPf.CommandFix(cmdn)
-                Dim dtn As New Data.DataTable("NCDATA")
-                dtn.Load(cmdn.ExecuteReader)
-
-                cmdm.Connection = conn
-                BrariTro.clsDbPf.CommandFix(cmdm)
-                Dim dtm As New Data.DataTable("MACHINE")
-                dtm.Load(cmdm.ExecuteReader)
-                ' The key on Machine lets Rows.Find fetch each record's machine row. Find returns
-                ' Nothing when no machine matches, and that Nothing is passed on as is.
-                dtm.PrimaryKey = New DataColumn() {dtm.Columns("Machine")}
-
-                '###############################################################
-                If dtn.Rows.Count > 0 And iFlag > 0 Then
-
-                    ProgressBar1.Maximum += dtn.Rows.Count
-
-                    For Each drN As System.Data.DataRow In dtn.Rows
-                        Progress1BarNextValue()
-
-                        Dim strDataComment As String = CStr(NZ(drN("DataComment"), ""))
-
-                        Dim iDataArchive As Integer = 0
-                        If iFlag = 1 Then
-                            'Sperren
-                            iDataArchive = 1
-                            If strDataComment.Length = 0 Then
-                                ' The new entry is prepended, so the newest entry comes first. Now
-                                ' is converted with the current culture, so the date format
-                                ' follows the user's locale.
-                                strDataComment = CType(Now, String) & " LOCK " & username & " " & strLockText
-                            Else
-                                strDataComment = CType(Now, String) & " LOCK " & username & " " & strLockText & vbCrLf & strDataComment
-                            End If
-
-                        ElseIf iFlag = 2 Then
-                            'Entsperren
-                            iDataArchive = 0
-                            If strDataComment.Length = 0 Then
-                                strDataComment = CType(Now, String) & " UNLOCK " & username & " " & strLockText
-                            Else
-                                strDataComment = CType(Now, String) & " UNLOCK " & username & " " & strLockText & vbCrLf & strDataComment
-                            End If
-
-                        End If
-                        ' The in-memory row is updated as well, so the report below shows the new
-                        ' values. AcceptChanges after the loop only clears the row states.
-                        drN("DataArchive") = iDataArchive
-                        drN("DataComment") = strDataComment
-
-                        Dim cmdnu As IDbCommand = conn.CreateCommand
-                        cmdnu.Connection = conn
-                        ' The row is matched by Filename alone, so every row in this database with
-                        ' that Filename gets the same archive flag and comment.
-                        cmdnu.CommandText = "UPDATE NCDATA SET DataArchive=@DataArchive, DataComment=@DataComment WHERE Filename=@Filename"
-                        Dim paramDA As IDbDataParameter = cmdnu.CreateParameter
-                        paramDA.ParameterName = "@DataArchive"
-                        paramDA.Value = iDataArchive
-                        cmdnu.Parameters.Add(paramDA)
-                        Dim paramDC As IDbDataParameter = cmdnu.CreateParameter
-                        paramDC.ParameterName = "@DataComment"
-                        paramDC.Value = strDataComment
-                        cmdnu.Parameters.Add(paramDC)
-                        Dim paramDD As IDbDataParameter = cmdnu.CreateParameter
-                        paramDD.ParameterName = "@Filename"
-                        paramDD.Value = drN("Filename")
-                        cmdnu.Parameters.Add(paramDD)
-                        BrariTro.clsDbPf.CommandFix(cmdnu)
-                        cmdnu.ExecuteNonQuery()
-
-                        If (iFlag > 0) Then
-                            'Nur das Hauptverzeichnis
-                            If dccls.InitialCatalog.ToLower = TmpInitialCatalog.ToLower Then
-                                ' Only filenames from the database whose catalog matches the
-                                ' parent's (ignoring case) are collected for DataRowRefresh.
-                                lST.Add(CType(drN("Filename"), String))
-                            End If
-                        End If
-
-                    Next
-                    dtn.AcceptChanges()
-                End If
-
-                ' Databases with no matching rows add no section to either report.
-                If dtn.Rows.Count > 0 Then
-
-                    'TXT
-                    sb_txt_Main.AppendLine("")
-                    sb_txt_Main.AppendLine("")
-                    sb_txt_Main.AppendLine("")
-                    If length > 0 Then
-                        sb_txt_Main.AppendLine("".PadRight(length, CType("=", Char)))
+                Try
+                    conn.ConnectionString = dccls.CnnStr
+                    If conn.State = Data.ConnectionState.Closed Then
+                        conn.Open()
                     End If
-                    sb_txt_Main.AppendLine(dccls.InitialCatalog & " - " & "(" & dccls.CnnStrBrowsable & ")")
-                    sb_txt_Main.AppendLine("")
-                    sb_html_Main.AppendLine("<p></p>")
-                    sb_html_Main.AppendLine("<h2>" & dccls.InitialCatalog & " - " & "(" & dccls.CnnStrBrowsable & ")" & "</h2>")
-                    sb_html_Main.AppendLine("<p></p>")
-                    '-----------------------------------------------------------------------------
 
-                    'TXT
-                    sb_txt_Main.AppendLine("")
-                    For Each kvp As KeyValuePair(Of String, MyCol) In dicCol
-                        sb_txt_Main.Append(kvp.Value.Caption.PadRight(kvp.Value.Length, CType(" ", Char)) & kvp.Value.Seperator)
-                    Next
-                    sb_txt_Main.AppendLine("")
-                    If length > 0 Then
-                        sb_txt_Main.AppendLine("".PadRight(length, CType("-", Char)))
-                    End If
-                    'HTML
-                    sb_html_Main.AppendLine("<table border=""1"" width=""100%"">")
-                    sb_html_Main.AppendLine("<tr>")
-                    For Each kvp As KeyValuePair(Of String, MyCol) In dicCol
-                        sb_html_Main.AppendLine("<th>" & kvp.Value.Caption & "</th>")
-                    Next
-                    sb_html_Main.AppendLine("</tr>")
+                    cmdn.Connection = conn
+                    BrariTro.clsDbPf.CommandFix(cmdn)
+                    Dim dtn As New Data.DataTable("NCDATA")
+                    dtn.Load(cmdn.ExecuteReader)
 
-                    ProgressBar1.Maximum += dtn.Rows.Count
+                    cmdm.Connection = conn
+                    BrariTro.clsDbPf.CommandFix(cmdm)
+                    Dim dtm As New Data.DataTable("MACHINE")
+                    dtm.Load(cmdm.ExecuteReader)
+                    ' The key on Machine lets Rows.Find fetch each record's machine row. Find returns
+                    ' Nothing when no machine matches, and that Nothing is passed on as is.
+                    dtm.PrimaryKey = New DataColumn() {dtm.Columns("Machine")}
 
-                    For Each drN As System.Data.DataRow In dtn.Rows
-                        Progress1BarNextValue()
+                    '###############################################################
+                    If dtn.Rows.Count > 0 And iFlag > 0 Then
 
-                        'Erster Link
-                        Dim strJumpFile As String = IO.Path.Combine(EvteVik.EvteVik.TmpDir, "Report_" & drN("Filename") & ".html")
-                        ' A new builder for each record. Every record gets its own page,
-                        ' Report_<Filename>.html, in TmpDir.
-                        sb_html_Sub = New System.Text.StringBuilder
-                        sb_html_Sub.AppendLine("<html>")
-                        sb_html_Sub.AppendLine("<head>")
-                        sb_html_Sub.Append("<font face=""Arial"">")
-                        sb_html_Sub.Append("<title>" & dccls.InitialCatalog & "_" & drN("Filename") & "</title>")
-                        sb_html_Sub.Append("</font>")
-                        sb_html_Sub.Append("</head>")
-                        sb_html_Sub.AppendLine("<body>")
-                        sb_html_Sub.AppendLine("<h1>" & dccls.InitialCatalog & "</h1>")
-                        sb_html_Sub.AppendLine("<p></p>")
+                        ProgressBar1.Maximum += dtn.Rows.Count
 
-                        sb_html_Sub.AppendLine("<h2>" & strFilterText & "</h2>")
-                        sb_html_Sub.AppendLine("<p></p>")
-                        sb_html_Sub.AppendLine("<p></p>")
+                        For Each drN As System.Data.DataRow In dtn.Rows
+                            Progress1BarNextValue()
 
-                        sb_html_Sub.AppendLine("<table border=""1"" width=""100%"">")
-                        For Each kvp As KeyValuePair(Of String, MyCol) In dicCol2
-                            sb_html_Sub.AppendLine("<tr>")
-                            ' Keys are lower-cased grid keys. DataRow lookup by name falls back to
-                            ' a case-insensitive match. A grid column that is missing from the
-                            ' query result throws here and aborts the report.
-                            Dim strTemp = CType(NZ(drN(kvp.Key), ""), String)
-                            ' Empty values become &nbsp; so the table cell is still drawn.
-                            If strTemp.Length = 0 Then
-                                strTemp = "&nbsp;"
+                            Dim strDataComment As String = CStr(NZ(drN("DataComment"), ""))
+
+                            Dim iDataArchive As Integer = 0
+                            If iFlag = 1 Then
+                                'Sperren
+                                iDataArchive = 1
+                                If strDataComment.Length = 0 Then
+                                    ' The new entry is prepended, so the newest entry comes first. Now
+                                    ' is converted with the current culture, so the date format
+                                    ' follows the user's locale.
+                                    strDataComment = CType(Now, String) & " LOCK " & username & " " & strLockText
+                                Else
+                                    strDataComment = CType(Now, String) & " LOCK " & username & " " & strLockText & vbCrLf & strDataComment
+                                End If
+
+                            ElseIf iFlag = 2 Then
+                                'Entsperren
+                                iDataArchive = 0
+                                If strDataComment.Length = 0 Then
+                                    strDataComment = CType(Now, String) & " UNLOCK " & username & " " & strLockText
+                                Else
+                                    strDataComment = CType(Now, String) & " UNLOCK " & username & " " & strLockText & vbCrLf & strDataComment
+                                End If
+
                             End If
-                            sb_html_Sub.AppendLine("<th>" & kvp.Value.Caption & "</th>")
-                            sb_html_Sub.AppendLine("<td>" & strTemp & "</td>")
-                            sb_html_Sub.AppendLine("</tr>")
+                            ' The in-memory row is updated as well, so the report below shows the new
+                            ' values. AcceptChanges after the loop only clears the row states.
+                            drN("DataArchive") = iDataArchive
+                            drN("DataComment") = strDataComment
+
+                            Dim cmdnu As IDbCommand = conn.CreateCommand
+                            cmdnu.Connection = conn
+                            ' The row is matched by Filename alone, so every row in this database with
+                            ' that Filename gets the same archive flag and comment.
+                            cmdnu.CommandText = "UPDATE NCDATA SET DataArchive=@DataArchive, DataComment=@DataComment WHERE Filename=@Filename"
+                            Dim paramDA As IDbDataParameter = cmdnu.CreateParameter
+                            paramDA.ParameterName = "@DataArchive"
+                            paramDA.Value = iDataArchive
+                            cmdnu.Parameters.Add(paramDA)
+                            Dim paramDC As IDbDataParameter = cmdnu.CreateParameter
+                            paramDC.ParameterName = "@DataComment"
+                            paramDC.Value = strDataComment
+                            cmdnu.Parameters.Add(paramDC)
+                            Dim paramDD As IDbDataParameter = cmdnu.CreateParameter
+                            paramDD.ParameterName = "@Filename"
+                            paramDD.Value = drN("Filename")
+                            cmdnu.Parameters.Add(paramDD)
+                            BrariTro.clsDbPf.CommandFix(cmdnu)
+                            cmdnu.ExecuteNonQuery()
+
+                            If (iFlag > 0) Then
+                                'Nur das Hauptverzeichnis
+                                If dccls.InitialCatalog.ToLower = TmpInitialCatalog.ToLower Then
+                                    ' Only filenames from the database whose catalog matches the
+                                    ' parent's (ignoring case) are collected for DataRowRefresh.
+                                    lST.Add(CType(drN("Filename"), String))
+                                End If
+                            End If
+
                         Next
-                        sb_html_Sub.AppendLine("</table>")
-                        sb_html_Sub.AppendLine("<p></p>")
+                        dtn.AcceptChanges()
+                    End If
 
-                        Dim drm As System.Data.DataRow = dtm.Rows.Find(drN("Machine"))
-                        Dim camData As JalleLia.CamData = New JalleLia.CamData("049", drN, drm)
-                        Dim camFiles As JalleLia.CamFiles = New JalleLia.CamFiles(camData, -1, EvteVik.enumFileSearchMode.TopDirectoryOnly)
-
-                        'Das erste Bild im Unterverzeichnis
-                        Dim ImageFile As String = ""
-                        ' The first entry of the sorted image list is the one shown on the page.
-                        Dim dic As Dictionary(Of String, JalleLia.CamFile) = camFiles.GetdicFileLikeSort("*.jpg;*.bmp;*.wmf", True)
-                        If dic.Count > 0 Then
-                            Dim kvp As KeyValuePair(Of String, JalleLia.CamFile) = dic.First
-                            ImageFile = kvp.Value.FullName
-                            sb_html_Sub.AppendLine("<h2>" & "Bild: " & ImageFile & "</h2>")
-                            sb_html_Sub.AppendLine("<p></p>")
-                            sb_html_Sub.AppendLine("<img src=""file:///" & Replace(ImageFile, "\", "/") & """></img>")
-                            sb_html_Sub.AppendLine("<p></p>")
-                        End If
-                        'Alle Dateien im Unterverzeichnis
-                        dic = camFiles.GetdicFileLikeNotZip("*.*")
-                        If dic.Count > 0 Then
-                            sb_html_Sub.AppendLine("<h2>" & "Dateien:" & "</h2>")
-                            sb_html_Sub.AppendLine("<p></p>")
-                            sb_html_Sub.AppendLine("<p>")
-                            For Each kvp As KeyValuePair(Of String, JalleLia.CamFile) In dic
-                                sb_html_Sub.AppendLine("<a href=""file:///" & Replace(kvp.Value.FullName, "\", "/") & """>" & kvp.Value.FullName & "<a>")
-                                sb_html_Sub.AppendLine("<br>")
-                            Next
-                            sb_html_Sub.AppendLine("</p>")
-                            sb_html_Sub.AppendLine("<p></p>")
-                        End If
-
-                        sb_html_Sub.AppendLine("</body>")
-                        sb_html_Sub.AppendLine("</html>")
-
-                        System.IO.File.WriteAllText(strJumpFile, sb_html_Sub.ToString, System.Text.Encoding.UTF8)
+                    ' Databases with no matching rows add no section to either report.
+                    If dtn.Rows.Count > 0 Then
 
                         'TXT
+                        sb_txt_Main.AppendLine("")
+                        sb_txt_Main.AppendLine("")
+                        sb_txt_Main.AppendLine("")
+                        If length > 0 Then
+                            sb_txt_Main.AppendLine("".PadRight(length, CType("=", Char)))
+                        End If
+                        sb_txt_Main.AppendLine(dccls.InitialCatalog & " - " & "(" & dccls.CnnStrBrowsable & ")")
+                        sb_txt_Main.AppendLine("")
+                        sb_html_Main.AppendLine("<p></p>")
+                        sb_html_Main.AppendLine("<h2>" & dccls.InitialCatalog & " - " & "(" & dccls.CnnStrBrowsable & ")" & "</h2>")
+                        sb_html_Main.AppendLine("<p></p>")
+                        '-----------------------------------------------------------------------------
+
+                        'TXT
+                        sb_txt_Main.AppendLine("")
                         For Each kvp As KeyValuePair(Of String, MyCol) In dicCol
-                            Dim strTemp = CType(NZ(drN(kvp.Key), ""), String)
-                            ' PadRight never truncates. A value longer than the column width
-                            ' pushes every later column on that line out of alignment.
-                            sb_txt_Main.Append(strTemp.PadRight(kvp.Value.Length, CType(" ", Char)) & kvp.Value.Seperator)
+                            sb_txt_Main.Append(kvp.Value.Caption.PadRight(kvp.Value.Length, CType(" ", Char)) & kvp.Value.Seperator)
                         Next
                         sb_txt_Main.AppendLine("")
+                        If length > 0 Then
+                            sb_txt_Main.AppendLine("".PadRight(length, CType("-", Char)))
+                        End If
                         'HTML
-                        Dim i As Integer = 0
+                        sb_html_Main.AppendLine("<table border=""1"" width=""100%"">")
                         sb_html_Main.AppendLine("<tr>")
                         For Each kvp As KeyValuePair(Of String, MyCol) In dicCol
-                            Dim strTemp = CType(NZ(drN(kvp.Key), ""), String)
-                            If strTemp.Length = 0 Then
-                                strTemp = "&nbsp;"
-                            End If
-                            ' Only the first report column links to the record's detail page.
-                            If i = 0 Then
-                                strTemp = "<a href=""file:///" & Replace(strJumpFile, "\", "/") & """>" & strTemp & "<a>"
-                            End If
-                            sb_html_Main.AppendLine("<td>" & strTemp & "</td>")
-                            i += 1
+                            sb_html_Main.AppendLine("<th>" & kvp.Value.Caption & "</th>")
                         Next
                         sb_html_Main.AppendLine("</tr>")
 
-                    Next
-                    'HTML
-                    sb_html_Main.AppendLine("</table>")
-                End If
+                        ProgressBar1.Maximum += dtn.Rows.Count
 
-                If (conn.State = Data.ConnectionState.Open) Then
-                    conn.Close()
-                End If
+                        For Each drN As System.Data.DataRow In dtn.Rows
+                            Progress1BarNextValue()
+
+                            'Erster Link
+                            Dim strJumpFile As String = IO.Path.Combine(EvteVik.EvteVik.TmpDir, "Report_" & drN("Filename") & ".html")
+                            ' A new builder for each record. Every record gets its own page,
+                            ' Report_<Filename>.html, in TmpDir.
+                            sb_html_Sub = New System.Text.StringBuilder
+                            sb_html_Sub.AppendLine("<html>")
+                            sb_html_Sub.AppendLine("<head>")
+                            sb_html_Sub.Append("<font face=""Arial"">")
+                            sb_html_Sub.Append("<title>" & dccls.InitialCatalog & "_" & drN("Filename") & "</title>")
+                            sb_html_Sub.Append("</font>")
+                            sb_html_Sub.Append("</head>")
+                            sb_html_Sub.AppendLine("<body>")
+                            sb_html_Sub.AppendLine("<h1>" & dccls.InitialCatalog & "</h1>")
+                            sb_html_Sub.AppendLine("<p></p>")
+
+                            sb_html_Sub.AppendLine("<h2>" & strFilterText & "</h2>")
+                            sb_html_Sub.AppendLine("<p></p>")
+                            sb_html_Sub.AppendLine("<p></p>")
+
+                            sb_html_Sub.AppendLine("<table border=""1"" width=""100%"">")
+                            For Each kvp As KeyValuePair(Of String, MyCol) In dicCol2
+                                sb_html_Sub.AppendLine("<tr>")
+                                ' Keys are lower-cased grid keys. DataRow lookup by name falls back to
+                                ' a case-insensitive match. A grid column that is missing from the
+                                ' query result throws here and aborts the report.
+                                Dim strTemp = CType(NZ(drN(kvp.Key), ""), String)
+                                ' Empty values become &nbsp; so the table cell is still drawn.
+                                If strTemp.Length = 0 Then
+                                    strTemp = "&nbsp;"
+                                End If
+                                sb_html_Sub.AppendLine("<th>" & kvp.Value.Caption & "</th>")
+                                sb_html_Sub.AppendLine("<td>" & strTemp & "</td>")
+                                sb_html_Sub.AppendLine("</tr>")
+                            Next
+                            sb_html_Sub.AppendLine("</table>")
+                            sb_html_Sub.AppendLine("<p></p>")
+
+                            Dim drm As System.Data.DataRow = dtm.Rows.Find(drN("Machine"))
+                            Dim camData As JalleLia.CamData = New JalleLia.CamData("049", drN, drm)
+                            Dim camFiles As JalleLia.CamFiles = New JalleLia.CamFiles(camData, -1, EvteVik.enumFileSearchMode.TopDirectoryOnly)
+
+                            'Das erste Bild im Unterverzeichnis
+                            Dim ImageFile As String = ""
+                            ' The first entry of the sorted image list is the one shown on the page.
+                            Dim dic As Dictionary(Of String, JalleLia.CamFile) = camFiles.GetdicFileLikeSort("*.jpg;*.bmp;*.wmf", True)
+                            If dic.Count > 0 Then
+                                Dim kvp As KeyValuePair(Of String, JalleLia.CamFile) = dic.First
+                                ImageFile = kvp.Value.FullName
+                                sb_html_Sub.AppendLine("<h2>" & "Bild: " & ImageFile & "</h2>")
+                                sb_html_Sub.AppendLine("<p></p>")
+                                sb_html_Sub.AppendLine("<img src=""file:///" & Replace(ImageFile, "\", "/") & """></img>")
+                                sb_html_Sub.AppendLine("<p></p>")
+                            End If
+                            'Alle Dateien im Unterverzeichnis
+                            dic = camFiles.GetdicFileLikeNotZip("*.*")
+                            If dic.Count > 0 Then
+                                sb_html_Sub.AppendLine("<h2>" & "Dateien:" & "</h2>")
+                                sb_html_Sub.AppendLine("<p></p>")
+                                sb_html_Sub.AppendLine("<p>")
+                                For Each kvp As KeyValuePair(Of String, JalleLia.CamFile) In dic
+                                    sb_html_Sub.AppendLine("<a href=""file:///" & Replace(kvp.Value.FullName, "\", "/") & """>" & kvp.Value.FullName & "</a>")
+                                    sb_html_Sub.AppendLine("<br>")
+                                Next
+                                sb_html_Sub.AppendLine("</p>")
+                                sb_html_Sub.AppendLine("<p></p>")
+                            End If
+
+                            sb_html_Sub.AppendLine("</body>")
+                            sb_html_Sub.AppendLine("</html>")
+
+                            System.IO.File.WriteAllText(strJumpFile, sb_html_Sub.ToString, System.Text.Encoding.UTF8)
+
+                            'TXT
+                            For Each kvp As KeyValuePair(Of String, MyCol) In dicCol
+                                Dim strTemp = CType(NZ(drN(kvp.Key), ""), String)
+                                ' PadRight never truncates. A value longer than the column width
+                                ' pushes every later column on that line out of alignment.
+                                sb_txt_Main.Append(strTemp.PadRight(kvp.Value.Length, CType(" ", Char)) & kvp.Value.Seperator)
+                            Next
+                            sb_txt_Main.AppendLine("")
+                            'HTML
+                            Dim i As Integer = 0
+                            sb_html_Main.AppendLine("<tr>")
+                            For Each kvp As KeyValuePair(Of String, MyCol) In dicCol
+                                Dim strTemp = CType(NZ(drN(kvp.Key), ""), String)
+                                If strTemp.Length = 0 Then
+                                    strTemp = "&nbsp;"
+                                End If
+                                ' Only the first report column links to the record's detail page.
+                                If i = 0 Then
+                                    strTemp = "<a href=""file:///" & Replace(strJumpFile, "\", "/") & """>" & strTemp & "</a>"
+                                End If
+                                sb_html_Main.AppendLine("<td>" & strTemp & "</td>")
+                                i += 1
+                            Next
+                            sb_html_Main.AppendLine("</tr>")
+
+                        Next
+                        'HTML
+                        sb_html_Main.AppendLine("</table>")
+                    End If
+
+                    If (conn.State = Data.ConnectionState.Open) Then
+                        conn.Close()
+                    End If
+                Finally
+                    conn.Dispose()
+                End Try
             Next
 
             sb_html_Main.AppendLine("</body>")
