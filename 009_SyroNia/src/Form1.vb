@@ -119,14 +119,18 @@ Public Class Form1
       ' Minimizing is not instant, so the pause keeps this form out of the screenshot.
       Threading.Thread.Sleep(500)
       Dim _Form2 As New Form2
-      _Form2.PictureBox1.Image = MakeScreenShot()
+      Dim shot As Bitmap = MakeScreenShot()
+      _Form2.PictureBox1.Image = shot
       ' The window state is restored before the dialog opens, so this form returns to the size it
       ' had before.
       Me.WindowState = ohne_Shnes_Sise
       ApplicationActivate(Text)
       _Form2.ShowDialog()
+      Dim oldImage As Image = PictureBox1.Image
       PictureBox1.Image = _Form2.Image
+      If oldImage IsNot Nothing AndAlso oldImage IsNot PictureBox1.Image Then oldImage.Dispose()
       _Form2.Dispose()
+      If shot IsNot PictureBox1.Image Then shot.Dispose()
       _Form2 = Nothing
 
       Label3.Visible = False
@@ -210,7 +214,7 @@ Public Class Form1
         fn = Path.Combine(Environ("Temp"), "SyroNia.jpg")
       Else
         Dim folder As String = Path.GetDirectoryName(fn)
-        If Not Directory.Exists(folder) Then Directory.CreateDirectory(folder)
+        If Not String.IsNullOrEmpty(folder) AndAlso Not Directory.Exists(folder) Then Directory.CreateDirectory(folder)
         If _v Then fn = GetFullFile(fn)
       End If
       ImageHandler.Save(PictureBox1.Image, fn, _p, _q)
@@ -229,9 +233,9 @@ Public Class Form1
       Dim path As String = IO.Path.GetDirectoryName(fullFile)
       Dim name As String = IO.Path.GetFileNameWithoutExtension(fullFile)
       Dim ext As String = IO.Path.GetExtension(fullFile)
-      ' Only names with exactly two characters after "_" match. Example: with Test.bmp,
+      ' Names with any text after "_" match. Example: with Test.bmp,
       ' Test_01.bmp and Test_03.bmp present, the result is Test_04.bmp.
-      Dim files() As String = IO.Directory.GetFiles(path, name & "_??" & ext, SearchOption.TopDirectoryOnly)
+      Dim files() As String = IO.Directory.GetFiles(If(String.IsNullOrEmpty(path), ".", path), name & "_*" & ext, SearchOption.TopDirectoryOnly)
 
       Dim Number As Integer = 0
 
