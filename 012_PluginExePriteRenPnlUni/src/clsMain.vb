@@ -135,7 +135,7 @@ Public Class clsMain
         MsgBox(ex.ToString, MsgBoxStyle.Critical Or MsgBoxStyle.SystemModal)
       Finally
         ' Runs on every path, including Exit Sub and caught errors.
-        clsGlobal.Rm.SaveMissingStrResources()
+        If clsGlobal.Rm IsNot Nothing Then clsGlobal.Rm.SaveMissingStrResources()
       End Try
 
     End Sub ' Main
