@@ -45,6 +45,10 @@ Public Class LocalizedCheckBoxEditor
 
       ' FindStringExact ignores case, so "cA" checks A and C. Characters outside A to G are
       ' skipped.
+      For j As Integer = 0 To _CheckedListBox.Items.Count - 1
+        _CheckedListBox.SetItemChecked(j, False)
+      Next
+
       For i As Integer = 0 To value.ToString.Length - 1
         Dim index As Integer = _CheckedListBox.FindStringExact(value.ToString.Substring(i, 1))
         If index > -1 Then
