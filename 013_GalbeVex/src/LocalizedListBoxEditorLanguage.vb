@@ -41,9 +41,11 @@ Public Class LocalizedListBoxEditorLanguage
 
       Dim index As Integer = _ListBox.FindStringExact(CStr(value))
 
-      ' With no exact match, the selection left from the previous edit stays.
+      ' With no exact match, nothing is selected.
       If index > -1 Then
         _ListBox.SelectedIndex = index
+      Else
+        _ListBox.SelectedIndex = -1
       End If
 
       ' Use an IWindowsFormsEditorService to display a 
@@ -57,8 +59,8 @@ Public Class LocalizedListBoxEditorLanguage
         _edSvc.DropDownControl(_ListBox)
       End If
 
-      ' Escape keeps the original value, or "" if it was Nothing.
-      If _EscapePressed Then
+      ' Escape, or no item selected, keeps the original value, or "" if it was Nothing.
+      If _EscapePressed OrElse _ListBox.SelectedIndex = -1 Then
         Return value
       End If
 
