@@ -40,18 +40,21 @@ Public MustInherit Class LocalizedObject : Implements ICustomTypeDescriptor
     End Function
 
   Public Overloads Overridable Function GetProperties(ByVal attributes() As Attribute) As PropertyDescriptorCollection Implements ICustomTypeDescriptor.GetProperties
-    ' Built on the first call and then reused: the attributes filter of later calls is ignored,
-    ' and both overloads share this cache, so whichever runs first decides the set.
-    If _localizedProps Is Nothing Then
+    ' An unfiltered set is built once and shared with the parameterless overload; a filtered set
+    ' is built on each call and not cached.
+    Dim filtered As Boolean = attributes IsNot Nothing AndAlso attributes.Length > 0
+    Dim localized As PropertyDescriptorCollection = _localizedProps
+    If localized Is Nothing OrElse filtered Then
       ' True makes TypeDescriptor return the reflected properties instead of calling this method
       ' again.
       Dim original As PropertyDescriptorCollection = TypeDescriptor.GetProperties(Me, attributes, True)
-      _localizedProps = New PropertyDescriptorCollection(Nothing)
+      localized = New PropertyDescriptorCollection(Nothing)
       For index As Integer = 0 To original.Count - 1
-        _localizedProps.Add(New LocalizedPropertyDescriptor(original(index)))
+        localized.Add(New LocalizedPropertyDescriptor(original(index)))
       Next
+      If Not filtered Then _localizedProps = localized
     End If
-    Return _localizedProps
+    Return localized
   End Function
 
 
