@@ -28,11 +28,11 @@ Public Class LocalizedPropertyDescriptor
       ' property Timeout the category key is "Settings_Timeout_Category".
       Dim prefix As String = basePropertyDescriptor.ComponentType.Name & "_" & basePropertyDescriptor.Name
       If LocalizedGlobal.RmE IsNot Nothing Then
-        ' The second argument for description and display name is the property name, not the
-        ' original Description or DisplayName.
+        ' The second argument for description and display name is the original Description or
+        ' DisplayName of the property.
         _localizedCategory = LocalizedGlobal.RmE.GetString(prefix & "_Category", basePropertyDescriptor.Category)
-        _localizedDescription = LocalizedGlobal.RmE.GetString(prefix & "_Description", basePropertyDescriptor.Name)
-        _localizedDisplayName = LocalizedGlobal.RmE.GetString(prefix & "_DisplayName", basePropertyDescriptor.Name)
+        _localizedDescription = LocalizedGlobal.RmE.GetString(prefix & "_Description", basePropertyDescriptor.Description)
+        _localizedDisplayName = LocalizedGlobal.RmE.GetString(prefix & "_DisplayName", basePropertyDescriptor.DisplayName)
 			Else
         ' Without RmE the texts from the property's own attributes are kept.
         _localizedCategory = basePropertyDescriptor.Category
