@@ -138,7 +138,7 @@ Public Class Plugin
   Public ReadOnly Property Extentions() As String Implements PluginIface.PluginCtlIface.IPlugin.Extentions
     Get
       ' Semicolon-separated wildcard patterns for the file types this viewer handles.
-      Return "*.ipt;*.iam;*.idw;*.ipn;*.dwg;*.sldprt;*.sldiam"
+      Return "*.ipt;*.iam;*.idw;*.ipn;*.dwg;*.sldprt;*.sldasm"
     End Get
   End Property
 
@@ -171,8 +171,9 @@ Public Class Plugin
    Implements PluginIface.PluginCtlIface.IPlugin.AllUserSettingsShowDialog
     ' Dialog failures are shown to the user and not passed on to the host.
     Try
-      Dim dlg As dlgSettings = New dlgSettings
-      dlg.ShowDialog(owner)
+      Using dlg As dlgSettings = New dlgSettings
+        dlg.ShowDialog(owner)
+      End Using
     Catch ex As Exception
       MsgBox(ex.Message, MsgBoxStyle.Critical)
     End Try
