@@ -62,7 +62,7 @@ Public Class clsAllUserSettings
   <Category("Prg")> _
   <LocalizedDisplayMode("102")> _
   <[ReadOnly](False), Browsable(True)> _
-  <Editor(GetType(LocalizedFileNameEditor), GetType(System.Drawing.Design.UITypeEditor))> _
+  <Editor(GetType(System.Drawing.Design.UITypeEditor), GetType(System.Drawing.Design.UITypeEditor))> _
   <LocalizedFileNameEditor("Exe Files (*.exe)|*.exe", 0, True)> _
   Public Property Args() As String
     Get
