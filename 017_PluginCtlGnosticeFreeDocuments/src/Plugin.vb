@@ -169,8 +169,9 @@ Public Class Plugin
 
   Public Sub AllUserSettingsShowDialog(ByVal owner As IWin32Window) Implements IPlugin.AllUserSettingsShowDialog
     Try
-      Dim d As New dlgSettings
-      d.ShowDialog(owner)
+      Using d As New dlgSettings
+        d.ShowDialog(owner)
+      End Using
     Catch ex As Exception
       MsgBox(ex.Message, MsgBoxStyle.Critical)
     End Try
