@@ -99,7 +99,7 @@ Public Class PluginCtlGnosticeFreeDocuments
       ' The previous document is always closed first, so an empty filename leaves the viewer
       ' blank.
       DocumentViewer1.CloseDocument()
-      If (_Filename.Length > 0) Then
+      If Not String.IsNullOrEmpty(_Filename) Then
         ' Start service by loading the pdf in gnostice reader
         DocumentViewer1.LoadDocument(_Filename, "")
 
@@ -260,7 +260,8 @@ Public Class PluginCtlGnosticeFreeDocuments
     Try
       ' Val reads the leading number and Abs drops the sign: "150%" gives 150, "-50" gives 50,
       ' "abc" gives 0. The Double is then rounded to Integer, so "12.6" gives 13.
-      ZoomPercent = Math.Abs(Val(tsZoomPercent.Text))
+      If tsZoomPercent.Text.Trim.Length = 0 Then Return
+      _ZoomPercent = Math.Abs(Val(tsZoomPercent.Text))
       Zoom()
     Catch ex As Exception
     End Try
