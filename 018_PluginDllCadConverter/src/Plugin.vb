@@ -240,8 +240,9 @@ Public Class Plugin
     ''' </summary>
     Public Sub AllUserSettingsShowDialog(owner As IWin32Window) Implements PluginIface.PluginDllIface.IPlugin.AllUserSettingsShowDialog
         Try
-            Dim SettingsFrom As New dlgSettings
-            SettingsFrom.ShowDialog(owner)
+            Using SettingsFrom As New dlgSettings
+                SettingsFrom.ShowDialog(owner)
+            End Using
         Catch ex As Exception
             MsgBox(ex.Message, MsgBoxStyle.Critical)
         End Try
