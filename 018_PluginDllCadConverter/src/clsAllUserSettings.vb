@@ -597,7 +597,7 @@ Public Class clsAllUserSettings
     <DisplayName("DcamProgId")>
     <Description("DcamProgId")>
     <Category("DCAM")>
-    <LocalizedDisplayModeAttribute("401")>
+    <LocalizedDisplayModeAttribute("701")>
     <[ReadOnly](False)>
     <Browsable(True)>
     Public Property DcamProgId As String
@@ -617,7 +617,7 @@ Public Class clsAllUserSettings
     <DisplayName("DcamPrg")>
     <Description("DcamPrg")>
     <Category("DCAM")>
-    <LocalizedDisplayModeAttribute("402")>
+    <LocalizedDisplayModeAttribute("702")>
     <[ReadOnly](False)>
     <Browsable(True)>
     <Editor(GetType(LocalizedFileNameEditor), GetType(UITypeEditor))>
@@ -640,7 +640,7 @@ Public Class clsAllUserSettings
     <DisplayName("DcamArgs")>
     <Description("DcamArgs")>
     <Category("DCAM")>
-    <LocalizedDisplayModeAttribute("403")>
+    <LocalizedDisplayModeAttribute("703")>
     <[ReadOnly](False)>
     <Browsable(True)>
     Public Property DcamArgs As String
@@ -660,7 +660,7 @@ Public Class clsAllUserSettings
     <DisplayName("DcamWrd")>
     <Description("DcamWrd")>
     <Category("DCAM")>
-    <LocalizedDisplayModeAttribute("404")>
+    <LocalizedDisplayModeAttribute("704")>
     <[ReadOnly](False)>
     <Browsable(True)>
     <Editor(GetType(LocalizedFolderNameEditor), GetType(UITypeEditor))>
@@ -681,7 +681,7 @@ Public Class clsAllUserSettings
     <DisplayName("DcamWt")>
     <Description("DcamWt")>
     <Category("DCAM")>
-    <LocalizedDisplayModeAttribute("405")>
+    <LocalizedDisplayModeAttribute("705")>
     <[ReadOnly](False)>
     <Browsable(True)>
     Public Property DcamWt As Integer
@@ -701,7 +701,7 @@ Public Class clsAllUserSettings
     <DisplayName("DcamClose")>
     <Description("DcamClose")>
     <Category("DCAM")>
-    <LocalizedDisplayModeAttribute("406")>
+    <LocalizedDisplayModeAttribute("706")>
     <[ReadOnly](False)>
     <Browsable(True)>
     <TypeConverter(GetType(LocalizedBoolYesNoConverter))>
@@ -722,7 +722,7 @@ Public Class clsAllUserSettings
     <DisplayName("DcamExts")>
     <Description("DcamExts")>
     <Category("DCAM")>
-    <LocalizedDisplayModeAttribute("407")>
+    <LocalizedDisplayModeAttribute("707")>
     <[ReadOnly](False)>
     <Browsable(True)>
     <Editor(GetType(LocalizedStrArrayEditor), GetType(UITypeEditor))>
