@@ -108,6 +108,10 @@ Public Class clsDcam
     _DcamApp.UserControl = True
     _DcamApp.QuitDoc(title)
 
+    If ierr <> 0 Then
+      Throw New IOException("Save failed : '" & sFullFileDst & "' (" & ierr & ")")
+    End If
+
     Return
   End Sub
 
@@ -236,8 +240,8 @@ Public Class clsDcam
                   If sPath IsNot Nothing AndAlso sPath.Trim.Length > 0 Then
                     dct.Add(RegK32Ver.Name, EvteVik.EvteVik.PathPurge(sPath))
                   End If
-                  RegK32Ver.Close()
                 End If
+                If RegK32Ver IsNot Nothing Then RegK32Ver.Close()
               Next
               RegK32Cut.Close()
             End If
@@ -264,11 +268,10 @@ Public Class clsDcam
                 If sK64Ver.StartsWith("SolidWorks", StringComparison.CurrentCultureIgnoreCase) AndAlso RegK64Ver IsNot Nothing Then
                   Dim sPath As String = CStr(RegK64Ver.GetValue("Location"))
                   If sPath IsNot Nothing AndAlso sPath.Trim.Length > 0 Then
-                    dct.Add(RegK64Ver.Name, EvteVik.EvteVik.PathPurge(sPath))
+                    dct(RegK64Ver.Name) = EvteVik.EvteVik.PathPurge(sPath)
                   End If
-                  RegK64Ver.Close()
-                  RegK64Ver.Close()
                 End If
+                If RegK64Ver IsNot Nothing Then RegK64Ver.Close()
               Next
               RegK64Cut.Close()
             End If
