@@ -210,7 +210,7 @@ Public Class clsInventor
                     If Not RegKeyN Is Nothing Then
                         Dim sIvPath As String = RegKeyN.GetValue("InventorLocation")
                         If Not sIvPath Is Nothing AndAlso sIvPath.Trim.Length > 0 Then
-                            dPaths.Add(RegKeyN.Name, EvteVik.EvteVik.PathPurge(sIvPath))
+                            dPaths(RegKeyN.Name) = EvteVik.EvteVik.PathPurge(sIvPath)
                         End If
                         RegKeyN.Close()
                     End If
