@@ -155,11 +155,13 @@ Public Class clsSldWorks
           _DocName = _DocSrc.GetTitle
           _SwApp.UserControl = True
           Call _SwApp.QuitDoc(_DocName)
+          If llErrors <> 0 Then Throw New Exception("Error " & llErrors & " by save : '" & sFullFileDst & "'!")
         Case Else
           llErrors = _DocSrc.SaveAs2(sFullFileDst, 0, True, True)
           _DocName = _DocSrc.GetTitle
           _SwApp.UserControl = True
           Call _SwApp.QuitDoc(_DocName)
+          If llErrors <> 0 Then Throw New Exception("Error " & llErrors & " by save : '" & sFullFileDst & "'!")
       End Select
     End If
   End Sub
@@ -385,6 +387,7 @@ Public Class clsSldWorks
     Options.ViewPdfAfterSaving = False
 
     Status = DefaultOptions.SaveAs(sFullFileDst, 0, 0, Options, Errors, Warnings)
+    If Not Status Then Throw New Exception("Error " & Errors & " by save : '" & sFullFileDst & "'!")
   End Sub
 
   Public Shared Sub SwDocSaveDxfViews(ByRef swApp As Object, ByVal sFullFileDst As String)
