@@ -38,7 +38,7 @@ Public Class frmMain
 
     Private Sub frmMain_FormClosing(sender As Object, e As FormClosingEventArgs) Handles Me.FormClosing
         Try
-            Timer2.Stop()
+            If BackgroundWorker1.IsBusy = False Then Timer2.Stop()
             ' Closing is refused while the worker runs. RunWorkerCompleted closes the form once
             ' the work has ended.
             If BackgroundWorker1.IsBusy = True Then e.Cancel = True
@@ -187,14 +187,13 @@ Public Class frmMain
                 Dim d = CInt(Val(e.UserState))
                 ' Keeps the bar's Maximum at 1 or more when a stage has no rows.
                 If d < 1 Then d = 1
-                ' Minimum, Maximum and Value are reset only when the style changes from another
-                ' style.
+                ' Minimum, Maximum and Value are reset for every stage.
                 If Me.ProgressBar1.Style <> ProgressBarStyle.Continuous Then
                     Me.ProgressBar1.Style = ProgressBarStyle.Continuous
-                    Me.ProgressBar1.Value = 0
-                    Me.ProgressBar1.Minimum = 0
-                    Me.ProgressBar1.Maximum = d
                 End If
+                Me.ProgressBar1.Value = 0
+                Me.ProgressBar1.Minimum = 0
+                Me.ProgressBar1.Maximum = d
                 Me.ToolStripStatusLabel2.Text = ""
                 Me._ProgressValue = 0
                 Me._ProgressText2 = ""
@@ -285,6 +284,8 @@ Public Class frmMain
     End Function
 
     Private Function DsImport() As Boolean
+        Dim cnn As System.Data.Common.DbConnection = Nothing
+        Dim cnnCam As System.Data.Common.DbConnection = Nothing
         Try
             Dim strError As String = String.Empty
 
@@ -315,7 +316,7 @@ Public Class frmMain
             dc = New BrariTroCls(cnnStr)
             dc.Init()
 
-            Dim cnn As System.Data.Common.DbConnection = dc.Pf.CreateConnection()
+            cnn = dc.Pf.CreateConnection()
             cnn.ConnectionString = dc.CnnStr
             If cnn.State = System.Data.ConnectionState.Closed Then
                 cnn.Open()
@@ -675,7 +676,7 @@ Public Class frmMain
             dcCam = New BrariTroCls(cnnCamStr)
             dcCam.Init()
 
-            Dim cnnCam As System.Data.Common.DbConnection = dcCam.Pf.CreateConnection()
+            cnnCam = dcCam.Pf.CreateConnection()
             cnnCam.ConnectionString = dcCam.CnnStr
             If cnnCam.State = System.Data.ConnectionState.Closed Then
                 cnnCam.Open()
@@ -763,6 +764,9 @@ Public Class frmMain
         Catch ex As Exception
             TxtFile.LogWrite(clsGlobal.LogFile, $"Error Method: {clsGlobal.GetMethod()}{vbNewLine}{ex.ToString}{vbNewLine}")
             Return False
+        Finally
+            If cnn IsNot Nothing AndAlso cnn.State = System.Data.ConnectionState.Open Then cnn.Close()
+            If cnnCam IsNot Nothing AndAlso cnnCam.State = ConnectionState.Open Then cnnCam.Close()
         End Try
     End Function
 
