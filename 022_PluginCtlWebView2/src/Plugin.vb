@@ -161,8 +161,9 @@ Public Class Plugin
 
     Public Sub AllUserSettingsShowDialog(owner As IWin32Window) Implements PluginCtlIface.IPlugin.AllUserSettingsShowDialog
         Try
-            Dim dlgS As dlgSettings = New dlgSettings
-            dlgS.ShowDialog(owner)
+            Using dlgS As dlgSettings = New dlgSettings
+                dlgS.ShowDialog(owner)
+            End Using
         Catch ex As Exception
             MsgBox(ex.Message, MsgBoxStyle.Critical)
         End Try
