@@ -97,8 +97,8 @@ Public Class PluginCtlWebView2
 
     Private Sub PluginCtlWebView2_HandleDestroyed(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.HandleDestroyed
         Try
-            ' The browser is released as soon as the window handle goes away, not only on Dispose.
-            WebView21.Dispose()
+            ' The browser is released when the control is disposed, not when the handle is recreated.
+            If Me.Disposing Then WebView21.Dispose()
 
         Catch ex As Exception
             MsgBox(ex.ToString, MsgBoxStyle.Critical)
@@ -169,6 +169,11 @@ Public Class PluginCtlWebView2
     Private Sub Navigate(filename As String)
 
         Try
+            If WebView21.CoreWebView2 Is Nothing Then
+                _fileQueue = filename
+                Exit Sub
+            End If
+
             ' Input that is neither an existing file nor HTML text shows a blank page.
             Dim uri As Uri = New Uri("about:blank")
 
@@ -190,7 +195,7 @@ Public Class PluginCtlWebView2
             WebView21.Source = uri
 
         Catch ex As Exception
-
+            MsgBox(ex.ToString, MsgBoxStyle.Critical)
         End Try
     End Sub
 
@@ -216,11 +221,17 @@ Public Class PluginCtlWebView2
             Await WebView21.EnsureCoreWebView2Async(webViewEnvironment)
 
             ' CoreWebView2 is only available after the await above, so this must follow it. Any
-            ' failure here leaves the browser uninitialized without notice.
+            ' failure here leaves the browser uninitialized and is reported.
             WebView21.CoreWebView2.Settings.AreHostObjectsAllowed = True
 
-        Catch ex As Exception
+            If _fileQueue <> "" Then
+                Dim queued As String = _fileQueue
+                _fileQueue = ""
+                Navigate(queued)
+            End If
 
+        Catch ex As Exception
+            MsgBox(ex.ToString, MsgBoxStyle.Critical)
         End Try
 
     End Function
