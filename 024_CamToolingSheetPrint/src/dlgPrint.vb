@@ -120,12 +120,12 @@ Public Class dlgPrint
                         Me.Label1.Text = sFullFile
                         Me.Label1.Refresh()
 
-                        Dim fileTarget As String = System.IO.Path.Combine(folderTemp, System.IO.Path.GetFileNameWithoutExtension(sFullFile) & ".pdf")
+                        Dim fileTarget As String = System.IO.Path.Combine(folderTemp, System.IO.Path.GetFileNameWithoutExtension(sFullFile) & "_" & filesToPrint.Count.ToString() & ".pdf")
                         ' Cleanup target file
                         If System.IO.File.Exists(fileTarget) Then
-                            ' The folder was emptied at start, so an existing target here came
-                            ' from an earlier source in this run with the same base name; that
-                            ' target is replaced.
+                            ' The folder was emptied at start and each target name carries its
+                            ' list position, so no earlier source of this run shares it; any
+                            ' leftover target is replaced.
                             System.IO.File.Delete(fileTarget)
                         End If
                         ' Keyed by full source path, so a source matched twice (e.g. two NcMachine
@@ -279,7 +279,13 @@ Public Class dlgPrint
         excelApplication.DisplayAlerts = False
 
         ' Open the Workbook:
-        Dim excelWorkbook As Object = excelApplication.Workbooks().Open(workbookPath)
+        Dim excelWorkbook As Object = Nothing
+        Try
+            excelWorkbook = excelApplication.Workbooks().Open(workbookPath)
+        Catch
+            excelApplication.Quit()
+            Throw
+        End Try
         If excelWorkbook Is Nothing Then
             excelApplication.Quit()
             excelApplication = Nothing
@@ -296,6 +302,7 @@ Public Class dlgPrint
 
         Catch inEx As Exception
             saved = False
+            Throw
         Finally
             excelApplication.DisplayAlerts = False
             ' False closes without saving changes to the source workbook.
@@ -310,8 +317,10 @@ Public Class dlgPrint
 
     Private Sub MergeFiles(ByVal destinationFile As String, ByVal sourceFiles As String())
 
+        Dim destinationWriter As PdfWriter = Nothing
         Try
-            Dim destinationPdfDocument As New PdfDocument(New PdfWriter(destinationFile))
+            destinationWriter = New PdfWriter(destinationFile)
+            Dim destinationPdfDocument As New PdfDocument(destinationWriter)
             Dim pdfMerger As New PdfMerger(destinationPdfDocument)
 
             For Each sourceFileName In sourceFiles
@@ -326,6 +335,7 @@ Public Class dlgPrint
 
             destinationPdfDocument.Close()
         Catch ex As Exception
+            If destinationWriter IsNot Nothing Then destinationWriter.Close()
             Throw ex
 
         End Try
