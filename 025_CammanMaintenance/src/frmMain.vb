@@ -342,15 +342,16 @@ Public Class frmMain
 
     For Each plugin As String In PluginList
       Me.ProgressBar1.Value += 1
-      Dim pi As New System.Diagnostics.Process
-      pi.StartInfo.UseShellExecute = False
-      pi.StartInfo.FileName = ngenexe
-      ' The path is quoted so that directories with spaces reach ngen as one argument.
-      pi.StartInfo.Arguments = String.Format("install ""{0}""", plugin)
+      Using pi As New System.Diagnostics.Process
+        pi.StartInfo.UseShellExecute = False
+        pi.StartInfo.FileName = ngenexe
+        ' The path is quoted so that directories with spaces reach ngen as one argument.
+        pi.StartInfo.Arguments = String.Format("install ""{0}""", plugin)
 
-      pi.Start()
-      ' One ngen process runs at a time, and the UI thread blocks until each one exits.
-      pi.WaitForExit()
+        pi.Start()
+        ' One ngen process runs at a time, and the UI thread blocks until each one exits.
+        pi.WaitForExit()
+      End Using
     Next
 
     Me.ProgressBar1.Value = 0
@@ -407,12 +408,13 @@ Public Class frmMain
 
     For Each plugin As String In PluginList
       Me.ProgressBar1.Value += 1
-      Dim pi As New System.Diagnostics.Process()
-      pi.StartInfo.UseShellExecute = False
-      pi.StartInfo.FileName = ngenexe
-      pi.StartInfo.Arguments = String.Format("uninstall ""{0}""", plugin)
-      pi.Start()
-      pi.WaitForExit()
+      Using pi As New System.Diagnostics.Process()
+        pi.StartInfo.UseShellExecute = False
+        pi.StartInfo.FileName = ngenexe
+        pi.StartInfo.Arguments = String.Format("uninstall ""{0}""", plugin)
+        pi.Start()
+        pi.WaitForExit()
+      End Using
     Next
 
     Me.ProgressBar1.Value = 0
