@@ -219,9 +219,10 @@ Public Class Plugin
     ''' </summary>
     Public Sub AllUserSettingsShowDialog(owner As Windows.Forms.IWin32Window) Implements IPlugin.AllUserSettingsShowDialog
         Try
-            Dim fSettings As New dlgSettings
+            Using fSettings As New dlgSettings
 
-            fSettings.ShowDialog(owner)
+                fSettings.ShowDialog(owner)
+            End Using
 
         Catch ex As Exception
             MsgBox(ex.Message, MsgBoxStyle.Critical)
