@@ -219,7 +219,7 @@ Partial Public Class PluginCtlEModelView
         ' A file is swapped for the placeholder only when it is larger than a positive limit and
         ' Parameter contains no "/open" in any case. Example: limit 10000000, file 12000000 bytes
         ' and Parameter "" gives the placeholder, while Parameter "/Open" opens the real file.
-        If st.Length > _MaxFileLength And _MaxFileLength > 0 And _Parameter.IndexOf("/open", StringComparison.CurrentCultureIgnoreCase) = -1 Then
+        If st.Length > _MaxFileLength AndAlso _MaxFileLength > 0 AndAlso (String.IsNullOrEmpty(_Parameter) OrElse _Parameter.IndexOf("/open", StringComparison.CurrentCultureIgnoreCase) = -1) Then
             Filename = GetDxf()
 
             ' These are the same flags as the normal path; only the file differs.
