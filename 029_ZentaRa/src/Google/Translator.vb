@@ -312,6 +312,7 @@ Namespace ZentaRa.Google
             For Each subitem As Object In item.getElementsByTagName(textAreas)
               sb.AppendLine(subitem.innerText)
             Next
+            If sb.Length = 0 Then sb.AppendLine(item.innerText)
             translate = System.Text.RegularExpressions.Regex.Unescape(sb.ToString())
             Exit For
           End If
