@@ -237,6 +237,8 @@ Public Class clsListViewEditor
                 End With
             End If
 
+            Dim OldValue As Object = value
+
             If value Is Nothing Then
                 value = ""
             End If
@@ -254,10 +256,16 @@ Public Class clsListViewEditor
 
             ' DropDownControl blocks until the list closes, so the selection read below is the
             ' user's choice.
+            _EscapePressed = False
+
             If _edSvc IsNot Nothing Then
                 ' begin drop-down 
                 _edSvc.DropDownControl(_ListView)
 
+            End If
+
+            If _EscapePressed Then
+                Return OldValue
             End If
 
             ' When nothing is selected the result is an empty string, not the old value.
