@@ -250,8 +250,8 @@ Public Class clsDsPriteRenNumbers2
         If Not WriteXmlString.Equals(xmlData) Then
 
             ' The set is cleared before the input is checked, so null, empty, unreadable or
-            ' unrecognized input leaves it empty. Errors after this point are swallowed by the
-            ' catch below, keeping whatever rows were added so far.
+            ' unrecognized input leaves it empty. Errors after this point are shown by the
+            ' catch below, which empties the set again.
             Clear() ' DataSet löschen
 
             Try
@@ -363,6 +363,8 @@ Public Class clsDsPriteRenNumbers2
 
             Catch ex As Exception
                 '' Kein XML oder kompatibles XML
+                Clear()
+                MsgBox(ex.ToString, vbCritical)
             End Try
 
         End If
