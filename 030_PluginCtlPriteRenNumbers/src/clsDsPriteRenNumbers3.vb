@@ -405,7 +405,8 @@ Imports System.Security.Permissions
             End If
 
         Catch ex As Exception
-
+            Clear()
+            MsgBox(ex.ToString, MsgBoxStyle.Critical)
         End Try
 
     End Sub 'ReadXmlString
@@ -444,8 +445,8 @@ Imports System.Security.Permissions
         For Each dr As DataRow In ds2.Tables("TU").Rows
             H = dr("H").ToString.Trim
             B = dr("B").ToString.Trim
-            U = dr("B").ToString.Trim
-            UN = dr("BN").ToString.Trim
+            U = dr("U").ToString.Trim
+            UN = dr("UN").ToString.Trim
             Tables("T3").Rows.Add(H, B, U, IIf(UN.Length = 0, DBNull.Value, UN))
         Next
 
