@@ -250,11 +250,13 @@ Public Class dlgUid
       Dim UrlPath = builder.Uri.ToString
       Me.TextBox8.Text = UrlPath
       Dim ResponseString As String = ""
-      Dim client As HttpClient = New HttpClient(New HttpClientHandler)
-      Dim response As HttpResponseMessage = Await client.GetAsync(UrlPath)
-      ' Any non-2xx status throws here, so an error body never reaches the JSON parser.
-      response.EnsureSuccessStatusCode()
-      ResponseString = Await response.Content.ReadAsStringAsync()
+      Using client As HttpClient = New HttpClient(New HttpClientHandler)
+        Using response As HttpResponseMessage = Await client.GetAsync(UrlPath)
+          ' Any non-2xx status throws here, so an error body never reaches the JSON parser.
+          response.EnsureSuccessStatusCode()
+          ResponseString = Await response.Content.ReadAsStringAsync()
+        End Using
+      End Using
       Me.TextBox9.Text = ResponseString
       Dim x = JsonConvert.DeserializeObject(Of Info)(ResponseString)
       Me.TextBox10.Text = x.Block1
