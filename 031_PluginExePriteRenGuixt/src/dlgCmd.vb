@@ -165,29 +165,36 @@ Public Class dlgCmd
       Cn.ConnectionString = Dc.CnnStr
       Dim sSql As String = ""
       Dim Cmd As DbCommand = Nothing
-      If Cn.State = ConnectionState.Closed Then
-        Cn.Open()
-      End If
-      ' Add Parameter and build sSql
-      Dim lstParamNames As New List(Of String)
-      Dim Idx As Integer = 0 ' GetName for Parameter
-      Dim sParamName As String = ""
-      Cmd = Cn.CreateCommand
-      ' There is one parameter per filename, @Filename1 to @FilenameN, joined into the IN list.
-      ' The number of parameters follows the number of filenames.
-      For Each sFilename As String In _lstFilenames
-        Idx += 1
-        sParamName = "@Filename" & Idx.ToString
-        lstParamNames.Add(sParamName)
-        Cmd.Parameters.Add(clsDbPf.CreateParameter(Cmd, sParamName, DbType.String, 225, sFilename))
-      Next
-      ' Build sSql
-      sSql = "SELECT * FROM NCDATA WHERE FILENAME IN (" & String.Join(", ", lstParamNames.ToArray) & ")"
-      Cmd.CommandText = sSql
-      clsDbPf.CommandFix(Cmd)
       Dim dt As New DataTable("NCDATA")
-      dt.Load(Cmd.ExecuteReader)
-      dt.AcceptChanges()
+      Try
+        If Cn.State = ConnectionState.Closed Then
+          Cn.Open()
+        End If
+        ' Add Parameter and build sSql
+        Dim lstParamNames As New List(Of String)
+        Dim Idx As Integer = 0 ' GetName for Parameter
+        Dim sParamName As String = ""
+        Cmd = Cn.CreateCommand
+        ' There is one parameter per filename, @Filename1 to @FilenameN, joined into the IN list.
+        ' The number of parameters follows the number of filenames.
+        For Each sFilename As String In _lstFilenames
+          Idx += 1
+          sParamName = "@Filename" & Idx.ToString
+          lstParamNames.Add(sParamName)
+          Cmd.Parameters.Add(clsDbPf.CreateParameter(Cmd, sParamName, DbType.String, 225, sFilename))
+        Next
+        ' Build sSql
+        If lstParamNames.Count > 0 Then
+          sSql = "SELECT * FROM NCDATA WHERE FILENAME IN (" & String.Join(", ", lstParamNames.ToArray) & ")"
+          Cmd.CommandText = sSql
+          clsDbPf.CommandFix(Cmd)
+          dt.Load(Cmd.ExecuteReader)
+          dt.AcceptChanges()
+        End If
+      Finally
+        If Cmd IsNot Nothing Then Cmd.Dispose()
+        If Cn IsNot Nothing Then Cn.Dispose()
+      End Try
       ' ListOfItemReplace
       Dim lstIr As New List(Of clsItemReplace)
       ' The lookbehind and lookahead keep "$(" and ")" out of the match, so "$(Bemerkung)" yields
@@ -259,7 +266,7 @@ Public Class dlgCmd
         Next
         ' A template without vbCrLf gets one line per row. A template with vbCrLf controls its own
         ' line ends and is appended as is.
-        If strReplaced.IndexOf(vbCrLf) = -1 Then
+        If strCsvTxt.IndexOf(vbCrLf) = -1 Then
           ' ohne vbCrLf append(line)
           sb.AppendLine(strReplaced)
         Else
