@@ -46,83 +46,91 @@ Public Class DraveTo
                 '得到当前要处理的资源文件的流
                 Dim stmRes As System.IO.Stream = ass.GetManifestResourceStream(item)
                 '创建一个资源读取器，用于读取资源
-                Dim rscReader As New Resources.ResourceReader(stmRes)
-                Dim mDictionaryEntry As IDictionaryEnumerator = rscReader.GetEnumerator()
-                While mDictionaryEntry.MoveNext
-                    ' Only String, Bitmap and Icon values are kept. Strings go to Tables(1),
-                    ' images to Tables(0), and other types are skipped.
-                    If TypeOf (mDictionaryEntry.Value) Is String Then
-                        strKey = mDictionaryEntry.Key
-                        strValue = mDictionaryEntry.Value.ToString()
-                        If isfound Then
-                            mDataRow = ds.Tables(1).Rows.Find(New Object() {filename, strKey})
-                        Else
-                            mDataRow = ds.Tables(1).Rows.Find(strKey)
-                        End If
-
-                        If Not mDataRow Is Nothing Then
-                            mDataRow(col) = strValue
-                        Else
-                            Dim added As DataRow = ds.Tables(1).NewRow()
+                Dim rscReader As Resources.ResourceReader = Nothing
+                Try
+                    rscReader = New Resources.ResourceReader(stmRes)
+                    Dim mDictionaryEntry As IDictionaryEnumerator = rscReader.GetEnumerator()
+                    While mDictionaryEntry.MoveNext
+                        ' Only String, Bitmap and Icon values are kept. Strings go to Tables(1),
+                        ' images to Tables(0), and other types are skipped.
+                        If TypeOf (mDictionaryEntry.Value) Is String Then
+                            strKey = mDictionaryEntry.Key
+                            strValue = mDictionaryEntry.Value.ToString()
                             If isfound Then
-                                added("Filename") = filename
+                                mDataRow = ds.Tables(1).Rows.Find(New Object() {filename, strKey})
+                            Else
+                                mDataRow = ds.Tables(1).Rows.Find(strKey)
                             End If
-                            added("Key") = strKey
-                            added(col) = strValue
-                            ds.Tables(1).Rows.Add(added)
-                        End If
-                    ElseIf TypeOf (mDictionaryEntry.Value) Is Bitmap Then
-                        strKey = mDictionaryEntry.Key
-                        Dim strBmgValue As System.Drawing.Bitmap = mDictionaryEntry.Value
 
-                        If isfound Then
-                            mDataRow = ds.Tables(0).Rows.Find(New Object() {filename, strKey})
-                        Else
-                            mDataRow = ds.Tables(0).Rows.Find(strKey)
-                        End If
+                            If Not mDataRow Is Nothing Then
+                                mDataRow(col) = strValue
+                            Else
+                                Dim added As DataRow = ds.Tables(1).NewRow()
+                                If isfound Then
+                                    added("Filename") = filename
+                                End If
+                                added("Key") = strKey
+                                added(col) = strValue
+                                ds.Tables(1).Rows.Add(added)
+                            End If
+                        ElseIf TypeOf (mDictionaryEntry.Value) Is Bitmap Then
+                            strKey = mDictionaryEntry.Key
+                            Dim strBmgValue As System.Drawing.Bitmap = mDictionaryEntry.Value
 
-                        ' A found row gets only its col value replaced. Type, Width and Height
-                        ' keep their first values, even if this version's image has a
-                        ' different size.
-                        If Not mDataRow Is Nothing Then
-                            mDataRow(col) = strBmgValue
-                        Else
-                            Dim added As DataRow = ds.Tables(0).NewRow()
-                            If isfound Then added("Filename") = filename
-                            added("Key") = strKey
-                            added("Type") = mDictionaryEntry.Value.GetType().ToString()
-                            added("Width") = strBmgValue.Size.Width
-                            added("Height") = strBmgValue.Size.Height
-                            added(col) = strBmgValue
+                            If isfound Then
+                                mDataRow = ds.Tables(0).Rows.Find(New Object() {filename, strKey})
+                            Else
+                                mDataRow = ds.Tables(0).Rows.Find(strKey)
+                            End If
 
-                            ds.Tables(0).Rows.Add(added)
-                        End If
-                    ElseIf TypeOf (mDictionaryEntry.Value) Is Icon Then
-                        strKey = mDictionaryEntry.Key
-                        Dim strIcon As System.Drawing.Icon = mDictionaryEntry.Value
-                        If isfound Then
-                            mDataRow = ds.Tables(0).Rows.Find(New Object() {filename, strKey})
-                        Else
-                            mDataRow = ds.Tables(0).Rows.Find(strKey)
-                        End If
+                            ' A found row gets only its col value replaced. Type, Width and Height
+                            ' keep their first values, even if this version's image has a
+                            ' different size.
+                            If Not mDataRow Is Nothing Then
+                                mDataRow(col) = strBmgValue
+                            Else
+                                Dim added As DataRow = ds.Tables(0).NewRow()
+                                If isfound Then added("Filename") = filename
+                                added("Key") = strKey
+                                added("Type") = mDictionaryEntry.Value.GetType().ToString()
+                                added("Width") = strBmgValue.Size.Width
+                                added("Height") = strBmgValue.Size.Height
+                                added(col) = strBmgValue
 
-                        If Not mDataRow Is Nothing Then
-                            ' Icons are stored as bitmaps in col, while Type still names the
-                            ' Icon type.
-                            mDataRow(col) = strIcon.ToBitmap()
-                        Else
-                            Dim added As DataRow = ds.Tables(0).NewRow()
-                            If isfound Then added("Filename") = filename
-                            added("Key") = strKey
-                            added("Type") = mDictionaryEntry.Value.GetType().ToString()
-                            added("Width") = strIcon.Size.Width
-                            added("Height") = strIcon.Size.Height
-                            added(col) = strIcon.ToBitmap()
-                            ds.Tables(0).Rows.Add(added)
+                                ds.Tables(0).Rows.Add(added)
+                            End If
+                        ElseIf TypeOf (mDictionaryEntry.Value) Is Icon Then
+                            strKey = mDictionaryEntry.Key
+                            Dim strIcon As System.Drawing.Icon = mDictionaryEntry.Value
+                            If isfound Then
+                                mDataRow = ds.Tables(0).Rows.Find(New Object() {filename, strKey})
+                            Else
+                                mDataRow = ds.Tables(0).Rows.Find(strKey)
+                            End If
+
+                            If Not mDataRow Is Nothing Then
+                                ' Icons are stored as bitmaps in col, while Type still names the
+                                ' Icon type.
+                                mDataRow(col) = strIcon.ToBitmap()
+                            Else
+                                Dim added As DataRow = ds.Tables(0).NewRow()
+                                If isfound Then added("Filename") = filename
+                                added("Key") = strKey
+                                added("Type") = mDictionaryEntry.Value.GetType().ToString()
+                                added("Width") = strIcon.Size.Width
+                                added("Height") = strIcon.Size.Height
+                                added(col) = strIcon.ToBitmap()
+                                ds.Tables(0).Rows.Add(added)
+                            End If
                         End If
+                    End While
+                Finally
+                    If rscReader IsNot Nothing Then
+                        rscReader.Close()
+                    ElseIf stmRes IsNot Nothing Then
+                        stmRes.Close()
                     End If
-                End While
-                rscReader.Close()
+                End Try
             Next
             ass = Nothing
         Catch ex As Exception
