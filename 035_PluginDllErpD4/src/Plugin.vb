@@ -354,8 +354,9 @@ Public Class Plugin : Implements IPlugin, IDisposable
         Try
             ' A new settings dialog is created on every call and shown modally over owner. Errors
             ' show only the message text.
-            Dim frmSettingsDialog As New dlgSettings
-            frmSettingsDialog.ShowDialog(owner)
+            Using frmSettingsDialog As New dlgSettings
+                frmSettingsDialog.ShowDialog(owner)
+            End Using
         Catch ex As Exception
             MsgBox(ex.Message, MsgBoxStyle.Critical)
         End Try
