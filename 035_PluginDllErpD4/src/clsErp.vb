@@ -55,6 +55,8 @@ Public Class clsErp
       If sF6_5 = "-" Then
         sF6_5 = String.Empty
       End If
+    Else
+      sF6_5 = String.Empty
     End If
 
     Return ss.Count
