@@ -528,42 +528,42 @@ Public Class frmLog
                 '
                 ' Dialog
                 '
-                Dim dlg As New OpenFileDialog
-                With dlg
-                    .Title = clsGlobal.RmI.GetString("OFD_Title", "Protokoll öffnen")
-                    .Filter = clsGlobal.RmI.GetString("OFD_Filter", "LOG Dateien (*.log)|*.log")
-                    .CheckFileExists = True
-                    .Multiselect = True
-                    ' InitialDirectory is only set when the folder exists; otherwise the dialog
-                    ' picks its own start folder.
-                    If IO.Directory.Exists(strLogDir) Then
-                        .InitialDirectory = strLogDir
-                    End If
-                    If .ShowDialog = Windows.Forms.DialogResult.Cancel Then
-                        Exit Sub
-                    End If
-                    ' The title shows the file count, e.g. three selected files give
-                    ' "Import-Protokoll - [3]" with the default text.
-                    lst.AddRange(.FileNames)
-                    ' Clear and AcceptChanges happen only after a non-cancelled dialog, so the old
-                    ' rows stay if the user backs out.
-                    _objDs.Clear()
-                    _objDs.AcceptChanges()
-                    '
-                    Me.Text = clsGlobal.RmI.GetString(Me.Name & "_Text", "Import-Protokoll") & " - [" & CStr(lst.Count) & "]"
-                    '
-                    For Each s As String In lst
+                Using dlg As New OpenFileDialog
+                    With dlg
+                        .Title = clsGlobal.RmI.GetString("OFD_Title", "Protokoll öffnen")
+                        .Filter = clsGlobal.RmI.GetString("OFD_Filter", "LOG Dateien (*.log)|*.log")
+                        .CheckFileExists = True
+                        .Multiselect = True
+                        ' InitialDirectory is only set when the folder exists; otherwise the dialog
+                        ' picks its own start folder.
+                        If IO.Directory.Exists(strLogDir) Then
+                            .InitialDirectory = strLogDir
+                        End If
+                        If .ShowDialog = Windows.Forms.DialogResult.Cancel Then
+                            Exit Sub
+                        End If
+                        ' The title shows the file count, e.g. three selected files give
+                        ' "Import-Protokoll - [3]" with the default text.
+                        lst.AddRange(.FileNames)
+                        ' Clear and AcceptChanges happen only after a non-cancelled dialog, so the old
+                        ' rows stay if the user backs out.
+                        _objDs.Clear()
+                        _objDs.AcceptChanges()
                         '
-                        Dim ds As New clsDsLog
-                        ' Each file goes into its own dataset and is merged in, so rows from all
-                        ' chosen files end up in the one bound table.
-                        ds.DataLoad(s)
-                        _objDs.Merge(ds)
+                        Me.Text = clsGlobal.RmI.GetString(Me.Name & "_Text", "Import-Protokoll") & " - [" & CStr(lst.Count) & "]"
                         '
-                    Next
-                    '
-                End With
-                dlg.Dispose()
+                        For Each s As String In lst
+                            '
+                            Dim ds As New clsDsLog
+                            ' Each file goes into its own dataset and is merged in, so rows from all
+                            ' chosen files end up in the one bound table.
+                            ds.DataLoad(s)
+                            _objDs.Merge(ds)
+                            '
+                        Next
+                        '
+                    End With
+                End Using
                 '
             Else
                 '
