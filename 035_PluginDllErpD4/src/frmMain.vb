@@ -421,110 +421,114 @@ Public Class frmMain
 
                 Dim _objDbConn As System.Data.Common.DbConnection = _
                             myPlugin.Parent.DbPf.CreateConnection()
-                _objDbConn.ConnectionString = myPlugin.Parent.dbDc.CnnStr
-                If (_objDbConn.State <> ConnectionState.Open) Then
-                    _objDbConn.Open()
-                End If
-
-                Dim _objCom As System.Data.Common.DbCommand = _objDbConn.CreateCommand
-                _objCom.CommandText = "SELECT DrawingNumber, OrderNumber, PartNumber, Memo01 FROM NcData WHERE FILENAME=@FILENAME"
-
-                ' das kann man als kopiervorlage verwenden, die DB-Funktionen auch
-                Dim _objParam As System.Data.Common.DbParameter = clsDbPf.CreateParameter(_objCom, "@FILENAME", DbType.String, 225, strFileName)
-                _objCom.Parameters.Add(_objParam)
-                clsDbPf.CommandFix(_objCom)
-
-                Dim dtNcData As New DataTable("NcData")
-                dtNcData.Load(_objCom.ExecuteReader)
-
-
-                Dim strOrderNumber As String = String.Empty
-                Dim strDrawingNumber As String = String.Empty
-                Dim strPartNumber As String = String.Empty
-                Dim strMemo01 As String = String.Empty
-                Dim drNcData As DataRow
-
-                ' Only the first record found for the file name is used. With none, all values
-                ' stay empty and the log is loaded from an empty string.
-                For Each drNcData In dtNcData.Rows
-                    strOrderNumber = drNcData.Item("OrderNumber").ToString
-                    strDrawingNumber = drNcData.Item("DrawingNumber").ToString
-                    strPartNumber = drNcData.Item("PartNumber").ToString
-                    strMemo01 = drNcData.Item("Memo01").ToString
-                    Exit For
-                Next drNcData
-
-                ' The connection is closed before the log is parsed, because only the one query
-                ' needs it.
-                If _objDbConn.State <> ConnectionState.Closed Then
-                    _objDbConn.Close()
-                End If
-
-                ' The log is stored in the record's Memo01 field and is rebuilt into the data set
-                ' here.
-                Call _objDs.DsFromString(strMemo01)
-
-                ' Columnname
-                ' Caption einsetzen
-                Dim dtD As DataTable = myPlugin.Parent.objCamData.drD.Table
-                ' Log columns take their captions from the matching columns of the CAM record.
-                ' Unmapped names, or names missing from that table, keep their own caption.
-                For Each col As DataColumn In _objDs.Tables(0).Columns
-
-                    Dim strDataColumnName As String = String.Empty
-                    Select Case col.ColumnName
-                        Case "F1"
-                            strDataColumnName = "Date01"
-                        Case "F2"
-                            strDataColumnName = "Ordernumber"
-                        Case "F3"
-                            strDataColumnName = "Adresstext"
-                        Case "F4"
-                            strDataColumnName = "Integer02"
-                        Case "F5"
-                            strDataColumnName = "Filename"
-                        Case "F6"
-                            strDataColumnName = "DataComment"
-                        Case "F7"
-                            strDataColumnName = "Integer03"
-                        Case "F8"
-                            strDataColumnName = "Integer04"
-                        Case "F9"
-                            strDataColumnName = "Date02"
-                        Case "F6_1"
-                            strDataColumnName = "ProjectNumber"
-                        Case "F6_2"
-                            strDataColumnName = "Name"
-                        Case "F6_3"
-                            strDataColumnName = "DrawingNumber"
-                        Case "F6_4"
-                            strDataColumnName = "PartNumber"
-                        Case "F6_5"
-                            strDataColumnName = "Text01"
-                        Case Else
-                            strDataColumnName = String.Empty
-                    End Select
-                    If strDataColumnName.Length > 0 Then
-                        If dtD.Columns.Contains(strDataColumnName) = True Then
-                            col.Caption = dtD.Columns(strDataColumnName).Caption
-                        End If
+                Try
+                    _objDbConn.ConnectionString = myPlugin.Parent.dbDc.CnnStr
+                    If (_objDbConn.State <> ConnectionState.Open) Then
+                        _objDbConn.Open()
                     End If
-                Next
 
-                ' This count is the baseline RowActivate compares against to detect deleted rows.
-                _iRows = _objDs.Tables(0).Rows.Count
+                    Dim _objCom As System.Data.Common.DbCommand = _objDbConn.CreateCommand
+                    _objCom.CommandText = "SELECT DrawingNumber, OrderNumber, PartNumber, Memo01 FROM NcData WHERE FILENAME=@FILENAME"
 
-                'Activate Row
-                Dim iRowIndex As Integer = 0
-                ' Sorting by IMPORT descending makes the first match the most recent import. With
-                ' no match, row 0 is activated.
-                Dim adrSelectNew() As DataRow = _objDs.Tables(0).Select(String.Format("F2 {0} AND F6_3 {1} AND F6_4 {2}", clsErp.DbNullString2(strOrderNumber), clsErp.DbNullString2(strDrawingNumber), clsErp.DbNullString2(strPartNumber)), "IMPORT DESC")
-                If adrSelectNew.Count > 0 Then
-                    ' The index is taken from the table's own row order, not from any sorting or
-                    ' filtering applied in the grid.
-                    iRowIndex = _objDs.Tables(0).Rows.IndexOf(adrSelectNew(0))
-                End If
-                UGrid.RowIndexActivate(Me.UltraGrid1, iRowIndex)
+                    ' das kann man als kopiervorlage verwenden, die DB-Funktionen auch
+                    Dim _objParam As System.Data.Common.DbParameter = clsDbPf.CreateParameter(_objCom, "@FILENAME", DbType.String, 225, strFileName)
+                    _objCom.Parameters.Add(_objParam)
+                    clsDbPf.CommandFix(_objCom)
+
+                    Dim dtNcData As New DataTable("NcData")
+                    dtNcData.Load(_objCom.ExecuteReader)
+
+
+                    Dim strOrderNumber As String = String.Empty
+                    Dim strDrawingNumber As String = String.Empty
+                    Dim strPartNumber As String = String.Empty
+                    Dim strMemo01 As String = String.Empty
+                    Dim drNcData As DataRow
+
+                    ' Only the first record found for the file name is used. With none, all values
+                    ' stay empty and the log is loaded from an empty string.
+                    For Each drNcData In dtNcData.Rows
+                        strOrderNumber = drNcData.Item("OrderNumber").ToString
+                        strDrawingNumber = drNcData.Item("DrawingNumber").ToString
+                        strPartNumber = drNcData.Item("PartNumber").ToString
+                        strMemo01 = drNcData.Item("Memo01").ToString
+                        Exit For
+                    Next drNcData
+
+                    ' The connection is closed before the log is parsed, because only the one query
+                    ' needs it.
+                    If _objDbConn.State <> ConnectionState.Closed Then
+                        _objDbConn.Close()
+                    End If
+
+                    ' The log is stored in the record's Memo01 field and is rebuilt into the data set
+                    ' here.
+                    Call _objDs.DsFromString(strMemo01)
+
+                    ' Columnname
+                    ' Caption einsetzen
+                    Dim dtD As DataTable = myPlugin.Parent.objCamData.drD.Table
+                    ' Log columns take their captions from the matching columns of the CAM record.
+                    ' Unmapped names, or names missing from that table, keep their own caption.
+                    For Each col As DataColumn In _objDs.Tables(0).Columns
+
+                        Dim strDataColumnName As String = String.Empty
+                        Select Case col.ColumnName
+                            Case "F1"
+                                strDataColumnName = "Date01"
+                            Case "F2"
+                                strDataColumnName = "Ordernumber"
+                            Case "F3"
+                                strDataColumnName = "Adresstext"
+                            Case "F4"
+                                strDataColumnName = "Integer02"
+                            Case "F5"
+                                strDataColumnName = "Filename"
+                            Case "F6"
+                                strDataColumnName = "DataComment"
+                            Case "F7"
+                                strDataColumnName = "Integer03"
+                            Case "F8"
+                                strDataColumnName = "Integer04"
+                            Case "F9"
+                                strDataColumnName = "Date02"
+                            Case "F6_1"
+                                strDataColumnName = "ProjectNumber"
+                            Case "F6_2"
+                                strDataColumnName = "Name"
+                            Case "F6_3"
+                                strDataColumnName = "DrawingNumber"
+                            Case "F6_4"
+                                strDataColumnName = "PartNumber"
+                            Case "F6_5"
+                                strDataColumnName = "Text01"
+                            Case Else
+                                strDataColumnName = String.Empty
+                        End Select
+                        If strDataColumnName.Length > 0 Then
+                            If dtD.Columns.Contains(strDataColumnName) = True Then
+                                col.Caption = dtD.Columns(strDataColumnName).Caption
+                            End If
+                        End If
+                    Next
+
+                    ' This count is the baseline RowActivate compares against to detect deleted rows.
+                    _iRows = _objDs.Tables(0).Rows.Count
+
+                    'Activate Row
+                    Dim iRowIndex As Integer = 0
+                    ' Sorting by IMPORT descending makes the first match the most recent import. With
+                    ' no match, row 0 is activated.
+                    Dim adrSelectNew() As DataRow = _objDs.Tables(0).Select(String.Format("F2 {0} AND F6_3 {1} AND F6_4 {2}", clsErp.DbNullString2(strOrderNumber), clsErp.DbNullString2(strDrawingNumber), clsErp.DbNullString2(strPartNumber)), "IMPORT DESC")
+                    If adrSelectNew.Count > 0 Then
+                        ' The index is taken from the table's own row order, not from any sorting or
+                        ' filtering applied in the grid.
+                        iRowIndex = _objDs.Tables(0).Rows.IndexOf(adrSelectNew(0))
+                    End If
+                    UGrid.RowIndexActivate(Me.UltraGrid1, iRowIndex)
+                Finally
+                    _objDbConn.Dispose()
+                End Try
             End If
 
         Catch ex As Exception
