@@ -203,37 +203,40 @@ Public Class frmStatus
                 Dim objCnn As System.Data.Common.DbConnection = myPlugin.Parent.DbPf.CreateConnection
                 objCnn.ConnectionString = myPlugin.Parent.dbDc.CnnStr
                 If objCnn.State <> ConnectionState.Open Then objCnn.Open()
-                Dim objCmd As System.Data.Common.DbCommand = objCnn.CreateCommand
-                ' The command is built once and reused for every file in the loop.
-                objCmd.CommandText = "UPDATE EXTRA SET " &
-                    "Integer01=@Integer01 " &
-                    "WHERE Filename=@Filename"
-                objCmd.Parameters.Add(clsDbPf.CreateParameter(objCmd, "@Integer01",
-                                                              DbType.Int16, System.DBNull.Value))
-                objCmd.Parameters.Add(clsDbPf.CreateParameter(objCmd, "@Filename",
-                                                              DbType.String, 225, System.DBNull.Value))
-                clsDbPf.CommandFix(objCmd)
-                For Each strFilename As String In strFiles
-                    ' Parameters are addressed by position: index 0 is @Integer01 and index 1 is
-                    ' @Filename, in the order they were added.
-                    objCmd.Parameters(0).Value = shoStatus
-                    objCmd.Parameters(1).Value = strFilename
-                    Dim objTrn As System.Data.Common.DbTransaction
-                    ' Each file gets its own transaction, so a failure rolls back only that file's
-                    ' update. Files handled earlier stay committed, and the rethrown exception
-                    ' stops the loop before the remaining files.
-                    objTrn = objCnn.BeginTransaction(IsolationLevel.ReadCommitted)
-                    Try
-                        objCmd.Transaction = objTrn
-                        objCmd.ExecuteNonQuery()
-                        objTrn.Commit()
-                    Catch ex As Exception
-                        objTrn.Rollback()
-                        Throw ex
-                    End Try
-                Next
-                ' Reached only when every update succeeded.
-                If Not objCnn.State = ConnectionState.Closed Then objCnn.Close()
+                Try
+                    Dim objCmd As System.Data.Common.DbCommand = objCnn.CreateCommand
+                    ' The command is built once and reused for every file in the loop.
+                    objCmd.CommandText = "UPDATE EXTRA SET " &
+                        "Integer01=@Integer01 " &
+                        "WHERE Filename=@Filename"
+                    objCmd.Parameters.Add(clsDbPf.CreateParameter(objCmd, "@Integer01",
+                                                                  DbType.Int16, System.DBNull.Value))
+                    objCmd.Parameters.Add(clsDbPf.CreateParameter(objCmd, "@Filename",
+                                                                  DbType.String, 225, System.DBNull.Value))
+                    clsDbPf.CommandFix(objCmd)
+                    For Each strFilename As String In strFiles
+                        ' Parameters are addressed by position: index 0 is @Integer01 and index 1 is
+                        ' @Filename, in the order they were added.
+                        objCmd.Parameters(0).Value = shoStatus
+                        objCmd.Parameters(1).Value = strFilename
+                        Dim objTrn As System.Data.Common.DbTransaction
+                        ' Each file gets its own transaction, so a failure rolls back only that file's
+                        ' update. Files handled earlier stay committed, and the rethrown exception
+                        ' stops the loop before the remaining files.
+                        objTrn = objCnn.BeginTransaction(IsolationLevel.ReadCommitted)
+                        Try
+                            objCmd.Transaction = objTrn
+                            objCmd.ExecuteNonQuery()
+                            objTrn.Commit()
+                        Catch ex As Exception
+                            objTrn.Rollback()
+                            Throw ex
+                        End Try
+                    Next
+                Finally
+                    ' Reached whether the updates succeed or fail.
+                    If Not objCnn.State = ConnectionState.Closed Then objCnn.Close()
+                End Try
 
                 ' A single file refreshes just its own row, while two or more files refresh all
                 ' rows.
@@ -315,7 +318,7 @@ Public Class frmStatus
 
                 ' Preselects the active row's current status. A DBNull status leaves no option
                 ' chosen.
-                If Plugin.Parent.objUltraGrid.ActiveRow.IsDataRow Then
+                If Not Plugin.Parent.objUltraGrid.ActiveRow Is Nothing AndAlso Plugin.Parent.objUltraGrid.ActiveRow.IsDataRow Then
                     If Not Plugin.Parent.objUltraGrid.ActiveRow.Cells("Integer01").Value Is System.DBNull.Value Then
                         UltraOptionSet1.Value = Plugin.Parent.objUltraGrid.ActiveRow.Cells("Integer01").Value
                     End If
