@@ -334,6 +334,8 @@ Public Class frmMain
   
   '------------------------------------------------------------------------------------------
   Private Function DsImport() As Boolean
+    Dim dbCnn As DbConnection = Nothing
+    Dim dbCnnStatus As DbConnection = Nothing
     ' Required folders (import, job, NC) that are missing end the run before anything is touched.
     ' With no .rdy files in the import folder's top level it returns False, and DoWork still goes
     ' on to the booked-job removal.
@@ -408,13 +410,13 @@ Public Class frmMain
       Dim sDcCnn As String = StA("DcCnn", "")
       _dbDc = New BrariTroCls(sDcCnn)
       _dbDc.Init()
-      Dim dbCnn As DbConnection = _dbDc.Pf.CreateConnection
+      dbCnn = _dbDc.Pf.CreateConnection
       dbCnn.ConnectionString = _dbDc.CnnStr
       ' Datenbank-Verbindung für Status-Daten
       Dim sDcCnnStatus As String = StA("DcCnnStatus", "")
       _dbDcStatus = New BrariTroCls(sDcCnnStatus)
       _dbDcStatus.Init()
-      Dim dbCnnStatus As DbConnection = _dbDcStatus.Pf.CreateConnection
+      dbCnnStatus = _dbDcStatus.Pf.CreateConnection
       dbCnnStatus.ConnectionString = _dbDcStatus.CnnStr
 
       If dbCnn.State = ConnectionState.Closed Then
@@ -537,6 +539,13 @@ Public Class frmMain
     Catch ex As Exception
       TxtFile.LogWrite(LogFile, "Error Method: " & GetMethod() & vbCrLf & ex.ToString & vbCrLf)
       Return (False)
+    Finally
+      If dbCnn IsNot Nothing AndAlso dbCnn.State <> ConnectionState.Closed Then
+        dbCnn.Close()
+      End If
+      If dbCnnStatus IsNot Nothing AndAlso dbCnnStatus.State <> ConnectionState.Closed Then
+        dbCnnStatus.Close()
+      End If
     End Try
   End Function
 
@@ -589,6 +598,7 @@ Public Class frmMain
     ' Processes one .rdy/.xml pair. Returns True to go on with the next file, also after an error
     ' that moved the files to the error folder. Returns False only on cancel or when the error
     ' handling itself failed, and that stops the whole import loop.
+    Dim sErrConfNo As String = "", sErrFilename As String = ""
     Try
       Dim sLogMsg As String = ""
       ' interne Variablen
@@ -956,6 +966,8 @@ Public Class frmMain
         ' The number counts as used only after the commit, so a rolled-back insert does not use
         ' one up.
         AddNewFilename(oLFnNo, sFileNameNew)
+        sErrConfNo = sConfNo
+        sErrFilename = sFileNameNew
       Catch dbErr
         dbTrans.Rollback()
         sLogMsg = "Error Method: " & GetMethod() & vbCrLf &
@@ -1204,10 +1216,13 @@ Public Class frmMain
         lstFiles = New List(Of String)
         lstFiles.AddRange(Directory.GetFiles(sDirJob, sFileNameNew & ".*", SearchOption.TopDirectoryOnly))
         ' Moves everything under the new number from sDirJob to this machine's job folder. The
-        ' count is the success check for the first machine.
+        ' count is the success check for the first machine; the drawing copied in before the run
+        ' counts only in simulation, which writes no job files.
         lstFiles = lstFiles.Distinct.ToList
         For Each sFileDummy In lstFiles
-          iPluginFilesCount += 1
+          If _SimulationPeps <> 0 OrElse Not String.Equals(Path.GetFileName(sFileDummy), sFileNameNew & "." & sDxfExt, StringComparison.OrdinalIgnoreCase) Then
+            iPluginFilesCount += 1
+          End If
           MoveFile(sFileDummy, oCamData.DirJob & "\" & Path.GetFileName(sFileDummy), True)
         Next
         '----
@@ -1315,6 +1330,10 @@ Public Class frmMain
         ' If the error-folder handling throws too, the False result stops the remaining files.
         SetDirError("Error Method: " & GetMethod() & vbCrLf & "RDY-File: " & sFileRdy & vbCrLf & ex.ToString & vbCrLf, sDirError, sFileRdy, "", "")
         TxtFile.LogWrite(LogFile, "Error Method: " & GetMethod() & vbCrLf & "RDY-File: " & sFileRdy & vbCrLf & ex.ToString & vbCrLf)
+        If sErrFilename.Length > 0 Then
+          SetNcStatus(dbCnnStatus, sErrConfNo, Now, enumSapStatus.NcError, "CAMMAN")
+          SetNcDataInteger01(dbCnn, sErrFilename, enumSapStatus.NcError)
+        End If
         Return (True)
       Catch ex1 As Exception
         TxtFile.LogWrite(LogFile, "Error Method: " & GetMethod() & vbCrLf & "RDY-File: " & sFileRdy & vbCrLf & ex1.ToString & vbCrLf)
@@ -1718,6 +1737,7 @@ Public Class frmMain
     ' Removes jobs with the booked status, files first, then the row. Runs only when _dbDc exists,
     ' which means DsImport got past its folder checks. The removal setting must also be on, and it
     ' defaults to off.
+    Dim dbCnn As DbConnection = Nothing
     Try
       If _dbDc Is Nothing Then
         Return (True)
@@ -1733,7 +1753,7 @@ Public Class frmMain
       '------------------------------------------------------------------------------------------
       Dim strStatus As String = ""
       '------------------------------------------------------------------------------------------
-      Dim dbCnn As DbConnection = _dbDc.Pf.CreateConnection
+      dbCnn = _dbDc.Pf.CreateConnection
       dbCnn.ConnectionString = _dbDc.CnnStr
       '------------------------------------------------------------------------------------------
       If dbCnn.State = ConnectionState.Closed Then
@@ -1794,6 +1814,10 @@ Public Class frmMain
     Catch ex As Exception
       TxtFile.LogWrite(LogFile, "Error Method: " & GetMethod() & vbCrLf & ex.ToString & vbCrLf)
       Return (False)
+    Finally
+      If dbCnn IsNot Nothing AndAlso dbCnn.State <> ConnectionState.Closed Then
+        dbCnn.Close()
+      End If
     End Try
   End Function
 
@@ -1972,6 +1996,7 @@ Public Class frmMain
 
   '------------------------------------------------------------------------------------------
   Private Function SimulationCreateSamples() As Boolean
+    Dim dbCnn As DbConnection = Nothing
     Try
       ' Test mode copies randomly picked sample sets into the import folder under new numbers.
       ' sDirError holds the import folder here.
@@ -1999,7 +2024,7 @@ Public Class frmMain
       Dim sDcCnn As String = StA("DcCnn", "")
       _dbDc = New BrariTroCls(sDcCnn)
       _dbDc.Init()
-      Dim dbCnn As DbConnection = _dbDc.Pf.CreateConnection
+      dbCnn = _dbDc.Pf.CreateConnection
       dbCnn.ConnectionString = _dbDc.CnnStr
       If dbCnn.State = ConnectionState.Closed Then
         dbCnn.Open()
@@ -2129,6 +2154,10 @@ Public Class frmMain
     Catch ex As Exception
       TxtFile.LogWrite(LogFile, "Error Method: " & GetMethod() & vbCrLf & ex.ToString & vbCrLf)
       Return (False)
+    Finally
+      If dbCnn IsNot Nothing AndAlso dbCnn.State <> ConnectionState.Closed Then
+        dbCnn.Close()
+      End If
     End Try
   End Function
 
