@@ -463,31 +463,34 @@ Partial Public Class dlgDataLake
         dcCnn = Dc.Pf.CreateConnection()
         dcCnn.ConnectionString = Dc.CnnStr
         If dcCnn.State <> ConnectionState.Open Then dcCnn.Open()
-        Dim _dcCmd As Common.DbCommand = dcCnn.CreateCommand
+        Try
+            Dim _dcCmd As Common.DbCommand = dcCnn.CreateCommand
 
-        _dcCmd = dcCnn.CreateCommand
+            _dcCmd = dcCnn.CreateCommand
 
-        _dcCmd.CommandText = "SELECT * FROM NCDATA WHERE FILENAME=@FILENAME"
-        _dcCmd.Parameters.Add(clsDbPf.CreateParameter(_dcCmd, "@FILENAME", DbType.String, 225, sFilename))
-        clsDbPf.CommandFix(_dcCmd)
-        dtD = New DataTable("NcData")
-        dtD.Load(_dcCmd.ExecuteReader)
+            _dcCmd.CommandText = "SELECT * FROM NCDATA WHERE FILENAME=@FILENAME"
+            _dcCmd.Parameters.Add(clsDbPf.CreateParameter(_dcCmd, "@FILENAME", DbType.String, 225, sFilename))
+            clsDbPf.CommandFix(_dcCmd)
+            dtD = New DataTable("NcData")
+            dtD.Load(_dcCmd.ExecuteReader)
 
-        ' Read Machine
-        Dim sMachine As String = String.Empty
-        For Each dr As DataRow In dtD.Rows
-            sMachine = dr("Machine").ToString
-            Exit For
-        Next
-        ' Read Machine
-        _dcCmd = dcCnn.CreateCommand
-        _dcCmd.CommandText = "SELECT * FROM MACHINE WHERE MACHINE=@MACHINE"
-        _dcCmd.Parameters.Add(clsDbPf.CreateParameter(_dcCmd, "@MACHINE", DbType.String, 100, sMachine))
-        clsDbPf.CommandFix(_dcCmd)
-        dtM = New DataTable()
-        dtM.Load(_dcCmd.ExecuteReader)
+            ' Read Machine
+            Dim sMachine As String = String.Empty
+            For Each dr As DataRow In dtD.Rows
+                sMachine = dr("Machine").ToString
+                Exit For
+            Next
+            ' Read Machine
+            _dcCmd = dcCnn.CreateCommand
+            _dcCmd.CommandText = "SELECT * FROM MACHINE WHERE MACHINE=@MACHINE"
+            _dcCmd.Parameters.Add(clsDbPf.CreateParameter(_dcCmd, "@MACHINE", DbType.String, 100, sMachine))
+            clsDbPf.CommandFix(_dcCmd)
+            dtM = New DataTable()
+            dtM.Load(_dcCmd.ExecuteReader)
 
-        If dcCnn.State <> ConnectionState.Closed Then dcCnn.Close()
+        Finally
+            If dcCnn.State <> ConnectionState.Closed Then dcCnn.Close()
+        End Try
     End Sub
 
     ''' <summary>
@@ -532,6 +535,8 @@ Partial Public Class dlgDataLake
             Catch Exception As Exception
                 dcTrans.Rollback()
                 Throw
+            Finally
+                If dcCnn.State = ConnectionState.Open Then dcCnn.Close()
             End Try
             If dcCnn.State = ConnectionState.Open Then dcCnn.Close()
         Catch ex As Exception
@@ -626,7 +631,7 @@ Partial Public Class dlgDataLake
         Try
             If _Filename.Length > 0 AndAlso Not _DsDataLakeUt Is Nothing AndAlso
                 _DsDataLakeUt.Tables("NcFile").Select(
-                    String.Format("Filename = '{0}' AND Checked = True AND Status = 0 OR Status = 2", _Filename.Replace("'", "''"))
+                    String.Format("Filename = '{0}' AND Checked = True AND (Status = 0 OR Status = 2)", _Filename.Replace("'", "''"))
                     ).Count > 0 Then
                 OK_Button.Enabled = True
             Else
