@@ -30,7 +30,7 @@ Public Class clsDataLake
         Dim objBlobClient As BlobClient = objBlobContainerClient.GetBlobClient(strBlobName)
 
         Using objStream As New MemoryStream(Text.Encoding.UTF8.GetBytes(strValue))
-            objBlobClient.Upload(objStream)
+            objBlobClient.Upload(objStream, True)
         End Using
     End Sub
 
