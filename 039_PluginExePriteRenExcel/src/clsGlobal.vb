@@ -370,26 +370,26 @@ Partial Public Class clsGlobal
 
         ' A parameterless SmtpClient takes host, port and credentials from the
         ' system.net/mailSettings section of the application configuration.
-        Dim smtpClient As New SmtpClient()
-        Dim message As New MailMessage()
+        Using smtpClient As New SmtpClient(), message As New MailMessage()
 
-        message.From = New MailAddress(strFrom)
-        message.To.Add(strTo)
-        For Each strCc As String In lstCc
-          message.CC.Add(strCc)
-        Next
-        message.Subject = strSubject
+          message.From = New MailAddress(strFrom)
+          message.To.Add(strTo)
+          For Each strCc As String In lstCc
+            message.CC.Add(strCc)
+          Next
+          message.Subject = strSubject
 
-        ' Plain text is the default. Example: a body containing "<HTML><body>" anywhere is sent as
-        ' HTML.
-        If strBody.IndexOf("<html", StringComparison.CurrentCultureIgnoreCase) = -1 Then
-          message.IsBodyHtml = False
-          message.Body = strBody
-        Else
-          message.IsBodyHtml = True
-          message.Body = strBody
-        End If
-        smtpClient.Send(message)
+          ' Plain text is the default. Example: a body containing "<HTML><body>" anywhere is sent as
+          ' HTML.
+          If strBody.IndexOf("<html", StringComparison.CurrentCultureIgnoreCase) = -1 Then
+            message.IsBodyHtml = False
+            message.Body = strBody
+          Else
+            message.IsBodyHtml = True
+            message.Body = strBody
+          End If
+          smtpClient.Send(message)
+        End Using
       End If
       Return True
 
@@ -441,30 +441,33 @@ Partial Public Class clsGlobal
         RedemptionLoader.DllLocation32Bit = System.IO.Path.Combine(EvteVik.EvteVik.AppDir, "redemption.dll")
         Dim rdoSession As Global.Redemption.RDOSession = RedemptionLoader.new_RDOSession()
         rdoSession.Logon()
-        Dim rdoList As Global.Redemption.RDOAddressList = If(OALType = clsAllUserSettings.enumOALType.GAL, rdoSession.AddressBook.GAL, Nothing)
-        If rdoList Is Nothing Then rdoList = rdoSession.AddressBook.PAB
+        Try
+          Dim rdoList As Global.Redemption.RDOAddressList = If(OALType = clsAllUserSettings.enumOALType.GAL, rdoSession.AddressBook.GAL, Nothing)
+          If rdoList Is Nothing Then rdoList = rdoSession.AddressBook.PAB
 
-        Dim rdoEntries As Object
-        If strFilter.IndexOf("@") > -1 Then
-          Dim rdoSearch As Global.Redemption.RDOAddressListSearch = rdoList.Search()
-          rdoSearch.Fields(Global.Redemption.MAPITags.PR_PrimarySMTPAddress) = strFilter
-          rdoEntries = rdoSearch.GetResults
-        Else
-          rdoEntries = rdoList.ResolveNameEx(strFilter)
-        End If
-        For Each rdoAddress As Global.Redemption.RDOAddressEntry In rdoEntries
-          Dim dr As DataRow = dtReturn.NewRow
-          For Each col In {"Address", "Alias", "AssistantName", "BusinessTelephoneNumber", "City", "Comments", "CompanyName", "Department", "DisplayType", "EntryID", "FirstName", "JobTitle", "LastName", "MobileTelephoneNumber", "Name", "NTAccountName", "NTAccountSid", "PostalCode", "SMTPAddress", "StateOrProvince", "StreetAddress", "Type"}
-            dr(col) = CallByName(rdoAddress, col, CallType.Get)
+          Dim rdoEntries As Object
+          If strFilter.IndexOf("@") > -1 Then
+            Dim rdoSearch As Global.Redemption.RDOAddressListSearch = rdoList.Search()
+            rdoSearch.Fields(Global.Redemption.MAPITags.PR_PrimarySMTPAddress) = strFilter
+            rdoEntries = rdoSearch.GetResults
+          Else
+            rdoEntries = rdoList.ResolveNameEx(strFilter)
+          End If
+          For Each rdoAddress As Global.Redemption.RDOAddressEntry In rdoEntries
+            Dim dr As DataRow = dtReturn.NewRow
+            For Each col In {"Address", "Alias", "AssistantName", "BusinessTelephoneNumber", "City", "Comments", "CompanyName", "Department", "DisplayType", "EntryID", "FirstName", "JobTitle", "LastName", "MobileTelephoneNumber", "Name", "NTAccountName", "NTAccountSid", "PostalCode", "SMTPAddress", "StateOrProvince", "StreetAddress", "Type"}
+              dr(col) = CallByName(rdoAddress, col, CallType.Get)
+            Next
+            dr("OfficeLocation") = rdoAddress.OfficeLocation
+            dr("PR_OFFICE_LOCATION_A") = RdoAddressEntityFieldValue(rdoAddress.Fields(Global.Redemption.MAPITags.PR_OFFICE_LOCATION_A))
+            dr("PR_EMS_AB_DESCRIPTION") = RdoAddressEntityFieldValue(rdoAddress.Fields(Global.Redemption.MAPITags.PR_EMS_AB_DESCRIPTION))
+            dr("PR_PRIMARY_FAX_NUMBER") = RdoAddressEntityFieldValue(rdoAddress.Fields(Global.Redemption.MAPITags.PR_PRIMARY_FAX_NUMBER))
+            dtReturn.Rows.Add(dr)
+            If bolFirst Then Exit For
           Next
-          dr("OfficeLocation") = rdoAddress.Address
-          dr("PR_OFFICE_LOCATION_A") = RdoAddressEntityFieldValue(rdoAddress.Fields(Global.Redemption.MAPITags.PR_OFFICE_LOCATION_A))
-          dr("PR_EMS_AB_DESCRIPTION") = RdoAddressEntityFieldValue(rdoAddress.Fields(Global.Redemption.MAPITags.PR_EMS_AB_DESCRIPTION))
-          dr("PR_PRIMARY_FAX_NUMBER") = RdoAddressEntityFieldValue(rdoAddress.Fields(Global.Redemption.MAPITags.PR_PRIMARY_FAX_NUMBER))
-          dtReturn.Rows.Add(dr)
-          If bolFirst Then Exit For
-        Next
-        rdoSession.Logoff()
+        Finally
+          rdoSession.Logoff()
+        End Try
       End If
       Return dtReturn
     Catch ex As Exception
@@ -561,28 +564,31 @@ Partial Public Class clsGlobal
 
         Dim mySession As Global.Redemption.RDOSession = RedemptionLoader.new_RDOSession()
         mySession.Logon()
+        Try
 
-        ' The mail is created in the default Outbox of the logged-on profile and is saved before
-        ' it is sent.
-        Dim myMail As Global.Redemption.RDOMail = mySession.GetDefaultFolder(Global.Redemption.rdoDefaultFolders.olFolderOutbox).Items.Add
+          ' The mail is created in the default Outbox of the logged-on profile and is saved before
+          ' it is sent.
+          Dim myMail As Global.Redemption.RDOMail = mySession.GetDefaultFolder(Global.Redemption.rdoDefaultFolders.olFolderOutbox).Items.Add
 
-        myMail.SenderEmailAddress = strFrom
-        myMail.Recipients.Add(strTo)
-        ' An empty strCc leaves CC untouched. A non-empty one is passed on as one string.
-        If (strCc.Length > 0) Then
-          myMail.CC = strCc
-        End If
-        myMail.Subject = strSubject
-        ' Any "<html" in the body, case ignored, selects HTML. SmtpSendMail uses the same rule.
-        If strBody.IndexOf("<html", StringComparison.CurrentCultureIgnoreCase) = -1 Then
-          myMail.Body = strBody
-        Else
-          myMail.HTMLBody = strBody
-        End If
-        myMail.Save()
-        myMail.Send()
+          myMail.SenderEmailAddress = strFrom
+          myMail.Recipients.Add(strTo)
+          ' An empty strCc leaves CC untouched. A non-empty one is passed on as one string.
+          If (strCc.Length > 0) Then
+            myMail.CC = strCc
+          End If
+          myMail.Subject = strSubject
+          ' Any "<html" in the body, case ignored, selects HTML. SmtpSendMail uses the same rule.
+          If strBody.IndexOf("<html", StringComparison.CurrentCultureIgnoreCase) = -1 Then
+            myMail.Body = strBody
+          Else
+            myMail.HTMLBody = strBody
+          End If
+          myMail.Save()
+          myMail.Send()
 
-        mySession.Logoff()
+        Finally
+          mySession.Logoff()
+        End Try
       End If
 
       Return True
@@ -655,7 +661,7 @@ Partial Public Class clsGlobal
       .Columns.Add("TelephoneNumber", GetType(String))
       .Columns.Add("Date", GetType(Date))
 
-      .PrimaryKey = New DataColumn() {.Columns("EntryID")}
+      .PrimaryKey = New DataColumn() {}
     End With
 
     Return dt
@@ -903,10 +909,10 @@ Partial Public Class clsGlobal
     ' PATINDEX('%[^0-9]%', x) = 0 holds only when x contains no character other than a digit. A
     ' name such as "A100" therefore never counts.
     Const strSQL As String = "SELECT MAX(U.V) FROM (" &
-                              "SELECT MAX(Filename) as V" &
+                              "SELECT MAX(CASE WHEN PATINDEX('%[^0-9]%', Filename) = 0 AND LEN(Filename) > 0 THEN CAST(Filename AS DECIMAL(38, 0)) END) as V" &
                               " FROM DATA WHERE PATINDEX('%[^0-9]%', Filename) = 0" &
                               " UNION" &
-                              " SELECT MAX(ProgramNumber) as V" &
+                              " SELECT MAX(CASE WHEN PATINDEX('%[^0-9]%', ProgramNumber) = 0 AND LEN(ProgramNumber) > 0 THEN CAST(ProgramNumber AS DECIMAL(38, 0)) END) as V" &
                               " FROM DATA WHERE PATINDEX('%[^0-9]%', ProgramNumber) = 0" &
                               ") as U"
     Dim objCmd As New SqlClient.SqlCommand(strSQL, objCnn)
@@ -1123,8 +1129,9 @@ Partial Public Class clsGlobal
       objTran.Rollback()
       Throw ex
 
+    Finally
+      objCnn.Close()
     End Try
-    objCnn.Close()
 
     Return True
   End Function
@@ -1628,6 +1635,8 @@ Partial Public Class clsGlobal
         objTran.Rollback()
         Throw ex
 
+      Finally
+        objCnn.Close()
       End Try
     End If
     ' End: Update
@@ -2820,15 +2829,18 @@ Partial Public Class clsGlobal
 
     Dim objCnn As New SqlClient.SqlConnection(cnnStringBuilder.ConnectionString)
     objCnn.Open()
+    Try
 
-    ' The column name is quoted as an identifier, and both values are passed as parameters.
-    Dim strSQL As String = String.Format("UPDATE T_LIEFERER SET {0} = @ValueNew  WHERE LIEFERER_KEY = @LIEFERER_KEY", New SqlClient.SqlCommandBuilder().QuoteIdentifier(If(colName, "")), intLIEFERER_KEY)
-    Dim objCmd As New SqlClient.SqlCommand(strSQL, objCnn)
-    objCmd.Parameters.AddWithValue("@ValueNew", strValueNew)
-    objCmd.Parameters.AddWithValue("@LIEFERER_KEY", intLIEFERER_KEY)
-    objCmd.ExecuteNonQuery()
+      ' The column name is quoted as an identifier, and both values are passed as parameters.
+      Dim strSQL As String = String.Format("UPDATE T_LIEFERER SET {0} = @ValueNew  WHERE LIEFERER_KEY = @LIEFERER_KEY", New SqlClient.SqlCommandBuilder().QuoteIdentifier(If(colName, "")), intLIEFERER_KEY)
+      Dim objCmd As New SqlClient.SqlCommand(strSQL, objCnn)
+      objCmd.Parameters.AddWithValue("@ValueNew", strValueNew)
+      objCmd.Parameters.AddWithValue("@LIEFERER_KEY", intLIEFERER_KEY)
+      objCmd.ExecuteNonQuery()
 
-    objCnn.Close()
+    Finally
+      objCnn.Close()
+    End Try
   End Sub
 
   Public Shared Function GetAllEMails(ByVal text As String) As List(Of String)
