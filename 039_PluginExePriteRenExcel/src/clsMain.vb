@@ -238,7 +238,7 @@ Public Class clsMain
             If bAppActivate Then
                 ' A failed activation is ignored, since the caller exits either way.
                 Try
-                    AppActivate(Process.GetProcessesByName(Process.GetCurrentProcess.ProcessName)(1).Id)
+                    AppActivate(Array.Find(Process.GetProcessesByName(Process.GetCurrentProcess.ProcessName), Function(p) p.Id <> Process.GetCurrentProcess.Id).Id)
                 Catch ex As Exception
                 End Try
             End If
