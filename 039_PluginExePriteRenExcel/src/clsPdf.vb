@@ -229,9 +229,9 @@ Private Shared _PdfModeSettingsCam As Integer = 0
     Private Shared Sub PdfPrint(ByVal pdfFile As String, ByVal printerName As String)
         Dim prc As New System.Diagnostics.Process
         prc.StartInfo.WindowStyle = ProcessWindowStyle.Hidden
-        prc.StartInfo.Verb = "print"
+        prc.StartInfo.Verb = "printto"
         prc.StartInfo.FileName = pdfFile
-        ' The printer name is quoted so that a name with spaces stays one argument for the "print"
+        ' The printer name is quoted so that a name with spaces stays one argument for the "printto"
         ' verb.
         prc.StartInfo.Arguments = """" & printerName & """"
         prc.StartInfo.CreateNoWindow = True
@@ -241,8 +241,7 @@ Private Shared _PdfModeSettingsCam As Integer = 0
         ' The print handler gets up to 3000 ms. After that its main window is asked to close. If
         ' that request cannot be sent, the process is killed so no hidden viewer stays behind.
         If Not prc.HasExited Then
-            prc.WaitForExit(3000)
-            If Not prc.CloseMainWindow Then
+            If Not prc.WaitForExit(3000) AndAlso Not prc.CloseMainWindow Then
                 prc.Kill()
             End If
         End If
