@@ -222,6 +222,7 @@ Public Class dlgCnn
 	End Sub
 
 	Private Sub DataLoadEmb5()
+		Dim conn As Data.Common.DbConnection = Nothing
 		Try
 			'
 			_dt = New DataTable
@@ -229,7 +230,6 @@ Public Class dlgCnn
 			' SqlConnection und SqlCommand
 			' ============================
 			'
-			Dim conn As Data.Common.DbConnection = Nothing
 			conn = clsGlobal.GetDbConnection(_CnnDataSource, _CnnInitialCatalog, _CnnUserId, _CnnPassword)
 			If conn.State = ConnectionState.Closed Then conn.Open()
 			Dim sql As String = Nothing
@@ -247,6 +247,8 @@ Public Class dlgCnn
 			If conn.State = ConnectionState.Open Then conn.Close()
 		Catch ex As Exception
 			MsgBox(ex.ToString, vbOKOnly Or vbCritical)
+		Finally
+			If conn IsNot Nothing AndAlso conn.State = ConnectionState.Open Then conn.Close()
 		End Try
 	End Sub
 
@@ -290,6 +292,7 @@ Public Class dlgCnn
 	End Function
 
 	Private Function DataUpdateToDb() As Integer
+		Dim conn As Data.Common.DbConnection = Nothing
 		Try
 			'
 			' -1=ex
@@ -315,7 +318,6 @@ Public Class dlgCnn
 			' SqlConnection und SqlTransaction
 			' ================================
 			'
-			Dim conn As Data.Common.DbConnection = Nothing
 			conn = clsGlobal.GetDbConnection(_CnnDataSource, _CnnInitialCatalog, _CnnUserId, _CnnPassword)
 			If conn.State = ConnectionState.Closed Then conn.Open()
 			With _da
@@ -339,12 +341,13 @@ Public Class dlgCnn
 				_dt.AcceptChanges()
 				ret = 1
 			Catch ex As Exception
-				' A failed save rolls back and discards all edits in _dt. The rethrow lets the
+				' A failed save rolls back and keeps all edits in _dt so the save can be retried. The rethrow lets the
 				' outer handler show the error and return -1, so the 2 set here is never returned.
 				tran.Rollback()
-				_dt.RejectChanges()
 				ret = 2
 				Throw 'Throw ohne Parameter zum Erhalt der kompletten Fehlerdetails!
+			Finally
+				tran.Dispose()
 			End Try
 			If conn.State = ConnectionState.Open Then conn.Close()
 			'
@@ -353,6 +356,8 @@ Public Class dlgCnn
 		Catch ex As Exception
 			MsgBox(ex.ToString, vbOKOnly Or vbCritical)
 			Return -1
+		Finally
+			If conn IsNot Nothing AndAlso conn.State = ConnectionState.Open Then conn.Close()
 		End Try
 	End Function
 
