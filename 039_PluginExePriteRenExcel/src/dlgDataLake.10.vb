@@ -18,13 +18,14 @@ Partial Public Class dlgDataLake
     Dim strElecTranslMode As String
     Dim strCnnStr As String
     Dim cDA As BrariTroCls
-    Dim oSQLCon As Common.DbConnection
+    Dim oSQLCon As Common.DbConnection = Nothing
     Dim sSQL As String
-    Dim cmdDb As Common.DbCommand
-    Dim oSQLTrans As Common.DbTransaction
+    Dim cmdDb As Common.DbCommand = Nothing
+    Dim oSQLTrans As Common.DbTransaction = Nothing
     Dim s1 As List(Of String)
     Dim s2 As List(Of String)
     Dim txtDelta As Text.StringBuilder
+    Dim bCommitted As Boolean = False
 
     Try
       If _strFilename.Length = 0 Then Exit Sub
@@ -164,6 +165,7 @@ Partial Public Class dlgDataLake
         cmdDb.ExecuteNonQuery()
 
         oSQLTrans.Commit()
+        bCommitted = True
 
         ' The in-memory rows change only after the commit, so a failed update leaves them with
         ' their old values. The conditions repeat those used to build the SET list.
@@ -180,7 +182,7 @@ Partial Public Class dlgDataLake
 
       Catch ex As Exception
         ' The rollback happens before rethrowing, so the caller sees the original error.
-        oSQLTrans.Rollback()
+        If Not bCommitted Then oSQLTrans.Rollback()
         Throw
       End Try
 
@@ -190,6 +192,10 @@ Partial Public Class dlgDataLake
 
     Catch ex As Exception
       Throw
+    Finally
+      If oSQLTrans IsNot Nothing Then oSQLTrans.Dispose()
+      If cmdDb IsNot Nothing Then cmdDb.Dispose()
+      If oSQLCon IsNot Nothing Then oSQLCon.Dispose()
     End Try
 
   End Sub
