@@ -33,6 +33,7 @@ Partial Public Class dlgDataLake
                 Exit Sub
             End If
 
+            Dim HsMissing As New HashSet(Of String)(StringComparer.OrdinalIgnoreCase)
             For Each drD As DataRow In _dtD.Rows
                 Dim Filename As String = drD.Item("Filename").ToString
                 Dim Machine As String = drD.Item("Machine").ToString
@@ -142,11 +143,17 @@ Partial Public Class dlgDataLake
                         _DsDataLakeUt.Tables("NcFile").Merge(dsMemo05.Tables("NcFile"), False)
                         _DsDataLakeUt.AcceptChanges()
 
+                        Dim HsMemo05 As New HashSet(Of String)(StringComparer.OrdinalIgnoreCase)
+                        For Each drM05 As DataRow In dsMemo05.Tables("NcFile").Rows
+                            HsMemo05.Add(drM05("FullFile").ToString)
+                        Next drM05
+
                         For Each drF As DataRow In _DsDataLakeUt.Tables("NcFile").Rows
                             Dim FullFile As String = drF("FullFile").ToString
                             ' Rows this record's scan found on disk already carry fresh values;
-                            ' only rows known from Memo05 alone are refreshed below.
-                            If HsF01.Contains(FullFile) Then Continue For
+                            ' only rows from this record's Memo05 that the scan did not find are
+                            ' refreshed below.
+                            If HsF01.Contains(FullFile) OrElse Not HsMemo05.Contains(FullFile) Then Continue For
 
                             Dim FiF01 As New FileInfo(FullFile)
 
@@ -185,6 +192,7 @@ Partial Public Class dlgDataLake
                                 GetFileInfo(drF, FiF01)
                             Else
                                 drF("Status") = 1
+                                HsMissing.Add(FullFile)
                             End If
                         Next drF
                         _DsDataLakeUt.AcceptChanges()
@@ -200,6 +208,7 @@ Partial Public Class dlgDataLake
             ' when only an export hash exists, 2 when both exist and differ, 3 when they match.
             ' Two empty hashes compare equal and so also give 3.
             For Each drF As DataRow In _DsDataLakeUt.Tables("NcFile").Rows
+                If HsMissing.Contains(drF("FullFile").ToString) Then Continue For
                 Dim strHash As String = drF("Hash").ToString
                 Dim strExportHash As String = drF("ExportHash").ToString
                 Dim Status01 As Integer = 0
