@@ -326,10 +326,8 @@ Partial Public Class dlgDataLake
                 strUniqueID = GetStrBetween(strFileName, "_Nr.", "_").Trim()
                 If strUniqueID.Length = 0 Then
                     strUniqueID = GetStrBetween(strFullFilename1, "_Nr.", ".").Trim()
-                    If strUniqueID.Length = 0 Then
-                        Return strUniqueID
-                    End If
                 End If
+                Return strUniqueID
             End If
 
             ' Underscores decide the fallback. Exactly one means the whole name is the ID. Two or
