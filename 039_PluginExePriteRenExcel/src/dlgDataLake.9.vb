@@ -399,6 +399,7 @@ Partial Public Class dlgDataLake
                 Dim dr As DataRow = CType(DirectCast(e.Element.GetContext(GetType(UltraGridRow)), UltraGridRow).ListObject, DataRowView).Row
                 If dr.HasErrors Then
                     If dr.RowError.IndexOf(vbCrLf) = -1 Then
+                        _Utti.ToolTipTitle = String.Empty
                         _Utti.ToolTipText = dr.RowError
                     Else
                         Dim spString() As String
@@ -476,6 +477,7 @@ Partial Public Class dlgDataLake
                 drO.AcceptChanges()
                 _dtOutlook.AcceptChanges()
             End If
+            dlgR.Dispose()
 
         Catch ex As Exception
             MsgBox(ex.ToString, MsgBoxStyle.SystemModal Or MsgBoxStyle.Critical, My.Application.Info.AssemblyName)
