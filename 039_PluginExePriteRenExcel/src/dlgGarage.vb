@@ -23,8 +23,8 @@ Public Class dlgGarage
                     ' Only written when something changed, so an untouched list leaves the file as
                     ' it is. If WriteXml throws, the message is shown and the dialog stays open,
                     ' because DialogResult is set afterwards.
-                    _dt.AcceptChanges()
                     _dt.WriteXml(_xmlFile)
+                    _dt.AcceptChanges()
                 End If
 
                 DialogResult = DialogResult.OK
