@@ -489,6 +489,7 @@ Public Class dlgOutlook 'visibilty friend macht das Control für Codeübernahme 
                 drSource.AcceptChanges() 'setzt die Rowerror zurück
                 _dtOutlook.AcceptChanges()
             End If
+            d.Dispose()
         Catch ex As Exception
             MsgBox(ex.ToString, MsgBoxStyle.Critical + MsgBoxStyle.SystemModal, My.Application.Info.AssemblyName)
         End Try
@@ -629,8 +630,8 @@ Public Class dlgOutlook 'visibilty friend macht das Control für Codeübernahme 
                 ds.ReadXml(_xmlFile)
                 ds.AcceptChanges()
 
-                ' Columns are created only when the table is new, from the fields changed in this
-                ' save.
+                ' Columns are created from the fields changed in this save when the table is new,
+                ' and missing ones are added to an existing table.
                 If Not ds.Tables.Contains("NcDataUpdate") Then
                     Dim dtNew As DataTable = ds.Tables.Add("NcDataUpdate")
                     For Each s As String In lstFld
@@ -640,6 +641,9 @@ Public Class dlgOutlook 'visibilty friend macht das Control für Codeübernahme 
                 End If
 
                 Dim dt As DataTable = ds.Tables("NcDataUpdate")
+                For Each s As String In lstFld
+                    If Not dt.Columns.Contains(s) Then dt.Columns.Add(s)
+                Next
                 ' The table holds exactly one row; values from an earlier save are cleared.
                 dt.Rows.Clear() 'immer nur eine Row
 
@@ -725,6 +729,11 @@ Public Class dlgOutlook 'visibilty friend macht das Control für Codeübernahme 
             Catch ex As Exception
                 t.Rollback()
                 Throw
+            Finally
+                t.Dispose()
+                cmd.Dispose()
+                If c.State = ConnectionState.Open Then c.Close()
+                c.Dispose()
             End Try
 
             If c.State = ConnectionState.Open Then c.Close()
