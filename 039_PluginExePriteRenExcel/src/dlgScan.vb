@@ -383,11 +383,12 @@ Public Class dlgScan
                 Exit Sub
             End If
             For Each item As ListViewItem In ListView1.SelectedItems
-                Dim p As New System.Diagnostics.Process()
-                ' Opens the file with the program Windows associates with its type.
-                p.StartInfo.FileName = item.Name
-                p.StartInfo.UseShellExecute = True
-                p.Start()
+                Using p As New System.Diagnostics.Process()
+                    ' Opens the file with the program Windows associates with its type.
+                    p.StartInfo.FileName = item.Name
+                    p.StartInfo.UseShellExecute = True
+                    p.Start()
+                End Using
             Next
         Catch ex As Exception
             MsgBox(ex.ToString, MsgBoxStyle.Critical Or MsgBoxStyle.SystemModal, My.Application.Info.AssemblyName)
