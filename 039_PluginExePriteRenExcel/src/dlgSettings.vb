@@ -171,8 +171,9 @@ Public Class dlgSettings
 
   Private Sub btn_UidFile_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btn_UidFile.Click
     Try
-      Dim dlg As New dlgUid(_Settings.FileUid)
-      dlg.ShowDialog(Me)
+      Using dlg As New dlgUid(_Settings.FileUid)
+        dlg.ShowDialog(Me)
+      End Using
     Catch ex As Exception
       MsgBox(ex.ToString, MsgBoxStyle.Critical + MsgBoxStyle.SystemModal, My.Application.Info.AssemblyName)
     End Try
@@ -180,8 +181,9 @@ Public Class dlgSettings
 
   Private Sub btn_TplFile_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btn_TplFile.Click
     Try
-      Dim dlg As New dlgTpl(_Settings.FileTpl, _Settings.DirTpl, True)
-      dlg.ShowDialog(Me)
+      Using dlg As New dlgTpl(_Settings.FileTpl, _Settings.DirTpl, True)
+        dlg.ShowDialog(Me)
+      End Using
     Catch ex As Exception
       MsgBox(ex.ToString, MsgBoxStyle.Critical + MsgBoxStyle.SystemModal, My.Application.Info.AssemblyName)
     End Try
@@ -191,8 +193,9 @@ Public Class dlgSettings
     Try
       ' The last argument is a filter. Only the CAQ connection passes one, and the others pass
       ' Nothing.
-      Dim dlg As New dlgCnn(dlgCnn.enumDataSource.emb5, _Settings.CnnDataSource, _Settings.CnnInitialCatalog, _Settings.CnnUserId, _Settings.CnnPassword, Nothing)
-      dlg.ShowDialog(Me)
+      Using dlg As New dlgCnn(dlgCnn.enumDataSource.emb5, _Settings.CnnDataSource, _Settings.CnnInitialCatalog, _Settings.CnnUserId, _Settings.CnnPassword, Nothing)
+        dlg.ShowDialog(Me)
+      End Using
     Catch ex As Exception
       MsgBox(ex.ToString, MsgBoxStyle.Critical + MsgBoxStyle.SystemModal, My.Application.Info.AssemblyName)
     End Try
@@ -200,8 +203,9 @@ Public Class dlgSettings
 
   Private Sub btn_Rdo_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btn_Rdo.Click
     Try
-      Dim dlg As New dlgRdo(_Settings.OALType)
-      dlg.ShowDialog(Me)
+      Using dlg As New dlgRdo(_Settings.OALType)
+        dlg.ShowDialog(Me)
+      End Using
     Catch ex As Exception
       MsgBox(ex.ToString, MsgBoxStyle.Critical + MsgBoxStyle.SystemModal, My.Application.Info.AssemblyName)
     End Try
@@ -209,8 +213,9 @@ Public Class dlgSettings
 
   Private Sub btn_Edt_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btn_Edt.Click
     Try
-      Dim dlg As New dlgEdt(_Settings.FileEdt, _Settings.OALType, _Settings.CnnDataSource, _Settings.CnnInitialCatalog, _Settings.CnnUserId, _Settings.CnnPassword)
-      dlg.ShowDialog(Me)
+      Using dlg As New dlgEdt(_Settings.FileEdt, _Settings.OALType, _Settings.CnnDataSource, _Settings.CnnInitialCatalog, _Settings.CnnUserId, _Settings.CnnPassword)
+        dlg.ShowDialog(Me)
+      End Using
     Catch ex As Exception
       MsgBox(ex.ToString, MsgBoxStyle.Critical + MsgBoxStyle.SystemModal, My.Application.Info.AssemblyName)
     End Try
@@ -218,8 +223,9 @@ Public Class dlgSettings
 
   Private Sub btn_Caq_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btn_Caq.Click
     Try
-      Dim dlg As New dlgCnn(dlgCnn.enumDataSource.caq, _Settings.CaqDataSource, _Settings.CaqInitialCatalog, _Settings.CaqUserId, _Settings.CaqPassword, _Settings.CaqFilter)
-      dlg.ShowDialog(Me)
+      Using dlg As New dlgCnn(dlgCnn.enumDataSource.caq, _Settings.CaqDataSource, _Settings.CaqInitialCatalog, _Settings.CaqUserId, _Settings.CaqPassword, _Settings.CaqFilter)
+        dlg.ShowDialog(Me)
+      End Using
     Catch ex As Exception
       MsgBox(ex.ToString, MsgBoxStyle.Critical + MsgBoxStyle.SystemModal, My.Application.Info.AssemblyName)
     End Try
@@ -227,8 +233,9 @@ Public Class dlgSettings
 
   Private Sub btn_Das_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btn_Das.Click
     Try
-      Dim dlg As New dlgGarage(_Settings.DasFileGarage)
-      dlg.ShowDialog(Me)
+      Using dlg As New dlgGarage(_Settings.DasFileGarage)
+        dlg.ShowDialog(Me)
+      End Using
     Catch ex As Exception
       MsgBox(ex.ToString, MsgBoxStyle.Critical + MsgBoxStyle.SystemModal, My.Application.Info.AssemblyName)
     End Try
@@ -236,8 +243,9 @@ Public Class dlgSettings
 
   Private Sub btn_Ord_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btn_Ord.Click
     Try
-      Dim dlg As New dlgCnn(dlgCnn.enumDataSource.ord, _Settings.OrdDataSource, _Settings.OrdInitialCatalog, _Settings.OrdUserId, _Settings.OrdPassword, Nothing)
-      dlg.ShowDialog(Me)
+      Using dlg As New dlgCnn(dlgCnn.enumDataSource.ord, _Settings.OrdDataSource, _Settings.OrdInitialCatalog, _Settings.OrdUserId, _Settings.OrdPassword, Nothing)
+        dlg.ShowDialog(Me)
+      End Using
     Catch ex As Exception
       MsgBox(ex.ToString, MsgBoxStyle.Critical + MsgBoxStyle.SystemModal, My.Application.Info.AssemblyName)
     End Try
@@ -364,8 +372,9 @@ Public Class dlgSettings
 
   Private Sub btn_DataLakeColChooser_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btn_DataLakeColChooser.Click
     Try
-      Dim dlg As New dlgDataLakeColChooser(_Settings.DataLakeColChooserFile)
-      dlg.ShowDialog(Me)
+      Using dlg As New dlgDataLakeColChooser(_Settings.DataLakeColChooserFile)
+        dlg.ShowDialog(Me)
+      End Using
     Catch ex As Exception
       MsgBox(ex.ToString, MsgBoxStyle.Critical + MsgBoxStyle.SystemModal, My.Application.Info.AssemblyName)
     End Try
