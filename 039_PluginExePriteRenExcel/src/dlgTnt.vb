@@ -92,7 +92,7 @@ Public Class dlgTnt
       If (File.Exists(_pdfFile)) Then File.Delete(_pdfFile)
 
 
-      _dtX = LoadDataFromXml()
+      _dtX = If(LoadDataFromXml(), New DataTable)
 
       For Each ctrl As Control In Panel1.Controls
         If (TypeOf ctrl Is TextBox AndAlso ctrl.Name.StartsWith("tb_")) Then ToolTip1.SetToolTip(ctrl, ctrl.Name)
@@ -199,7 +199,7 @@ Public Class dlgTnt
         ElseIf (col.ColumnName.ToLower = "Department".ToLower) Then
           tb_Delivery_Address_06.Text = item.DRow("Department").ToString
         ElseIf (col.ColumnName.ToLower = "BusinessTelephoneNumber".ToLower) Then
-          tb_Delivery_Address_07.Text = item.DRow("BusinessTelephoneNumber").ToString
+          If (item.DRow("BusinessTelephoneNumber").ToString.Length > 0 OrElse Not item.DRow.Table.Columns.Contains("MobileTelephoneNumber")) Then tb_Delivery_Address_07.Text = item.DRow("BusinessTelephoneNumber").ToString
         ElseIf (col.ColumnName.ToLower = "MobileTelephoneNumber".ToLower) Then
           ' The mobile number is used only when the business number is empty, whatever the column
           ' order.
