@@ -174,7 +174,7 @@ Public Class dlgUidOutlook
                 End If
 
                 Me.Text = "Email: 0"
-                Dim sw As New Stopwatch
+                Dim sw As Stopwatch = Stopwatch.StartNew()
                 ' Disabled during the load so a second click cannot start another fill. It is
                 ' re-enabled in Finally.
                 Button1.Enabled = False
@@ -388,8 +388,8 @@ Public Class dlgUidOutlook
                 myTimer.Dispose() 'Zähler beenden
                 rcct.Dispose()
             End If
+            oRDOSession.Logoff()
         End Try
-        oRDOSession.Logoff()
 
         Return blnReturn
     End Function
@@ -403,23 +403,26 @@ Public Class dlgUidOutlook
         Redemption.RedemptionLoader.DllLocation32Bit = System.IO.Path.Combine(EvteVik.AppDir(), "redemption.dll")
         Dim oRDOSession = Redemption.RedemptionLoader.new_RDOSession()
         oRDOSession.Logon()
-        Dim intUseEx As Integer = 0
-        Dim ab As Global.Redemption.RDOAddressBook = oRDOSession.AddressBook
-        Dim oRDOAddressList As Global.Redemption.RDOAddressList = ab.GAL
-        If oRDOAddressList Is Nothing Then
-            oRDOAddressList = ab.PAB()
-            intUseEx = 1
-        End If
-        Dim oRDOAddressEntry1 As Global.Redemption.RDOAddressEntry = Nothing
-        If intUseEx = 0 Then
-            oRDOAddressEntry1 = oRDOAddressList.AddressEntries.Item(strIndex1)
-        Else
-            oRDOAddressEntry1 = oRDOAddressList.ResolveNameEx(strIndex1)
-        End If
-        Dim hs As New HashSet(Of String)(StringComparer.OrdinalIgnoreCase)
-        DtAddressFillEntry(oRDOAddressEntry1, dt, ct, hs)
+        Try
+            Dim intUseEx As Integer = 0
+            Dim ab As Global.Redemption.RDOAddressBook = oRDOSession.AddressBook
+            Dim oRDOAddressList As Global.Redemption.RDOAddressList = ab.GAL
+            If oRDOAddressList Is Nothing Then
+                oRDOAddressList = ab.PAB()
+                intUseEx = 1
+            End If
+            Dim oRDOAddressEntry1 As Global.Redemption.RDOAddressEntry = Nothing
+            If intUseEx = 0 Then
+                oRDOAddressEntry1 = oRDOAddressList.AddressEntries.Item(strIndex1)
+            Else
+                oRDOAddressEntry1 = oRDOAddressList.ResolveNameEx(strIndex1)
+            End If
+            Dim hs As New HashSet(Of String)(StringComparer.OrdinalIgnoreCase)
+            DtAddressFillEntry(oRDOAddressEntry1, dt, ct, hs)
 
-        oRDOSession.Logoff()
+        Finally
+            oRDOSession.Logoff()
+        End Try
 
     End Sub
 
@@ -456,7 +459,7 @@ Public Class dlgUidOutlook
             nr.Item("Name") = oRDOAddressEntry1.Name
             nr.Item("NTAccountName") = oRDOAddressEntry1.NTAccountName
             nr.Item("NTAccountSid") = oRDOAddressEntry1.NTAccountSid
-            nr.Item("OfficeLocation") = oRDOAddressEntry1.Address
+            nr.Item("OfficeLocation") = oRDOAddressEntry1.OfficeLocation
             nr.Item("PostalCode") = oRDOAddressEntry1.PostalCode
             nr.Item("SMTPAddress") = oRDOAddressEntry1.SMTPAddress
             nr.Item("StateOrProvince") = oRDOAddressEntry1.StateOrProvince
