@@ -272,7 +272,7 @@ Public Class dlgXls
 
         If dsXml.Tables.Contains("NcFile") Then
 
-            Dim rows = dsXml.Tables("NcFile").Select(String.Format("FileName='{0}' AND FullFile like '{1}\{2}.%' AND (FullFile like '%.jpg' OR FullFile like '%.bmp' OR FullFile like '%.png')", strFilename, strDir, strName))
+            Dim rows = dsXml.Tables("NcFile").Select(String.Format("FileName='{0}' AND FullFile like '{1}\{2}.%' AND (FullFile like '%.jpg' OR FullFile like '%.bmp' OR FullFile like '%.png')", strFilename.Replace("'", "''"), LikeEscape(strDir), LikeEscape(strName)))
             For i = 0 To rows.Length - 1
                 strPicFile = CType(rows(i)("FullFile"), String)
                 Exit For
@@ -280,6 +280,24 @@ Public Class dlgXls
 
         End If
         Return strPicFile
+    End Function
+
+    ''' <summary>
+    ''' Quotes a value for use inside a LIKE string literal of a DataTable filter.
+    ''' </summary>
+    Private Function LikeEscape(s As String) As String
+        Dim sb As New System.Text.StringBuilder
+        For Each c As Char In s
+            Select Case c
+                Case "["c, "]"c, "*"c, "%"c
+                    sb.Append("[").Append(c).Append("]")
+                Case "'"c
+                    sb.Append("''")
+                Case Else
+                    sb.Append(c)
+            End Select
+        Next
+        Return sb.ToString()
     End Function
 
     ''' <summary>
@@ -373,8 +391,8 @@ Public Class dlgXls
                     ' with Filename "PART7" becomes "PART7_1", the base name of the picture file.
                     Dim BmPicName As String = MelneNor.Text.Vb6Replace(Bm.Name, "campicture", strFilename, 1, -1, StringComparison.CurrentCultureIgnoreCase)
                     Dim BmPicFile As String = GetPicFile(dsXml, strFile, strFilename, BmPicName)
-                    ' The bookmark text is cleared even when no picture file is found.
-                    WordBm(WordDoc, Bm, Bm.Name.ToString().ToLower(), "")
+                    ' The bookmark text is cleared only when no picture file is found.
+                    If Not IO.File.Exists(BmPicFile) Then WordBm(WordDoc, Bm, Bm.Name.ToString().ToLower(), "")
                     If IO.File.Exists(BmPicFile) Then
                         Dim boolDeleteOk As Boolean = False
                         Dim varBmRange = Bm.Range
@@ -1094,6 +1112,7 @@ Public Class dlgXls
                 .StartInfo.FileName = _xmlFile
                 .StartInfo.UseShellExecute = True
                 .Start()
+                .Dispose()
             End With
 
         Catch ex As Exception
@@ -1175,6 +1194,7 @@ Public Class dlgXls
                 .StartInfo.FileName = strFile
                 .StartInfo.UseShellExecute = True
                 .Start()
+                .Dispose()
             End With
 
         Catch ex As Exception
@@ -1268,7 +1288,7 @@ Public Class dlgXls
                             strNcDataValue = _dsXml.Tables("ncdata").Rows(0)(strNcData).ToString()
                         End If
                     End If
-                    Dim drLayCol As DataRow() = dtLayCols.Select(String.Format("Key='{0}'", strNcData))
+                    Dim drLayCol As DataRow() = If(dtLayCols Is Nothing, New DataRow() {}, dtLayCols.Select(String.Format("Key='{0}'", strNcData)))
                     If drLayCol.Count > 0 AndAlso drLayCol(0) IsNot Nothing Then
                         strNcDataCaption = drLayCol(0)("Caption").ToString()
                     End If
