@@ -318,10 +318,10 @@ Public Class frmMain
               End Try
             End If
 
-            strDirJob = Path.Combine(_DirBak, Path.GetFileName(strFile))
-            ' Moving the file out of DirXml keeps it from being imported twice.
-            FileMove(strFile, strDirJob)
           Next
+          strDirJob = Path.Combine(_DirBak, Path.GetFileName(strFile))
+          ' Moving the file out of DirXml keeps it from being imported twice.
+          FileMove(strFile, strDirJob)
         Catch ex As Exception
           ' A failing file is only logged, and the loop goes on with the next one. If the failure
           ' came before the move to DirBak, the file is read again on the next run.
@@ -339,6 +339,9 @@ Public Class frmMain
     Catch ex As Exception
       LogWriteException(ex, TraceEventType.Error, GetMethod(), "")
     Finally
+      If _dbCnn IsNot Nothing Then
+        _dbCnn.Close()
+      End If
       ' The dialog opens only when LogShow is set and Log is not empty.
       If _LogShow AndAlso Log.Length > 0 Then
         Dim fm As New dlgLog
@@ -724,29 +727,30 @@ Public Class frmMain
 
       Dim ht As New myHashtable(StringComparer.OrdinalIgnoreCase)
 
-      Dim xtr As New Xml.XmlTextReader(strXmlCfg)
-      ' No external resources are resolved while reading the config.
-      xtr.XmlResolver = Nothing
-      Dim strName As String = ""
-      Dim strValue As String = ""
+      Using xtr As New Xml.XmlTextReader(strXmlCfg)
+        ' No external resources are resolved while reading the config.
+        xtr.XmlResolver = Nothing
+        Dim strName As String = ""
+        Dim strValue As String = ""
 
-      ' Flat read: each element's last text is stored when it closes. Only the first occurrence of
-      ' a name is kept, and keys ignore case. A self-closing element has no EndElement, so it is
-      ' never added.
-      Do While xtr.Read()
-        Select Case xtr.NodeType
-          Case Xml.XmlNodeType.Element
-            strName = xtr.Name
-            strValue = ""
-          Case Xml.XmlNodeType.Text
-            strValue = xtr.Value
-          Case Xml.XmlNodeType.EndElement
-            If Not ht.ContainsKey(strName) Then
-              ht.Add(strName, strValue)
-            End If
-        End Select
-      Loop
-      Return ht
+        ' Flat read: each element's last text is stored when it closes. Only the first occurrence of
+        ' a name is kept, and keys ignore case. A self-closing element has no EndElement, so it is
+        ' never added.
+        Do While xtr.Read()
+          Select Case xtr.NodeType
+            Case Xml.XmlNodeType.Element
+              strName = xtr.Name
+              strValue = ""
+            Case Xml.XmlNodeType.Text
+              strValue = xtr.Value
+            Case Xml.XmlNodeType.EndElement
+              If Not ht.ContainsKey(strName) Then
+                ht.Add(strName, strValue)
+              End If
+          End Select
+        Loop
+        Return ht
+      End Using
 
     Catch ex As Exception
       Throw ex
