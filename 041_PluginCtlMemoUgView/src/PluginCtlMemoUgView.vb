@@ -296,7 +296,7 @@ Imports System.Reflection
                     UltraGrid1.DisplayLayout.SaveAsXml(xmlfile)
                     ' Stored under Name + ".UltraGrid1.RowHeight"; UltraGrid1Init reads Name + "."
                     ' + grid name + ".RowHeight", the same key while the grid is named UltraGrid1.
-                    clsGlobal.StU(Me.Name + ".UltraGrid1.RowHeight") = UltraGrid1.DisplayLayout.Rows.FilterRow.Height
+                    If UltraGrid1.DisplayLayout.Rows.FilterRow IsNot Nothing Then clsGlobal.StU(Me.Name + ".UltraGrid1.RowHeight") = UltraGrid1.DisplayLayout.Rows.FilterRow.Height
 
                 End If
 
@@ -462,7 +462,7 @@ Imports System.Reflection
                     'Setting RowHeight from UserSetting to GridLayout
                     Dim rowHeight As Integer = CInt(clsGlobal.StU(Me.Name + "." + ug.Name + ".RowHeight", 0))
                     ' A stored height of 0 or less keeps the height from the loaded layout.
-                    If rowHeight > 0 Then .DisplayLayout.Rows.FilterRow.Height = rowHeight
+                    If rowHeight > 0 AndAlso .DisplayLayout.Rows.FilterRow IsNot Nothing Then .DisplayLayout.Rows.FilterRow.Height = rowHeight
 
                     MelneNor.UGrid.DefaultRowAppearanceGeneral(ug, clsGlobal.StACam)
                     MelneNor.UGrid.UseFixedHeaders(ug)
