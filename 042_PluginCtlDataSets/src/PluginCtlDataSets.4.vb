@@ -361,13 +361,18 @@ Partial Public Class PluginCtlDataSets
             End If
             cmdDDown.CommandText = strSQL
             cmdDDown.Connection = cnn
-            If cnn.State = ConnectionState.Closed Then cnn.Open()
-            ' SchemaOnly makes the reader return column information only, so the dropdown table
-            ' gets the columns of the result but no rows.
-            Dim dr As DbDataReader = cmdDDown.ExecuteReader(CommandBehavior.SchemaOnly)
-            dtDDown.Load(dr)
-            dr.Close()
-            If cnn.State = ConnectionState.Open Then cnn.Close()
+            Try
+              If cnn.State = ConnectionState.Closed Then cnn.Open()
+              ' SchemaOnly makes the reader return column information only, so the dropdown table
+              ' gets the columns of the result but no rows.
+              Using dr As DbDataReader = cmdDDown.ExecuteReader(CommandBehavior.SchemaOnly)
+                dtDDown.Load(dr)
+                dr.Close()
+              End Using
+            Finally
+              If cnn.State = ConnectionState.Open Then cnn.Close()
+              cnn.Dispose()
+            End Try
             dtDDown.TableName = ugCol.Key
             _objDsDropDown.Tables.Add(dtDDown)
           End If
