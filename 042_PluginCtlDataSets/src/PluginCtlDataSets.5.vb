@@ -79,8 +79,8 @@ Partial Public Class PluginCtlDataSets
                     If itmTool.Key = "ToolCustomize" Then
                         itmTool.SharedProps.Visible = True
 
-                    ElseIf itmTool.Key = "ToolDeleteFromDb" And _DisplayMode = 0 Then
-                        itmTool.SharedProps.Visible = (intRowsSelectedHeader <> 0)
+                    ElseIf itmTool.Key = "ToolDeleteFromDb" Then
+                        itmTool.SharedProps.Visible = (intRowsSelectedHeader <> 0) AndAlso _DisplayMode = 0
 
                     ElseIf itmTool.Key = "ToolZip" Then
                         itmTool.SharedProps.Visible = (intRowsSelectedFile <> 0)
@@ -88,11 +88,11 @@ Partial Public Class PluginCtlDataSets
                     ElseIf itmTool.Key = "ToolExplorer" Then
                         itmTool.SharedProps.Visible = (strPath.Length <> 0)
 
-                    ElseIf itmTool.Key = "ToolFileRemove" And _DisplayMode = 0 Then
-                        itmTool.SharedProps.Visible = (intRowsSelectedFile <> 0)
+                    ElseIf itmTool.Key = "ToolFileRemove" Then
+                        itmTool.SharedProps.Visible = (intRowsSelectedFile <> 0) AndAlso _DisplayMode = 0
 
-                    ElseIf itmTool.Key = "ToolWebBrowser" And _DisplayMode = 0 Then
-                        If (strPath.Length = 0) Then
+                    ElseIf itmTool.Key = "ToolWebBrowser" Then
+                        If (strPath.Length = 0) OrElse _DisplayMode <> 0 Then
                             itmTool.SharedProps.Visible = False
                         Else
                             ' The configured WebBrowserExts list is turned into star-dot patterns
@@ -308,6 +308,8 @@ Partial Public Class PluginCtlDataSets
         ' load finishes.
         _swElapsedDuration = sw.Elapsed.Duration.ToString
         sw.Start()
+        Dim sqlCnn As IDbConnection = Nothing
+        Dim objCommand As IDbCommand = Nothing
         Try
             Me.Refresh()
             ' Disabled so that no tool or grid input can act on the data while it is being
@@ -331,7 +333,7 @@ Partial Public Class PluginCtlDataSets
             _DataCnnKey1 = String.Empty
             _objDs.Clear()
 
-            Dim sqlCnn As IDbConnection = _pluginParent.DbPf.CreateConnection
+            sqlCnn = _pluginParent.DbPf.CreateConnection
             sqlCnn.ConnectionString = _pluginParent.dbDc.CnnStr
 
             Dim objLstDcs As ObservableCollection(Of BrariTro.BrariTroCls) = clsGlobal.AppSettings("lstDcs", New ObservableCollection(Of BrariTroCls))
@@ -358,7 +360,7 @@ Partial Public Class PluginCtlDataSets
 
             Dim strCommand As IDbCommand = NcDataFilter.GetFilterCommand(_pluginParent.dbDc, _Filename, strFltr, strOrdBy, objLstDcs)
 
-            Dim objCommand As IDbCommand = sqlCnn.CreateCommand()
+            objCommand = sqlCnn.CreateCommand()
             objCommand.CommandText = "SELECT * FROM MACHINE"
 
             Dim objTask As New MyTask(_pluginParent, MyTask.enumMyTask.mtForm, clsGlobal.AppResourceManager.GetString("msg_DataLoad", "Daten laden"))
@@ -424,6 +426,9 @@ Partial Public Class PluginCtlDataSets
             Me.UltraGrid2.Refresh()
 
             sw.Stop()
+
+            If objCommand IsNot Nothing Then objCommand.Dispose()
+            If sqlCnn IsNot Nothing Then sqlCnn.Dispose()
 
             ' Set in Finally, so the caption shows the elapsed time even when the load failed.
             _swElapsedDuration = sw.Elapsed.Duration.ToString
