@@ -61,165 +61,171 @@ Partial Public Class PluginCtlDataSets
         Next
         objDs.Tables("Item").Rows.Add(Row)
 
-        If dbCnn.State = ConnectionState.Closed Then
-            dbCnn.Open()
-        End If
-
-        'Maschinen
-        Dim strFileMachineLocal As String = Nothing
-        Dim objDsCam As New DsNcData
-        Dim dbCmdM As IDbCommand
-        dbCmdM = dbCnn.CreateCommand
-        ' The template command is copied onto a command of this connection, so the template itself
-        ' is never executed.
-        CmdClone(dbCmdMTpl, dbCmdM)
-        clsDbPf.CommandFix(dbCmdM)
-        Dim dtMachine As DataTable = objDsCam.Tables("MACHINE")
-        SolmeFen.MyTask.DataTableLoad(objMyTask, dbCmdM, dtMachine)
-        strFileMachineLocal = EvteVik.EvteVik.GetFileMachineLocal(dbDc.DataCnnKey)
-        If File.Exists(strFileMachineLocal) Then
-            ' Clone copies only the schema, so ReadXml reads the local file into the same columns
-            ' as MachineLocal.
-            Dim dtLocal As DataTable = objDs.Tables("MachineLocal").Clone
-            dtLocal.ReadXml(strFileMachineLocal)
-            For Each dr As DataRow In dtLocal.Rows
-                ' Rows that fail to import are skipped one by one, and the other rows of the file
-                ' are still imported.
-                Try
-                    objDs.Tables("MachineLocal").ImportRow(dr)
-                Catch ex As Exception
-                    ' The insert failed.
-                End Try
-            Next
-        End If
-
-        'Data
-        Dim dbCmd As IDbCommand
-        dbCmd = dbCnn.CreateCommand
-        CmdClone(dbCmdDTpl, dbCmd)
-        clsDbPf.CommandFix(dbCmd)
-        Dim dtNcData As DataTable = objDsCam.Tables("NCDATA")
-        SolmeFen.MyTask.DataTableLoad(objMyTask, dbCmd, dtNcData)
-        ' The connection is closed before the file scan, so it stays open only while the two
-        ' tables load.
-        If dbCnn.State = ConnectionState.Open Then
-            dbCnn.Close()
-        End If
-
-        If e IsNot Nothing Then
-            e.ProgressState = 27
-            e.ProgressValue = 0
-            e.ProgressMax = dtNcData.Rows.Count
-        End If
-
-        For Each rowDc As DataRow In dtNcData.Rows
-            e.ProgressValue += 1
-            Dim strFilename As String = rowDc.Item("Filename").ToString
-            Dim strMachine As String = rowDc.Item("Machine").ToString
-            ' Find looks up the MACHINE table's primary key by machine name.
-            Dim camMachine As DataRow = dtMachine.Rows.Find(strMachine)
-
-            Dim camData As New CamData(clsGlobal.Country, rowDc, camMachine)
-
-            Dim camFiles As CamFiles = Nothing
-            If bolLoadFiles Then
-                camFiles = New CamFiles(camData, clsGlobal.Depth, clsGlobal.FileSearchMode, objMyTask, e)
+        Try
+            If dbCnn.State = ConnectionState.Closed Then
+                dbCnn.Open()
             End If
 
-            ' The lookup uses Key plus Machine, so jobs sharing a machine add its row only once
-            ' per connection key.
-            Dim rowM As DataRow = objDs.Tables("Machine").Rows.Find(New Object() {strDataCnnKey, strMachine})
-            If rowM Is Nothing Then
-                rowM = objDs.Tables("Machine").NewRow
-                For Each col As DataColumn In objDs.Tables("Machine").Columns
-                    If col.ColumnName = "Key" Then
-                        rowM.Item(col.ColumnName) = strDataCnnKey
-                    ElseIf col.ColumnName = "PepsDirectory" Then
-                        rowM.Item(col.ColumnName) = camData.DirJob
-                    ElseIf col.ColumnName = "NcDirectory" Then
-                        rowM.Item(col.ColumnName) = camData.DirNc
-                    ElseIf col.ColumnName = "OptNcDirectory" Then
-                        rowM.Item(col.ColumnName) = camData.DirOpt
-                    ElseIf col.ColumnName = "NcExportDirectory" Then
-                        rowM.Item(col.ColumnName) = camData.DirNcExport
-                    ElseIf col.ColumnName = "ExportDirectory" Then
-                        rowM.Item(col.ColumnName) = camData.DirExport
-                    Else
-                        ' Every Machine column not handled above is read from the MACHINE row
-                        ' under the same name.
-                        rowM.Item(col.ColumnName) = camMachine.Item(col.ColumnName)
-                    End If
+            'Maschinen
+            Dim strFileMachineLocal As String = Nothing
+            Dim objDsCam As New DsNcData
+            Dim dbCmdM As IDbCommand
+            dbCmdM = dbCnn.CreateCommand
+            ' The template command is copied onto a command of this connection, so the template itself
+            ' is never executed.
+            CmdClone(dbCmdMTpl, dbCmdM)
+            clsDbPf.CommandFix(dbCmdM)
+            Dim dtMachine As DataTable = objDsCam.Tables("MACHINE")
+            SolmeFen.MyTask.DataTableLoad(objMyTask, dbCmdM, dtMachine)
+            strFileMachineLocal = EvteVik.EvteVik.GetFileMachineLocal(dbDc.DataCnnKey)
+            If File.Exists(strFileMachineLocal) Then
+                ' Clone copies only the schema, so ReadXml reads the local file into the same columns
+                ' as MachineLocal.
+                Dim dtLocal As DataTable = objDs.Tables("MachineLocal").Clone
+                dtLocal.ReadXml(strFileMachineLocal)
+                For Each dr As DataRow In dtLocal.Rows
+                    ' Rows that fail to import are skipped one by one, and the other rows of the file
+                    ' are still imported.
+                    Try
+                        objDs.Tables("MachineLocal").ImportRow(dr)
+                    Catch ex As Exception
+                        ' The insert failed.
+                    End Try
                 Next
-                objDs.Tables("Machine").Rows.Add(rowM)
             End If
 
-            Dim Row2 As DataRow
-            Row2 = objDs.Tables("NcData").NewRow
-            For Each col As DataColumn In objDs.Tables("NcData").Columns
-                If col.ColumnName = "Key" Then
-                    Row2.Item(col.ColumnName) = strDataCnnKey
-                Else
-                    ' Every NcData column except Key is read from the job row under the same name.
-                    Row2.Item(col.ColumnName) = rowDc.Item(col.ColumnName)
+            'Data
+            Dim dbCmd As IDbCommand
+            dbCmd = dbCnn.CreateCommand
+            CmdClone(dbCmdDTpl, dbCmd)
+            clsDbPf.CommandFix(dbCmd)
+            Dim dtNcData As DataTable = objDsCam.Tables("NCDATA")
+            SolmeFen.MyTask.DataTableLoad(objMyTask, dbCmd, dtNcData)
+            ' The connection is closed before the file scan, so it stays open only while the two
+            ' tables load.
+            If dbCnn.State = ConnectionState.Open Then
+                dbCnn.Close()
+            End If
+
+            If e IsNot Nothing Then
+                e.ProgressState = 27
+                e.ProgressValue = 0
+                e.ProgressMax = dtNcData.Rows.Count
+            End If
+
+            For Each rowDc As DataRow In dtNcData.Rows
+                If e IsNot Nothing Then
+                    e.ProgressValue += 1
                 End If
-            Next
-            objDs.Tables("NcData").Rows.Add(Row2)
+                Dim strFilename As String = rowDc.Item("Filename").ToString
+                Dim strMachine As String = rowDc.Item("Machine").ToString
+                ' Find looks up the MACHINE table's primary key by machine name.
+                Dim camMachine As DataRow = dtMachine.Rows.Find(strMachine)
 
-            If camFiles IsNot Nothing Then
-                For Each kvp As KeyValuePair(Of String, CamFile) In camFiles.dicFile
-                    ' Zip entries have no file of their own on disk, so they get no Files row,
-                    ' hash or dates.
-                    If kvp.Value.IsZipEntry Then
-                        Continue For
-                    End If
+                Dim camData As New CamData(clsGlobal.Country, rowDc, camMachine)
 
-                    Dim fi As New FileInfo(kvp.Key)
-                    Dim Row3 As DataRow
-                    Row3 = objDs.Tables("Files").NewRow
-                    For Each col As DataColumn In objDs.Tables("Files").Columns
+                Dim camFiles As CamFiles = Nothing
+                If bolLoadFiles Then
+                    camFiles = New CamFiles(camData, clsGlobal.Depth, clsGlobal.FileSearchMode, objMyTask, e)
+                End If
+
+                ' The lookup uses Key plus Machine, so jobs sharing a machine add its row only once
+                ' per connection key.
+                Dim rowM As DataRow = objDs.Tables("Machine").Rows.Find(New Object() {strDataCnnKey, strMachine})
+                If rowM Is Nothing Then
+                    rowM = objDs.Tables("Machine").NewRow
+                    For Each col As DataColumn In objDs.Tables("Machine").Columns
                         If col.ColumnName = "Key" Then
-                            Row3.Item(col.ColumnName) = strDataCnnKey
-                        ElseIf col.ColumnName = "Filename" Then
-                            Row3.Item(col.ColumnName) = strFilename
-                        ElseIf col.ColumnName = "Path" Then
-                            Row3.Item(col.ColumnName) = kvp.Key
-                        ElseIf col.ColumnName = "Name" Then
-                            Row3.Item(col.ColumnName) = kvp.Value.Filename
-                        ElseIf col.ColumnName = "DirectoryName" Then
-                            Row3.Item(col.ColumnName) = kvp.Value.DirectoryName
-                        ElseIf col.ColumnName = "Extension" Then
-                            ' The extension is stored without its leading dot, so ".nc" becomes
-                            ' "nc".
-                            If kvp.Value.Extension.StartsWith(".") Then
-                                Row3.Item(col.ColumnName) = kvp.Value.Extension.Substring(1)
-                            Else
-                                Row3.Item(col.ColumnName) = kvp.Value.Extension
-                            End If
-                        ElseIf col.ColumnName = "FileType" Then
-                            Row3.Item(col.ColumnName) = kvp.Value.FileType.ToString
-                        ElseIf col.ColumnName = "Hash" Then
-                            ' The hash is computed for every listed file while loading.
-                            Row3.Item(col.ColumnName) = EvteVik.EvteVik.GetMD5HashFromFile(kvp.Key)
-                        ElseIf col.ColumnName = "FileInfoCreationTime" Then
-                            ' If the file no longer exists, the three date cells keep their column
-                            ' defaults.
-                            If fi.Exists Then
-                                Row3.Item(col.ColumnName) = fi.CreationTime
-                            End If
-                        ElseIf col.ColumnName = "FileInfoLastAccessTime" Then
-                            If fi.Exists Then
-                                Row3.Item(col.ColumnName) = fi.LastAccessTime
-                            End If
-                        ElseIf col.ColumnName = "FileInfoLastWriteTime" Then
-                            If fi.Exists Then
-                                Row3.Item(col.ColumnName) = fi.LastWriteTime
-                            End If
+                            rowM.Item(col.ColumnName) = strDataCnnKey
+                        ElseIf col.ColumnName = "PepsDirectory" Then
+                            rowM.Item(col.ColumnName) = camData.DirJob
+                        ElseIf col.ColumnName = "NcDirectory" Then
+                            rowM.Item(col.ColumnName) = camData.DirNc
+                        ElseIf col.ColumnName = "OptNcDirectory" Then
+                            rowM.Item(col.ColumnName) = camData.DirOpt
+                        ElseIf col.ColumnName = "NcExportDirectory" Then
+                            rowM.Item(col.ColumnName) = camData.DirNcExport
+                        ElseIf col.ColumnName = "ExportDirectory" Then
+                            rowM.Item(col.ColumnName) = camData.DirExport
+                        Else
+                            ' Every Machine column not handled above is read from the MACHINE row
+                            ' under the same name.
+                            rowM.Item(col.ColumnName) = camMachine.Item(col.ColumnName)
                         End If
                     Next
-                    objDs.Tables("Files").Rows.Add(Row3)
+                    objDs.Tables("Machine").Rows.Add(rowM)
+                End If
+
+                Dim Row2 As DataRow
+                Row2 = objDs.Tables("NcData").NewRow
+                For Each col As DataColumn In objDs.Tables("NcData").Columns
+                    If col.ColumnName = "Key" Then
+                        Row2.Item(col.ColumnName) = strDataCnnKey
+                    Else
+                        ' Every NcData column except Key is read from the job row under the same name.
+                        Row2.Item(col.ColumnName) = rowDc.Item(col.ColumnName)
+                    End If
                 Next
-            End If
-        Next
+                objDs.Tables("NcData").Rows.Add(Row2)
+
+                If camFiles IsNot Nothing Then
+                    For Each kvp As KeyValuePair(Of String, CamFile) In camFiles.dicFile
+                        ' Zip entries have no file of their own on disk, so they get no Files row,
+                        ' hash or dates.
+                        If kvp.Value.IsZipEntry Then
+                            Continue For
+                        End If
+
+                        Dim fi As New FileInfo(kvp.Key)
+                        Dim Row3 As DataRow
+                        Row3 = objDs.Tables("Files").NewRow
+                        For Each col As DataColumn In objDs.Tables("Files").Columns
+                            If col.ColumnName = "Key" Then
+                                Row3.Item(col.ColumnName) = strDataCnnKey
+                            ElseIf col.ColumnName = "Filename" Then
+                                Row3.Item(col.ColumnName) = strFilename
+                            ElseIf col.ColumnName = "Path" Then
+                                Row3.Item(col.ColumnName) = kvp.Key
+                            ElseIf col.ColumnName = "Name" Then
+                                Row3.Item(col.ColumnName) = kvp.Value.Filename
+                            ElseIf col.ColumnName = "DirectoryName" Then
+                                Row3.Item(col.ColumnName) = kvp.Value.DirectoryName
+                            ElseIf col.ColumnName = "Extension" Then
+                                ' The extension is stored without its leading dot, so ".nc" becomes
+                                ' "nc".
+                                If kvp.Value.Extension.StartsWith(".") Then
+                                    Row3.Item(col.ColumnName) = kvp.Value.Extension.Substring(1)
+                                Else
+                                    Row3.Item(col.ColumnName) = kvp.Value.Extension
+                                End If
+                            ElseIf col.ColumnName = "FileType" Then
+                                Row3.Item(col.ColumnName) = kvp.Value.FileType.ToString
+                            ElseIf col.ColumnName = "Hash" Then
+                                ' The hash is computed for every listed file while loading.
+                                Row3.Item(col.ColumnName) = EvteVik.EvteVik.GetMD5HashFromFile(kvp.Key)
+                            ElseIf col.ColumnName = "FileInfoCreationTime" Then
+                                ' If the file no longer exists, the three date cells keep their column
+                                ' defaults.
+                                If fi.Exists Then
+                                    Row3.Item(col.ColumnName) = fi.CreationTime
+                                End If
+                            ElseIf col.ColumnName = "FileInfoLastAccessTime" Then
+                                If fi.Exists Then
+                                    Row3.Item(col.ColumnName) = fi.LastAccessTime
+                                End If
+                            ElseIf col.ColumnName = "FileInfoLastWriteTime" Then
+                                If fi.Exists Then
+                                    Row3.Item(col.ColumnName) = fi.LastWriteTime
+                                End If
+                            End If
+                        Next
+                        objDs.Tables("Files").Rows.Add(Row3)
+                    Next
+                End If
+            Next
+        Finally
+            dbCnn.Dispose()
+        End Try
     End Sub
 
     ''' <summary>
@@ -362,6 +368,7 @@ Partial Public Class PluginCtlDataSets
                     Filename = _Filename
                 End If
             End If
+            objDlg.Dispose()
             objDlg = Nothing
 
         Catch ex As Exception
