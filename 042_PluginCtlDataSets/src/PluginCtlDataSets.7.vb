@@ -119,7 +119,7 @@ Partial Public Class PluginCtlDataSets
                 End If
 
                 If objDex.CancelAll Then
-                    objMyTask.Cts.Cancel()
+                    If objMyTask IsNot Nothing Then objMyTask.Cts.Cancel()
                     Exit For
                 End If
 
@@ -145,12 +145,12 @@ Partial Public Class PluginCtlDataSets
 
                 ' Cancellation is checked only after a key is fully handled, so a record is
                 ' never left exported but not deleted.
-                If objMyTask.Cts.Token.IsCancellationRequested Then objMyTask.Cts.Token.ThrowIfCancellationRequested()
+                If objMyTask IsNot Nothing AndAlso objMyTask.Cts.Token.IsCancellationRequested Then objMyTask.Cts.Token.ThrowIfCancellationRequested()
 
             Next
         Catch ex As Exception
             'if cancel
-            If objMyTask.Cts.Token.IsCancellationRequested Then objMyTask.Cts.Token.ThrowIfCancellationRequested() Else Throw
+            If objMyTask IsNot Nothing AndAlso objMyTask.Cts.Token.IsCancellationRequested Then objMyTask.Cts.Token.ThrowIfCancellationRequested() Else Throw
         Finally
             ' Collected errors are shown once after the loop, and the object is disposed even
             ' when the loop ended by cancel or exception.
@@ -451,6 +451,7 @@ Partial Public Class PluginCtlDataSets
         If objdlg.ShowDialog(Me) = Windows.Forms.DialogResult.OK Then
             Filename = _Filename
         End If
+        objdlg.Dispose()
     End Sub
 
     Private Sub RowsEdit()
@@ -480,6 +481,7 @@ Partial Public Class PluginCtlDataSets
 
 
             End If
+            dlg.Dispose()
         Catch ex As Exception
             MsgBox(ex.Message & vbNewLine & ex.StackTrace, MsgBoxStyle.Critical)
         End Try
