@@ -191,7 +191,7 @@ Public Class clsAllUserSettings
 
 
     ''' <summary>
-    ''' These two setters assign without comparing and leave the change flag as it is. SaveSettings
+    ''' These two setters compare and set the change flag when the value changes. SaveSettings
     ''' still writes their values.
     ''' </summary>
     <DisplayName("Dateierweiterungen"), Description("Auflistung der Dateierweiterungen."), CategoryAttribute("Duplikate")>
@@ -203,7 +203,10 @@ Public Class clsAllUserSettings
             Return _DuplicateExts
         End Get
         Set(ByVal Value As String)
-            _DuplicateExts = Value
+            If _DuplicateExts <> Value Then
+                _DuplicateExts = Value
+                _SettingsChanged = True
+            End If
         End Set
     End Property
     <DisplayName("Unterordnersortierung"), Description("Sortierung der Unterordner."), CategoryAttribute("Duplikate")>
@@ -216,7 +219,10 @@ Public Class clsAllUserSettings
             Return _DuplicateSubDirsSort
         End Get
         Set(ByVal Value As String)
-            _DuplicateSubDirsSort = Value
+            If _DuplicateSubDirsSort <> Value Then
+                _DuplicateSubDirsSort = Value
+                _SettingsChanged = True
+            End If
         End Set
     End Property
     Public Function HasChanges() As Boolean Implements SettingsIface.ISettings.HasChanges
