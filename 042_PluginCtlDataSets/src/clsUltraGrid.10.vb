@@ -204,19 +204,19 @@ Public Class clsUTbsMng
     Do While te.MoveNext
       Dim t As Infragistics.Win.UltraWinToolbars.ToolBase = te.Current
       If TypeOf t Is Infragistics.Win.UltraWinToolbars.ButtonTool Then
-        ' Shortcut.None prints as "None" and is written as Nothing, which converts to the zero
+        ' The shortcut is written with its full enum type name, so Shortcut.None stays the zero
         ' value. Generated definitions always have UExist False and no child list.
-        s.AppendLine("dUT.Add(""" & t.Key & """, New cUT(enumToolType.ButtonTool, Infragistics.Win.UltraWinToolbars.ToolDisplayStyle." & t.SharedProps.DisplayStyle.ToString & ", " & t.SharedProps.Shortcut.ToString.Replace("None", "Nothing") & ", False, Nothing))")
+        s.AppendLine("dUT.Add(""" & t.Key & """, New cUT(enumToolType.ButtonTool, Infragistics.Win.UltraWinToolbars.ToolDisplayStyle." & t.SharedProps.DisplayStyle.ToString & ", System.Windows.Forms.Shortcut." & t.SharedProps.Shortcut.ToString & ", False, Nothing))")
       ElseIf TypeOf t Is Infragistics.Win.UltraWinToolbars.StateButtonTool Then
-        s.AppendLine("dUT.Add(""" & t.Key & """, New cUT(enumToolType.StateButtonTool, Infragistics.Win.UltraWinToolbars.ToolDisplayStyle." & t.SharedProps.DisplayStyle.ToString & ", " & t.SharedProps.Shortcut.ToString.Replace("None", "Nothing") & ", False, Nothing))")
+        s.AppendLine("dUT.Add(""" & t.Key & """, New cUT(enumToolType.StateButtonTool, Infragistics.Win.UltraWinToolbars.ToolDisplayStyle." & t.SharedProps.DisplayStyle.ToString & ", System.Windows.Forms.Shortcut." & t.SharedProps.Shortcut.ToString & ", False, Nothing))")
       ElseIf TypeOf t Is Infragistics.Win.UltraWinToolbars.PopupMenuTool Then
 
       ElseIf TypeOf t Is Infragistics.Win.UltraWinToolbars.MdiWindowListTool Then
-        s.AppendLine("dUT.Add(""" & t.Key & """, New cUT(enumToolType.MdiWindowListTool, Infragistics.Win.UltraWinToolbars.ToolDisplayStyle." & t.SharedProps.DisplayStyle.ToString & ", " & t.SharedProps.Shortcut.ToString.Replace("None", "Nothing") & ", False, Nothing))")
+        s.AppendLine("dUT.Add(""" & t.Key & """, New cUT(enumToolType.MdiWindowListTool, Infragistics.Win.UltraWinToolbars.ToolDisplayStyle." & t.SharedProps.DisplayStyle.ToString & ", System.Windows.Forms.Shortcut." & t.SharedProps.Shortcut.ToString & ", False, Nothing))")
       ElseIf TypeOf t Is Infragistics.Win.UltraWinToolbars.TextBoxTool Then
-        s.AppendLine("dUT.Add(""" & t.Key & """, New cUT(enumToolType.TextBoxTool, Infragistics.Win.UltraWinToolbars.ToolDisplayStyle." & t.SharedProps.DisplayStyle.ToString & ", " & t.SharedProps.Shortcut.ToString.Replace("None", "Nothing") & ", False, Nothing))")
+        s.AppendLine("dUT.Add(""" & t.Key & """, New cUT(enumToolType.TextBoxTool, Infragistics.Win.UltraWinToolbars.ToolDisplayStyle." & t.SharedProps.DisplayStyle.ToString & ", System.Windows.Forms.Shortcut." & t.SharedProps.Shortcut.ToString & ", False, Nothing))")
       Else
-        s.AppendLine("dUT.Add(""" & t.Key & """, New cUT(enumToolType.XXX, Infragistics.Win.UltraWinToolbars.ToolDisplayStyle." & t.SharedProps.DisplayStyle.ToString & ", " & t.SharedProps.Shortcut.ToString.Replace("None", "Nothing") & ", False, Nothing))")
+        s.AppendLine("dUT.Add(""" & t.Key & """, New cUT(enumToolType.XXX, Infragistics.Win.UltraWinToolbars.ToolDisplayStyle." & t.SharedProps.DisplayStyle.ToString & ", System.Windows.Forms.Shortcut." & t.SharedProps.Shortcut.ToString & ", False, Nothing))")
       End If
     Loop
 
@@ -231,9 +231,9 @@ Public Class clsUTbsMng
       If TypeOf t Is Infragistics.Win.UltraWinToolbars.PopupMenuTool Then
         Dim pmt As Infragistics.Win.UltraWinToolbars.PopupMenuTool = t
         If pmt.Tools.Count = 0 Then
-          s.AppendLine("dUT.Add(""" & t.Key & """, New cUT(enumToolType.PopupMenuTool, Infragistics.Win.UltraWinToolbars.ToolDisplayStyle." & t.SharedProps.DisplayStyle.ToString & ", " & t.SharedProps.Shortcut.ToString.Replace("None", "Nothing") & ", False, Nothing))")
+          s.AppendLine("dUT.Add(""" & t.Key & """, New cUT(enumToolType.PopupMenuTool, Infragistics.Win.UltraWinToolbars.ToolDisplayStyle." & t.SharedProps.DisplayStyle.ToString & ", System.Windows.Forms.Shortcut." & t.SharedProps.Shortcut.ToString & ", False, Nothing))")
         Else
-          s.AppendLine("dUT.Add(""" & t.Key & """, New cUT(enumToolType.PopupMenuTool, Infragistics.Win.UltraWinToolbars.ToolDisplayStyle." & t.SharedProps.DisplayStyle.ToString & ", " & t.SharedProps.Shortcut.ToString.Replace("None", "Nothing") & ", False, _")
+          s.AppendLine("dUT.Add(""" & t.Key & """, New cUT(enumToolType.PopupMenuTool, Infragistics.Win.UltraWinToolbars.ToolDisplayStyle." & t.SharedProps.DisplayStyle.ToString & ", System.Windows.Forms.Shortcut." & t.SharedProps.Shortcut.ToString & ", False, _")
           s.AppendLine("New List(Of cUTP)(New cUTP() { _")
           For idx As Integer = 0 To pmt.Tools.Count - 1
             ' Every entry but the last ends with a comma; " _" continues the array literal onto
