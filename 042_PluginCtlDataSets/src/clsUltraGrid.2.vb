@@ -48,6 +48,9 @@ Partial Public Class clsUltraGrid
         ' concrete position.
         If gridColumn.RowLayoutColumnInfo.LabelPosition = LabelPosition.Default Then
           newRow.Item("LabelPosition") = grid.DisplayLayout.Bands(0).RowLayoutLabelPosition
+          If grid.DisplayLayout.Bands(0).RowLayoutLabelPosition = LabelPosition.Default Then
+            newRow.Item("LabelPosition") = If(grid.DisplayLayout.Bands(0).RowLayoutLabelStyle = RowLayoutLabelStyle.WithCellData, LabelPosition.Left, LabelPosition.Top)
+          End If
         Else
           newRow.Item("LabelPosition") = gridColumn.RowLayoutColumnInfo.LabelPosition
         End If
@@ -311,6 +314,21 @@ Partial Public Class clsUltraGrid
             imageWidth = width
             imageHeight = height
           End If
+        ElseIf labelPos = LabelPosition.LabelOnly Then
+          row = originY
+          col = originX
+          rowspan = spanY
+          colspan = spanX
+          width = actualLabelSizeWidth - cellSpacing
+          height = actualLabelSizeHeight - cellSpacing
+          text = caption
+          dtData.Rows.Add(row, col, rowspan, colspan, width, height, text, datatype, strHeaderStyle, strCellStyle1, strCellStyle2)
+          If cellRow < (row + rowspan) Then
+            cellRow = (row + rowspan)
+          End If
+          If cellCol < (col + colspan) Then
+            cellCol = (col + colspan)
+          End If
 
         End If
 
@@ -481,15 +499,16 @@ Partial Public Class clsUltraGrid
             Else
               Dim arrData As Byte() = cell.Value
               Dim imageData As String = Convert.ToBase64String(arrData)
-              Dim bmp As Bitmap = clsImage.BitmapFromByteArray(arrData)
-              ' Compares aspect ratios using floating division. With a cell of 100x50 (ratio 0.5),
-              ' a 200x200 image (ratio 1) is taller, so it is fitted by height. Otherwise it is
-              ' fitted by width.
-              If bmp.Height / bmp.Width > imageHeight / imageWidth Then
-                strContent = strContent.Replace("$(" & cell.Column.Key & ")", " <img style=""height: inherit; "" src=""data:image/png;base64," & imageData & """>")
-              Else
-                strContent = strContent.Replace("$(" & cell.Column.Key & ")", " <img style=""width: inherit; "" src=""data:image/png;base64," & imageData & """>")
-              End If
+              Using bmp As Bitmap = clsImage.BitmapFromByteArray(arrData)
+                ' Compares aspect ratios using floating division. With a cell of 100x50 (ratio 0.5),
+                ' a 200x200 image (ratio 1) is taller, so it is fitted by height. Otherwise it is
+                ' fitted by width.
+                If bmp.Height / bmp.Width > imageHeight / imageWidth Then
+                  strContent = strContent.Replace("$(" & cell.Column.Key & ")", " <img style=""height: inherit; "" src=""data:image/png;base64," & imageData & """>")
+                Else
+                  strContent = strContent.Replace("$(" & cell.Column.Key & ")", " <img style=""width: inherit; "" src=""data:image/png;base64," & imageData & """>")
+                End If
+              End Using
             End If
           Else
             ' Empty text is replaced the same way. Non-empty text is HTML-encoded, and every
