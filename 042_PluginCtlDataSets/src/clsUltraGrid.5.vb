@@ -71,17 +71,17 @@ Partial Public Class clsUltraGrid
         ' {0} and {1} are String.Format placeholders. Unlisted operators fall back to the LIKE
         ' pattern.
         If ugFc.ComparisionOperator = FilterComparisionOperator.DoesNotStartWith Then
-            strFilterCondition = "{0} LIKE {1}"
+            strFilterCondition = "NOT({0} LIKE {1})"
         ElseIf ugFc.ComparisionOperator = FilterComparisionOperator.DoesNotEndWith Then
-            strFilterCondition = "{0} LIKE {1}"
+            strFilterCondition = "NOT({0} LIKE {1})"
         ElseIf ugFc.ComparisionOperator = FilterComparisionOperator.DoesNotContain Then
             strFilterCondition = "NOT({0} LIKE {1})"
         ElseIf ugFc.ComparisionOperator = FilterComparisionOperator.EndsWith Then
-            strFilterCondition = "NOT({0} LIKE {1})"
+            strFilterCondition = "{0} LIKE {1}"
         ElseIf ugFc.ComparisionOperator = FilterComparisionOperator.DoesNotMatch Then
             strFilterCondition = "NOT({0} LIKE {1})"
         ElseIf ugFc.ComparisionOperator = FilterComparisionOperator.StartsWith Then
-            strFilterCondition = "NOT({0} LIKE {1})"
+            strFilterCondition = "{0} LIKE {1}"
         ElseIf ugFc.ComparisionOperator = FilterComparisionOperator.Contains Then
             strFilterCondition = "{0} LIKE {1}"
         ElseIf ugFc.ComparisionOperator = FilterComparisionOperator.Equals Then
