@@ -59,9 +59,11 @@ Partial Public Class clsUltraGrid
             If ugKeyTmp.Length = 0 Then
                 Return
             End If
-            ' Only a name other than ugKey is written as the remembered default.
+            ' The chosen name is written as the remembered default; saving under ugKey resets it.
             If Not ugKeyTmp = ugKey Then
                 StL($"DefaultLayout_{frm}_{fileName}_{ugKey}", Nothing) = ugKeyTmp
+            Else
+                StL($"DefaultLayout_{frm}_{fileName}_{ugKey}", Nothing) = ugKey
             End If
 
             Dim dtg As DataTable = dsUg.Tables("Grid")
