@@ -61,8 +61,8 @@ Partial Public Class clsUltraGrid
       End If
 
       If UgKeyDefault.Length = 0 Then Return False
-      ' The choice is written back only when it differs from ugKey.
-      If ugKey <> UgKeyDefault Then
+      ' The choice is written back when the dialog was shown or when it differs from ugKey.
+      If showDlg OrElse ugKey <> UgKeyDefault Then
         StL(String.Format("DefaultLayout_{0}_{1}_{2}", strFormName, fileName, ugKey)) = UgKeyDefault
       End If
 
