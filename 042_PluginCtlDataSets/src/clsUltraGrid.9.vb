@@ -205,10 +205,10 @@ Partial Public Class clsUltraGrid
             row("OriginY") = -1
             row("SpanX") = 2
             row("SpanY") = 2
-            row("ActualCellSizeHeight") = SomeUtils.ConvertTwipsToPixels(CInt(cellTempRows(0)("Height")), MeasureDirection.Horizontal)
+            row("ActualCellSizeHeight") = SomeUtils.ConvertTwipsToPixels(CInt(cellTempRows(0)("Height")), MeasureDirection.Vertical)
             row("ActualCellSizeWidth") = SomeUtils.ConvertTwipsToPixels(CInt(cellTempRows(0)("Width")), MeasureDirection.Horizontal)
             If labeltemprows.Length = 1 Then
-              row("ActualLabelSizeHeight") = SomeUtils.ConvertTwipsToPixels(CInt(labeltemprows(0)("Height")), MeasureDirection.Horizontal)
+              row("ActualLabelSizeHeight") = SomeUtils.ConvertTwipsToPixels(CInt(labeltemprows(0)("Height")), MeasureDirection.Vertical)
               row("ActualLabelSizeWidth") = SomeUtils.ConvertTwipsToPixels(CInt(labeltemprows(0)("Width")), MeasureDirection.Horizontal)
             Else
               row("ActualLabelSizeHeight") = 0
