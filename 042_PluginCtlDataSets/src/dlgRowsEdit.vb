@@ -74,7 +74,7 @@ Public Class dlgRowsEdit
         Try
             MyForm.LayoutSave(Me, clsGlobal.UserSettings, clsGlobal.LayoutSave)
             With clsGlobal.UserSettings
-                If clsGlobal.LayoutSave Then
+                If clsGlobal.LayoutSave AndAlso UltraGrid1.DisplayLayout.Rows.FilterRow IsNot Nothing Then
                     ' Saved only when LayoutSave is on. The layout key below is saved every time.
                     .Setting(Name & ".UltraGrid1.RowHeight") = UltraGrid1.DisplayLayout.Rows.FilterRow.Height
                 End If
@@ -196,7 +196,7 @@ Public Class dlgRowsEdit
 
                     Dim iRowHeight As Integer = CInt(clsGlobal.UserSettings(Name & ".UltraGrid1.RowHeight", 0))
                     ' The default of 0 keeps the height from the layout file.
-                    If iRowHeight > 0 Then
+                    If iRowHeight > 0 AndAlso .DisplayLayout.Rows.FilterRow IsNot Nothing Then
                         .DisplayLayout.Rows.FilterRow.Height = iRowHeight
                     End If
 
@@ -802,57 +802,60 @@ Public Class dlgRowsEdit
             BrariTro.clsDbPf.CommandFix(objDbCmdOffice)
 
             objDcCnnOffice.Open()
-            BrariTro.clsDbPf.CommandFix(objDbCmdOffice)
+            Try
+               BrariTro.clsDbPf.CommandFix(objDbCmdOffice)
 
-            For Each objDsDr In objDsDrChild 'Für Programmnummer
-               intTaskInfoIndex += 1
-               If objMyTaskIfc IsNot Nothing Then objMyTaskIfc.ProgressValue = intTaskInfoIndex
+               For Each objDsDr In objDsDrChild 'Für Programmnummer
+                  intTaskInfoIndex += 1
+                  If objMyTaskIfc IsNot Nothing Then objMyTaskIfc.ProgressValue = intTaskInfoIndex
 
-               For intParameterIndex As Integer = 0 To lstCol.Count - 1
-                  objColName = lstCol.Item(intParameterIndex)
+                  For intParameterIndex As Integer = 0 To lstCol.Count - 1
+                     objColName = lstCol.Item(intParameterIndex)
 
-                  ' Each record's own filename goes into the WHERE parameter, so each execution
-                  ' targets that record.
-                  If objColName.ToLower = "filename" Then
-                     'unverändert
-                     CType(objDbCmdOffice.Parameters(intParameterIndex), DbParameter).Value = objDsDr(objColName)
-                  ElseIf _objDt.Columns(objColName).DataType Is GetType(String) AndAlso _objDt.Columns(objColName).MaxLength > 255 Then
-                     ' An empty old value gets only the stamp and new text, with no line break.
-                     If objDsDr(objColName).ToString.Length = 0 Then
-                        CType(objDbCmdOffice.Parameters(intParameterIndex), DbParameter).Value = objFormatComment & objDtDr(objColName)
-                     Else
-                        CType(objDbCmdOffice.Parameters(intParameterIndex), DbParameter).Value = objFormatComment & objDtDr(objColName) & vbNewLine & objDsDr(objColName)        'neuer Kommentar
-                     End If
-                  Else
-                     CType(objDbCmdOffice.Parameters(intParameterIndex), DbParameter).Value = objDtDr(objColName)
-                  End If
-               Next
-
-               MyTask.CommandExecuteNonQuery(objMyTask, CType(objDbCmdOffice, DbCommand))
-
-               'relational Tabellen entkoppeln
-               For intParameterIndex As Integer = 0 To lstCol.Count - 1
-                  objColName = lstCol.Item(intParameterIndex)
-
-                  If objColName.ToLower <> "filename" Then  'unverändert
-                     If _objDt.Columns(objColName).DataType Is GetType(String) AndAlso _objDt.Columns(objColName).MaxLength > 255 Then
+                     ' Each record's own filename goes into the WHERE parameter, so each execution
+                     ' targets that record.
+                     If objColName.ToLower = "filename" Then
+                        'unverändert
+                        CType(objDbCmdOffice.Parameters(intParameterIndex), DbParameter).Value = objDsDr(objColName)
+                     ElseIf _objDt.Columns(objColName).DataType Is GetType(String) AndAlso _objDt.Columns(objColName).MaxLength > 255 Then
+                        ' An empty old value gets only the stamp and new text, with no line break.
                         If objDsDr(objColName).ToString.Length = 0 Then
-                           objDsDr(objColName) = objFormatComment & objDtDr(objColName)
+                           CType(objDbCmdOffice.Parameters(intParameterIndex), DbParameter).Value = objFormatComment & objDtDr(objColName)
                         Else
-                           objDsDr(objColName) = objFormatComment & objDtDr(objColName) & vbNewLine & objDsDr(objColName)        'neuer Kommentar
+                           CType(objDbCmdOffice.Parameters(intParameterIndex), DbParameter).Value = objFormatComment & objDtDr(objColName) & vbNewLine & objDsDr(objColName)        'neuer Kommentar
                         End If
                      Else
-                        objDsDr(objColName) = objDtDr(objColName)
+                        CType(objDbCmdOffice.Parameters(intParameterIndex), DbParameter).Value = objDtDr(objColName)
                      End If
-                  End If
+                  Next
+
+                  MyTask.CommandExecuteNonQuery(objMyTask, CType(objDbCmdOffice, DbCommand))
+
+                  'relational Tabellen entkoppeln
+                  For intParameterIndex As Integer = 0 To lstCol.Count - 1
+                     objColName = lstCol.Item(intParameterIndex)
+
+                     If objColName.ToLower <> "filename" Then  'unverändert
+                        If _objDt.Columns(objColName).DataType Is GetType(String) AndAlso _objDt.Columns(objColName).MaxLength > 255 Then
+                           If objDsDr(objColName).ToString.Length = 0 Then
+                              objDsDr(objColName) = objFormatComment & objDtDr(objColName)
+                           Else
+                              objDsDr(objColName) = objFormatComment & objDtDr(objColName) & vbNewLine & objDsDr(objColName)        'neuer Kommentar
+                           End If
+                        Else
+                           objDsDr(objColName) = objDtDr(objColName)
+                        End If
+                     End If
+                  Next
+
+                  ' Checked after each record. Records already written stay written when the run is
+                  ' cancelled.
+                  If objMyTask.Cts.Token.IsCancellationRequested Then objMyTask.Cts.Token.ThrowIfCancellationRequested() 'Abbruch kommt von Page Task
                Next
 
-               ' Checked after each record. Records already written stay written when the run is
-               ' cancelled.
-               If objMyTask.Cts.Token.IsCancellationRequested Then objMyTask.Cts.Token.ThrowIfCancellationRequested() 'Abbruch kommt von Page Task
-            Next
-
-            objDcCnnOffice.Close()
+            Finally
+               objDcCnnOffice.Close()
+            End Try
          Next
       Catch ex As Exception
           ' A cancellation surfaces as OperationCanceledException. Any other error is rethrown
