@@ -209,6 +209,7 @@ Public Class clsDtXlsx
 
     Private Sub ExcelToDataTable()
         Try
+            Dim intHeaderRows As Integer = 1
             Using spreadSheetDocument As Packaging.SpreadsheetDocument = Packaging.SpreadsheetDocument.Open(_XlsxFile, False)
                 Dim workbookPart As Packaging.WorkbookPart = spreadSheetDocument.WorkbookPart
                 Dim rId As String = spreadSheetDocument.WorkbookPart.Workbook.GetFirstChild(Of Spreadsheet.Sheets)().Elements(Of Spreadsheet.Sheet)().First().Id.Value
@@ -222,6 +223,7 @@ Public Class clsDtXlsx
                         For Each cell As Spreadsheet.Cell In rows.ElementAt(1)
                             Me.Columns.Add(GetCellValue(spreadSheetDocument, cell))
                         Next
+                        intHeaderRows = 2
                     End If
                 End If
                 For Each row As Spreadsheet.Row In rows
@@ -244,7 +246,9 @@ Public Class clsDtXlsx
                     Me.Rows.Add(drData)
                 Next
             End Using
-            Rows.RemoveAt(0)
+            For h As Integer = 1 To intHeaderRows
+                Rows.RemoveAt(0)
+            Next
         Catch ex As Exception
             Throw
         End Try
@@ -252,8 +256,12 @@ Public Class clsDtXlsx
 
     Private Function GetColumnIndexFromCell(cell As Spreadsheet.Cell) As Integer
         Dim ss As New List(Of String)({"A", "B", "C", "D", "E", "F", "G", "H", "I", "J", "K", "L", "M", "N", "O", "P", "Q", "R", "S", "T", "U", "V", "W", "X", "Y", "Z"})
-        Dim str As String = cell.CellReference.Value.Substring(0, 1).ToUpper
-        Return ss.IndexOf(str)
+        Dim str As String = New String(cell.CellReference.Value.TakeWhile(Function(c) Char.IsLetter(c)).ToArray()).ToUpper
+        Dim idx As Integer = 0
+        For Each c As Char In str
+            idx = idx * 26 + ss.IndexOf(c.ToString) + 1
+        Next
+        Return idx - 1
     End Function
 
     Private Function GetCellValue(document As Packaging.SpreadsheetDocument, cell As Spreadsheet.Cell) As String
