@@ -149,7 +149,7 @@ Public Class clsDbPf
 
                     If dbCmd.Parameters.Contains(ParameterName) Then
                         Dim aParameter As Data.Common.DbParameter = dbCmd.Parameters.Item(ParameterName)
-                        ParameterName = sDbType & ParameterName.Replace("@", "")
+                        ParameterName = sDbType & ParameterName.Replace(":", "")
                         aParameter.ParameterName = ParameterName
                     End If
                     mMatch = regex.Match(strCommand, iPosition)
