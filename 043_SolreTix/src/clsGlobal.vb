@@ -228,11 +228,12 @@ Public Class clsGlobal
             builder.AppendLine("</tr>")
             ' The change-index row is written only for a positive intInteger01.
             If intInteger01 > 0 Then
+                builder.AppendLine("<tr>")
                 builder.AppendLine(String.Format("<td>{0}</td>", "ÄENDERUNGS-INDEX"))
                 builder.AppendLine(String.Format("<td bgcolor=" & Chr(34) & "#9ACD32" & Chr(34) & ">{0}</td>", intInteger01))
                 builder.AppendLine(String.Format("<td>{0}</td>", strMemo012))
+                builder.AppendLine("</tr>")
             End If
-            builder.AppendLine("</tr>")
             builder.AppendLine("</table>")
             builder.AppendLine("</body>")
             builder.AppendLine("</html>")
