@@ -132,13 +132,13 @@ Public Class clsNcItem
             Else
                 ' Blank or whitespace-only text leaves DbValue unchanged.
                 If _NcValue.Trim.Length > 0 Then
-                    ' -1 means no limit. The check uses the trimmed length but stores the
-                    ' untrimmed text. For example, with MaxLength 5, " abcdef" is cut to " abcd".
+                    ' -1 means no limit. The check uses the trimmed length and stores the
+                    ' trimmed text. For example, with MaxLength 5, " abcdef" is cut to "abcde".
                     If _MaxLength = -1 Or _MaxLength >= _NcValue.Trim.Length Then
-                        _DbValue = _NcValue
+                        _DbValue = _NcValue.Trim
                     Else
                         ' Any MaxLength below -1 makes Substring throw out of the setter.
-                        _DbValue = _NcValue.Substring(0, _MaxLength)
+                        _DbValue = _NcValue.Trim.Substring(0, _MaxLength)
                         _Err.Add(String.Format(My.Resources.H_Err_StrMaxLengh, _MaxLength))
                     End If
                 End If
