@@ -500,10 +500,10 @@ Public Class dlgError
             If ui Is Nothing Then Exit Sub
             If TypeOf ui Is Infragistics.Win.UltraWinGrid.RowSelectorUIElement Or TypeOf ui Is Infragistics.Win.UltraWinGrid.DataErrorIconUIElement Or TypeOf ui Is Infragistics.Win.ImageUIElement Then
                 If e.Button = Windows.Forms.MouseButtons.Right Then
-                    UltraGrid1.UpdateData()
+                    UltraGrid2.UpdateData()
                     _cms.Show(CType(sender, Control), e.X, e.Y)
                 ElseIf e.Button = Windows.Forms.MouseButtons.Left Then
-                    UltraGrid1.UpdateData()
+                    UltraGrid2.UpdateData()
                 End If
             End If
         Catch ex As Exception
