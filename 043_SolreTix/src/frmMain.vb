@@ -428,6 +428,7 @@ Public Class frmMain
         Catch ex As Exception
             clsGlobal.LogWriteException(ex, TraceEventType.Error, clsGlobal.GetMethod(), clsGlobal.GetString("MsgStackTrace", ex.StackTrace))
         Finally
+            If Me._dbCnn IsNot Nothing Then Me._dbCnn.Close()
             Me.LogRunDelete()
             Me.UseWaitCursor = False
         End Try
@@ -442,20 +443,21 @@ Public Class frmMain
         Try
             Dim strFile As String = clsGlobal.CfgFile
             Dim ht As myHashtable = New myHashtable(StringComparer.OrdinalIgnoreCase)
-            Dim reader As New System.Xml.XmlTextReader(strFile)
-            Dim strName As String = ""
-            Dim strValue As String = ""
+            Using reader As New System.Xml.XmlTextReader(strFile)
+                Dim strName As String = ""
+                Dim strValue As String = ""
 
-            Do While reader.Read()
-                Select Case reader.NodeType
-                    Case Xml.XmlNodeType.Element
-                        strName = reader.Name
-                    Case Xml.XmlNodeType.Text
-                        strValue = reader.Value
-                    Case Xml.XmlNodeType.EndElement
-                        If Not ht.ContainsKey(strName) Then ht.Add(strName, strValue)
-                End Select
-            Loop
+                Do While reader.Read()
+                    Select Case reader.NodeType
+                        Case Xml.XmlNodeType.Element
+                            strName = reader.Name
+                        Case Xml.XmlNodeType.Text
+                            strValue = reader.Value
+                        Case Xml.XmlNodeType.EndElement
+                            If Not ht.ContainsKey(strName) Then ht.Add(strName, strValue)
+                    End Select
+                Loop
+            End Using
 
             Return ht
         Catch ex As Exception
@@ -1099,6 +1101,7 @@ Public Class frmMain
                 ' "A1.nc" gets "A1.html".
                 Dim intOncVersion As Int32 = 0
                 Dim blnCanConvert As Boolean = Int32.TryParse(oNc.Item("Version").NcValue, intOncVersion)
+                If drD IsNot Nothing Then intDataTypeIndex = CInt(Val(CStr(clsDbPf.NZ(drD("Version"), ""))))
 
                 ' copy Files to Error Directory
                 strFileNcE = ""
@@ -1111,7 +1114,7 @@ Public Class frmMain
                     Dim strMemo01New As String = ""
                     Dim intMemo01I As Int32 = 0
                     If Not blnCanConvert Then
-                        strMemo01New = clsGlobal.GetString("msg_Memo01_02", Now(), intOncVersion, oNc.Item("Version").NcValue)
+                        strMemo01New = clsGlobal.GetString("msg_Memo01_02", Now(), oNc.Item("Version").NcValue, intDataTypeIndex)
                         intMemo01I = 2
                     ElseIf intOncVersion >= intDataTypeIndex Then
                         strMemo01New = clsGlobal.GetString("msg_Memo01_00", Now(), intOncVersion)
@@ -1340,6 +1343,7 @@ Public Class frmMain
                                     If intPos1 > -1 Then
                                         ' The ";#11" tag runs to the end of its line.
                                         Dim intPos2 As Int32 = strText.IndexOf(ControlChars.Lf, intPos1)
+                                        If intPos2 < 0 Then intPos2 = strText.Length
                                         Dim strDraw1 As String = strText.Substring(intPos1, intPos2 - intPos1)
                                         Dim strDraw2 As String = ";#11 " & strI
                                         strText = strText.Replace(strDraw1, strDraw2)
@@ -1581,7 +1585,7 @@ Public Class frmMain
             MsgBox(ex.Message, MsgBoxStyle.Critical)
         Finally
             Me.UseWaitCursor = False
-
+            If Me._dbCnn IsNot Nothing Then Me._dbCnn.Close()
         End Try
     End Sub
 
