@@ -121,6 +121,7 @@ Public Class frmSheet
             clsGlobal.StU = New MelneNorSettings.MelneNorSettings(EvteVik.EvteVik.UserSettingsFile())
 
             Me.Icon = My.Resources.icPlugin
+            Me.KeyPreview = True
 
             MyForm.LayoutLoadSize(Me, clsGlobal.StU)
             MyForm.CursorPosition(Me)
@@ -172,9 +173,9 @@ Public Class frmSheet
             _Dic.Add("Directory", New DictionaryItem("Directory", _Directory, "Mastercam", "Directory", "", True))
             _Dic.Add("SharedDir", New DictionaryItem("SharedDir", _SharedDir, "Mastercam", "SharedDir", "", True))
 
-            _Dic.Add("Filename", New DictionaryItem("Filename", Me.myPlugin.Parent.objCamData.Filename, "CAMMAN", "Filename", "", True))
-            _Dic.Add("FullFileJob", New DictionaryItem("FullFileJob", Me.myPlugin.Parent.objCamData.GetFile("FullFileJob"), "CAMMAN", "FullFileJob", "", True))
-            _Dic.Add("NcDir", New DictionaryItem("NcDir", Me.myPlugin.Parent.objCamData.DirNc, "CAMMAN", "NcDir", "", True))
+            _Dic.Add("Filename", New DictionaryItem("Filename", If(Me.myPlugin.Parent.objCamData IsNot Nothing, Me.myPlugin.Parent.objCamData.Filename, ""), "CAMMAN", "Filename", "", True))
+            _Dic.Add("FullFileJob", New DictionaryItem("FullFileJob", If(Me.myPlugin.Parent.objCamData IsNot Nothing, Me.myPlugin.Parent.objCamData.GetFile("FullFileJob"), ""), "CAMMAN", "FullFileJob", "", True))
+            _Dic.Add("NcDir", New DictionaryItem("NcDir", If(Me.myPlugin.Parent.objCamData IsNot Nothing, Me.myPlugin.Parent.objCamData.DirNc, ""), "CAMMAN", "NcDir", "", True))
 
             _Dic.Add("ActiveReports_Viewer", New DictionaryItem("ActiveReports_Viewer", Path.Combine(_Directory, "common\reports\ActiveReports_Viewer.exe"), "Mastercam-Report", "ActiveReports_Viewer", "", True))
             _Dic.Add("XmlDir", New DictionaryItem("XmlDir", Path.Combine(_SharedDir, "common\reports\XML"), "Mastercam-Report", "XmlDir", "", True))
@@ -244,7 +245,7 @@ Public Class frmSheet
         Dim xml As XDocument = Nothing
         For Each FI As System.IO.FileInfo In FileInfoList
             xml = XDocument.Load(FI.FullName)
-            If xml.Root IsNot Nothing AndAlso xml.Root.Value <> "SETUPSHEET" Then
+            If xml.Root IsNot Nothing AndAlso xml.Root.Name.LocalName <> "SETUPSHEET" Then
                 If xml.Root.Element("MCXFILE-LONG") IsNot Nothing Then
                     strMcxFileLong = xml.Root.Element("MCXFILE-LONG").Value
                 Else
@@ -470,25 +471,26 @@ Public Class frmSheet
                     .WindowStyle = ProcessWindowStyle.Normal
                     .UseShellExecute = False
                 End With
-                Dim proc = System.Diagnostics.Process.Start(ProcessStartInfo)
+                Using proc = System.Diagnostics.Process.Start(ProcessStartInfo)
 
-                Dim sW As New System.Diagnostics.Stopwatch
-                sW.Start()
-                ' The viewer signals nothing else, so the loop polls its main window title until
-                ' it contains "[" and gives up after 60 seconds. After that the window is closed
-                ' and the code waits for the process to exit, whether or not the title changed.
-                Do Until proc.MainWindowTitle.IndexOf("[") > -1
+                    Dim sW As New System.Diagnostics.Stopwatch
+                    sW.Start()
+                    ' The viewer signals nothing else, so the loop polls its main window title until
+                    ' it contains "[" and gives up after 60 seconds. After that the window is closed
+                    ' and the code waits for the process to exit, whether or not the title changed.
+                    Do Until proc.MainWindowTitle.IndexOf("[") > -1
+                        Thread.Sleep(100)
+                        proc.Refresh()
+                        If sW.ElapsedMilliseconds >= 60000 Then
+                            Exit Do
+                        End If
+                    Loop
                     Thread.Sleep(100)
-                    proc.Refresh()
-                    If sW.ElapsedMilliseconds >= 60000 Then
-                        Exit Do
-                    End If
-                Loop
-                Thread.Sleep(100)
 
-                proc.CloseMainWindow()
-                proc.WaitForExit()
-                sW.Stop()
+                    proc.CloseMainWindow()
+                    proc.WaitForExit()
+                    sW.Stop()
+                End Using
 
                 ' The PDF is moved only if the viewer produced it. An existing PDF in the NC
                 ' folder is deleted first because File.Move throws when the target exists.
