@@ -482,7 +482,7 @@ Public Class dlgOutlook
             Dim dr As DataRow = Nothing
             Dim r As DataRow = Nothing
 
-            Dim strCol As String = dgv.Columns(e.ColumnIndex).DataPropertyName
+            Dim strCol As String = If(e.ColumnIndex >= 0, dgv.Columns(e.ColumnIndex).DataPropertyName, "")
             Dim rowIndex_Commit As Integer = e.RowIndex
             Dim rowIndex_einf As Integer = -1
 
@@ -515,17 +515,18 @@ Public Class dlgOutlook
                         filterstr = GetFilterStrFromDataRow(dr)
                     End If
 
-                    Dim d As New dlgRdo(clsGlobal.Settings.OALType)
-                    d.TextBox1.Text = filterstr
+                    Using d As New dlgRdo(clsGlobal.Settings.OALType)
+                        d.TextBox1.Text = filterstr
 
 
-                    ' A result is taken only when the lookup closes with OK and has a current row;
-                    ' otherwise r stays Nothing and the row is unchanged.
-                    If d.ShowDialog(Me) = System.Windows.Forms.DialogResult.OK Then
-                        If Not d.DataGridView1.CurrentRow Is Nothing Then
-                            r = DirectCast(d.DataGridView1.CurrentRow.DataBoundItem, DataRowView).Row
+                        ' A result is taken only when the lookup closes with OK and has a current row;
+                        ' otherwise r stays Nothing and the row is unchanged.
+                        If d.ShowDialog(Me) = System.Windows.Forms.DialogResult.OK Then
+                            If Not d.DataGridView1.CurrentRow Is Nothing Then
+                                r = DirectCast(d.DataGridView1.CurrentRow.DataBoundItem, DataRowView).Row
+                            End If
                         End If
-                    End If
+                    End Using
                     '------------------------------------------------------------------------------
                 End If
             End If
@@ -565,6 +566,7 @@ Public Class dlgOutlook
 
                 'DataRefresh
                 _dt = Nothing
+                DataGridView1.Columns.Clear()
                 DataRefresh()
 
             End If
@@ -731,14 +733,14 @@ Public Class dlgOutlook
 
                 '-------Create ncdata Columns--------------
                 If ncdataDs.Tables.Contains("NcDataUpdate") = False Then
-                    Dim t As DataTable = ncdataDs.Tables.Add("NcDataUpdate")
-                    With t
-                        For Each c1 As String In strList_ColumnName
-                            .Columns.Add(c1)
-                        Next
-                    End With
-
+                    ncdataDs.Tables.Add("NcDataUpdate")
                 End If
+                Dim t As DataTable = ncdataDs.Tables("NcDataUpdate")
+                With t
+                    For Each c1 As String In strList_ColumnName
+                        If .Columns.Contains(c1) = False Then .Columns.Add(c1)
+                    Next
+                End With
 
                 Dim ncDt As DataTable = ncdataDs.Tables("NcDataUpdate")
                 ncDt.Rows.Clear()
@@ -823,6 +825,10 @@ Public Class dlgOutlook
             Catch ex As Exception
                 dbtrns.Rollback()
                 Throw                                           'non-commit support, just throw the exception.
+            Finally
+                dbtrns.Dispose()
+                dbcmd.Dispose()
+                dbcnx.Dispose()
             End Try
 
             If dbcnx.State = ConnectionState.Open Then
