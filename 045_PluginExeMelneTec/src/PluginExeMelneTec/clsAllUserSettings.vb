@@ -530,10 +530,10 @@ Public Class clsAllUserSettings
             Return _CaqDirSubJob
         End Get
         Set(value As String)
-            ' Unlike the other String setters, this one calls Equals on value. Assigning Nothing
-            ' therefore throws NullReferenceException rather than being compared. Equals is also
+            ' Unlike the other String setters, this one compares with String.Equals. Assigning
+            ' Nothing is compared like any other value. Equals is also
             ' ordinal, so "" and Nothing count as different.
-            If value.Equals(_CaqDirSubJob) = False Then
+            If String.Equals(value, _CaqDirSubJob) = False Then
                 _CaqDirSubJob = value
                 Me._SettingsChanged = True
             End If
@@ -552,8 +552,8 @@ Public Class clsAllUserSettings
             Return _CaqDirSubNc
         End Get
         Set(value As String)
-            ' Same Equals comparison as CaqDirSubJob: assigning Nothing throws here.
-            If value.Equals(_CaqDirSubNc) = False Then
+            ' Same Equals comparison as CaqDirSubJob.
+            If String.Equals(value, _CaqDirSubNc) = False Then
                 _CaqDirSubNc = value
                 Me._SettingsChanged = True
             End If
