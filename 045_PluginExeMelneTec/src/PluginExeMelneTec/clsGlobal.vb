@@ -577,7 +577,7 @@ Public Class clsGlobal
             .Columns.Add("City", GetType(String))
             .Columns.Add("TelephoneNumber", GetType(String))
             .Columns.Add("Date", GetType(DateTime))
-            .PrimaryKey = New DataColumn() {.Columns("EntryID")}
+            .PrimaryKey = New DataColumn() {}
         End With
         Return Dt
     End Function
@@ -791,13 +791,13 @@ Public Class clsGlobal
         Cnn.ConnectionString = Dc.CnnStr
         Cnn.Open()
 
-        Dim strSql = "SELECT MAX(U.V) FROM (SELECT MAX(Filename) as V FROM DATA WHERE PATINDEX('%[^0-9]%', Filename) = 0 UNION SELECT MAX(ProgramNumber) as V FROM DATA WHERE PATINDEX('%[^0-9]%', ProgramNumber) = 0) as U"
+        Dim strSql = "SELECT TOP 1 U.V FROM (SELECT REPLACE(LTRIM(REPLACE(Filename, '0', ' ')), ' ', '0') as V FROM DATA WHERE PATINDEX('%[^0-9]%', Filename) = 0 UNION SELECT REPLACE(LTRIM(REPLACE(ProgramNumber, '0', ' ')), ' ', '0') as V FROM DATA WHERE PATINDEX('%[^0-9]%', ProgramNumber) = 0) as U ORDER BY LEN(U.V) DESC, U.V DESC"
         Dim Cmd As Common.DbCommand = Cnn.CreateCommand
         Cmd.CommandText = strSql
-        strReturn = Cmd.ExecuteScalar.ToString
+        strReturn = Convert.ToString(Cmd.ExecuteScalar)
         Cnn.Close()
 
-        ' An empty DATA table makes MAX yield NULL, which reads back as an empty string. Treating
+        ' An empty DATA table yields no row, which reads back as an empty string. Treating
         ' it as "0" makes the first key 1.
         If strReturn.Length = 0 Then strReturn = "0"
         Dim a As BigInteger = BigInteger.Parse(strReturn)
@@ -880,8 +880,8 @@ Public Class clsGlobal
                 P.Value = drX(clX.ColumnName)
                 CmdData.Parameters.Add(P)
 
-                lstWa.Add(P.ParameterName)
-                lstWb.Add("@" & P.ParameterName)
+                lstWa.Add(clX.ColumnName)
+                lstWb.Add(P.ParameterName)
             End If
         Next
         CmdData.CommandText = "INSERT INTO DATA (" & String.Join(", ", lstWa.ToArray) & ") VALUES(" & String.Join(", ", lstWb.ToArray) & ")"
@@ -898,8 +898,8 @@ Public Class clsGlobal
                 P.Value = drX(clX.ColumnName)
                 CmdElectrode.Parameters.Add(P)
 
-                lstWa.Add(P.ParameterName)
-                lstWb.Add("@" & P.ParameterName)
+                lstWa.Add(clX.ColumnName)
+                lstWb.Add(P.ParameterName)
             End If
         Next
         CmdElectrode.CommandText = "INSERT INTO ELECTRODE (" & String.Join(", ", lstWa.ToArray) & ") VALUES(" & String.Join(", ", lstWb.ToArray) & ")"
@@ -916,8 +916,8 @@ Public Class clsGlobal
                 P.Value = drX(clX.ColumnName)
                 CmdExtra.Parameters.Add(P)
 
-                lstWa.Add(P.ParameterName)
-                lstWb.Add("@" & P.ParameterName)
+                lstWa.Add(clX.ColumnName)
+                lstWb.Add(P.ParameterName)
             End If
         Next
         CmdExtra.CommandText = "INSERT INTO EXTRA (" & String.Join(", ", lstWa.ToArray) & ") VALUES(" & String.Join(", ", lstWb.ToArray) & ")"
@@ -934,19 +934,19 @@ Public Class clsGlobal
                 P.Value = drX(clX.ColumnName)
                 CmdNest.Parameters.Add(P)
 
-                lstWa.Add(P.ParameterName)
-                lstWb.Add("@" & P.ParameterName)
+                lstWa.Add(clX.ColumnName)
+                lstWb.Add(P.ParameterName)
             End If
         Next
         CmdNest.CommandText = "INSERT INTO NEST (" & String.Join(", ", lstWa.ToArray) & ") VALUES(" & String.Join(", ", lstWb.ToArray) & ")"
 
-        CmdData.Parameters("Filename").Value = strPk
-        CmdData.Parameters("ProgramNumber").Value = strPk
-        CmdData.Parameters("Machine").Value = strMachine
+        CmdData.Parameters("@Filename").Value = strPk
+        CmdData.Parameters("@ProgramNumber").Value = strPk
+        CmdData.Parameters("@Machine").Value = strMachine
 
-        CmdElectrode.Parameters("Filename").Value = strPk
-        CmdExtra.Parameters("Filename").Value = strPk
-        CmdNest.Parameters("Filename").Value = strPk
+        CmdElectrode.Parameters("@Filename").Value = strPk
+        CmdExtra.Parameters("@Filename").Value = strPk
+        CmdNest.Parameters("@Filename").Value = strPk
 
 
         Dim Trans As System.Data.Common.DbTransaction = Cnn.BeginTransaction(System.Data.IsolationLevel.ReadCommitted)
@@ -973,6 +973,7 @@ Public Class clsGlobal
             Trans.Commit()
         Catch ex As Exception
             Trans.Rollback()
+            Cnn.Close()
             Throw ex
         End Try
 
@@ -1126,6 +1127,7 @@ Public Class clsGlobal
             MsgBox(e.ToString)
             Return ActivePrinter
         End Try
+        If strX Is Nothing Then Return ActivePrinter
 
         ' A PrinterPorts value like "winspool,Ne01:,15,45" gives "Ne01:" as field 1. The result is
         ' then "\\server1\Printer1 on Ne01:".
@@ -1325,6 +1327,7 @@ Public Class clsGlobal
                 Trans.Commit()
             Catch ex As Exception
                 Trans.Rollback()
+                Cnn.Close()
                 Throw ex
             End Try
         End If
@@ -1460,11 +1463,11 @@ Public Class clsGlobal
     ''' <summary>
     ''' Reads Bitness from the newest numeric Office version key that has an Outlook subkey. The
     ''' first Bitness value found decides, and if none is found the method returns False.
-    ''' RegistryView.Default reads the view matching the process bitness.
+    ''' RegistryView.Registry64 reads the 64-bit view on a 64-bit system.
     ''' </summary>
     Public Shared Function CheckIsOutlookX64() As Boolean
         Dim isX64 As Boolean = False
-        Dim localMachineX64View As Microsoft.Win32.RegistryKey = Microsoft.Win32.RegistryKey.OpenBaseKey(Microsoft.Win32.RegistryHive.LocalMachine, Microsoft.Win32.RegistryView.[Default])
+        Dim localMachineX64View As Microsoft.Win32.RegistryKey = Microsoft.Win32.RegistryKey.OpenBaseKey(Microsoft.Win32.RegistryHive.LocalMachine, Microsoft.Win32.RegistryView.Registry64)
         If localMachineX64View IsNot Nothing Then
             Dim key As Microsoft.Win32.RegistryKey = localMachineX64View.OpenSubKey("Software\Microsoft\Office", False)
             If key IsNot Nothing Then
