@@ -211,7 +211,9 @@ Public Class clsMain
             If bAppActivate Then
                 Try
                     ' Activation failures are ignored; the function still reports a running copy.
-                    AppActivate(Process.GetProcessesByName(Process.GetCurrentProcess.ProcessName)(1).Id)
+                    For Each p In Process.GetProcessesByName(Process.GetCurrentProcess.ProcessName)
+                        If p.Id <> Process.GetCurrentProcess.Id Then AppActivate(p.Id) : Exit For
+                    Next
                 Catch ex As Exception
                 End Try
             End If
