@@ -7,13 +7,14 @@ Public Class clsPdf
     ''' </summary>
     Public Shared Sub ProcessExecute(fileName As String)
         Try
-            Dim p As Process = New Process()
-            p.StartInfo = New ProcessStartInfo() With {
-                .FileName = fileName,
-            .UseShellExecute = True,
-            .WindowStyle = ProcessWindowStyle.Normal
-        }
-            p.Start()
+            Using p As Process = New Process()
+                p.StartInfo = New ProcessStartInfo() With {
+                    .FileName = fileName,
+                .UseShellExecute = True,
+                .WindowStyle = ProcessWindowStyle.Normal
+            }
+                p.Start()
+            End Using
         Catch ex As Exception
             MsgBox(ex.ToString, vbCritical)
         End Try
