@@ -135,6 +135,7 @@ Public Class dlgCustomer
     Private Sub DataLoad()
 
         Dim strTab As String = "Company"
+        Dim cnn As DbConnection = Nothing
 
         Try
 
@@ -149,7 +150,7 @@ Public Class dlgCustomer
             _dbDc = New BrariTro.BrariTroCls(cnnStr)
             _dbDc.Init()
 
-            Dim cnn As DbConnection = _dbDc.Pf.CreateConnection
+            cnn = _dbDc.Pf.CreateConnection
             cnn.ConnectionString = _dbDc.CnnStr
             If cnn.State = ConnectionState.Closed Then cnn.Open()
 
@@ -194,6 +195,7 @@ Public Class dlgCustomer
 
         Finally
             Me.UseWaitCursor = False
+            If cnn IsNot Nothing Then cnn.Dispose()
 
 
         End Try
@@ -205,6 +207,8 @@ Public Class dlgCustomer
     ''' </summary>
     Private Sub DataSave()
 
+        Dim cnn As DbConnection = Nothing
+
         Try
 
             If _objDs Is Nothing Then Exit Sub
@@ -213,7 +217,7 @@ Public Class dlgCustomer
 
             If _objDs.PrimaryKey.Length = 0 Then Exit Sub
 
-            Dim cnn As DbConnection = _dbDc.Pf.CreateConnection
+            cnn = _dbDc.Pf.CreateConnection
             cnn.ConnectionString = _dbDc.CnnStr
 
             If cnn.State = ConnectionState.Closed Then cnn.Open()
@@ -233,6 +237,8 @@ Public Class dlgCustomer
 
         Catch ex As Exception
             Throw
+        Finally
+            If cnn IsNot Nothing Then cnn.Dispose()
         End Try
 
     End Sub
