@@ -20,7 +20,8 @@ Public Class dlgEdt
 
     Private Sub OK_Button_Click(sender As Object, e As EventArgs) Handles OK_Button.Click
         Try
-            DataGridView1.Update()
+            DataGridView1.EndEdit()
+            Me.BindingContext(_dt).EndCurrentEdit()
             ' GetChanges returns Nothing when no row was edited, so the XML file is only rewritten
             ' after a real change.
             If Not IsNothing(_dt.GetChanges()) Then
