@@ -132,6 +132,7 @@ Public Class dlgScan
             If Not System.IO.Directory.Exists(_ScanDir) Then Return
 
             Dim files As String() = System.IO.Directory.GetFiles(_ScanDir, _ScanSearchPattern, IO.SearchOption.TopDirectoryOnly)
+            Array.Sort(files, Function(a As String, b As String) System.IO.File.GetCreationTime(a).CompareTo(System.IO.File.GetCreationTime(b)))
             With ListView1
                 .Items.Clear()
                 For Each strF In files
@@ -383,10 +384,11 @@ Public Class dlgScan
         Try
             If ListView1.SelectedItems.Count = 0 Then Return
             For Each item1 As ListViewItem In ListView1.SelectedItems
-                Dim p As Process = New Process()
-                p.StartInfo.FileName = item1.Name
-                p.StartInfo.UseShellExecute = True
-                p.Start()
+                Using p As Process = New Process()
+                    p.StartInfo.FileName = item1.Name
+                    p.StartInfo.UseShellExecute = True
+                    p.Start()
+                End Using
             Next
         Catch ex As Exception
             MsgBox(ex.ToString(), MsgBoxStyle.Critical Or MsgBoxStyle.SystemModal, EvteVik.EvteVik.AsmName())
