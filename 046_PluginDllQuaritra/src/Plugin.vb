@@ -194,9 +194,10 @@ Public Class Plugin
     Public Sub AllUserSettingsShowDialog(owner As System.Windows.Forms.IWin32Window) Implements PluginIface.PluginDllIface.IPlugin.AllUserSettingsShowDialog
         Try
 
-            Dim frm As New dlgSettings
+            Using frm As New dlgSettings
 
-            frm.ShowDialog(owner)
+                frm.ShowDialog(owner)
+            End Using
 
         Catch ex As Exception
             MsgBox(ex.Message, MsgBoxStyle.Critical)
