@@ -29,7 +29,7 @@ Public Class PluginEventArgs
             Return _Plugin
         End Get
         Set(ByVal value As PluginIface.PluginDllIface.IPlugin)
-            _Plugin = _Plugin
+            _Plugin = DirectCast(value, Plugin)
         End Set
     End Property
 
