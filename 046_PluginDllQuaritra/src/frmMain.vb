@@ -1000,6 +1000,7 @@ Public Class frmMain
 
             '--- Auswahl über markierte Datensätze?
             Dim blnImpSel As Boolean = False
+            Dim lstDone As New List(Of DataRow)
             With UltraGrid1
                 Dim msgResult As MsgBoxResult
                 ' The question is asked only when rows are selected. Only a Yes answer limits the
@@ -1045,7 +1046,7 @@ Public Class frmMain
                         tsp.Value += 1
 
                         drT = CType(uRow.ListObject, DataRowView).Row
-                        Call ErpImportRecord(drT, dbConn)
+                        If ErpImportRecord(drT, dbConn) AndAlso Not drT.HasErrors Then lstDone.Add(drT)
                     Next
 
                 Else
@@ -1056,7 +1057,7 @@ Public Class frmMain
                         tsp.Value += 1
 
                         Dim drRow As DataRow = CType(ug_Row.ListObject, DataRowView).Row
-                        Call ErpImportRecord(drRow, dbConn)
+                        If ErpImportRecord(drRow, dbConn) AndAlso Not drRow.HasErrors Then lstDone.Add(drRow)
                     Next
                 End If
                 If dbConn.State = ConnectionState.Open Then dbConn.Close()
@@ -1069,6 +1070,11 @@ Public Class frmMain
             ' Any RowError in the dataset keeps the dialog open and skips the host refresh. This
             ' includes errors left by RecordRemove, so the user can see the errors in the grid.
             If _objDs.HasErrors Then
+                'Rows imported without error leave the grid
+                For Each drDone As DataRow In lstDone
+                    drDone.Delete()
+                    drDone.AcceptChanges()
+                Next
                 Return False
             Else
                 '--- Data Refresh
@@ -1086,6 +1092,7 @@ Public Class frmMain
 
     Public Function ErpImportRecord(ByRef drT As DataRow, ByRef dbCnn As IDbConnection) As Boolean
         Try
+            drT.ClearErrors()
             Dim strFilename As String
             Dim strMachine As String
 
@@ -1222,6 +1229,7 @@ Public Class frmMain
             Catch ex As Exception
                 dbTrans.Rollback()
                 drT.RowError = ex.Message
+                Return False
             End Try
 
             Dim strSource As String = ""
@@ -1236,8 +1244,8 @@ Public Class frmMain
                 clsDbPf.CommandFix(dbCmd)
                 dtData = New DataTable
                 dtData.Load(dbCmd.ExecuteReader)
-                ' This reads the DATA row just inserted. If the transaction above rolled back, no
-                ' row is found and the exception lands in the catch below.
+                ' This reads the DATA row just inserted. The transaction above has committed at
+                ' this point.
                 drData = dtData.Rows(0)
                 ' Rows.Find depends on the primary key set on Machine in DataLoad. It returns
                 ' Nothing when the machine name is not in the table.
@@ -1390,7 +1398,7 @@ Public Class frmMain
                 '--- Set Data Error
                 dbCmd = dbCnn.CreateCommand
                 dbCmd.CommandType = CommandType.Text
-                dbCmd.CommandText = "UPDATE NCDATA SET DATAARCHIVE=@DATAARCHIVE WHERE FILENAME=@FILENAME"
+                dbCmd.CommandText = "UPDATE NCDATA SET DATAARCHIVE=@DATAARCHIVE, DATACOMMENT=@DATACOMMENT, INTEGER02=@INTEGER02 WHERE FILENAME=@FILENAME"
                 dbCmd.Parameters.Add(clsDbPf.CreateParameter(dbCmd, "@DATAARCHIVE", DbType.Int16, 1))
                 dbCmd.Parameters.Add(clsDbPf.CreateParameter(dbCmd, "@DATACOMMENT", DbType.String, ex.Message & " " & strPathSource))
                 dbCmd.Parameters.Add(clsDbPf.CreateParameter(dbCmd, "@INTEGER02", DbType.Int16, clsGlobalPlugin.enumDataStatus.edsError))
@@ -1409,8 +1417,8 @@ Public Class frmMain
                 End Try
             End Try
 
-            ' ErpImport does not read this return value. Only _objDs.HasErrors decides whether the
-            ' import counts as successful.
+            ' ErpImport reads this return value only to remove finished rows. Only
+            ' _objDs.HasErrors decides whether the import counts as successful.
             Return True
 
         Catch ex As Exception
