@@ -81,6 +81,7 @@ Public Class frmReady
             ' Needs Parent and its objCamData to be set by the host before the form loads.
             Me.Text = clsGlobal.RmI.GetString(Me.Name & "_Text", "{0} abschießen", myPlugin.Parent.objCamData.Filename)
             Me.Icon = My.Resources.icPlugin
+            Me.KeyPreview = True
 
             OK_Button.Text = ""
             Cancel_Button.Text = ""
