@@ -18,6 +18,8 @@ Public Class AbortableBackgroundWorker
             e.Cancel = True  'We must set Cancel property to true!
             ' Without this the runtime rethrows the abort after the Catch ends.
             Thread.ResetAbort() 'Prevents ThreadAbortException propagation
+        Finally
+            workerThread = Nothing
         End Try
     End Sub
 
