@@ -384,7 +384,7 @@ Public Class dlgRun
                 Dim addInName As String = "DCAMCUT"
                 Dim ClsId As String = Me.GetAddInClsId(swApp, addInName)
                 Dim objDcamCut As dcamcut.Cdcamcut_addin = CType(Me.GetAddInObject(swApp, ClsId, addInName), dcamcut.Cdcamcut_addin)
-                objDcamCut.add_file_to_open([file])
+                If objDcamCut IsNot Nothing Then objDcamCut.add_file_to_open([file])
                 If objDcamCut IsNot Nothing Then GC.SuppressFinalize(objDcamCut)
 
             ElseIf _SldOpenMode = 0 Then
@@ -707,7 +707,7 @@ Public Class dlgRun
     End Sub
     ''' <summary>
     ''' Writes the properties to the file on disk through the Document Manager, without SOLIDWORKS.
-    ''' The document type passed is always Part. An empty dictionary leaves the file unopened.
+    ''' The document type passed follows the extension. An empty dictionary leaves the file unopened.
     ''' </summary>
     Private Sub PropertySetSw(ByVal [file] As String, ByRef dicPropVal As Dictionary(Of String, String))
         Try
@@ -729,7 +729,14 @@ Public Class dlgRun
             'Create the ClassFactory object
             BackgroundWorker1.ReportProgress(1, clsGlobal.Rm.GetString("msg_DCAM_SwDMClassFactory", "hole Objekt: {0}", "SwDMClassFactory"))
             sDcamSwLicKey = "YOUR_DOCUMENT_MANAGER_LICENSE_KEY"
-            docType = SolidWorks.Interop.swdocumentmgr.SwDmDocumentType.swDmDocumentPart
+            Select Case IO.Path.GetExtension([file]).ToLower
+                Case ".sldasm", ".asmdot"
+                    docType = CType(swDmEnumDocType.swDmDocumentAssembly, SolidWorks.Interop.swdocumentmgr.SwDmDocumentType)
+                Case ".slddrw", ".drwdot"
+                    docType = CType(swDmEnumDocType.swDmDocumentDrawing, SolidWorks.Interop.swdocumentmgr.SwDmDocumentType)
+                Case Else
+                    docType = SolidWorks.Interop.swdocumentmgr.SwDmDocumentType.swDmDocumentPart
+            End Select
             ' The factory is created through its registered CLSID. If that class is not registered
             ' on the machine, CreateInstance throws.
             swDmClassFactory = CType(Activator.CreateInstance(System.Runtime.InteropServices.Marshal.GetTypeFromCLSID(New Guid("00AB5D8D-2B8F-416B-9761-92FACC8872BE"))), SolidWorks.Interop.swdocumentmgr.SwDMClassFactory)
@@ -919,14 +926,14 @@ Public Class dlgRun
             ' first yields no existing folder.
             If Not IO.Directory.Exists(_TplDir) Then
                 If _Classname.StartsWith("SldWorks.Application", StringComparison.CurrentCultureIgnoreCase) Then
-                    sldDir = GetSolidWorksTemporaryFolder(strExt)
+                    sldDir = GetSolidWorksTemporaryFolder("." & strREx)
                     If Not IO.Directory.Exists(sldDir) Then
-                        sldDir = GetDCAMSolidWorksTemporaryFolder(strExt)
+                        sldDir = GetDCAMSolidWorksTemporaryFolder("." & strREx)
                     End If
                 Else
-                    sldDir = GetDCAMSolidWorksTemporaryFolder(strExt)
+                    sldDir = GetDCAMSolidWorksTemporaryFolder("." & strREx)
                     If Not IO.Directory.Exists(sldDir) Then
-                        sldDir = GetSolidWorksTemporaryFolder(strExt)
+                        sldDir = GetSolidWorksTemporaryFolder("." & strREx)
                     End If
                 End If
             End If
