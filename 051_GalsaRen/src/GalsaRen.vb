@@ -559,15 +559,15 @@ Public Class GalsaRen
             End If
 
             ' Keep whole paths reachable. For every kept row, mark the rows whose Key starts
-            ' with its Key (children) and the rows at each parent prefix (ancestors). For
+            ' with its Key and "/" (children) and the rows at each parent prefix (ancestors). For
             ' example, keeping "Font" also keeps "Font/Size" and "Font/Bold", and keeping
             ' "Font/Size" also keeps "Font".
             Dim dRows() As DataRow = dt.Select("Browseable = True")
             For i As Integer = 0 To dRows.Length - 1
                 Dim strKey As String = dRows(i)("Key")
-                ' LIKE with a trailing % is a prefix match on the key path, so "Font%" matches
+                ' An exact match plus LIKE with a trailing "/%" on the key path, so "Font" matches
                 ' "Font" itself and every key beneath it.
-                Dim dRows1() As DataRow = dt.Select("Key like '" + strKey + "%' AND Browseable = False")
+                Dim dRows1() As DataRow = dt.Select("(Key = '" + strKey + "' OR Key like '" + strKey + "/%') AND Browseable = False")
                 For j As Integer = 0 To dRows1.Length - 1
                     dRows1(j)("Browseable") = True
                 Next
