@@ -107,7 +107,7 @@ Public Class GalsaRen2
         Set(ByVal value As String)
             ' Only a changed value reapplies the filter. Nothing is accepted; the wrapper treats
             ' it like an empty string.
-            If _FilterText.Equals(value) = False Then
+            If String.Equals(_FilterText, value) = False Then
                 _FilterText = value
                 FilterApply()
             End If
@@ -176,7 +176,7 @@ Public Class GalsaRen2
                     With _tsmiBrowsablePropertiesMode
                         .DisplayStyle = ToolStripItemDisplayStyle.Image
                         .Image = My.Resources.IconFilter0.ToBitmap
-                        .ShortcutKeys = Keys.Delete
+                        .ShortcutKeys = Keys.None
                         .Name = "tsmiBrowsablePropertiesMode"
                         .Text = "Browsable Properties Mode"
                         .ToolTipText = "Collapse"
@@ -284,12 +284,13 @@ Public Class GalsaRen2
         Set(ByVal value As Object)
             _SelectedObjectOrginal = value
 
-            ' A new wrapper starts with no text filter and Categorized sort until the next
-            ' FilterApply pushes the current values. The getter returns the unwrapped object, not
-            ' the wrapper.
-            _SelectedObject = New MySelectedObjectWrapper(value)
+            ' A new wrapper is given the current text filter and sort before it is shown. The
+            ' getter returns the unwrapped object, not the wrapper.
+            _SelectedObject = New MySelectedObjectWrapper(If(value Is Nothing OrElse TypeOf value Is ICustomTypeDescriptor, DirectCast(value, ICustomTypeDescriptor), TypeDescriptor.GetProvider(value).GetTypeDescriptor(value)))
             _SelectedObject.BrowsablePropertiesMode = _BrowsablePropertiesMode
             _SelectedObject.BrowsableProperties = _BrowsableProperties
+            _SelectedObject.PropertySortMode = Me.PropertySort
+            _SelectedObject.FilterText = _FilterText
 
             KeepToolbarItems(Me, Sub() MyBase.SelectedObject = _SelectedObject)
         End Set
