@@ -81,6 +81,8 @@ Public Class dlgCmd
     End Sub
 
     Private Sub Run()
+        Dim Cn As Common.DbConnection = Nothing
+        Dim Cmd As Common.DbCommand = Nothing
         Try
             If ListBox1.SelectedIndex = -1 Then Exit Sub
             ' The same encoding, code page 1252 by default, is used to read the template and write
@@ -97,10 +99,9 @@ Public Class dlgCmd
             Dim Cnn As String = CStr(clsGlobal.StACam("DcCnn", ""))
             Dim Dc As New BrariTro.BrariTroCls(Cnn)
             Dc.Init()
-            Dim Cn As Common.DbConnection = Dc.Pf.CreateConnection
+            Cn = Dc.Pf.CreateConnection
             Cn.ConnectionString = Dc.CnnStr
             Dim Sql As String = ""
-            Dim Cmd As Common.DbCommand = Nothing
             If Cn.State = ConnectionState.Closed Then Cn.Open()
 
             ' Fill from Camman
@@ -194,6 +195,9 @@ Public Class dlgCmd
 
         Catch ex As Exception
             MsgBox(ex.ToString, MsgBoxStyle.Critical)
+        Finally
+            If Cmd IsNot Nothing Then Cmd.Dispose()
+            If Cn IsNot Nothing Then Cn.Dispose()
         End Try
     End Sub
 
