@@ -205,7 +205,7 @@ Public Class PrilaTix
 				.DisplayLayout.SelectionOverlayBorderThickness = 1
 				.DisplayLayout.Override.ActiveRowAppearance.ForeColorDisabled = SystemColors.HighlightText
 
-				If _ug.DisplayLayout.Override.TemplateAddRowCellAppearance.Equals(Color.Empty) Then
+				If _ug.DisplayLayout.Override.TemplateAddRowCellAppearance.BackColor.Equals(Color.Empty) Then
 					.DisplayLayout.Override.TemplateAddRowCellAppearance.ResetBackColor()
 					.DisplayLayout.Override.AddRowCellAppearance.ResetBackColor()
 				Else
@@ -1126,6 +1126,7 @@ Public Class PrilaTix
 			' if you are dragging a group of rows this collection will
 			' contain them.     
 			Dim rows As SelectedRowsCollection = DirectCast(e.Data.GetData(GetType(SelectedRowsCollection)), SelectedRowsCollection)
+			If rows Is Nothing Then Exit Sub
 
 			' a drag-drop would only be allowed if the rows are 
 			' being dragged over a row. so, let us get this row.
@@ -1196,6 +1197,7 @@ Public Class PrilaTix
 				dr.Delete()
 			Next
 			ds.AcceptChanges()
+			_ds.AcceptChanges()
 
 			Dim row0 As DataRow = CType(ugrDst.ListObject, DataRowView).Row
 			index = _ds.Tables(0).Rows.IndexOf(row0)
