@@ -24,9 +24,9 @@ Public Class clsUTbsMng
             ' skip the tool after each removal.
             For I As Integer = UTbsMng.Tools.Count - 1 To 0 Step -1
                 Dim UT As ToolBase = UTbsMng.Tools(I)
-                ' Keys starting with "Plugin" are kept from the layout and never marked, whether
-                ' or not dUT defines them.
-                If Not UT.Key.StartsWith("Plugin") Then
+                ' Keys starting with "Plugin" are kept from the layout even when dUT does not
+                ' define them, and are marked only when dUT defines them.
+                If dUT.ContainsKey(UT.Key) OrElse Not UT.Key.StartsWith("Plugin") Then
                     If dUT.ContainsKey(UT.Key) Then
                         dUT(UT.Key).UExist = True
                     Else
@@ -38,7 +38,7 @@ Public Class clsUTbsMng
             For I As Integer = UTbsMng.Toolbars.Count - 1 To 0 Step -1
                 Dim UB As UltraToolbar = UTbsMng.Toolbars(I)
                 ' Toolbars are only marked here, so one missing from dUB stays in the layout.
-                If Not UB.Key.StartsWith("Plugin") Then
+                If dUB.ContainsKey(UB.Key) OrElse Not UB.Key.StartsWith("Plugin") Then
                     If dUB.ContainsKey(UB.Key) Then
                         dUB(UB.Key).UExist = True
                     End If
@@ -138,16 +138,16 @@ Public Class clsUTbsMng
             If TypeOf UT Is ButtonTool Then
                 ' The exist flag is always written as False, and Init sets it to True only for
                 ' tools found in the loaded layout.
-                vText.AppendLine("dUT.Add(""" & UT.Key & """, New cUT(enumToolType.ButtonTool, Infragistics.Win.UltraWinToolbars.ToolDisplayStyle." & UT.SharedProps.DisplayStyle.ToString & ", " & UT.SharedProps.Shortcut.ToString.Replace("None", "Nothing") & ", False, Nothing))")
+                vText.AppendLine("dUT.Add(""" & UT.Key & """, New cUT(enumToolType.ButtonTool, Infragistics.Win.UltraWinToolbars.ToolDisplayStyle." & UT.SharedProps.DisplayStyle.ToString & ", Shortcut." & UT.SharedProps.Shortcut.ToString & ", False, Nothing))")
             ElseIf TypeOf UT Is StateButtonTool Then
-                vText.AppendLine("dUT.Add(""" & UT.Key & """, New cUT(enumToolType.StateButtonTool, Infragistics.Win.UltraWinToolbars.ToolDisplayStyle." & UT.SharedProps.DisplayStyle.ToString & ", " & UT.SharedProps.Shortcut.ToString.Replace("None", "Nothing") & ", False, Nothing))")
+                vText.AppendLine("dUT.Add(""" & UT.Key & """, New cUT(enumToolType.StateButtonTool, Infragistics.Win.UltraWinToolbars.ToolDisplayStyle." & UT.SharedProps.DisplayStyle.ToString & ", Shortcut." & UT.SharedProps.Shortcut.ToString & ", False, Nothing))")
             ElseIf TypeOf UT Is PopupMenuTool Then
             ElseIf TypeOf UT Is MdiWindowListTool Then
-                vText.AppendLine("dUT.Add(""" & UT.Key & """, New cUT(enumToolType.MdiWindowListTool, Infragistics.Win.UltraWinToolbars.ToolDisplayStyle." & UT.SharedProps.DisplayStyle.ToString & ", " & UT.SharedProps.Shortcut.ToString.Replace("None", "Nothing") & ", False, Nothing))")
+                vText.AppendLine("dUT.Add(""" & UT.Key & """, New cUT(enumToolType.MdiWindowListTool, Infragistics.Win.UltraWinToolbars.ToolDisplayStyle." & UT.SharedProps.DisplayStyle.ToString & ", Shortcut." & UT.SharedProps.Shortcut.ToString & ", False, Nothing))")
             ElseIf TypeOf UT Is TextBoxTool Then
-                vText.AppendLine("dUT.Add(""" & UT.Key & """, New cUT(enumToolType.TextBoxTool, Infragistics.Win.UltraWinToolbars.ToolDisplayStyle." & UT.SharedProps.DisplayStyle.ToString & ", " & UT.SharedProps.Shortcut.ToString.Replace("None", "Nothing") & ", False, Nothing))")
+                vText.AppendLine("dUT.Add(""" & UT.Key & """, New cUT(enumToolType.TextBoxTool, Infragistics.Win.UltraWinToolbars.ToolDisplayStyle." & UT.SharedProps.DisplayStyle.ToString & ", Shortcut." & UT.SharedProps.Shortcut.ToString & ", False, Nothing))")
             Else
-                vText.AppendLine("dUT.Add(""" & UT.Key & """, New cUT(enumToolType.XXX, Infragistics.Win.UltraWinToolbars.ToolDisplayStyle." & UT.SharedProps.DisplayStyle.ToString & ", " & UT.SharedProps.Shortcut.ToString.Replace("None", "Nothing") & ", False, Nothing))")
+                vText.AppendLine("dUT.Add(""" & UT.Key & """, New cUT(enumToolType.XXX, Infragistics.Win.UltraWinToolbars.ToolDisplayStyle." & UT.SharedProps.DisplayStyle.ToString & ", Shortcut." & UT.SharedProps.Shortcut.ToString & ", False, Nothing))")
             End If
         Next
         vText.AppendLine()
@@ -160,9 +160,9 @@ Public Class clsUTbsMng
                 If PMT.Tools.Count = 0 Then
                     ' A menu without children is written with Nothing, which Init skips when
                     ' adding children.
-                    vText.AppendLine("dUT.Add(""" & UT.Key & """, New cUT(enumToolType.PopupMenuTool, Infragistics.Win.UltraWinToolbars.ToolDisplayStyle." & UT.SharedProps.DisplayStyle.ToString & ", " & UT.SharedProps.Shortcut.ToString.Replace("None", "Nothing") & ", False, Nothing))")
+                    vText.AppendLine("dUT.Add(""" & UT.Key & """, New cUT(enumToolType.PopupMenuTool, Infragistics.Win.UltraWinToolbars.ToolDisplayStyle." & UT.SharedProps.DisplayStyle.ToString & ", Shortcut." & UT.SharedProps.Shortcut.ToString & ", False, Nothing))")
                 Else
-                    vText.AppendLine("dUT.Add(""" & UT.Key & """, New cUT(enumToolType.PopupMenuTool, Infragistics.Win.UltraWinToolbars.ToolDisplayStyle." & UT.SharedProps.DisplayStyle.ToString & ", " & UT.SharedProps.Shortcut.ToString.Replace("None", "Nothing") & ", False, _")
+                    vText.AppendLine("dUT.Add(""" & UT.Key & """, New cUT(enumToolType.PopupMenuTool, Infragistics.Win.UltraWinToolbars.ToolDisplayStyle." & UT.SharedProps.DisplayStyle.ToString & ", Shortcut." & UT.SharedProps.Shortcut.ToString & ", False, _")
                     vText.AppendLine("New List(Of cUTP)(New cUTP() { _")
                     For I As Integer = 0 To PMT.Tools.Count - 1
                         ' Every element but the last ends with a comma, and each line ends in " _"
@@ -187,9 +187,9 @@ Public Class clsUTbsMng
         vText.AppendLine("Dim dUB As New Dictionary(Of String, cUB)")
         For Each UB As UltraToolbar In UTbsMng.Toolbars
             If UB.Tools.Count = 0 Then
-                vText.AppendLine("dUB.Add(""" & UB.Key & """, New cUB(Infragistics.Win.UltraWinToolbars.DockedPosition." & UB.DockedPosition.ToString & ", " & UB.DockedColumn & ", " & UB.DockedRow & ", False, False, Nothing))")
+                vText.AppendLine("dUB.Add(""" & UB.Key & """, New cUB(Infragistics.Win.UltraWinToolbars.DockedPosition." & UB.DockedPosition.ToString & ", " & UB.DockedColumn & ", " & UB.DockedRow & ", False, " & UB.IsMainMenuBar.ToString & ", Nothing))")
             Else
-                vText.AppendLine("dUB.Add(""" & UB.Key & """, New cUB(Infragistics.Win.UltraWinToolbars.DockedPosition." & UB.DockedPosition.ToString & ", " & UB.DockedColumn & ", " & UB.DockedRow & ", False, False, _")
+                vText.AppendLine("dUB.Add(""" & UB.Key & """, New cUB(Infragistics.Win.UltraWinToolbars.DockedPosition." & UB.DockedPosition.ToString & ", " & UB.DockedColumn & ", " & UB.DockedRow & ", False, " & UB.IsMainMenuBar.ToString & ", _")
                 vText.AppendLine("New List(Of cUTP)(New cUTP() { _")
                 For I As Integer = 0 To UB.Tools.Count - 1
                     If I < UB.Tools.Count - 1 Then
