@@ -148,6 +148,14 @@ Public Class clsDtXlsx
         Dim columNames As New List(Of String) From {"A", "B", "C", "D", "E", "F", "G", "H", "I", "J", "K", "L", "M", "N", "O", "P", "Q", "R", "S", "T", "U", "V", "W", "X", "Y", "Z"}
 
         'get column "A", "B", etc. by removing the '1','2',... from "A1", "B1", ...
+        'a cell without a reference follows the cell before it
+        If cell.CellReference Is Nothing Then
+            Dim prevCell As Cell = cell.PreviousSibling(Of Cell)()
+            If prevCell Is Nothing Then
+                Return 0
+            End If
+            Return Me.GetColumnIndexFromCell(prevCell) + 1
+        End If
         Dim strColumn As String = cell.CellReference.Value.Substring(0, 1).ToUpper
         Return columNames.IndexOf(strColumn)
     End Function
@@ -159,11 +167,15 @@ Public Class clsDtXlsx
     ''' </summary>
     Private Function GetCellValue(ByVal document As SpreadsheetDocument, ByVal cell As Cell) As String
         Try
+            If cell.DataType IsNot Nothing AndAlso cell.DataType.Value = CellValues.InlineString AndAlso cell.InlineString IsNot Nothing Then
+                Return cell.InlineString.InnerText
+            End If
+
             If IsNothing(cell.CellValue) Then
                 Return ""
             End If
 
-            Dim value As String = cell.CellValue.InnerXml
+            Dim value As String = cell.CellValue.InnerText
 
             If cell.DataType IsNot Nothing AndAlso cell.DataType.Value = CellValues.SharedString Then
                 Return document.WorkbookPart.SharedStringTablePart.SharedStringTable.ChildElements(Integer.Parse(value)).InnerText
