@@ -531,7 +531,7 @@ Public Class frmMain
                 Dim intStatus As Integer = 0
                 ' Records are matched by NAME only, and each match is copied as a child row with
                 ' the parent's Id.
-                Dim dr2() As DataRow = _objDtD.Select(String.Format("NAME = '{0}'", Name))
+                Dim dr2() As DataRow = _objDtD.Select(String.Format("NAME = '{0}'", Name.Replace("'", "''")))
                 For Each dr3 As DataRow In dr2
                     intStatus = 1
 
@@ -1023,6 +1023,7 @@ Public Class frmMain
             If bolDrSelected Then
                 For Each ugr As UltraGridRow In ug.Selected.Rows
                     tspb.Value += 1
+                    If ugr.Band.Index <> 0 Then Continue For
                     ErpImportRecord(CType(ugr.ListObject, DataRowView).Row, dbCnn, lstFilenames)
                 Next
             Else
