@@ -48,7 +48,7 @@ Public Class clsDtXlsx
 
     Private Sub ExcelToDataTable()
         Try
-            Dim intTaskId As Integer = CInt(Task.CurrentId)
+            Dim intTaskId As Integer = Task.CurrentId.GetValueOrDefault()
             Dim objGicProgressChangedEventArgs As LorvotroProgressChangedEventArgs = Nothing
 
             If _objTask IsNot Nothing Then
@@ -164,6 +164,17 @@ Public Class clsDtXlsx
     Private Shared Function GetColumnNameFromCell(ByRef cell As Cell) As String
         Dim strColumnName As New StringBuilder()
 
+        ' A cell without a reference is named after its column index, e.g. 27 gives "AB".
+        If cell.CellReference Is Nothing Then
+            Dim intIdx As Integer = GetColumnIndexFromCell(cell) + 1
+            Do While intIdx > 0
+                intIdx -= 1
+                strColumnName.Insert(0, Chr(65 + intIdx Mod 26))
+                intIdx \= 26
+            Loop
+            Return strColumnName.ToString()
+        End If
+
         For Each c As Char In cell.CellReference.Value
             If Char.IsLetter(c) Then
                 strColumnName.Append(c)
@@ -179,6 +190,13 @@ Public Class clsDtXlsx
         Dim intAsciiCodeForA As Integer = 65
         Dim intPrevCharAscii As Integer = 0
         Dim intCodeIdx As Integer = 0
+
+        ' A cell without a reference follows the cell before it.
+        If cell.CellReference Is Nothing Then
+            Dim objPrevCell As Cell = cell.PreviousSibling(Of Cell)()
+            If objPrevCell Is Nothing Then Return 0
+            Return GetColumnIndexFromCell(objPrevCell) + 1
+        End If
 
         For Each c As Char In cell.CellReference.Value
             If Char.IsLetter(c) Then
@@ -205,14 +223,15 @@ Public Class clsDtXlsx
 
 
         Try
+            If cell.DataType IsNot Nothing AndAlso cell.DataType.Value = CellValues.InlineString AndAlso cell.InlineString IsNot Nothing Then Return cell.InlineString.InnerText
             If IsNothing(cell.CellValue) Then Return ""
-            Dim objSt As String = cell.CellValue.InnerXml
+            Dim objSt As String = cell.CellValue.InnerText
             If cell.DataType IsNot Nothing AndAlso cell.DataType.Value = CellValues.SharedString Then
                 ' For shared strings the cell value is an index into the shared string table.
                 Return document.WorkbookPart.SharedStringTablePart.SharedStringTable.ChildElements(Integer.Parse(objSt)).InnerText
             Else
-                ' Other cells return the stored XML text, so numbers and dates come back in their
-                ' raw stored form.
+                ' Other cells return the stored text, so numbers and dates come back in their raw
+                ' stored form.
                 Return objSt
             End If
         Catch
