@@ -637,8 +637,6 @@ Public Class frmDelete
     Public Sub XlsxLoad(ByVal bShowDialog As Boolean)
         Try
             Using New WaitCursor()
-                _objDs.Clear()
-
                 Dim strFile As String
                 strFile = StA("XlsxFile", "")
                 If bShowDialog Then
@@ -659,6 +657,8 @@ Public Class frmDelete
                     End With
                     Dlg.Dispose()
                 End If
+
+                _objDs.Clear()
 
                 ' Grid events and painting are off while the task fills the bound table. The rows
                 ' are reloaded once at the end.
