@@ -54,6 +54,7 @@ Public Class clsExcelOleDb
                 Next
             Catch excExcelds As Exception
                 MsgBox(excExcelds.Message, vbCritical)
+                Throw
             Finally
                 cnn.Close()
                 cnn.Dispose()
