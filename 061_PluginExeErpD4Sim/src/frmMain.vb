@@ -7,7 +7,7 @@ Public Class frmMain
     Private _RandomF4 As New Random
     Private _RandomF5 As New Random
     Private _RandomF7 As New Random
-    Private _RandomF8 As New Random
+    Private _RandomF8 As New Random(_RandomF7.Next())
 
     Private Sub frmMain_FormClosing(sender As Object, e As FormClosingEventArgs) Handles Me.FormClosing
         Try
@@ -91,7 +91,7 @@ Public Class frmMain
             For i As Integer = 1 To IntCount
                 ' Picks one customer name by position from the five fixed names plus every F3 in
                 ' the table.
-                sF3 = hF3(_RandomF3.Next(0, hF3.Count - 1))
+                sF3 = hF3(_RandomF3.Next(0, hF3.Count))
                 sF4 = i.ToString
                 sF5 = GetFNew(sF5)
                 sF6.Clear()
@@ -405,7 +405,7 @@ Public Class frmMain
         ' The five lines are checked in order and only a missing or blank one is filled in, so a
         ' short list grows by one line per step. Filled lines use F5 without its first character,
         ' so F5 must not be empty then.
-        sF6s = MelneNor.Text.Vb6Split(sF6, vbLf).ToList
+        sF6s = MelneNor.Text.Vb6Split(sF6.Replace(vbCrLf, vbLf), vbLf).ToList
         '0: UKP-Laserbearbeitung
         '1: P101
         '2: Z.-Nr.: Z101 
