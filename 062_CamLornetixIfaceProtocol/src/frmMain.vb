@@ -134,10 +134,14 @@ Public Class frmMain
             StatusText(GetString("msg_GetFiles", _DirProtocol))
             Dim listProtocolFiles As New List(Of String)
             ' Several patterns may be separated by semicolons, e.g. "*p.*;*.pdf". A file that
-            ' matches more than one pattern is listed once per match.
+            ' matches more than one pattern is listed only once.
             Dim FiltersProtocol() As String = _FiltersProtocol.Split(";")
             For Each strFilter As String In FiltersProtocol
-                listProtocolFiles.AddRange(IO.Directory.GetFiles(_DirProtocol, strFilter, SearchOption.TopDirectoryOnly))
+                For Each strFound As String In IO.Directory.GetFiles(_DirProtocol, strFilter, SearchOption.TopDirectoryOnly)
+                    If Not listProtocolFiles.Contains(strFound) Then
+                        listProtocolFiles.Add(strFound)
+                    End If
+                Next
             Next
 
             ' Leaves before the database connection is opened when there is nothing to process.
@@ -353,27 +357,30 @@ Public Class frmMain
                 XmlCfgFile = Path.Combine(EvteVik.EvteVik.ComDocsAppDir, My.Application.Info.AssemblyName & "_config.xml")
             End If
             Dim hashTable As New myHashtable(StringComparer.OrdinalIgnoreCase)
-            Dim reader As New System.Xml.XmlTextReader(XmlCfgFile)
-            ' With no resolver set, DTDs or entities referenced by the file are not fetched.
-            reader.XmlResolver = Nothing
-            Dim strName As String = ""
-            Dim strValue As String = ""
+            Using reader As New System.Xml.XmlTextReader(XmlCfgFile)
+                ' With no resolver set, DTDs or entities referenced by the file are not fetched.
+                reader.XmlResolver = Nothing
+                Dim strName As String = ""
+                Dim strValue As String = ""
 
-            ' Each element name is paired with the last text read before its end tag. strValue is
-            ' not reset, so an element without text takes the previous text. Keys ignore case, and
-            ' the first occurrence wins.
-            While (reader.Read())
-                Select Case reader.NodeType
-                    Case Xml.XmlNodeType.Element
-                        strName = reader.Name
-                    Case Xml.XmlNodeType.Text
-                        strValue = reader.Value
-                    Case Xml.XmlNodeType.EndElement
-                        If Not hashTable.ContainsKey(strName) Then
-                            hashTable.Add(strName, strValue)
-                        End If
-                End Select
-            End While
+                ' Each element name is paired with the last text read before its end tag. strValue is
+                ' reset at each element, so an element without text gets an empty value; a
+                ' self-closing element has no end tag and is not added. Keys ignore case, and the
+                ' first occurrence wins.
+                While (reader.Read())
+                    Select Case reader.NodeType
+                        Case Xml.XmlNodeType.Element
+                            strName = reader.Name
+                            strValue = ""
+                        Case Xml.XmlNodeType.Text
+                            strValue = reader.Value
+                        Case Xml.XmlNodeType.EndElement
+                            If Not hashTable.ContainsKey(strName) Then
+                                hashTable.Add(strName, strValue)
+                            End If
+                    End Select
+                End While
+            End Using
 
             Return hashTable
         Catch ex As Exception
