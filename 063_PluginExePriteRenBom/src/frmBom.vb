@@ -631,7 +631,7 @@ Partial Public Class frmBom
 
                         Dim rowQuantity As Integer = 0
                         ' A quantity that is not an integer is stored as 0.
-                        If Integer.TryParse(dt.Rows(0)("Quantity").ToString, rowQuantity) Then
+                        If dt.Columns.Contains("Quantity") AndAlso Integer.TryParse(dt.Rows(0)("Quantity").ToString, rowQuantity) Then
                             If dt.Columns.Contains("Quantity") Then .Cells("Stueckzahl").Value = rowQuantity
                         Else
                             If dt.Columns.Contains("Quantity") Then .Cells("Stueckzahl").Value = 0
@@ -681,8 +681,8 @@ Partial Public Class frmBom
                     If n1.Nodes(i2) Is Nothing Then
                         i2 = 0
                     ElseIf n1.Nodes(i2).Cells(_BomItemType).Value = "BG" Then
-                        For i As Integer = i2 To 0 Step -1
-                            If n1.Nodes(i).Cells(_BomItemType).Value = "TS" Then
+                        For i As Integer = i2 To -1 Step -1
+                            If i < 0 OrElse n1.Nodes(i).Cells(_BomItemType).Value = "TS" Then
                                 i2 = i + 1
                                 Exit For
                             End If
@@ -798,8 +798,8 @@ Partial Public Class frmBom
                     If n1.Nodes(i2) Is Nothing Then
                         i2 = 0
                     ElseIf n1.Nodes(i2).Cells(_BomItemType).Value = "BG" Then
-                        For i As Integer = i2 To 0 Step -1
-                            If n1.Nodes(i).Cells(_BomItemType).Value = "TS" Then
+                        For i As Integer = i2 To -1 Step -1
+                            If i < 0 OrElse n1.Nodes(i).Cells(_BomItemType).Value = "TS" Then
                                 i2 = i + 1
                                 Exit For
                             End If
@@ -866,8 +866,8 @@ Partial Public Class frmBom
                     If n1.Nodes(i2) Is Nothing Then
                         i2 = 0
                     ElseIf n1.Nodes(i2).Cells(_BomItemType).Value = "BG" Then
-                        For i As Integer = i2 To 0 Step -1
-                            If n1.Nodes(i).Cells(_BomItemType).Value = "TS" Then
+                        For i As Integer = i2 To -1 Step -1
+                            If i < 0 OrElse n1.Nodes(i).Cells(_BomItemType).Value = "TS" Then
                                 i2 = i + 1
                                 Exit For
                             End If
@@ -1512,7 +1512,7 @@ Partial Public Class frmBom
             dt.Columns.Add(New DataColumn("Column_" & c.ToString(), GetType(String)))
         Next
         For Each line In sourceData
-            Dim row = line.Split(";"c).Select(Function(field) field).ToArray()
+            Dim row = line.Split(";"c).Take(totalColumns).ToArray()
             dt.Rows.Add().ItemArray = row
         Next
         Return dt
