@@ -23,6 +23,7 @@ Public Class NcDataPk
     ''' </summary>
     Public Shared Function GetNewPrimaryKey(ByVal value As String, ByVal isPrimaryKey As Boolean, ByVal objCnn As System.Data.Common.DbConnection, ByVal objNcDataPk As clsPGData, ByVal bolNcDataIsTable As Boolean) As String
 
+        Dim wasOpen As Boolean = True
         Try
             Dim strNcDataName As String = "NcData"
 
@@ -52,7 +53,7 @@ Public Class NcDataPk
 
             ' The connection is closed at the end only when this call opened it, so a caller's
             ' open connection is left open.
-            Dim wasOpen As Boolean = False
+            wasOpen = False
 
             If objCnn.State = ConnectionState.Closed Then
                 'Open Connection 
@@ -356,6 +357,9 @@ Public Class NcDataPk
             value = CamString.ReplaceInvalidFileNameChars(value)
             Return value
         Catch ex As Exception
+            If wasOpen = False AndAlso objCnn IsNot Nothing AndAlso objCnn.State <> ConnectionState.Closed Then
+                objCnn.Close()
+            End If
             'funktion sendet fehlermeldung
             MsgBox(ex.ToString, MsgBoxStyle.Critical, Nothing)
             Return ""
