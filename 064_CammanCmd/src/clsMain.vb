@@ -171,79 +171,82 @@ Public Class clsMain
             Dim dbCnn As IDbConnection = _DataCnn.Pf.CreateConnection()
             dbCnn.ConnectionString = _DataCnn.CnnStr
             dbCnn.Open()
+            Try
 
-            For Each camCmdItem As KeyValuePair(Of String, Dictionary(Of String, String)) In camCmd
+                For Each camCmdItem As KeyValuePair(Of String, Dictionary(Of String, String)) In camCmd
 
-                ' Every block must have both a cmd and an id key; a missing one throws here and
-                ' ends the run, so no later block is executed. Section layout: "[id]", "cmd=",
-                ' "id=", the command's own lines, "result=1" or "result=0", then a blank line.
-                File.AppendAllText(_txtResult, String.Format("[{0}]", camCmdItem.Value("id")) & ControlChars.CrLf, _encoding)
-                File.AppendAllText(_txtResult, String.Format("cmd={0}", camCmdItem.Value("cmd")) & ControlChars.CrLf, _encoding)
-                File.AppendAllText(_txtResult, String.Format("id={0}", camCmdItem.Value("id")) & ControlChars.CrLf, _encoding)
+                    ' Every block must have both a cmd and an id key; a missing one throws here and
+                    ' ends the run, so no later block is executed. Section layout: "[id]", "cmd=",
+                    ' "id=", the command's own lines, "result=1" or "result=0", then a blank line.
+                    File.AppendAllText(_txtResult, String.Format("[{0}]", camCmdItem.Value("id")) & ControlChars.CrLf, _encoding)
+                    File.AppendAllText(_txtResult, String.Format("cmd={0}", camCmdItem.Value("cmd")) & ControlChars.CrLf, _encoding)
+                    File.AppendAllText(_txtResult, String.Format("id={0}", camCmdItem.Value("id")) & ControlChars.CrLf, _encoding)
 
-                Select Case camCmdItem.Value("cmd")
+                    Select Case camCmdItem.Value("cmd")
 
-                    Case "select"
-                        ' result=1 only means no exception occurred. A filename that is not found
-                        ' still gives result=1 with count=0, so the caller has to check count.
-                        If DbSelect(dbCnn, camCmdItem.Value) Then
-                            File.AppendAllText(_txtResult, String.Format("result={0}", "1") & vbCrLf & vbCrLf, _encoding)
-                        Else
+                        Case "select"
+                            ' result=1 only means no exception occurred. A filename that is not found
+                            ' still gives result=1 with count=0, so the caller has to check count.
+                            If DbSelect(dbCnn, camCmdItem.Value) Then
+                                File.AppendAllText(_txtResult, String.Format("result={0}", "1") & vbCrLf & vbCrLf, _encoding)
+                            Else
+                                File.AppendAllText(_txtResult, String.Format("result={0}", "0") & vbCrLf & vbCrLf, _encoding)
+                            End If
+
+                        Case "insert"
+                            If DbInsert(dbCnn, camCmdItem.Value) Then
+                                File.AppendAllText(_txtResult, String.Format("result={0}", "1") & ControlChars.CrLf & ControlChars.CrLf, _encoding)
+                            Else
+                                File.AppendAllText(_txtResult, String.Format("result={0}", "0") & ControlChars.CrLf & ControlChars.CrLf, _encoding)
+                            End If
+
+                        Case "update"
+                            If DbUpdate(dbCnn, camCmdItem.Value) Then
+                                File.AppendAllText(_txtResult, String.Format("result={0}", "1") & vbCrLf & vbCrLf, _encoding)
+                            Else
+                                File.AppendAllText(_txtResult, String.Format("result={0}", "0") & vbCrLf & vbCrLf, _encoding)
+                            End If
+
+                        Case "select_machine"
+                            If DbSelectMachine(dbCnn, camCmdItem.Value) Then
+                                File.AppendAllText(_txtResult, String.Format("result={0}", "1") & ControlChars.CrLf & ControlChars.CrLf, _encoding)
+                            Else
+                                File.AppendAllText(_txtResult, String.Format("result={0}", "0") & ControlChars.CrLf & ControlChars.CrLf, _encoding)
+                            End If
+
+                        Case "select_machines"
+                            If DbSelectMachines(dbCnn) Then
+                                File.AppendAllText(_txtResult, String.Format("result={0}", "1") & ControlChars.CrLf & ControlChars.CrLf, _encoding)
+                            Else
+                                File.AppendAllText(_txtResult, String.Format("result={0}", "0") & ControlChars.CrLf & ControlChars.CrLf, _encoding)
+                            End If
+
+                        Case "captions"
+                            If DbCaptions() Then
+                                File.AppendAllText(_txtResult, String.Format("result={0}", "1") & ControlChars.CrLf & ControlChars.CrLf, _encoding)
+                            Else
+                                File.AppendAllText(_txtResult, String.Format("result={0}", "0") & ControlChars.CrLf & ControlChars.CrLf, _encoding)
+                            End If
+
+                        Case "xmlselect"
+                            If XmlDbSelect(dbCnn, camCmdItem.Value) Then
+                                File.AppendAllText(_txtResult, String.Format("result={0}", "1") & vbCrLf & vbCrLf, _encoding)
+                            Else
+                                File.AppendAllText(_txtResult, String.Format("result={0}", "0") & vbCrLf & vbCrLf, _encoding)
+                            End If
+
+                        ' Any other command name gives err=unknown_cmd and result=0 without touching
+                        ' the database.
+                        Case Else
+                            File.AppendAllText(_txtResult, String.Format("err={0}", "unknown_cmd") & ControlChars.CrLf, _encoding)
                             File.AppendAllText(_txtResult, String.Format("result={0}", "0") & vbCrLf & vbCrLf, _encoding)
-                        End If
 
-                    Case "insert"
-                        If DbInsert(dbCnn, camCmdItem.Value) Then
-                            File.AppendAllText(_txtResult, String.Format("result={0}", "1") & ControlChars.CrLf & ControlChars.CrLf, _encoding)
-                        Else
-                            File.AppendAllText(_txtResult, String.Format("result={0}", "0") & ControlChars.CrLf & ControlChars.CrLf, _encoding)
-                        End If
+                    End Select
 
-                    Case "update"
-                        If DbUpdate(dbCnn, camCmdItem.Value) Then
-                            File.AppendAllText(_txtResult, String.Format("result={0}", "1") & vbCrLf & vbCrLf, _encoding)
-                        Else
-                            File.AppendAllText(_txtResult, String.Format("result={0}", "0") & vbCrLf & vbCrLf, _encoding)
-                        End If
-
-                    Case "select_machine"
-                        If DbSelectMachine(dbCnn, camCmdItem.Value) Then
-                            File.AppendAllText(_txtResult, String.Format("result={0}", "1") & ControlChars.CrLf & ControlChars.CrLf, _encoding)
-                        Else
-                            File.AppendAllText(_txtResult, String.Format("result={0}", "0") & ControlChars.CrLf & ControlChars.CrLf, _encoding)
-                        End If
-
-                    Case "select_machines"
-                        If DbSelectMachines(dbCnn) Then
-                            File.AppendAllText(_txtResult, String.Format("result={0}", "1") & ControlChars.CrLf & ControlChars.CrLf, _encoding)
-                        Else
-                            File.AppendAllText(_txtResult, String.Format("result={0}", "0") & ControlChars.CrLf & ControlChars.CrLf, _encoding)
-                        End If
-
-                    Case "captions"
-                        If DbCaptions() Then
-                            File.AppendAllText(_txtResult, String.Format("result={0}", "1") & ControlChars.CrLf & ControlChars.CrLf, _encoding)
-                        Else
-                            File.AppendAllText(_txtResult, String.Format("result={0}", "0") & ControlChars.CrLf & ControlChars.CrLf, _encoding)
-                        End If
-
-                    Case "xmlselect"
-                        If XmlDbSelect(dbCnn, camCmdItem.Value) Then
-                            File.AppendAllText(_txtResult, String.Format("result={0}", "1") & vbCrLf & vbCrLf, _encoding)
-                        Else
-                            File.AppendAllText(_txtResult, String.Format("result={0}", "0") & vbCrLf & vbCrLf, _encoding)
-                        End If
-
-                    ' Any other command name gives err=unknown_cmd and result=0 without touching
-                    ' the database.
-                    Case Else
-                        File.AppendAllText(_txtResult, String.Format("err={0}", "unknown_cmd") & ControlChars.CrLf, _encoding)
-                        File.AppendAllText(_txtResult, String.Format("result={0}", "0") & vbCrLf & vbCrLf, _encoding)
-
-                End Select
-
-            Next
-            dbCnn.Close()
+                Next
+            Finally
+                dbCnn.Close()
+            End Try
 
 
         Catch ex As Exception
@@ -673,20 +676,22 @@ Public Class clsMain
                 End If
             Next
 
-            dbCmdUpdateNc.CommandText = "UPDATE NCDATA SET " & Join(dbUpdateList.ToArray(), ", ") & " WHERE FILENAME=@FILENAME"
-            dbCmdUpdateNc.Parameters.Add(DbCreateParameter(dbCmd, "@FILENAME", filenameDb))
+            If dbUpdateList.Count > 0 Then
+                dbCmdUpdateNc.CommandText = "UPDATE NCDATA SET " & Join(dbUpdateList.ToArray(), ", ") & " WHERE FILENAME=@FILENAME"
+                dbCmdUpdateNc.Parameters.Add(DbCreateParameter(dbCmd, "@FILENAME", filenameDb))
 
-            BrariTro.clsDbPf.CommandFix(dbCmdUpdateNc)
-            ' This update runs in its own transaction after the inserts have committed. If it
-            ' fails, the new row stays and the block reports result=0.
-            dbCmdUpdateNc.Transaction = dbCnn.BeginTransaction()
-            Try
-                dbCmdUpdateNc.ExecuteNonQuery()
-                dbCmdUpdateNc.Transaction.Commit()
-            Catch ex As Exception
-                dbCmdUpdateNc.Transaction.Rollback()
-                Throw ex
-            End Try
+                BrariTro.clsDbPf.CommandFix(dbCmdUpdateNc)
+                ' This update runs in its own transaction after the inserts have committed. If it
+                ' fails, the new row stays and the block reports result=0.
+                dbCmdUpdateNc.Transaction = dbCnn.BeginTransaction()
+                Try
+                    dbCmdUpdateNc.ExecuteNonQuery()
+                    dbCmdUpdateNc.Transaction.Commit()
+                Catch ex As Exception
+                    dbCmdUpdateNc.Transaction.Rollback()
+                    Throw ex
+                End Try
+            End If
 
             ' From here on the output matches select and is read back through NCDATA. The new row
             ' must be visible there in both schema modes; otherwise Rows(0) throws and the block
@@ -782,6 +787,8 @@ Public Class clsMain
                         dbCmdUpdateNc.Parameters.Add(DbCreateParameter2(dbCmdUpdateNc, "@" & kv.Key, kv.Value, dtNcData.Columns(kv.Key).DataType))
                     End If
                 Next
+
+                If dbUpdateList.Count = 0 Then Return True
 
                 dbCmdUpdateNc.CommandText = "UPDATE NCDATA SET " & Join(dbUpdateList.ToArray(), ", ") & " WHERE FILENAME=@FILENAME"
                 dbCmdUpdateNc.Parameters.Add(DbCreateParameter(dbCmd, "@FILENAME", filename))
