@@ -589,23 +589,30 @@ Public Class QuadaVo
         ElseIf row.Band.Index = 0 Then
             row = row.GetSibling(SiblingRow.First, False, False, False)
         Else
-            ' Climbs only one level. After the last row of a child band it continues in the
-            ' parent's next child band or the parent's siblings, not in the grandparent's.
+            ' Climbs level by level. After the last row of a child band it continues in the
+            ' parent's next child band or the parent's siblings, else one level further up.
             Dim parentRow As UltraGridRow = row.ParentRow
-            Dim lstChildBands2 As List(Of UltraGridBand) = Nothing
-            If parentRow.IsFilteredOut Then
-                lstChildBands2 = New List(Of UltraGridBand)
-            Else
-                lstChildBands2 = GetChildBands(parentRow)
-            End If
-            Dim index As Integer = lstChildBands2.IndexOf(row.Band)
-            If index < lstChildBands2.Count - 1 Then
-                row = parentRow.GetChild(ChildRow.First, lstChildBands2(index + 1))
-            ElseIf parentRow.HasNextSibling Then
-                row = parentRow.GetSibling(SiblingRow.Next, False, False, False)
-            Else
-                row = parentRow.GetSibling(SiblingRow.First, False, False, False)
-            End If
+            Do
+                Dim lstChildBands2 As List(Of UltraGridBand) = Nothing
+                If parentRow.IsFilteredOut Then
+                    lstChildBands2 = New List(Of UltraGridBand)
+                Else
+                    lstChildBands2 = GetChildBands(parentRow)
+                End If
+                Dim index As Integer = lstChildBands2.IndexOf(row.Band)
+                If index < lstChildBands2.Count - 1 Then
+                    row = parentRow.GetChild(ChildRow.First, lstChildBands2(index + 1))
+                    Exit Do
+                ElseIf parentRow.HasNextSibling Then
+                    row = parentRow.GetSibling(SiblingRow.Next, False, False, False)
+                    Exit Do
+                ElseIf parentRow.Band.Index = 0 OrElse parentRow.ParentRow Is Nothing Then
+                    row = parentRow.GetSibling(SiblingRow.First, False, False, False)
+                    Exit Do
+                End If
+                row = parentRow
+                parentRow = row.ParentRow
+            Loop
         End If
         Return row
     End Function
@@ -732,10 +739,12 @@ Public Class QuadaVo
                         'Cel nach Text durchsuchen und in wechselnde Cels schon ersetzen wenn "Ersetzen Alle"
                         If intFindMode = _enumFindMode.modeReplaceAll Then
                             ' FindTextInCell selects each match in edit mode and ReplaceTextInCell
-                            ' swaps that selection, so this repeats until FindTextInCell reports
-                            ' no further match.
+                            ' swaps that selection. Only Part matching in a text cell in edit mode
+                            ' moves past each match, so other cases stop after one pass.
                             Do While FindTextInCell(nextCell) > -1
                                 ReplaceTextInCell(nextCell)
+                                If _intCompare <> _enumCompare.comparePart OrElse Not nextCell.IsInEditMode OrElse
+                                    nextCell.Column.Style = ColumnStyle.CheckBox OrElse nextCell.Column.Style = ColumnStyle.DropDownList Then Exit Do
                             Loop
                         Else
                             If FindTextInCell(nextCell) > -1 Then
