@@ -19,6 +19,9 @@ Public Class MyDataAdapter
         ' One event may cover a whole batch, so RowCount is summed rather than counting events.
         _RowCount += e.RowCount
         _RecordsAffected += e.RecordsAffected
+        If _ct.IsCancellationRequested Then
+            e.Status = System.Data.UpdateStatus.SkipAllRemainingRows
+        End If
     End Sub
     Public ReadOnly Property RowCount As Integer
         Get
