@@ -395,7 +395,9 @@ Public Class MyTask
             dt.BeginLoadData()
             Try
                 ' The command's connection must already be open; ExecuteReader does not open it.
-                dt.Load(cmd.ExecuteReader())
+                Using rdr As Common.DbDataReader = cmd.ExecuteReader()
+                    dt.Load(rdr)
+                End Using
                 If objMyTask IsNot Nothing Then
                     tim.Dispose()
                     ctr.Dispose()
@@ -668,7 +670,7 @@ Public Class MyTask
             pce = objMyTask.Item(iCurId)
         End If
         MyData.DtExtendedPropertiesItem(dt, "ERROR") = String.Empty
-        Dim bc As New MySqlBulkCopy(bulkCopy, objMyTask.Cts.Token)
+        Dim bc As New MySqlBulkCopy(bulkCopy, If(objMyTask IsNot Nothing, objMyTask.Cts.Token, CancellationToken.None))
         If objMyTask IsNot Nothing Then
             If objMyTask.Cts.Token.IsCancellationRequested Then
                 Throw New Exception(dt.TableName & " : IsCancellationRequested")
@@ -726,7 +728,7 @@ Public Class MyTask
         If objMyTask IsNot Nothing Then
             pce = objMyTask.Item(iCurId)
         End If
-        Dim da1 As MyDataAdapter = New MyDataAdapter(da, objMyTask.Cts.Token)
+        Dim da1 As MyDataAdapter = New MyDataAdapter(da, If(objMyTask IsNot Nothing, objMyTask.Cts.Token, CancellationToken.None))
         If objMyTask IsNot Nothing Then
             If objMyTask.Cts.Token.IsCancellationRequested Then
                 Throw New Exception(dt.TableName & " : IsCancellationRequested")
@@ -871,7 +873,8 @@ Public Class MyTask
                     _mode = enumMyTask.mtForm
                 End If
 
-            Else
+            End If
+            If _mode = enumMyTask.mtForm OrElse _mode = enumMyTask.mtDialog Then
                 If _mode = enumMyTask.mtForm Then
                     frm = New LorvotroFrmTask
                     frm.OwnerLocation = _Location
@@ -908,8 +911,8 @@ Public Class MyTask
                     End If
                     t.Dispose()
                 Next
-                ' From here on Prog returns Nothing for the rest of this object's life.
-                _prog = Nothing
+                ' Prog is replaced by a new progress object, so later runs on this object can still report.
+                _prog = New Progress(Of LorvotroProgressChangedEventArgs)
             End Try
 
             ' ErrMsg also holds errors that the helpers caught and recorded per task. A task that
