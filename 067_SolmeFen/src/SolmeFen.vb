@@ -20,6 +20,8 @@ Public Class SolmeFen
     ''' <summary>Dictionary(Of Integer, LorvotroProgressChangedEventArgs)</summary> 
     Private _DicGcEa As Dictionary(Of Integer, LorvotroProgressChangedEventArgs) = Nothing
 
+    Private _NextPending As New HashSet(Of Integer)
+
     Private _sw As Stopwatch = Nothing
     Private _Cancel As Boolean = False
     ''' <summary>
@@ -127,6 +129,7 @@ Public Class SolmeFen
             ' repeat here.
             _DicGcPb.Clear()
             _DicGcEa.Clear()
+            _NextPending.Clear()
 
             Dim gcpb As LorvotroCtlProgressBar = Nothing
             ' Docked-top controls stack with the last added at the top. Adding in reverse puts the
@@ -228,6 +231,9 @@ Public Class SolmeFen
                 .ProgressFileCount = e.ProgressFileCount
                 .ProgressValue = e.ProgressValue
             End With
+            If (e.ProgressState And LorvotroProgressChangedEventArgs.ProgressStateType.ProgressNext) = LorvotroProgressChangedEventArgs.ProgressStateType.ProgressNext Then
+                _NextPending.Add(e.TaskId)
+            End If
         Catch ex As Exception
         End Try
     End Sub
@@ -290,13 +296,15 @@ Public Class SolmeFen
                     End If
                 End If
 
-                ' Steps the bar by one per tick, not per report. Several Next reports between
-                ' ticks count as one step.
+                ' Steps the bar by one per tick that had a Next report, not per report. Several
+                ' Next reports between ticks count as one step.
                 If (KeyValue.Value.ProgressState And LorvotroProgressChangedEventArgs.ProgressStateType.ProgressNext) = LorvotroProgressChangedEventArgs.ProgressStateType.ProgressNext Then
                     iValue = gcpb.Value
-                    iValue += 1
-                    If gcpb.Value <> iValue And iValue <= gcpb.Maximum Then
-                        gcpb.Value = iValue
+                    If _NextPending.Remove(KeyValue.Key) Then
+                        iValue += 1
+                        If gcpb.Value <> iValue And iValue <= gcpb.Maximum Then
+                            gcpb.Value = iValue
+                        End If
                     End If
                 End If
 
@@ -371,7 +379,7 @@ Public Class SolmeFen
         Finally
             ' This is the only restart after ProgressStart. Once cancelled, the timer stays
             ' stopped.
-            If _Cancel Or _cts.IsCancellationRequested Then
+            If _Cancel OrElse (_cts IsNot Nothing AndAlso _cts.IsCancellationRequested) Then
 
             Else
                 CType(sender, System.Windows.Forms.Timer).Start()
