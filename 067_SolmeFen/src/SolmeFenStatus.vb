@@ -12,6 +12,7 @@ Public Class SolmeFenStatus
     Private _DicGcPb As Dictionary(Of Integer, LorvotroCtlProgressBar) = Nothing
     Private _DicGcCh As Dictionary(Of Integer, ToolStripControlHost) = Nothing
     Private _DicGcEa As Dictionary(Of Integer, LorvotroProgressChangedEventArgs) = Nothing
+    Private _NextPending As New HashSet(Of Integer)
     Private _sw As Stopwatch = Nothing
     Private _Cancel As Boolean = False
     Private _cts As CancellationTokenSource = Nothing
@@ -139,6 +140,11 @@ Public Class SolmeFenStatus
                 DropDown.Dispose()
                 DropDown = Nothing
             End If
+            If TimerProgress IsNot Nothing Then
+                TimerProgress.Stop()
+                TimerProgress.Dispose()
+                TimerProgress = Nothing
+            End If
         End If
         MyBase.Dispose(disposing)
     End Sub
@@ -195,6 +201,7 @@ Public Class SolmeFenStatus
             _DicGcCh.Clear()
             _DicGcPb.Clear()
             _DicGcEa.Clear()
+            _NextPending.Clear()
 
             Dim GcPb As LorvotroCtlProgressBar = Nothing
 
@@ -299,6 +306,7 @@ Public Class SolmeFenStatus
                 .ProgressFileCount = e.ProgressFileCount
                 .ProgressValue = e.ProgressValue
             End With
+            If e.ProgressState And LorvotroProgressChangedEventArgs.ProgressStateType.ProgressNext Then _NextPending.Add(e.TaskId)
         Catch ex As Exception
         End Try
     End Sub
@@ -359,9 +367,9 @@ Public Class SolmeFenStatus
                 End If
                 If kv.Value.ProgressState And LorvotroProgressChangedEventArgs.ProgressStateType.ProgressNext Then
                     ' Increment counts from the bar's own value, not the reported one. The bar
-                    ' advances one step per tick for as long as the flag stays set.
+                    ' advances one step per tick that had a Next report.
                     ProgressValue = GcPb.Value
-                    ProgressValue = ProgressValue + 1
+                    If _NextPending.Remove(kv.Key) Then ProgressValue = ProgressValue + 1
                     If GcPb.Value <> ProgressValue Then
                         If ProgressValue <= GcPb.Maximum Then
                             GcPb.Value = ProgressValue
@@ -461,7 +469,7 @@ Public Class SolmeFenStatus
         Finally
             ' The timer is left stopped once cancelled, so no further rows or elapsed time are
             ' drawn after Cancel_Button_Click.
-            If _Cancel Or _cts.IsCancellationRequested Then
+            If _Cancel OrElse (_cts IsNot Nothing AndAlso _cts.IsCancellationRequested) Then
             Else
                 CType(sender, System.Windows.Forms.Timer).Start()
             End If
