@@ -78,10 +78,10 @@ Public Class MyVersion
                     ' direction. If both are already under the same root, nothing changes here.
                     If strRecycleBinDir.StartsWith(EvteVik.EvteVik.ComDocsDir & "\", StringComparison.CurrentCultureIgnoreCase) _
                     And strComDocsAppDir.StartsWith(EvteVik.EvteVik.ComAppDataDir & "\", StringComparison.CurrentCultureIgnoreCase) Then
-                        strRecycleBinDir = Text.Vb6Replace(strRecycleBinDir, EvteVik.EvteVik.ComDocsDir & "\", EvteVik.EvteVik.ComAppDataDir & "\", 1, -1, StringComparison.CurrentCulture)
+                        strRecycleBinDir = Text.Vb6Replace(strRecycleBinDir, EvteVik.EvteVik.ComDocsDir & "\", EvteVik.EvteVik.ComAppDataDir & "\", 1, -1, StringComparison.CurrentCultureIgnoreCase)
                     ElseIf strRecycleBinDir.StartsWith(EvteVik.EvteVik.ComAppDataDir & "\", StringComparison.CurrentCultureIgnoreCase) _
                     And strComDocsAppDir.StartsWith(EvteVik.EvteVik.ComDocsDir & "\", StringComparison.CurrentCultureIgnoreCase) Then
-                        strRecycleBinDir = Text.Vb6Replace(strRecycleBinDir, EvteVik.EvteVik.ComAppDataDir & "\", EvteVik.EvteVik.ComDocsDir & "\", 1, -1, StringComparison.CurrentCulture)
+                        strRecycleBinDir = Text.Vb6Replace(strRecycleBinDir, EvteVik.EvteVik.ComAppDataDir & "\", EvteVik.EvteVik.ComDocsDir & "\", 1, -1, StringComparison.CurrentCultureIgnoreCase)
                     End If
                     If Text.GetRegexMatchesCount(strRecycleBinDir, prevVerPattern) > 0 Then
                         strRecycleBinDir = Text.GetRegexReplace(strRecycleBinDir, prevVerPattern, prevVerReplace)
@@ -161,15 +161,15 @@ Public Class MyVersion
 
     ''' <summary>
     ''' Collects the given file plus every file, of any extension, directly inside each immediate
-    ''' subfolder of ComDocsAppUsersDir, and converts each one. Directory.GetDirectories throws if
-    ''' that folder does not exist.
+    ''' subfolder of ComDocsAppUsersDir, and converts each one. If that folder does not exist, only
+    ''' the given file is converted.
     ''' </summary>
     Public Shared Sub XmlFilesChangeInfragisticsVersion2(ByVal AllUserSettingsFile1 As String)
         Dim fileInfragisticsVersion As String
         Dim AppData1 As New List(Of String)(1)
         Dim UserSettingsFiles As New List(Of String)(1)
         UserSettingsFiles.Add(AllUserSettingsFile1)
-        AppData1.AddRange(Directory.GetDirectories(ComDocsAppUsersDir, "*", SearchOption.TopDirectoryOnly))
+        If Directory.Exists(ComDocsAppUsersDir) Then AppData1.AddRange(Directory.GetDirectories(ComDocsAppUsersDir, "*", SearchOption.TopDirectoryOnly))
         For Each Directory1 In AppData1
             UserSettingsFiles.AddRange(Directory.GetFiles(Directory1, "*", SearchOption.TopDirectoryOnly))
         Next
