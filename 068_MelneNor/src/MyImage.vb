@@ -43,7 +43,9 @@ Public Class MyImage
             If Ndx = 0 Then
                 Result = lstImage(Ndx)
             Else
+                Dim Prev As Image = Result
                 Result = Merge2Images(Result, lstImage(Ndx))
+                If Ndx > 1 Then Prev.Dispose()
             End If
         Next
         Return Result
