@@ -1,10 +1,11 @@
 Public Class TxtFile
     Public Shared Function ReadToEnd(FullPath As String) As String
         Try
-            Dim sr As New IO.StreamReader(FullPath)
-            Dim str As String = sr.ReadToEnd
-            sr.Close()
-            Return str
+            Using sr As New IO.StreamReader(FullPath)
+                Dim str As String = sr.ReadToEnd
+                sr.Close()
+                Return str
+            End Using
         Catch ex As Exception
             Throw
         End Try
@@ -16,18 +17,19 @@ Public Class TxtFile
     ''' </summary>
     Public Shared Function ReadLine(FullPath As String, Key As String) As String
         Try
-            Dim sr As New IO.StreamReader(FullPath)
-            Dim result As String = ""
-            While sr.Peek <> -1
-                Dim line As String = sr.ReadLine.Trim
-                If line.IndexOf(Key, StringComparison.InvariantCultureIgnoreCase) = 0 And line.IndexOf("=", StringComparison.CurrentCultureIgnoreCase) > -1 Then
-                    ' Splits at the first '=' only, so the value may itself contain '='.
-                    result = line.Split("=".ToCharArray(), 2)(1).Trim
-                    Exit While
-                End If
-            End While
-            sr.Close()
-            Return result
+            Using sr As New IO.StreamReader(FullPath)
+                Dim result As String = ""
+                While sr.Peek <> -1
+                    Dim line As String = sr.ReadLine.Trim
+                    If line.IndexOf(Key, StringComparison.InvariantCultureIgnoreCase) = 0 And line.IndexOf("=", StringComparison.CurrentCultureIgnoreCase) > -1 Then
+                        ' Splits at the first '=' only, so the value may itself contain '='.
+                        result = line.Split("=".ToCharArray(), 2)(1).Trim
+                        Exit While
+                    End If
+                End While
+                sr.Close()
+                Return result
+            End Using
         Catch ex As Exception
             Throw
         End Try
@@ -38,14 +40,15 @@ Public Class TxtFile
     Public Shared Function ReadToList(FullPath As String) As Generic.List(Of String)
         Try
             Dim res As New Generic.List(Of String)
-            Dim sr As New IO.StreamReader(FullPath)
+            Using sr As New IO.StreamReader(FullPath)
 
-            While sr.Peek <> -1
-                Dim line As String = sr.ReadLine.Trim
-                If line.Length > 0 Then res.Add(line)
-            End While
+                While sr.Peek <> -1
+                    Dim line As String = sr.ReadLine.Trim
+                    If line.Length > 0 Then res.Add(line)
+                End While
 
-            sr.Close()
+                sr.Close()
+            End Using
             Return res
         Catch ex As Exception
             Throw
@@ -53,18 +56,20 @@ Public Class TxtFile
     End Function
     Public Shared Sub Write(FullPath As String, Value As String, Append As Boolean)
         Try
-            Dim sw As New IO.StreamWriter(FullPath, Append)
-            sw.WriteLine(Value)
-            sw.Close()
+            Using sw As New IO.StreamWriter(FullPath, Append)
+                sw.WriteLine(Value)
+                sw.Close()
+            End Using
         Catch ex As Exception
             Throw
         End Try
     End Sub
     Public Shared Sub Write(FullPath As String, Value As String, Append As Boolean, Encoding As System.Text.Encoding)
         Try
-            Dim sw As New IO.StreamWriter(FullPath, Append, Encoding)
-            sw.WriteLine(Value)
-            sw.Close()
+            Using sw As New IO.StreamWriter(FullPath, Append, Encoding)
+                sw.WriteLine(Value)
+                sw.Close()
+            End Using
         Catch ex As Exception
             Throw
         End Try
