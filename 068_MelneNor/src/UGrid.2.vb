@@ -160,9 +160,9 @@ Partial Public Class UGrid
         End If
 
         If ugCol.Header.HasAppearance AndAlso ugCol.Header.Appearance.HasFontData AndAlso ugCol.Header.Appearance.FontData.SizeInPoints > 0 Then
-            sRes &= "font-size: " & UGrid.PointsToPixel(ug, ugCol.Header.Appearance.FontData.SizeInPoints) & "; "
+            sRes &= "font-size: " & UGrid.PointsToPixel(ug, ugCol.Header.Appearance.FontData.SizeInPoints) & "px; "
         ElseIf ug.DisplayLayout.Override.HasHeaderAppearance AndAlso ug.DisplayLayout.Override.HeaderAppearance.HasFontData AndAlso ug.DisplayLayout.Override.HeaderAppearance.FontData.SizeInPoints > 0 Then
-            sRes &= "font-size: " & UGrid.PointsToPixel(ug, ug.DisplayLayout.Override.HeaderAppearance.FontData.SizeInPoints) & "; "
+            sRes &= "font-size: " & UGrid.PointsToPixel(ug, ug.DisplayLayout.Override.HeaderAppearance.FontData.SizeInPoints) & "px; "
         End If
 
         ' Only DefaultableBoolean.True emits the style. False and Default both write nothing,
@@ -179,8 +179,8 @@ Partial Public Class UGrid
             sRes &= "font-style: italic; "
         End If
 
-        ' Strike-through and underline both write text-decoration. When both are set, the
-        ' underline declaration comes later in the same attribute, so CSS applies that one.
+        ' Strike-through and underline both write text-decoration. When both are set, the two
+        ' declarations are joined into one, so CSS applies both.
         If ugCol.Header.HasAppearance AndAlso ugCol.Header.Appearance.HasFontData AndAlso ugCol.Header.Appearance.FontData.Strikeout = DefaultableBoolean.True Then
             sRes &= "text-decoration: line-through; "
         ElseIf ug.DisplayLayout.Override.HasHeaderAppearance AndAlso ug.DisplayLayout.Override.HeaderAppearance.HasFontData AndAlso ug.DisplayLayout.Override.HeaderAppearance.FontData.Strikeout = DefaultableBoolean.True Then
@@ -192,6 +192,7 @@ Partial Public Class UGrid
         ElseIf ug.DisplayLayout.Override.HasHeaderAppearance AndAlso ug.DisplayLayout.Override.HeaderAppearance.HasFontData AndAlso ug.DisplayLayout.Override.HeaderAppearance.FontData.Underline = DefaultableBoolean.True Then
             sRes &= "text-decoration: underline; "
         End If
+        sRes = sRes.Replace("text-decoration: line-through; text-decoration: underline; ", "text-decoration: line-through underline; ")
 
         ' A column alignment overrides the layout one. Any value other than Center or Right,
         ' such as Left, is written as left. With no alignment at either level, headers are
