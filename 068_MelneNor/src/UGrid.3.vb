@@ -44,11 +44,11 @@ Partial Public Class UGrid
     'font size
     If ugCol.HasCellAppearance AndAlso ugCol.CellAppearance.HasFontData AndAlso ugCol.CellAppearance.FontData.SizeInPoints > 0 Then
       ' A size of 0 counts as unset and falls through to the row appearance.
-      strCellStyle &= "font-size: " & PointsToPixel(ug, ugCol.CellAppearance.FontData.SizeInPoints) & "; "
+      strCellStyle &= "font-size: " & PointsToPixel(ug, ugCol.CellAppearance.FontData.SizeInPoints) & "px; "
     ElseIf ug.DisplayLayout.Override.HasRowAppearance AndAlso
            ug.DisplayLayout.Override.RowAppearance.HasFontData AndAlso
            ug.DisplayLayout.Override.RowAppearance.FontData.SizeInPoints > 0 Then
-      strCellStyle &= "font-size: " & PointsToPixel(ug, ug.DisplayLayout.Override.RowAppearance.FontData.SizeInPoints) & "; "
+      strCellStyle &= "font-size: " & PointsToPixel(ug, ug.DisplayLayout.Override.RowAppearance.FontData.SizeInPoints) & "px; "
     End If
 
     'font bold
@@ -86,6 +86,7 @@ Partial Public Class UGrid
            ug.DisplayLayout.Override.RowAppearance.FontData.Underline = DefaultableBoolean.True Then
       strCellStyle &= "text-decoration: underline; "
     End If
+    strCellStyle = strCellStyle.Replace("text-decoration: line-through; text-decoration: underline; ", "text-decoration: line-through underline; ")
 
     'text horizontal align
     If ugCol.HasCellAppearance AndAlso ugCol.CellAppearance.TextHAlign <> Infragistics.Win.HAlign.Default Then
@@ -185,15 +186,15 @@ Partial Public Class UGrid
 
     'font size
     If ugCol.HasCellAppearance AndAlso ugCol.CellAppearance.HasFontData AndAlso ugCol.CellAppearance.FontData.SizeInPoints > 0 Then
-      strCellStyle &= "font-size: " & PointsToPixel(ug, ugCol.CellAppearance.FontData.SizeInPoints) & "; "
+      strCellStyle &= "font-size: " & PointsToPixel(ug, ugCol.CellAppearance.FontData.SizeInPoints) & "px; "
     ElseIf ug.DisplayLayout.Override.HasRowAlternateAppearance AndAlso
            ug.DisplayLayout.Override.RowAlternateAppearance.HasFontData AndAlso
            ug.DisplayLayout.Override.RowAlternateAppearance.FontData.SizeInPoints > 0 Then
-      strCellStyle &= "font-size: " & PointsToPixel(ug, ug.DisplayLayout.Override.RowAlternateAppearance.FontData.SizeInPoints) & "; "
+      strCellStyle &= "font-size: " & PointsToPixel(ug, ug.DisplayLayout.Override.RowAlternateAppearance.FontData.SizeInPoints) & "px; "
     ElseIf ug.DisplayLayout.Override.HasRowAppearance AndAlso
            ug.DisplayLayout.Override.RowAppearance.HasFontData AndAlso
            ug.DisplayLayout.Override.RowAppearance.FontData.SizeInPoints > 0 Then
-      strCellStyle &= "font-size: " & PointsToPixel(ug, ug.DisplayLayout.Override.RowAppearance.FontData.SizeInPoints) & "; "
+      strCellStyle &= "font-size: " & PointsToPixel(ug, ug.DisplayLayout.Override.RowAppearance.FontData.SizeInPoints) & "px; "
     End If
 
     'font bold
@@ -247,6 +248,7 @@ Partial Public Class UGrid
            ug.DisplayLayout.Override.RowAppearance.FontData.Underline = DefaultableBoolean.True Then
       strCellStyle &= "text-decoration: underline; "
     End If
+    strCellStyle = strCellStyle.Replace("text-decoration: line-through; text-decoration: underline; ", "text-decoration: line-through underline; ")
 
     'text horizontal align
     If ugCol.HasCellAppearance AndAlso ugCol.CellAppearance.TextHAlign <> Infragistics.Win.HAlign.Default Then
