@@ -140,11 +140,13 @@ Partial Public Class UGrid
             ' An empty name from the dialog also ends here with nothing saved.
             If ugKeyDefault.Length = 0 Then Exit Sub
 
-            ' The setting is written only when the chosen name differs from ugKey. Picking ugKey
-            ' itself leaves any earlier stored name in place. This assignment runs before
+            ' The setting is always written. Picking ugKey itself stores ugKey, replacing any
+            ' earlier stored name. This assignment runs before
             ' DataSave, so a later failure does not undo it.
             If Not ugKey = ugKeyDefault Then
                 oStL(String.Format("DefaultLayout_{0}_{1}_{2}", className, fileName, ugKey), Nothing) = ugKeyDefault
+            Else
+                oStL(String.Format("DefaultLayout_{0}_{1}_{2}", className, fileName, ugKey), Nothing) = ugKey
             End If
 
             Dim tblGrid As DataTable = dsUg.Tables("Grid")
@@ -155,8 +157,14 @@ Partial Public Class UGrid
             Dim rowGrid As DataRow = tblGrid.Rows.Find(ugKeyDefault)
 
             ' AcceptChanges removes the row marked Deleted for good, so the row added below
-            ' replaces the old layout instead of sitting next to it. Only the Grid row is removed
-            ' here; existing Band and Column rows for the same key are not touched.
+            ' replaces the old layout instead of sitting next to it. The Grid row and the
+            ' existing Band and Column rows for the same key are all removed here.
+            For i As Integer = tblColumn.Rows.Count - 1 To 0 Step -1
+                If tblColumn.Rows(i).RowState <> DataRowState.Deleted AndAlso Object.Equals(tblColumn.Rows(i)("Key"), ugKeyDefault) Then tblColumn.Rows(i).Delete()
+            Next
+            For i As Integer = tblBand.Rows.Count - 1 To 0 Step -1
+                If tblBand.Rows(i).RowState <> DataRowState.Deleted AndAlso Object.Equals(tblBand.Rows(i)("Key"), ugKeyDefault) Then tblBand.Rows(i).Delete()
+            Next
             If Not rowGrid Is Nothing Then rowGrid.Delete()
             dsUg.AcceptChanges()
 
