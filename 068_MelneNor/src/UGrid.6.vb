@@ -332,7 +332,7 @@ Partial Public Class UGrid
         ' Visible columns are renumbered first, in their old order, then hidden ones (False sorts
         ' before True). For example, visible positions 3 and 7 plus two missing columns at 100
         ' become 0, 1, 2, 3.
-        columnDt.DefaultView.RowFilter = "Key = '" & gridKey & "' AND Band = 'NcData'"
+        columnDt.DefaultView.RowFilter = "Key = '" & gridKey.Replace("'", "''") & "' AND Band = 'NcData'"
         columnDt.DefaultView.Sort = "Hidden ASC, VisiblePosition ASC"
         For Each oRowView As DataRowView In columnDt.DefaultView
           oRowView.Item("VisiblePosition") = visPos
