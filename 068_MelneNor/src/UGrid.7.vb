@@ -186,10 +186,10 @@ Partial Public Class UGrid
                         drC("OriginY") = -1
                         drC("SpanX") = 2
                         drC("SpanY") = 2
-                        drC("ActualCellSizeHeight") = Measure.ConvertTwipsToPixels(drs2(0)("Height"), MeasureDirection.Horizontal)
+                        drC("ActualCellSizeHeight") = Measure.ConvertTwipsToPixels(drs2(0)("Height"), MeasureDirection.Vertical)
                         drC("ActualCellSizeWidth") = Measure.ConvertTwipsToPixels(drs2(0)("Width"), MeasureDirection.Horizontal)
                         If drs3.Length = 1 Then
-                            drC("ActualLabelSizeHeight") = Measure.ConvertTwipsToPixels(drs3(0)("Height"), MeasureDirection.Horizontal)
+                            drC("ActualLabelSizeHeight") = Measure.ConvertTwipsToPixels(drs3(0)("Height"), MeasureDirection.Vertical)
                             drC("ActualLabelSizeWidth") = Measure.ConvertTwipsToPixels(drs3(0)("Width"), MeasureDirection.Horizontal)
                         Else
                             drC("ActualLabelSizeHeight") = 0
@@ -343,14 +343,14 @@ Partial Public Class UGrid
                 ' continue the count after them. Every hidden column has OriginX and OriginY of
                 ' -1, so their order among themselves is not defined by this sort.
                 Dim i As Integer = 0
-                dtColumn.DefaultView.RowFilter = "Key = '" & Key & "' AND Band = 'NcData' AND Hidden = False"
+                dtColumn.DefaultView.RowFilter = "Key = '" & Key.Replace("'", "''") & "' AND Band = 'NcData' AND Hidden = False"
                 dtColumn.DefaultView.Sort = "OriginX ASC, OriginY ASC"
                 For Each drv As DataRowView In dtColumn.DefaultView
                     drv("VisiblePosition") = i
                     i += 1
                 Next
 
-                dtColumn.DefaultView.RowFilter = "Key = '" & Key & "' AND Band = 'NcData' AND Hidden = True"
+                dtColumn.DefaultView.RowFilter = "Key = '" & Key.Replace("'", "''") & "' AND Band = 'NcData' AND Hidden = True"
                 dtColumn.DefaultView.Sort = "OriginX ASC, OriginY ASC"
                 For Each drv As DataRowView In dtColumn.DefaultView
                     drv("VisiblePosition") = i
