@@ -114,16 +114,16 @@ Partial Public Class UGrid
                     Next
                     RowIndexLast = CType(regionRows(regionRows.Count - 1).Row.Index, Integer)
                     ' Widens the visible window by RowTolerance on each side, then clamps it to
-                    ' the rows that pass the filter. For example, visible rows 10..30 with
+                    ' the rows of the grid. For example, visible rows 10..30 with
                     ' tolerance 5 become 5..35.
                     FirstVisibleRowIndex -= RowTolerance
                     RowIndexLast += RowTolerance
                     If FirstVisibleRowIndex < 0 Then
                         FirstVisibleRowIndex = 0
                     End If
-                    ' The upper bound is capped at the filtered-in row count minus one.
-                    If RowIndexLast >= ug.Rows.FilteredInRowCount Then
-                        RowIndexLast = ug.Rows.FilteredInRowCount - 1
+                    ' The upper bound is capped at the row count minus one.
+                    If RowIndexLast >= ug.Rows.Count Then
+                        RowIndexLast = ug.Rows.Count - 1
                     End If
                     For I As Integer = FirstVisibleRowIndex To RowIndexLast
                         Dim tRow As UltraGridRow = ug.Rows(I)
