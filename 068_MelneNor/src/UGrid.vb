@@ -420,16 +420,17 @@ Partial Public Class UGrid
               Else
                 Dim mydata = CType(c.Value, Byte())
                 Dim imgStr = Convert.ToBase64String(mydata)
-                Dim bmp = MyImage.BitmapFromByteArray(mydata)
-                ' Both ratios are computed in Double, so a zero width gives Infinity or NaN
-                ' instead of throwing. A picture relatively taller than its slot is fitted by
-                ' height, otherwise by width. For example, a slot 100 wide and 50 high (0.5) with
-                ' a 200×200 picture (1.0) is fitted by height.
-                If CType(bmp.Height, Double) / CType(bmp.Width, Double) > CType(imgHeight, Double) / CType(imgWidth, Double) Then
-                  html = html.Replace("$(" & c.Column.Key & ")", " <img style=""height: inherit; "" src=""data:image/png;base64," & imgStr & """>")
-                Else
-                  html = html.Replace("$(" & c.Column.Key & ")", " <img style=""width: inherit; "" src=""data:image/png;base64," & imgStr & """>")
-                End If
+                Using bmp = MyImage.BitmapFromByteArray(mydata)
+                  ' Both ratios are computed in Double, so a zero width gives Infinity or NaN
+                  ' instead of throwing. A picture relatively taller than its slot is fitted by
+                  ' height, otherwise by width. For example, a slot 100 wide and 50 high (0.5) with
+                  ' a 200×200 picture (1.0) is fitted by height.
+                  If CType(bmp.Height, Double) / CType(bmp.Width, Double) > CType(imgHeight, Double) / CType(imgWidth, Double) Then
+                    html = html.Replace("$(" & c.Column.Key & ")", " <img style=""height: inherit; "" src=""data:image/png;base64," & imgStr & """>")
+                  Else
+                    html = html.Replace("$(" & c.Column.Key & ")", " <img style=""width: inherit; "" src=""data:image/png;base64," & imgStr & """>")
+                  End If
+                End Using
               End If
             Else
               If c.Text.Length = 0 Then
