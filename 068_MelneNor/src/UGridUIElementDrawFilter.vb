@@ -97,6 +97,7 @@ Public Class UGridUIElementDrawFilter
 
             drawParams.Graphics.FillRectangle(barBrush, barR)
             backBrush.Dispose()
+            barBrush.Dispose()
             ' False lets the grid go on drawing the cell.
             Return False
 
@@ -113,7 +114,7 @@ Public Class UGridUIElementDrawFilter
             ' the grid's font.
             Dim cellFont As Font = cell2.Band.Layout.Grid.Font
             Dim textBrush As New SolidBrush(apprData.ForeColor)
-            Dim s As String = cell2.Value.ToString
+            Dim s As String = If(cell2.Value Is Nothing, String.Empty, cell2.Value.ToString)
 
             'w is how long the text is on the screen in pixels
             Dim w As Integer = drawParams.Graphics.MeasureString(s, cellFont).Width
