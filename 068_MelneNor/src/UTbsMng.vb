@@ -621,7 +621,7 @@ Public Class UTbsMng
         End If
         If utbmDlg.Ribbon.Visible Then
             For Each uRT As Infragistics.Win.UltraWinToolbars.RibbonTab In utbmDlg.Ribbon.Tabs
-                If uRT.Key.IndexOf(TabKey.ToLower()) > -1 Then
+                If uRT.Key.ToLower().IndexOf(TabKey.ToLower()) > -1 Then
                     If uRT.Visible Then
                         uRT.BringIntoView()
                         utbmDlg.Ribbon.SelectedTab = uRT
@@ -1246,6 +1246,7 @@ Public Class UTbsMng
         Dim frm As New dlgRibbon
         frm._LayFile = layFile
         frm.ShowDialog()
+        frm.Dispose()
     End Sub
 
     Public Shared Sub ShowRibbonCustomizationDialogCommon(ByVal layFile As String)
