@@ -438,7 +438,7 @@ Public Class PluginCtlPepsView
             fi = New IO.FileInfo(strFullFilename)
 
             'Check max filesize
-            If fi.Length > Me._MaxFileLength And Me._MaxFileLength > 0 And Me._Parameter.IndexOf("/open", StringComparison.CurrentCultureIgnoreCase) = -1 Then
+            If fi.Length > Me._MaxFileLength AndAlso Me._MaxFileLength > 0 AndAlso (Me._Parameter Is Nothing OrElse Me._Parameter.IndexOf("/open", StringComparison.CurrentCultureIgnoreCase) = -1) Then
                ' A file that is too large is not loaded. The template is shown instead, if it
                ' exists, and the error status names the file.
                If File.Exists(strFullFilenameTemplate) Then
@@ -548,7 +548,7 @@ Public Class PluginCtlPepsView
                Me._PepsExe = strPepsKeyLongPath
                If Me._PepsExe.Length = 0 Then
                   Me._PepsExe = strPepsKey64LongPath
-                  OtherVer = Path.GetFileNameWithoutExtension(strPepsKey)
+                  OtherVer = Path.GetFileNameWithoutExtension(strPepsKey64)
                End If
             End If
 
@@ -744,14 +744,16 @@ Public Class PluginCtlPepsView
 
          Using searcher As New ManagementObjectSearcher(queryString), queryCollection As ManagementObjectCollection = searcher.Get()
             For Each obj As ManagementObject In queryCollection
-               Dim processId As Object = obj("ProcessID")
-               Dim executablePath As Object = obj("ExecutablePath")
+               Using obj
+                  Dim processId As Object = obj("ProcessID")
+                  Dim executablePath As Object = obj("ExecutablePath")
 
-               If executablePath IsNot Nothing Then
-                  If processId.ToString() = p.Id.ToString() Then
-                     Return executablePath.ToString()
+                  If executablePath IsNot Nothing Then
+                     If processId.ToString() = p.Id.ToString() Then
+                        Return executablePath.ToString()
+                     End If
                   End If
-               End If
+               End Using
             Next
          End Using
       End Try
@@ -816,13 +818,13 @@ Public Class PluginCtlPepsView
             Me.Open(Me._fileQueue)
 
             'Nur wenn keine Änderung an der _filequeue stattgefunden hat, ist es das letzte Open
-            If Me._fileQueue = Me._fileQueueBgw Then
-               Me._fileQueue = Nothing
+            If Interlocked.CompareExchange(Me._fileQueue, Nothing, Me._fileQueueBgw) Is Me._fileQueueBgw Then
                Me._fileQueueBgw = Nothing
             End If
          Loop
 
       Catch ex As Exception
+         Throw
       End Try
    End Sub
 
@@ -832,6 +834,12 @@ Public Class PluginCtlPepsView
    Private Sub BackgroundWorker1_RunWorkerCompleted(sender As Object, e As System.ComponentModel.RunWorkerCompletedEventArgs) Handles BackgroundWorker1.RunWorkerCompleted
       Try
          Me.UseWaitCursor = False
+         ' A run aborted at HandleDestroyed ends as cancelled and is not started again.
+         If e.Error IsNot Nothing Then
+            StatusError(e.Error.Message)
+         ElseIf Not e.Cancelled AndAlso Me._fileQueue IsNot Nothing Then
+            Me.BackgroundWorker1.RunWorkerAsync(Me._fileQueue)
+         End If
 
       Catch ex As Exception
          StatusError(ex.Message)
