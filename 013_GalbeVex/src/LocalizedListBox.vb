@@ -69,13 +69,14 @@ Public Class LocalizedListBox
       ' selection.
       _EscapePressed = False
 
-      ' Nothing becomes "" so FindStringExact gets a string; no match (-1) leaves the current
-      ' selection as it is.
+      ' Nothing becomes "" so FindStringExact gets a string; no match (-1) selects nothing.
       If value Is Nothing Then value = ""
       Dim indexMatch As Integer = _ListBox.FindStringExact(CType(value, String))
 
       If indexMatch > -1 Then
         _ListBox.SelectedIndex = indexMatch
+      Else
+        _ListBox.SelectedIndex = -1
       End If
 
       _edSvc = CType(provider.GetService(GetType(IWindowsFormsEditorService)), IWindowsFormsEditorService)
@@ -85,9 +86,8 @@ Public Class LocalizedListBox
         _edSvc.DropDownControl(_Panel)
       End If
 
-      ' Escape returns the incoming value; otherwise the selected item's text is returned, which
-      ' is "" when nothing is selected.
-      If _EscapePressed Then
+      ' Escape, or no item selected, returns the incoming value; otherwise the selected item's text.
+      If _EscapePressed OrElse _ListBox.SelectedIndex = -1 Then
         Return value
       Else
         Return _ListBox.Text
