@@ -168,20 +168,21 @@ Public Class frmRes
         Else
             reader = New ResourceReader(strFile)
         End If
-        For Each item As DictionaryEntry In reader
-            If TypeOf item.Value Is System.String Then
-                Dim row As DataRow = _ds.Tables(1).Rows.Find(item.Key)
-                If IsNothing(row) Then row = _ds.Tables(1).Rows.Add(item.Key)
-                row(strColumnName) = item.Value
-            ElseIf TypeOf item.Value Is System.Drawing.Bitmap OrElse TypeOf item.Value Is System.Drawing.Icon Then
-                ' Icons are held as bitmaps; the Type column turns them back into icons on saving.
-                Dim bmp As System.Drawing.Bitmap = If(TypeOf item.Value Is System.Drawing.Icon, CType(item.Value, System.Drawing.Icon).ToBitmap, CType(item.Value, System.Drawing.Bitmap))
-                Dim row As DataRow = _ds.Tables(0).Rows.Find(item.Key)
-                If IsNothing(row) Then row = _ds.Tables(0).Rows.Add(item.Key, item.Value.GetType.ToString, bmp.Width, bmp.Height)
-                row(strColumnName) = bmp
-            End If
-        Next
-        reader.Close()
+        Using reader
+            For Each item As DictionaryEntry In reader
+                If TypeOf item.Value Is System.String Then
+                    Dim row As DataRow = _ds.Tables(1).Rows.Find(item.Key)
+                    If IsNothing(row) Then row = _ds.Tables(1).Rows.Add(item.Key)
+                    row(strColumnName) = item.Value
+                ElseIf TypeOf item.Value Is System.Drawing.Bitmap OrElse TypeOf item.Value Is System.Drawing.Icon Then
+                    ' Icons are held as bitmaps; the Type column turns them back into icons on saving.
+                    Dim bmp As System.Drawing.Bitmap = If(TypeOf item.Value Is System.Drawing.Icon, CType(item.Value, System.Drawing.Icon).ToBitmap, CType(item.Value, System.Drawing.Bitmap))
+                    Dim row As DataRow = _ds.Tables(0).Rows.Find(item.Key)
+                    If IsNothing(row) Then row = _ds.Tables(0).Rows.Add(item.Key, item.Value.GetType.ToString, bmp.Width, bmp.Height)
+                    row(strColumnName) = bmp
+                End If
+            Next
+        End Using
     End Sub
 
     ''' <summary>
