@@ -531,124 +531,124 @@ Public Class frmResView
                     End If
                 End With
                 If Path.GetExtension(strFile).ToLower = ".resources" Then
-                    Dim reader As New ResourceReader(strFile)
-                    For Each item As DictionaryEntry In reader
-                        If TypeOf (item.Value) Is System.String Then
-                            Dim strKey As String = item.Key
-                            Dim strVal As String = item.Value.ToString
-                            Dim row As DataRow = Nothing
-                            ' The key values must be in primary-key order, (Filename, Key), as set
-                            ' in GetDataSetStructur.
-                            row = ds.Tables(1).Rows.Find(New String() {strFilename, strKey})
-                            If IsNothing(row) = False Then
-                                row(strColumnName) = strVal
-                            Else
-                                row = ds.Tables(1).NewRow
-                                row("Filename") = strFilename
-                                row("Key") = strKey
-                                row(strColumnName) = strVal
-                                ds.Tables(1).Rows.Add(row)
+                    Using reader As New ResourceReader(strFile)
+                        For Each item As DictionaryEntry In reader
+                            If TypeOf (item.Value) Is System.String Then
+                                Dim strKey As String = item.Key
+                                Dim strVal As String = item.Value.ToString
+                                Dim row As DataRow = Nothing
+                                ' The key values must be in primary-key order, (Filename, Key), as set
+                                ' in GetDataSetStructur.
+                                row = ds.Tables(1).Rows.Find(New String() {strFilename, strKey})
+                                If IsNothing(row) = False Then
+                                    row(strColumnName) = strVal
+                                Else
+                                    row = ds.Tables(1).NewRow
+                                    row("Filename") = strFilename
+                                    row("Key") = strKey
+                                    row(strColumnName) = strVal
+                                    ds.Tables(1).Rows.Add(row)
+                                End If
+                            ElseIf TypeOf (item.Value) Is System.Drawing.Bitmap Then
+                                Dim strKey As String = item.Key
+                                Dim bmp As System.Drawing.Bitmap = item.Value
+                                Dim row As DataRow = Nothing
+                                row = ds.Tables(0).Rows.Find(New String() {strFilename, strKey})
+                                If IsNothing(row) = False Then
+                                    row(strColumnName) = bmp
+                                Else
+                                    row = ds.Tables(0).NewRow
+                                    row("Filename") = strFilename
+                                    row("Key") = strKey
+                                    ' Type, Width and Height are only set when the row is created. The
+                                    ' first file read for a key decides them, and later languages only
+                                    ' fill their own column.
+                                    row("Type") = item.Value.GetType.ToString
+                                    row("Width") = bmp.Size.Width
+                                    row("Height") = bmp.Size.Height
+                                    row(strColumnName) = bmp
+                                    ds.Tables(0).Rows.Add(row)
+                                End If
+                            ElseIf TypeOf (item.Value) Is System.Drawing.Icon Then
+                                Dim strKey As String = item.Key
+                                Dim ico As System.Drawing.Icon = item.Value
+                                Dim row As DataRow = Nothing
+                                row = ds.Tables(0).Rows.Find(New String() {strFilename, strKey})
+                                If IsNothing(row) = False Then
+                                    ' The icon is stored as a bitmap. The Type column still says
+                                    ' System.Drawing.Icon, which lets saving and export turn it back
+                                    ' into an icon.
+                                    row(strColumnName) = ico.ToBitmap
+                                Else
+                                    row = ds.Tables(0).NewRow
+                                    row("Filename") = strFilename
+                                    row("Key") = strKey
+                                    row("Type") = item.Value.GetType.ToString
+                                    row("Width") = ico.Size.Width
+                                    row("Height") = ico.Size.Height
+                                    row(strColumnName) = ico.ToBitmap
+                                    ds.Tables(0).Rows.Add(row)
+                                End If
                             End If
-                        ElseIf TypeOf (item.Value) Is System.Drawing.Bitmap Then
-                            Dim strKey As String = item.Key
-                            Dim bmp As System.Drawing.Bitmap = item.Value
-                            Dim row As DataRow = Nothing
-                            row = ds.Tables(0).Rows.Find(New String() {strFilename, strKey})
-                            If IsNothing(row) = False Then
-                                row(strColumnName) = bmp
-                            Else
-                                row = ds.Tables(0).NewRow
-                                row("Filename") = strFilename
-                                row("Key") = strKey
-                                ' Type, Width and Height are only set when the row is created. The
-                                ' first file read for a key decides them, and later languages only
-                                ' fill their own column.
-                                row("Type") = item.Value.GetType.ToString
-                                row("Width") = bmp.Size.Width
-                                row("Height") = bmp.Size.Height
-                                row(strColumnName) = bmp
-                                ds.Tables(0).Rows.Add(row)
-                            End If
-                        ElseIf TypeOf (item.Value) Is System.Drawing.Icon Then
-                            Dim strKey As String = item.Key
-                            Dim ico As System.Drawing.Icon = item.Value
-                            Dim row As DataRow = Nothing
-                            row = ds.Tables(0).Rows.Find(New String() {strFilename, strKey})
-                            If IsNothing(row) = False Then
-                                ' The icon is stored as a bitmap. The Type column still says
-                                ' System.Drawing.Icon, which lets saving and export turn it back
-                                ' into an icon.
-                                row(strColumnName) = ico.ToBitmap
-                            Else
-                                row = ds.Tables(0).NewRow
-                                row("Filename") = strFilename
-                                row("Key") = strKey
-                                row("Type") = item.Value.GetType.ToString
-                                row("Width") = ico.Size.Width
-                                row("Height") = ico.Size.Height
-                                row(strColumnName) = ico.ToBitmap
-                                ds.Tables(0).Rows.Add(row)
-                            End If
-                        End If
-                    Next item
-                    reader.Close()
+                        Next item
+                    End Using
                 ElseIf Path.GetExtension(strFile).ToLower = ".resx" Then
-                    Dim reader As New ResXResourceReader(strFile)
-                    ' With BasePath set, file references inside the .resx resolve relative to the
-                    ' .resx folder rather than the working directory.
-                    reader.BasePath = Path.GetDirectoryName(strFile)
-                    For Each item As DictionaryEntry In reader
-                        If TypeOf (item.Value) Is System.String Then
-                            Dim strKey As String = item.Key
-                            Dim strVal As String = item.Value.ToString
-                            Dim row As DataRow = Nothing
-                            row = ds.Tables(1).Rows.Find(New String() {strFilename, strKey})
-                            If IsNothing(row) = False Then
-                                row(strColumnName) = strVal
-                            Else
-                                row = ds.Tables(1).NewRow
-                                row("Filename") = strFilename
-                                row("Key") = strKey
-                                row(strColumnName) = strVal
-                                ds.Tables(1).Rows.Add(row)
+                    Using reader As New ResXResourceReader(strFile)
+                        ' With BasePath set, file references inside the .resx resolve relative to the
+                        ' .resx folder rather than the working directory.
+                        reader.BasePath = Path.GetDirectoryName(strFile)
+                        For Each item As DictionaryEntry In reader
+                            If TypeOf (item.Value) Is System.String Then
+                                Dim strKey As String = item.Key
+                                Dim strVal As String = item.Value.ToString
+                                Dim row As DataRow = Nothing
+                                row = ds.Tables(1).Rows.Find(New String() {strFilename, strKey})
+                                If IsNothing(row) = False Then
+                                    row(strColumnName) = strVal
+                                Else
+                                    row = ds.Tables(1).NewRow
+                                    row("Filename") = strFilename
+                                    row("Key") = strKey
+                                    row(strColumnName) = strVal
+                                    ds.Tables(1).Rows.Add(row)
+                                End If
+                            ElseIf TypeOf (item.Value) Is System.Drawing.Bitmap Then
+                                Dim strKey As String = item.Key
+                                Dim bmp As System.Drawing.Bitmap = item.Value
+                                Dim row As DataRow = Nothing
+                                row = ds.Tables(0).Rows.Find(New String() {strFilename, strKey})
+                                If IsNothing(row) = False Then
+                                    row(strColumnName) = bmp
+                                Else
+                                    row = ds.Tables(0).NewRow
+                                    row("Filename") = strFilename
+                                    row("Key") = strKey
+                                    row("Type") = item.Value.GetType.ToString
+                                    row("Width") = bmp.Size.Width
+                                    row("Height") = bmp.Size.Height
+                                    row(strColumnName) = bmp
+                                    ds.Tables(0).Rows.Add(row)
+                                End If
+                            ElseIf TypeOf (item.Value) Is System.Drawing.Icon Then
+                                Dim strKey As String = item.Key
+                                Dim ico As System.Drawing.Icon = item.Value
+                                Dim row As DataRow = Nothing
+                                row = ds.Tables(0).Rows.Find(New String() {strFilename, strKey})
+                                If IsNothing(row) = False Then
+                                    row(strColumnName) = ico.ToBitmap
+                                Else
+                                    row = ds.Tables(0).NewRow
+                                    row("Filename") = strFilename
+                                    row("Key") = strKey
+                                    row("Type") = item.Value.GetType.ToString
+                                    row("Width") = ico.Size.Width
+                                    row("Height") = ico.Size.Height
+                                    row(strColumnName) = ico.ToBitmap
+                                    ds.Tables(0).Rows.Add(row)
+                                End If
                             End If
-                        ElseIf TypeOf (item.Value) Is System.Drawing.Bitmap Then
-                            Dim strKey As String = item.Key
-                            Dim bmp As System.Drawing.Bitmap = item.Value
-                            Dim row As DataRow = Nothing
-                            row = ds.Tables(0).Rows.Find(New String() {strFilename, strKey})
-                            If IsNothing(row) = False Then
-                                row(strColumnName) = bmp
-                            Else
-                                row = ds.Tables(0).NewRow
-                                row("Filename") = strFilename
-                                row("Key") = strKey
-                                row("Type") = item.Value.GetType.ToString
-                                row("Width") = bmp.Size.Width
-                                row("Height") = bmp.Size.Height
-                                row(strColumnName) = bmp
-                                ds.Tables(0).Rows.Add(row)
-                            End If
-                        ElseIf TypeOf (item.Value) Is System.Drawing.Icon Then
-                            Dim strKey As String = item.Key
-                            Dim ico As System.Drawing.Icon = item.Value
-                            Dim row As DataRow = Nothing
-                            row = ds.Tables(0).Rows.Find(New String() {strFilename, strKey})
-                            If IsNothing(row) = False Then
-                                row(strColumnName) = ico.ToBitmap
-                            Else
-                                row = ds.Tables(0).NewRow
-                                row("Filename") = strFilename
-                                row("Key") = strKey
-                                row("Type") = item.Value.GetType.ToString
-                                row("Width") = ico.Size.Width
-                                row("Height") = ico.Size.Height
-                                row(strColumnName) = ico.ToBitmap
-                                ds.Tables(0).Rows.Add(row)
-                            End If
-                        End If
-                    Next item
-                    reader.Close()
+                        Next item
+                    End Using
                 ElseIf Path.GetExtension(strFile).ToLower = ".dll" Then
                     ' The resource DLL is read in a separate AppDomain that is unloaded
                     ' afterwards. Assemblies can only be unloaded together with their domain.
