@@ -39,9 +39,9 @@ Public Class dlgEdt
             ' GetChanges returns Nothing when nothing changed, so the file is only written after
             ' an edit. The check must come before AcceptChanges, which clears the changes.
             If Not IsNothing(_dt.GetChanges) Then
-                _dt.AcceptChanges()
                 IO.Directory.CreateDirectory(IO.Path.GetDirectoryName(_xmlFile))
                 _dt.WriteXml(_xmlFile)
+                _dt.AcceptChanges()
             End If
 
             ' Dialog mit OK quittieren und schließen
