@@ -39,9 +39,9 @@ Public Class dlgTpl
                 ' never rewrites it.
                 If IsNothing(_dt.GetChanges) Then
                 Else
-                    _dt.AcceptChanges()
                     IO.Directory.CreateDirectory(IO.Path.GetDirectoryName(_xmlFile))
                     _dt.WriteXml(_xmlFile)
+                    _dt.AcceptChanges()
                 End If
             End With
 
