@@ -127,9 +127,9 @@ Public Class dlgUid
         UltraGrid1.UpdateData()
 
         If Not IsNothing(_dt.GetChanges) Then
-            _dt.AcceptChanges()
             IO.Directory.CreateDirectory(IO.Path.GetDirectoryName(_xmlFile))
             _dt.WriteXml(_xmlFile)
+            _dt.AcceptChanges()
         End If
     End Sub
 
@@ -141,6 +141,7 @@ Public Class dlgUid
             Dim form As New dlgUidOutlook(_xmlFile)
             Dim dgr As DialogResult = form.ShowDialog(Me)
 
+            form.Dispose()
             If dgr = Windows.Forms.DialogResult.OK Then
                 DataLoad()
             End If
