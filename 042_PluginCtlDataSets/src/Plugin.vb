@@ -126,7 +126,7 @@ Public Class Plugin
         End Get
     End Property
 
-    ''' <summary>Shows the settings in a property grid and saves them when it is closed (DuplicateExts and DuplicateSubDirsSort mark no change).</summary>
+    ''' <summary>Shows the settings in a property grid and saves them when it is closed.</summary>
     Public Sub AllUserSettingsShowDialog(ByVal owner As IWin32Window) Implements IPlugin.AllUserSettingsShowDialog
         Try
             Using dlg As New Form With {.Text = Caption, .StartPosition = FormStartPosition.CenterParent, .Size = New Size(500, 400)}
