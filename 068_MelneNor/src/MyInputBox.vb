@@ -23,6 +23,7 @@ Public Class MyInputBox
         End If
         ' InputResponse has to be read before the form is closed.
         frm.Close()
+        frm.Dispose()
         Return Result
     End Function
 
