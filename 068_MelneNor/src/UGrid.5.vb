@@ -84,7 +84,7 @@ Partial Public Class UGrid
       If ugKeyDefault.Length = 0 Then Return False
 
       'default grid key
-      If ugKey <> ugKeyDefault Then oStL(String.Format("DefaultLayout_{0}_{1}_{2}", frmName, fileName, ugKey), Nothing) = ugKeyDefault
+      If ugKey <> ugKeyDefault OrElse showDlg Then oStL(String.Format("DefaultLayout_{0}_{1}_{2}", frmName, fileName, ugKey), Nothing) = ugKeyDefault
 
       ' The layout is reset only after the dialog, so nothing from the previous layout carries
       ' over. Without the dialog, stored values are laid over the grid's current settings. A
@@ -102,9 +102,8 @@ Partial Public Class UGrid
         End If
       End If
 
-      ' Keys are placed between single quotes in the filter, so a key must not contain a quote. If
-      ' it does, the filter expression fails and the handler returns False.
-      objDs.Tables("Grid").DefaultView.RowFilter = String.Format("Key = '{0}'", ugKeyDefault)
+      ' Keys are placed between single quotes in the filter, so a quote in a key is doubled.
+      objDs.Tables("Grid").DefaultView.RowFilter = String.Format("Key = '{0}'", ugKeyDefault.Replace("'", "''"))
 
       'Tablas de trabajo:
       Dim tblGrid As DataTable = objDs.Tables("Grid").DefaultView.ToTable
@@ -215,7 +214,7 @@ Partial Public Class UGrid
           ug.DisplayLayout.Override.RowSelectorAppearance.TextVAlign = CInt(row_Grid.Item("RowSelectorAppearance_TextVAlign"))
         End If
 
-        objDs.Tables("Band").DefaultView.RowFilter = String.Format("Key = '{0}'", ugKeyDefault)
+        objDs.Tables("Band").DefaultView.RowFilter = String.Format("Key = '{0}'", ugKeyDefault.Replace("'", "''"))
         Dim tblBand As DataTable = objDs.Tables("Band").DefaultView.ToTable
         For Each row_Band As DataRow In tblBand.Rows
           Dim bandName As String = CStr(row_Band.Item("Band"))
@@ -238,7 +237,7 @@ Partial Public Class UGrid
                 If .RowLayoutLabelStyle <> RowLayoutLabelStyle.WithCellData Then .RowLayoutLabelStyle = RowLayoutLabelStyle.WithCellData
               End If
 
-              objDs.Tables("Column").DefaultView.RowFilter = String.Format("Key = '{0}' and Band = '{1}'", ugKeyDefault, bandName)
+              objDs.Tables("Column").DefaultView.RowFilter = String.Format("Key = '{0}' and Band = '{1}'", ugKeyDefault.Replace("'", "''"), bandName)
               ' Positions are set from lowest to highest. Each column then takes its place after
               ' the ones already placed, and the final order matches the stored order.
               objDs.Tables("Column").DefaultView.Sort = "VisiblePosition ASC"
