@@ -554,12 +554,12 @@ Public Class clsNst
                 dbTra.Rollback()
                 Throw
             End Try
-
+        Catch ex As Exception
+            MsgBox(ex.ToString, MsgBoxStyle.Critical)
+        Finally
             If dbCnn.State = ConnectionState.Open Then
                 dbCnn.Close()
             End If
-        Catch ex As Exception
-            MsgBox(ex.ToString, MsgBoxStyle.Critical)
         End Try
     End Sub
 
@@ -1543,6 +1543,7 @@ Public Class clsNst
     ''' and a non-empty name.
     ''' </summary>
     Public Shared Sub NstPrgUpdate(ByRef dbPf As System.Data.Common.DbProviderFactory, ByRef sCnnStr As String, sPrg As String, iNcDataType As JalleLia.enumCamDataType)
+        Dim dbCnn As System.Data.Common.DbConnection = Nothing
         Try
             If sPrg.Length = 0 Then
                 Return
@@ -1552,12 +1553,16 @@ Public Class clsNst
             End If
 
             LoadDataRowsAdd(sPrg)
-            Dim dbCnn As System.Data.Common.DbConnection = dbPf.CreateConnection
+            dbCnn = dbPf.CreateConnection
             dbCnn.ConnectionString = sCnnStr
             NstPrgCommentUpdate(dbCnn, sPrg)
             NstStatusUpdate(dbCnn, sPrg, iNcDataType)
         Catch ex As Exception
             MsgBox(ex.ToString, MsgBoxStyle.Critical)
+        Finally
+            If dbCnn IsNot Nothing Then
+                dbCnn.Dispose()
+            End If
         End Try
     End Sub
 
@@ -1565,9 +1570,10 @@ Public Class clsNst
     ''' Recomputes the NestStatus of the record shown in frm (tool ToolNstStatus).
     ''' </summary>
     Public Shared Sub NstStatus(ByVal frm As Form, ByRef dbPf As System.Data.Common.DbProviderFactory, ByVal sCnnStr As String, ByVal objCamData As JalleLia.CamData)
-        Dim dbCnn As System.Data.Common.DbConnection = dbPf.CreateConnection
-        dbCnn.ConnectionString = sCnnStr
-        NstStatusUpdate(dbCnn, objCamData.Filename, objCamData.NcDataType)
+        Using dbCnn As System.Data.Common.DbConnection = dbPf.CreateConnection
+            dbCnn.ConnectionString = sCnnStr
+            NstStatusUpdate(dbCnn, objCamData.Filename, objCamData.NcDataType)
+        End Using
     End Sub
 
     ''' <summary>
