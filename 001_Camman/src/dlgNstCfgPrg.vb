@@ -1197,6 +1197,7 @@ Public Class dlgNstCfgPrg
 
 #Region "Add"
     Private Function NstPrgAdd() As Boolean
+        Dim dbCnn As System.Data.Common.DbConnection = Nothing
         Try
             ' Returns True only when every step ran through. It returns False when the nest has no
             ' programs or any step throws, and the callers then leave the dialog open.
@@ -1241,7 +1242,6 @@ Public Class dlgNstCfgPrg
             Dim cnnStr = myOwner.dbDc.CnnStr
 
             Dim dbTrans As System.Data.Common.DbTransaction
-            Dim dbCnn As System.Data.Common.DbConnection
             Dim dbCmd As System.Data.Common.DbCommand
             dbCnn = dbPf.CreateConnection
             dbCnn.ConnectionString = cnnStr
@@ -1523,6 +1523,7 @@ Public Class dlgNstCfgPrg
         Finally
             UltraGrid1.EventManager.AllEventsEnabled = True
             Me.UseWaitCursor = False
+            If dbCnn IsNot Nothing Then dbCnn.Dispose()
         End Try
     End Function
 
