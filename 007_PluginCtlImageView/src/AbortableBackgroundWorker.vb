@@ -17,6 +17,8 @@ Public Class AbortableBackgroundWorker
             ' Without ResetAbort the abort is raised again at the end of the Catch; with it, the
             ' run ends as cancelled.
             Thread.ResetAbort()
+        Finally
+            workerThread = Nothing
         End Try
     End Sub
 
