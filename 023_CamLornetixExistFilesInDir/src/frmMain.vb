@@ -377,26 +377,28 @@ Public Class frmMain
 
       Dim objHashtable = New myHashtable(StringComparer.OrdinalIgnoreCase)
 
-      Dim objXmlTextreader As New XmlTextReader(XmlFilename)
-      ' External DTDs and entities are not resolved.
-      objXmlTextreader.XmlResolver = Nothing
+      Using objXmlTextreader As New XmlTextReader(XmlFilename)
+        ' External DTDs and entities are not resolved.
+        objXmlTextreader.XmlResolver = Nothing
 
-      Dim ElementName As String = ""
-      Dim ElementText As String = ""
-      ' Nesting is ignored; each element name maps to its text as a string. The first occurrence
-      ' of a name wins.
-      While objXmlTextreader.Read
-        Select Case objXmlTextreader.NodeType
-          Case XmlNodeType.Element
-            ElementName = objXmlTextreader.Name
-          Case XmlNodeType.Text
-            ElementText = objXmlTextreader.Value
-          Case XmlNodeType.EndElement
-            If Not objHashtable.ContainsKey(ElementName) Then
-              objHashtable.Add(ElementName, ElementText)
-            End If
-        End Select
-      End While
+        Dim ElementName As String = ""
+        Dim ElementText As String = ""
+        ' Nesting is ignored; each element name maps to its text as a string. The first occurrence
+        ' of a name wins.
+        While objXmlTextreader.Read
+          Select Case objXmlTextreader.NodeType
+            Case XmlNodeType.Element
+              ElementName = objXmlTextreader.Name
+              ElementText = ""
+            Case XmlNodeType.Text
+              ElementText = objXmlTextreader.Value
+            Case XmlNodeType.EndElement
+              If Not objHashtable.ContainsKey(ElementName) Then
+                objHashtable.Add(ElementName, ElementText)
+              End If
+          End Select
+        End While
+      End Using
       '
       Return objHashtable
       '
