@@ -173,9 +173,10 @@ Public Class Plugin
     ' Errors while building or showing the dialog are shown in a message box and are not passed on
     ' to the host.
     Try
-      Dim dlg = New dlgSettings
+      Using dlg = New dlgSettings
 
-      dlg.ShowDialog(owner)
+        dlg.ShowDialog(owner)
+      End Using
     Catch ex As Exception
       MsgBox(ex.Message, MsgBoxStyle.Critical)
     End Try

@@ -158,8 +158,9 @@ Public Class Plugin
     Public Sub AllUserSettingsShowDialog(owner As IWin32Window) Implements PluginIface.PluginCtlIface.IPlugin.AllUserSettingsShowDialog
         ' Errors from the settings dialog are shown to the user and not propagated to the host.
         Try
-            Dim dlg As dlgSettings = New dlgSettings()
-            dlg.ShowDialog(owner)
+            Using dlg As dlgSettings = New dlgSettings()
+                dlg.ShowDialog(owner)
+            End Using
         Catch ex As Exception
             MsgBox(ex.Message, MsgBoxStyle.Critical, Nothing)
         End Try
