@@ -44,8 +44,9 @@ Public Class clsExcelOleDb
         Next
 
       Catch ex As Exception
-        ' On error a message is shown and the partly filled DataSet is still returned.
+        ' On error a message is shown and the error is passed on to the caller.
         MsgBox(ex.Message, MsgBoxStyle.Critical)
+        Throw
       Finally
         cnn.Close()
         cnn.Dispose()
