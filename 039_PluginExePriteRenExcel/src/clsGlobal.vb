@@ -1821,9 +1821,8 @@ Partial Public Class clsGlobal
   Public Shared Function CheckIsOutlookX64() As Boolean
     Dim blnX64 As Boolean = False
 
-    ' RegistryView.Default reads the view matching this process's bitness, so a 32-bit process on
-    ' 64-bit Windows reads the 32-bit view of the Office key.
-    Dim regKeyLM As RegistryKey = RegistryKey.OpenBaseKey(RegistryHive.LocalMachine, RegistryView.[Default])
+    ' RegistryView.Registry64 reads the 64-bit view on a 64-bit system, also from a 32-bit process.
+    Dim regKeyLM As RegistryKey = RegistryKey.OpenBaseKey(RegistryHive.LocalMachine, RegistryView.Registry64)
     If Not regKeyLM Is Nothing Then
       Dim regKeyOfficeVersion As RegistryKey = regKeyLM.OpenSubKey("Software\Microsoft\Office", False)
       If Not regKeyOfficeVersion Is Nothing Then
