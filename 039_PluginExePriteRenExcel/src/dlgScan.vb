@@ -117,13 +117,14 @@ Public Class dlgScan
             End If
             Dim files() As String
             files = IO.Directory.GetFiles(_ScanDir, _ScanSearchPattern, IO.SearchOption.TopDirectoryOnly)
+            Array.Sort(files, Function(a As String, b As String) IO.File.GetCreationTime(a).CompareTo(IO.File.GetCreationTime(b)))
             With ListView1
                 .Items.Clear()
                 For Each file As String In files
                     .Items.Add(file, file, 0)
                 Next
                 If .Items.Count > 0 Then
-                    ' Preselects the last file in the order GetFiles returned.
+                    ' Preselects the newest scan: the files are sorted by creation time.
                     .Items(.Items.Count - 1).Selected = True
                 End If
                 ' Width -2 sizes the column to its header; the last column fills the remaining
