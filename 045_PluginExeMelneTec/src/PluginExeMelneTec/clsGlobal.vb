@@ -330,70 +330,73 @@ Public Class clsGlobal
 
                     Dim rdoSession = Redemption.RedemptionLoader.new_RDOSession
                     rdoSession.Logon()
-                    Dim rdoReturn = Nothing
+                    Try
+                        Dim rdoReturn = Nothing
 
-                    ' The GAL is preferred. Without one, the personal address book is used (mode
-                    ' 1), and SMTP search is then skipped.
-                    Dim intMode As Integer = 0 'GAL
-                    With CType(rdoSession.AddressBook, Global.Redemption.RDOAddressBook)
-                        rdoReturn = .GAL
-                        If rdoReturn Is Nothing Then
-                            rdoReturn = .PAB
-                            intMode = 1
+                        ' The GAL is preferred. Without one, the personal address book is used (mode
+                        ' 1), and SMTP search is then skipped.
+                        Dim intMode As Integer = 0 'GAL
+                        With CType(rdoSession.AddressBook, Global.Redemption.RDOAddressBook)
+                            rdoReturn = .GAL
+                            If rdoReturn Is Nothing Then
+                                rdoReturn = .PAB
+                                intMode = 1
+                            End If
+                        End With
+
+                        Dim rdoAddressList = Nothing
+
+                        ' An "@" in the filter searches the GAL by primary SMTP address. Everything
+                        ' else goes through ResolveNameEx name resolution.
+                        If strFilter.IndexOf("@") > -1 And intMode = 0 Then
+                            Dim rdoAddressListSearch As Global.Redemption.RDOAddressListSearch = rdoReturn.Search()
+                            rdoAddressListSearch.Fields(Global.Redemption.MAPITags.PR_PrimarySMTPAddress) = strFilter
+                            rdoAddressList = rdoAddressListSearch.GetResults
+                        Else
+                            rdoAddressList = rdoReturn.ResolveNameEx(strFilter)
                         End If
-                    End With
-
-                    Dim rdoAddressList = Nothing
-
-                    ' An "@" in the filter searches the GAL by primary SMTP address. Everything
-                    ' else goes through ResolveNameEx name resolution.
-                    If strFilter.IndexOf("@") > -1 And intMode = 0 Then
-                        Dim rdoAddressListSearch As Global.Redemption.RDOAddressListSearch = rdoReturn.Search()
-                        rdoAddressListSearch.Fields(Global.Redemption.MAPITags.PR_PrimarySMTPAddress) = strFilter
-                        rdoAddressList = rdoAddressListSearch.GetResults
-                    Else
-                        rdoAddressList = rdoReturn.ResolveNameEx(strFilter)
-                    End If
 
 
-                    For Each rdoAddress In rdoAddressList
-                        Dim dr As DataRow = dtReturn.NewRow
-                        dr("Address") = rdoAddress.Address
-                        dr("Alias") = rdoAddress.Alias
-                        dr("AssistantName") = rdoAddress.AssistantName
-                        dr("BusinessTelephoneNumber") = rdoAddress.BusinessTelephoneNumber
-                        dr("City") = rdoAddress.City
-                        dr("Comments") = rdoAddress.Comments
-                        dr("CompanyName") = rdoAddress.CompanyName
-                        dr("Department") = rdoAddress.Department
-                        dr("DisplayType") = rdoAddress.DisplayType
-                        dr("EntryID") = rdoAddress.EntryID
-                        dr("FirstName") = rdoAddress.FirstName
-                        dr("JobTitle") = rdoAddress.JobTitle
-                        dr("LastName") = rdoAddress.LastName
-                        dr("MobileTelephoneNumber") = rdoAddress.MobileTelephoneNumber
-                        dr("Name") = rdoAddress.Name
-                        dr("NTAccountName") = rdoAddress.NTAccountName
-                        dr("NTAccountSid") = rdoAddress.NTAccountSid
-                        dr("OfficeLocation") = rdoAddress.Address 'OfficeLocation liefert nerwandten wert
-                        dr("PostalCode") = rdoAddress.PostalCode
-                        dr("SMTPAddress") = rdoAddress.SMTPAddress
-                        dr("StateOrProvince") = rdoAddress.StateOrProvince
-                        dr("StreetAddress") = rdoAddress.StreetAddress
-                        dr("Type") = rdoAddress.Type
-                        ' Property values pass through RdoAddressEntityFieldValue. A missing
-                        ' property becomes DBNull, and a multi-valued one becomes one value per
-                        ' line.
-                        dr("PR_OFFICE_LOCATION_A") = RdoAddressEntityFieldValue(rdoAddress.Fields(Global.Redemption.MAPITags.PR_OFFICE_LOCATION_A))
-                        dr("PR_EMS_AB_DESCRIPTION") = RdoAddressEntityFieldValue(rdoAddress.Fields(Global.Redemption.MAPITags.PR_EMS_AB_DESCRIPTION))
-                        dr("PR_PRIMARY_FAX_NUMBER") = RdoAddressEntityFieldValue(rdoAddress.Fields(Global.Redemption.MAPITags.PR_PRIMARY_FAX_NUMBER))
+                        For Each rdoAddress In rdoAddressList
+                            Dim dr As DataRow = dtReturn.NewRow
+                            dr("Address") = rdoAddress.Address
+                            dr("Alias") = rdoAddress.Alias
+                            dr("AssistantName") = rdoAddress.AssistantName
+                            dr("BusinessTelephoneNumber") = rdoAddress.BusinessTelephoneNumber
+                            dr("City") = rdoAddress.City
+                            dr("Comments") = rdoAddress.Comments
+                            dr("CompanyName") = rdoAddress.CompanyName
+                            dr("Department") = rdoAddress.Department
+                            dr("DisplayType") = rdoAddress.DisplayType
+                            dr("EntryID") = rdoAddress.EntryID
+                            dr("FirstName") = rdoAddress.FirstName
+                            dr("JobTitle") = rdoAddress.JobTitle
+                            dr("LastName") = rdoAddress.LastName
+                            dr("MobileTelephoneNumber") = rdoAddress.MobileTelephoneNumber
+                            dr("Name") = rdoAddress.Name
+                            dr("NTAccountName") = rdoAddress.NTAccountName
+                            dr("NTAccountSid") = rdoAddress.NTAccountSid
+                            dr("OfficeLocation") = rdoAddress.Address 'OfficeLocation liefert nerwandten wert
+                            dr("PostalCode") = rdoAddress.PostalCode
+                            dr("SMTPAddress") = rdoAddress.SMTPAddress
+                            dr("StateOrProvince") = rdoAddress.StateOrProvince
+                            dr("StreetAddress") = rdoAddress.StreetAddress
+                            dr("Type") = rdoAddress.Type
+                            ' Property values pass through RdoAddressEntityFieldValue. A missing
+                            ' property becomes DBNull, and a multi-valued one becomes one value per
+                            ' line.
+                            dr("PR_OFFICE_LOCATION_A") = RdoAddressEntityFieldValue(rdoAddress.Fields(Global.Redemption.MAPITags.PR_OFFICE_LOCATION_A))
+                            dr("PR_EMS_AB_DESCRIPTION") = RdoAddressEntityFieldValue(rdoAddress.Fields(Global.Redemption.MAPITags.PR_EMS_AB_DESCRIPTION))
+                            dr("PR_PRIMARY_FAX_NUMBER") = RdoAddressEntityFieldValue(rdoAddress.Fields(Global.Redemption.MAPITags.PR_PRIMARY_FAX_NUMBER))
 
-                        ' EntryID is the primary key, so a repeated entry raises a constraint
-                        ' error and the whole search returns Nothing.
-                        dtReturn.Rows.Add(dr)
-                        If bolFirst Then Exit For
-                    Next
-                    rdoSession.Logoff()
+                            ' EntryID is the primary key, so a repeated entry raises a constraint
+                            ' error and the whole search returns Nothing.
+                            dtReturn.Rows.Add(dr)
+                            If bolFirst Then Exit For
+                        Next
+                    Finally
+                        rdoSession.Logoff()
+                    End Try
                 End If
             End If
 
@@ -499,23 +502,26 @@ Public Class clsGlobal
 
                 Dim rdoSession As Global.Redemption.RDOSession = Redemption.RedemptionLoader.new_RDOSession
                 rdoSession.Logon()
-                Dim rdoMail As Global.Redemption.RDOMail = rdoSession.GetDefaultFolder(Global.Redemption.rdoDefaultFolders.olFolderOutbox).Items.Add()
-                rdoMail.SenderEmailAddress = strFrom
-                rdoMail.Recipients.Add(strTo)
-                ' Cc is set only when text is present. A null strCc ends in the Catch block, so
-                ' the method returns False.
-                If strCc.Length > 0 Then
-                    rdoMail.CC = strCc
-                End If
-                rdoMail.Subject = strSubject
-                If strBody.IndexOf("<html", StringComparison.CurrentCultureIgnoreCase) = -1 Then
-                    rdoMail.Body = strBody
-                Else
-                    rdoMail.HTMLBody = strBody
-                End If
-                rdoMail.Save()
-                rdoMail.Send()
-                rdoSession.Logoff()
+                Try
+                    Dim rdoMail As Global.Redemption.RDOMail = rdoSession.GetDefaultFolder(Global.Redemption.rdoDefaultFolders.olFolderOutbox).Items.Add()
+                    rdoMail.SenderEmailAddress = strFrom
+                    rdoMail.Recipients.Add(strTo)
+                    ' Cc is set only when text is present. A null strCc ends in the Catch block, so
+                    ' the method returns False.
+                    If strCc.Length > 0 Then
+                        rdoMail.CC = strCc
+                    End If
+                    rdoMail.Subject = strSubject
+                    If strBody.IndexOf("<html", StringComparison.CurrentCultureIgnoreCase) = -1 Then
+                        rdoMail.Body = strBody
+                    Else
+                        rdoMail.HTMLBody = strBody
+                    End If
+                    rdoMail.Save()
+                    rdoMail.Send()
+                Finally
+                    rdoSession.Logoff()
+                End Try
             End If
             Return True
         Catch ex As Exception
