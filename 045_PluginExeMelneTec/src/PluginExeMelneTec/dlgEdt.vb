@@ -25,10 +25,10 @@ Public Class dlgEdt
             ' GetChanges returns Nothing when no row was edited, so the XML file is only rewritten
             ' after a real change.
             If Not IsNothing(_dt.GetChanges()) Then
-                ' Marks the edits as committed, so the row states in _dt read as unchanged once
-                ' the file is written.
-                _dt.AcceptChanges()
+                ' The edits are marked as committed only after the file is written, so a failed
+                ' write keeps them pending for the next OK.
                 _dt.WriteXml(_xmlFile)
+                _dt.AcceptChanges()
             End If
             DialogResult = DialogResult.OK
             Me.Close()
