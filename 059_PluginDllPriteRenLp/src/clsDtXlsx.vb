@@ -92,8 +92,7 @@ Public Class clsDtXlsx
                         If i% > 1 Then
                             Dim rowdata As DataRow = Me.NewRow()
                             Dim strRowQ As String = ""
-                            ' Only the first letter of a cell reference counts, so the data must
-                            ' stay within columns A to Z.
+                            ' The column letters of a cell reference give its place, e.g. "AA" 26.
                             For iC% = 0 To row.Descendants(Of Cell)().Count - 1
                                 Dim Cell = row.Descendants(Of Cell)().ElementAt(iC%)
                                 Dim columnIndex As Integer = Me.GetColumnIndexFromCell(Cell)
@@ -156,8 +155,12 @@ Public Class clsDtXlsx
             End If
             Return Me.GetColumnIndexFromCell(prevCell) + 1
         End If
-        Dim strColumn As String = cell.CellReference.Value.Substring(0, 1).ToUpper
-        Return columNames.IndexOf(strColumn)
+        Dim strColumn As String = New String(cell.CellReference.Value.TakeWhile(Function(c) Char.IsLetter(c)).ToArray()).ToUpper
+        Dim idx As Integer = 0
+        For Each c As Char In strColumn
+            idx = idx * 26 + columNames.IndexOf(c.ToString) + 1
+        Next
+        Return idx - 1
     End Function
 
     ''' <summary>
