@@ -718,8 +718,8 @@ Public Class UTbsMng
         st.AppendLine("Dim dUT As New Dictionary(Of String, cUT)")
 
 
-        ' A shortcut name "None" is written as Nothing, so tools without a shortcut still produce
-        ' a valid argument.
+        ' The shortcut is written with its enum type (Shortcut.None for none), so the generated
+        ' argument compiles.
         st.AppendLine("'** ToolBase")
         For Each uTool As Infragistics.Win.UltraWinToolbars.ToolBase In UTbsMng.Tools
 
@@ -728,14 +728,14 @@ Public Class UTbsMng
                                  """, New cUT(enumToolType.ButtonTool, " & _
                                  "Infragistics.Win.UltraWinToolbars.ToolDisplayStyle." & _
                                  uTool.SharedProps.DisplayStyle.ToString & _
-                                 ", " & uTool.SharedProps.Shortcut.ToString.Replace("None", "Nothing") & _
+                                 ", Shortcut." & uTool.SharedProps.Shortcut.ToString & _
                                  ", False, Nothing))")
             ElseIf TypeOf uTool Is Infragistics.Win.UltraWinToolbars.StateButtonTool Then
                 st.AppendLine("dUT.Add(""" & uTool.Key & _
                                  """, New cUT(enumToolType.StateButtonTool, " & _
                                  "Infragistics.Win.UltraWinToolbars.ToolDisplayStyle." & _
                                  uTool.SharedProps.DisplayStyle.ToString & _
-                                 ", " & uTool.SharedProps.Shortcut.ToString.Replace("None", "Nothing") & _
+                                 ", Shortcut." & uTool.SharedProps.Shortcut.ToString & _
                                  ", False, Nothing))")
             ElseIf TypeOf uTool Is Infragistics.Win.UltraWinToolbars.PopupMenuTool Then
                 ' NoActions
@@ -744,21 +744,21 @@ Public Class UTbsMng
                                  """, New cUT(enumToolType.MdiWindowListTool, " & _
                                  "Infragistics.Win.UltraWinToolbars.ToolDisplayStyle." & _
                                  uTool.SharedProps.DisplayStyle.ToString & _
-                                 ", " & uTool.SharedProps.Shortcut.ToString.Replace("None", "Nothing") & _
+                                 ", Shortcut." & uTool.SharedProps.Shortcut.ToString & _
                                  ", False, Nothing))")
             ElseIf TypeOf uTool Is Infragistics.Win.UltraWinToolbars.TextBoxTool Then
                 st.AppendLine("dUT.Add(""" & uTool.Key & _
                                  """, New cUT(enumToolType.TextBoxTool, " & _
                                  "Infragistics.Win.UltraWinToolbars.ToolDisplayStyle." & _
                                  uTool.SharedProps.DisplayStyle.ToString & _
-                                 ", " & uTool.SharedProps.Shortcut.ToString.Replace("None", "Nothing") & _
+                                 ", Shortcut." & uTool.SharedProps.Shortcut.ToString & _
                                  ", False, Nothing))")
             Else
                 st.AppendLine("dUT.Add(""" & uTool.Key & _
                                                """, New cUT(enumToolType.XXX, " & _
                                                "Infragistics.Win.UltraWinToolbars.ToolDisplayStyle." & _
                                                uTool.SharedProps.DisplayStyle.ToString & _
-                                               ", " & uTool.SharedProps.Shortcut.ToString.Replace("None", "Nothing") & _
+                                               ", Shortcut." & uTool.SharedProps.Shortcut.ToString & _
                                                ", False, Nothing))")
             End If
         Next
@@ -777,14 +777,14 @@ Public Class UTbsMng
                                                """, New cUT(enumToolType.PopupMenuTool, " & _
                                                "Infragistics.Win.UltraWinToolbars.ToolDisplayStyle." & _
                                                uTool.SharedProps.DisplayStyle.ToString & _
-                                               ", " & uTool.SharedProps.Shortcut.ToString.Replace("None", "Nothing") & _
+                                               ", Shortcut." & uTool.SharedProps.Shortcut.ToString & _
                                                ", False, Nothing))")
                 Else
                     st.AppendLine("dUT.Add(""" & uTool.Key & _
                                                """, New cUT(enumToolType.PopupMenuTool, " & _
                                                "Infragistics.Win.UltraWinToolbars.ToolDisplayStyle." & _
                                                uTool.SharedProps.DisplayStyle.ToString & _
-                                               ", " & uTool.SharedProps.Shortcut.ToString.Replace("None", "Nothing") & _
+                                               ", Shortcut." & uTool.SharedProps.Shortcut.ToString & _
                                                ", False, _")
                     st.AppendLine("New List(Of cUTP)(New cUTP() { _")
                     For i As Integer = 0 To uPT.Tools.Count - 1
