@@ -43,9 +43,13 @@ Partial Public Class UGrid
           Dim tr = tmp.NewRow
           tr("Key") = column.Key
           tr("Caption") = column.Header.Caption
-          ' Default takes the band's RowLayoutLabelPosition.
+          ' Default takes the band's RowLayoutLabelPosition. A band left at Default gives
+          ' LeftOfCell with WithCellData labels, otherwise TopOfCell.
           If column.RowLayoutColumnInfo.LabelPosition = LabelPosition.Default Then
             tr("LabelPosition") = grid.DisplayLayout.Bands(0).RowLayoutLabelPosition
+            If grid.DisplayLayout.Bands(0).RowLayoutLabelPosition = LabelPosition.Default Then
+              tr("LabelPosition") = If(grid.DisplayLayout.Bands(0).RowLayoutLabelStyle = RowLayoutLabelStyle.WithCellData, LabelPosition.LeftOfCell, LabelPosition.TopOfCell)
+            End If
           Else
             tr("LabelPosition") = column.RowLayoutColumnInfo.LabelPosition
           End If
@@ -120,8 +124,7 @@ Partial Public Class UGrid
         cellStyle1 = CType(r("CellStyle1"), String)
         cellStyle2 = CType(r("CellStyle2"), String)
 
-        ' None gives the value the whole span. A label position not matched below adds no entry,
-        ' so that column is left out of the report.
+        ' None gives the value the whole span, and LabelOnly gives the label the whole span.
         If labelPos = LabelPosition.None Then
 
           row = originY
@@ -266,6 +269,19 @@ Partial Public Class UGrid
             imgWidth = width
             imgHeight = height
           End If
+
+        ElseIf labelPos = LabelPosition.LabelOnly Then
+
+          row = originY
+          col = originX
+          rowspan = spanY
+          colspan = spanX
+          width = actLabelSizeWidth - cellspacing
+          height = actLabelSizeHeight - cellspacing
+          text = caption
+          data.Rows.Add(row, col, rowspan, colspan, width, height, text, datatype, labelStyle, cellStyle1, cellStyle2)
+          If maxRow < row + rowspan Then maxRow = row + rowspan
+          If maxCol < col + colspan Then maxCol = col + colspan
 
         End If
       Next
