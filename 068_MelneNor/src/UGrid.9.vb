@@ -205,7 +205,7 @@ Partial Public Class UGrid
                         If (.Column.Style = ColumnStyle.CheckBox) Or
                             (.Column.Style = ColumnStyle.DropDownList) Or
                             (.IsInEditMode = False) Then
-                            strSelText = CStr(.Value)
+                            strSelText = If(IsDBNull(.Value), String.Empty, CStr(.Value))
                         Else
                             ' Nothing is highlighted, so the whole text of the cell is used.
                             If (.SelLength = 0) Then
