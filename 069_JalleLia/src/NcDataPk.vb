@@ -19,6 +19,7 @@ Public Class NcDataPk
                                             ByVal objCnn As DbConnection,
                                             ByVal objNcDataPk As INcDataPk,
                                             ByVal bolNcDataIsTable As Boolean) As String
+        Dim bolWasOpen As Boolean = True
         Try
             ' The timestamp modes return before any database access and skip the casing and file
             ' name steps below. The formats give 15 and 12 characters.
@@ -49,7 +50,7 @@ Public Class NcDataPk
                     strLike = strsn.Str + "%"
                 End If
             End If
-            Dim bolWasOpen As Boolean = False
+            bolWasOpen = False
             ' A connection that is already open is left open. Only a connection opened here is
             ' closed again at the end.
             If objCnn.State = ConnectionState.Closed Then
@@ -291,7 +292,6 @@ Public Class NcDataPk
                 rd.Close()
                 value = IncrementStr(value, objNcDataPk.PrimaryKeyNumStep, objNcDataPk.PrimaryKeyNumLength)
             End If
-            ' This close is skipped when an exception occurs, because control jumps to the Catch.
             If Not bolWasOpen Then
                 If objCnn.State = ConnectionState.Open Then objCnn.Close()
             End If
@@ -306,6 +306,7 @@ Public Class NcDataPk
             value = MelneNor.Text.ReplaceInvalidFileNameChars(value)
             Return value
         Catch ex As Exception
+            If Not bolWasOpen AndAlso objCnn IsNot Nothing AndAlso objCnn.State <> ConnectionState.Closed Then objCnn.Close()
             MsgBox(ex.ToString, MsgBoxStyle.Critical)
             Return ""
         End Try
