@@ -423,7 +423,7 @@ Public Class clsInventor
 					If cmdKey IsNot Nothing Then
 						Dim cmdValue As String = CStr(cmdKey.GetValue("InventorLocation"))
 						If cmdValue IsNot Nothing AndAlso cmdValue.Trim.Length > 0 Then
-							_dnl.Add(cmdKey.Name, EvteVik.EvteVik.PathPurge(cmdValue))
+							_dnl(cmdKey.Name) = EvteVik.EvteVik.PathPurge(cmdValue)
 						End If
 						cmdKey.Close()
 					End If

@@ -53,7 +53,7 @@ Public Class clsSolidCam
                   '
                   If strIvPath IsNot Nothing AndAlso
                         strIvPath.Trim.Length > 0 Then
-                     dic.Add(regKeyVersion.Name, PathPurge(strIvPath))
+                     dic(regKeyVersion.Name) = PathPurge(strIvPath)
                   End If
                   '
                   regKeyVersion.Close()
@@ -125,7 +125,7 @@ Public Class clsSolidCam
                      '
                      If strSwPath IsNot Nothing AndAlso
                            strSwPath.Trim.Length > 0 Then
-                        dic.Add(regKeySetup.Name, PathPurge(strSwPath))
+                        dic(regKeySetup.Name) = PathPurge(strSwPath)
                      End If
                      '
                      regKeySetup.Close()
@@ -210,8 +210,8 @@ Public Class clsSolidCam
                            '
                            If strSolidWorksFolder IsNot Nothing AndAlso
                               strSolidWorksFolder.Trim.Length > 0 Then
-                              dic.Add(regKeySetup.Name, IO.Path.Combine(IO.Path.GetDirectoryName(PathPurge(strSolidWorksFolder)),
-                                                                        "Solidcam"))
+                              dic(regKeySetup.Name) = IO.Path.Combine(IO.Path.GetDirectoryName(PathPurge(strSolidWorksFolder)),
+                                                                      "Solidcam")
                            End If
                            '
                            regKeySetup.Close()
