@@ -96,6 +96,25 @@ Public Class CamLornetixTests
     End Sub
 
     <Fact>
+    Public Sub CamLornetixIfaceCopiesAFileWithTwoCalculationsIntoBothJobs()
+        Dim strXml As String = NewDir("xml"), strBak As String = NewDir("bak")
+        Exec("UPDATE MACHINE SET Machine='AUFTRAG'")
+        WriteConfig("CamLornetixIface", "<DirXml>" & strXml & "</DirXml><DirBak>" & strBak & "</DirBak>")
+        File.WriteAllText(Path.Combine(strXml, "K1.xml"), "<Auftrag>" &
+            String.Join("", {"14-00200", "14-00201"}.Select(Function(k) "<Kalkulation><KalkNr>" & k & "</KalkNr><KalkTyp>A</KalkTyp><AuftragsNr>4711</AuftragsNr>" &
+                "<Positionen><Position><PosNr>10</PosNr><Benennung>Platte</Benennung><Menge>2</Menge></Position></Positionen></Kalkulation>")) & "</Auftrag>")
+
+        Using frm As New CamLornetixIface.frmMain
+            frm.ShowDialog()
+        End Using
+
+        Assert.True(File.Exists(Path.Combine(_Dir, "jobs", "14-00200_A_00000", "Erp", "K1.xml")))
+        Assert.True(File.Exists(Path.Combine(_Dir, "jobs", "14-00201_A_00000", "Erp", "K1.xml")))
+        Assert.Equal({Path.Combine(strBak, "K1.xml")}, Directory.GetFiles(strBak))
+        Assert.Empty(Directory.GetFiles(strXml))
+    End Sub
+
+    <Fact>
     Public Sub CamLornetixIfaceProtocolCopiesTheProtocolIntoItsRecordsFolder()
         Dim strProtocol As String = NewDir("protocol"), strBak As String = NewDir("bak")
         Exec("INSERT INTO NCDATA (Filename, Machine, PartNumber, ProjectName, OrderNumber) VALUES ('A100', 'M1', '00000', 'S', '12345')")

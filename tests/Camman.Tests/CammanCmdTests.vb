@@ -50,6 +50,14 @@ Public Class CammanCmdTests
     End Sub
 
     <Fact>
+    Public Sub InsertAndUpdateWithoutFurtherFieldsSucceed()
+        Dim strResult As String = Run("cmd=insert", "id=1", "filename=P1", "machine=Laser",
+                                      "cmd=update", "id=2", "filename=P1")
+        Assert.EndsWith("result=1" & vbCrLf & vbCrLf, strResult.Substring(0, strResult.IndexOf("[2]")))
+        Assert.EndsWith("id=2" & vbCrLf & "count=1" & vbCrLf & "result=1" & vbCrLf & vbCrLf, strResult)
+    End Sub
+
+    <Fact>
     Public Sub QuestionMarksGiveTheNextFreeNumber()
         Dim strResult As String = Run("cmd=insert", "id=1", "filename=0007", "machine=Laser",
                                       "cmd=insert", "id=2", "filename=????", "machine=Laser")

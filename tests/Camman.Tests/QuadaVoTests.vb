@@ -40,6 +40,49 @@ Public Class QuadaVoTests
         End Try
     End Sub
 
+    ''' <summary>
+    ''' Compare = Start, and the replacement starts with the find text again: each cell is replaced once. Runs on a
+    ''' thread of its own, so a Replace All that never ends fails the test instead of hanging it.
+    ''' </summary>
+    <Fact>
+    Public Sub ReplaceAllAtTheStartReplacesEachCellOnce()
+        Dim dir As String = Path.Combine(Path.GetTempPath(), "QuadaVoTests_" & Guid.NewGuid.ToString("N"))
+        Directory.CreateDirectory(dir)
+        Dim dt As New DataTable("NCDATA"), err As Exception = Nothing
+        dt.Columns.Add("FILENAME", GetType(String))
+        dt.Rows.Add("Blech 1")
+        dt.Rows.Add("Rohr")
+        Dim th As New Threading.Thread(
+            Sub()
+                Try
+                    Using owner As New Form With {.Size = New Size(800, 600)}
+                        Dim ug As New UltraGrid With {.Dock = DockStyle.Fill, .DataSource = dt}
+                        ug.DisplayLayout.Override.AllowUpdate = Infragistics.Win.DefaultableBoolean.True
+                        Dim ctl As New QuadaVo.QuadaVo With {.Name = "QuadaVo1", .Dock = DockStyle.Top}
+                        owner.Controls.AddRange({ug, ctl})
+                        owner.Show()
+                        ctl.Init("frmData", dir, dir, ug, False)
+                        ctl.LoadLayout()
+                        Dim condition As UltraGridRow = ctl.Controls.OfType(Of UltraGrid).Single.Rows(0)
+                        condition.Cells("Find").Value = "Blech"
+                        condition.Cells("Replace").Value = "Blech X"
+                        condition.Cells("FindIn").Value = "Table"
+                        condition.Cells("Compare").Value = 2 ' Anfang des Feldinhaltes
+                        condition.Update()
+                        PrilaTixTests.ClickTool(ctl, "ToolFindOn")
+                        PrilaTixTests.ClickTool(ctl, "ToolReplaceAll")
+                    End Using
+                Catch ex As Exception
+                    err = ex
+                End Try
+            End Sub) With {.IsBackground = True}
+        th.Start()
+        Assert.True(th.Join(10000), "Replace All did not end")
+        Directory.Delete(dir, True)
+        If err IsNot Nothing Then Throw err
+        Assert.Equal({"Blech X 1", "Rohr"}, dt.Rows.Cast(Of DataRow).Select(Function(r) CStr(r(0))))
+    End Sub
+
     <Fact>
     Public Sub FindTypedIntoTheConditionActivatesTheRowThatHoldsIt()
         Dim dir As String = Path.Combine(Path.GetTempPath(), "QuadaVoTests_" & Guid.NewGuid.ToString("N"))

@@ -33,6 +33,29 @@ Public Class QuaritraTests
         Directory.Delete(strDir, True)
     End Sub
 
+    ''' <summary>The machine's job folder lies under a plain file, so the file step fails: the new record is marked as failed.</summary>
+    <Fact>
+    Public Sub MainDialogMarksTheRecordFailedWhenItsFilesCannotBePlaced()
+        Dim strDir As String = Path.Combine(Path.GetTempPath(), "QuaritraTests_" & Guid.NewGuid.ToString("N"))
+        Dim strStep As String = Path.Combine(strDir, "Import", "Q4711_1.stp")
+        Directory.CreateDirectory(Path.GetDirectoryName(strStep))
+        File.WriteAllText(strStep, "ISO-10303-21;")
+        File.WriteAllText(Path.Combine(strDir, "Jobs"), "")
+        Dim dc As BrariTro.BrariTroCls = XlsxListPluginsTests.NewSplitDb("QuaritraError.accdb", "046_PluginDllQuaritra/Template/Quaritra.sql")
+        XlsxListPluginsTests.Sql(dc, "INSERT INTO MACHINE (Machine, DirectoryType, PepsDirectory, Machineextra01) VALUES ('QT_M', 0, @p0, 2)", Path.Combine(strDir, "Jobs"))
+        XlsxListPluginsTests.Sql(dc, "INSERT INTO Transfer (GruppeID, PDMID, Objekt, Version, Modus, Name, GruppeUebertragen, Stepdatei, DatumExport) " &
+                                     "VALUES (@p0, 'PDM4711', 'Q4711', '1', 2, 'Tester', 1, 'Q4711_1.stp', @p1)", Guid.NewGuid, Now)
+
+        XlsxListPluginsTests.RunOnPartWindow("PluginDllQuaritra",
+                                             Sub(stA) stA("DcCnn") = dc.DataCnn,
+                                             Sub(st) st.Folder = Path.GetDirectoryName(strStep),
+                                             Sub(frmPlugin, child) frmPlugin.Controls.Find("btn_Ok", True).OfType(Of Button).Single.PerformClick())
+
+        Assert.Equal({"Q4711_1_2|1|2"}, XlsxListPluginsTests.Sql(dc, "SELECT Filename, DataArchive, Integer02 FROM NCDATA"))
+        Assert.NotEqual("", XlsxListPluginsTests.Sql(dc, "SELECT DataComment FROM NCDATA")(0))
+        Directory.Delete(strDir, True)
+    End Sub
+
     <Fact>
     Public Sub ReadyArchivesTheActiveRecordAndMarksItReadyUnlessInError()
         Dim dc As BrariTro.BrariTroCls = XlsxListPluginsTests.NewSplitDb("QuaritraReady.accdb", "046_PluginDllQuaritra/Template/Quaritra.sql")

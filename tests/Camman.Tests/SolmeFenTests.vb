@@ -30,6 +30,21 @@ Public Class SolmeFenTests
         End Using
     End Sub
 
+    ''' <summary>Status mode on a form without StatusStrip1 shows the task form instead.</summary>
+    <Fact>
+    Public Sub MyTaskInStatusModeRunsOnAFormWithoutStatusStrip()
+        Using owner As New Form
+            owner.Show()
+            Dim objMyTask As New MyTask(owner, MyTask.enumMyTask.mtStatus, "Merge")
+            Dim dt = Table(0), id As Integer
+            MergeTask(objMyTask, dt, Table(3), id)
+            Dim t As Task(Of Boolean) = objMyTask.RunAsync(0)
+            Assert.True(XlsxListPluginsTests.PumpUntil(Function() t.IsCompleted, 10000))
+            Assert.True(t.Result)
+            Assert.Equal(3, dt.Rows.Count)
+        End Using
+    End Sub
+
     <Fact>
     Public Sub MyTaskStopsOnCancel()
         Using owner As New Form

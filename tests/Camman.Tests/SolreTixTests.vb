@@ -73,6 +73,34 @@ Public Class SolreTixTests
         Assert.False(SolreTix.clsGlobal.IsToolFile(Path.Combine(_Home, "ALT", "AB-12345-01.arc")))
     End Sub
 
+    ''' <summary>
+    ''' /nextdrawingindex: the user takes the offered index 1 with Return (xdotool); the copy of a program whose ";#11"
+    ''' tag stands on its last line, without a line feed, gets that index.
+    ''' </summary>
+    <Fact>
+    Public Sub NextDrawingIndexSetsTheTagOnTheLastLine()
+        Dim strCfgDir As String = Directory.CreateDirectory(Path.Combine(_Home, "Documents", "app")).FullName
+        Dim strT As String = Directory.CreateDirectory(Path.Combine(_Home, "M1", "T")).FullName
+        Directory.CreateDirectory(Path.Combine(_Home, "log"))
+        File.WriteAllText(Path.Combine(_Home, "list.xlsx"), "")
+        File.WriteAllText(Path.Combine(strCfgDir, "SolreTix_config.xml"),
+            "<DocumentElement><Config><LogDir>" & Path.Combine(_Home, "log") & "</LogDir><Xlsx>" & Path.Combine(_Home, "list.xlsx") & "</Xlsx></Config></DocumentElement>")
+        File.WriteAllText(Path.Combine(strCfgDir, "SolreTix_config_Ds.xml"),
+            "<CFG><MACHINE><ID>M1</ID><DIRT>" & strT & "</DIRT><DIRC>" & Path.Combine(_Home, "M1", "DONE") & "</DIRC><DIRE>" & _Home & "</DIRE><EXTS>*.arc</EXTS></MACHINE></CFG>")
+        Directory.CreateDirectory(Path.Combine(_Home, "M1", "ALT"))
+        File.WriteAllText(Path.Combine(_Home, "M1", "ALT", "AB-12345-01.arc"), "%" & vbCrLf & "G0 X0 Y0" & vbCrLf & ";#11 A", _Enc)
+
+        Dim psi As New ProcessStartInfo("mono", """" & Path.Combine(_AppDir, "SolreTix.exe") & """ /nextdrawingindex") With {.UseShellExecute = False}
+        psi.EnvironmentVariables("HOME") = _Home
+        psi.EnvironmentVariables("MONO_IOMAP") = "all"
+        Using p As Process = Process.Start(psi)
+            Process.Start("timeout", "30 xdotool search --sync --name Zeichnung sleep 1 key Return").WaitForExit()
+            Assert.True(p.WaitForExit(60000), "SolreTix did not end")
+        End Using
+
+        Assert.Equal("%" & vbCrLf & "G0 X0 Y0" & vbCrLf & ";#11 1", File.ReadAllText(Path.Combine(strT, "AB-12345-01.arc"), _Enc))
+    End Sub
+
     ''' <summary>/machine: the list editor saves its one machine unchanged on OK.</summary>
     <Fact>
     Public Sub MachineListKeepsItsOnlyMachineOnOk()

@@ -107,6 +107,18 @@ Public Class TrumpfCamSapTests
         Assert.Empty(Directory.GetFiles(Path.Combine(_Home, "SAP")))
     End Sub
 
+    ''' <summary>The only machine's call ends without writing the job: the drawing copied in before does not count as one.</summary>
+    <Fact>
+    Public Sub AnOrderWhoseMachineWritesNoJobGoesToTheErrorFolder()
+        Exec(_Cnn, "DELETE FROM MACHINE WHERE Machine = 'TruPunch'")
+        Exec(_Cnn, "UPDATE MACHINE SET PepsCall = '/bin/true' WHERE Machine = 'TruLaser'")
+        NewSapExport("4711-A-02", "0010000042")
+        RunProgram()
+        Assert.Equal({"0010000042|3", "0010000042|4"}, Exec(_CnnStatus, "SELECT RNR, Status FROM Status ORDER BY ID"))
+        Assert.Equal({"4"}, Exec(_Cnn, "SELECT Integer01 FROM NCDATA WHERE Filename = '2002'"))
+        Assert.True(File.Exists(Path.Combine(ComDocsAppDir, "AddIns/CamSapTrumpf/Sample/Sap/Error/4711-A-02.log")))
+    End Sub
+
     <Fact>
     Public Sub AnOrderWhoseConfirmationNumberIsImportedAlreadyGoesToTheErrorFolder()
         Exec(_Cnn, "INSERT INTO EXTRA (Filename, Text01) VALUES ('2000', '0010000042')")
