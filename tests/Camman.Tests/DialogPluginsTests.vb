@@ -138,10 +138,29 @@ Public Class DialogPluginsTests
     End Sub
     <Fact>
     Public Sub CadConverterWritesTheFormatsCheckedForTheRecordsFileThroughTheCadSystem()
+        CadConverterWritesTheRecordsFileAsStl("PluginDllCadConverter_Solidworks")
+    End Sub
+    <Fact>
+    Public Sub CadConverterWritesTheRecordsFileThroughARegisteredInventor()
+        ' An Inventor install as its setup registers it: the program folder under the version's key.
+        Dim regBase As Microsoft.Win32.RegistryKey = Microsoft.Win32.RegistryKey.OpenBaseKey(Microsoft.Win32.RegistryHive.LocalMachine, Microsoft.Win32.RegistryView.Registry64)
+        Using reg As Microsoft.Win32.RegistryKey = regBase.CreateSubKey("Software\Autodesk\Inventor\RegistryVersion28.0")
+            reg.SetValue("InventorLocation", Path.Combine(Path.GetTempPath, "DialogPluginsTests", "Inventor", "Bin"))
+        End Using
+        Try
+            CadConverterWritesTheRecordsFileAsStl("PluginDllCadConverter_Inventor")
+        Finally
+            regBase.DeleteSubKeyTree("Software\Autodesk")
+        End Try
+    End Sub
+    ''' <summary>
+    ''' The CAD converter of key on the record's model file, selected in the part window's file pane: "stl" ticked, OK.
+    ''' A message box is closed, and so is the converter if it stays open.
+    ''' </summary>
+    Private Shared Sub CadConverterWritesTheRecordsFileAsStl(ByVal key As String)
         System.Data.OleDb.Sqlite.AccessFactory.Register()
         Dim asm As Assembly = Assembly.LoadFrom(Path.Combine(AppDir, "Camman.exe"))
         Using frm As Form = CType(Activator.CreateInstance(asm.GetType("Camman.frmMdi")), Form)
-            Dim key As String = "PluginDllCadConverter_Solidworks"
             Dim child As Object = OpenPartWindow(frm, key, "CAD", "CAD1")
             ' The record's model file, selected in the part window's file pane.
             Dim strDir As String = CStr(child.objCamData.DirJob)
@@ -169,11 +188,12 @@ Public Class DialogPluginsTests
             lv.ActiveItem = item
             Assert.Equal(strSrc, CStr(child.ctlFilesActiveFile()))
 
-            RunPlugin(child, key, Sub(f) Return,
+            RunPlugin(child, key, Sub(f) If f.GetType.Name.Contains("MessageBox") Then f.Close(),
                       Sub(f)
                           Dim lst As CheckedListBox = f.Controls.OfType(Of CheckedListBox).First
                           lst.SetItemChecked(lst.Items.IndexOf("stl"), True)
                           f.AcceptButton.PerformClick()
+                          If Not f.IsDisposed Then f.Close()
                       End Sub)
 
             Assert.Equal("ISO-10303-21;", File.ReadAllText(strDst))

@@ -98,16 +98,18 @@ Public Class MelneNorTests
     End Sub
 
     ''' <summary>
-    ''' Closes the layout name dialog of DefaultLayoutSave with OK, keeping the proposed name.
+    ''' Closes the layout name dialog of DefaultLayoutSave with OK, keeping the proposed name, and an error's message box.
     ''' </summary>
     Private Shared Sub AcceptDlgUg(sender As Object, e As EventArgs)
         For Each frm As Form In Application.OpenForms.Cast(Of Form)().ToList()
-            If TypeOf frm Is dlgUg Then frm.DialogResult = DialogResult.OK
+            If TypeOf frm Is dlgUg OrElse frm.GetType.Name = "MessageBoxForm" Then frm.DialogResult = DialogResult.OK
         Next
     End Sub
 
-    <Fact>
-    Public Sub UGridDefaultLayoutSaveThenLoadRestoresWidthsOrderAndRowColour()
+    <Theory>
+    <InlineData("Std")>
+    <InlineData("Operator's list")>
+    Public Sub UGridDefaultLayoutSaveThenLoadRestoresWidthsOrderAndRowColour(ugKey As String)
         Dim st As New MelneNorSettings.MelneNorSettings(TempFile("StU.xml"))
         Dim fileName As String = "MelneNorTests" & Guid.NewGuid().ToString("N")
         Dim dt As New DataTable("NCDATA")
@@ -127,14 +129,14 @@ Public Class MelneNorTests
             Using tmr As New Timer With {.Interval = 100}
                 AddHandler tmr.Tick, AddressOf AcceptDlgUg
                 tmr.Start()
-                UGrid.DefaultLayoutSave(fileName, st, True, st, ug, "Std", bands)
+                UGrid.DefaultLayoutSave(fileName, st, True, st, ug, ugKey, bands)
+
+                band.Columns("A").Width = 40
+                band.Columns("A").Header.VisiblePosition = 0
+                ug.DisplayLayout.Override.RowAppearance.ForeColor = Color.Blue
+
+                Assert.True(UGrid.DefaultLayoutLoad(fileName, st, True, st, ug, ugKey, bands, False))
             End Using
-
-            band.Columns("A").Width = 40
-            band.Columns("A").Header.VisiblePosition = 0
-            ug.DisplayLayout.Override.RowAppearance.ForeColor = Color.Blue
-
-            Assert.True(UGrid.DefaultLayoutLoad(fileName, st, True, st, ug, "Std", bands, False))
             Assert.Equal(150, band.Columns("A").Width)
             Assert.Equal(0, band.Columns("C").Header.VisiblePosition)
             Assert.Equal(Color.Red.ToArgb, ug.DisplayLayout.Override.RowAppearance.ForeColor.ToArgb)

@@ -44,14 +44,18 @@ Public Class XlsxListPluginsTests
         End Using
     End Function
 
-    ''' <summary>The list a user saves from Excel: the rows given, from the sheet's first row on.</summary>
-    Private Shared Function NewXlsx(ByVal strName As String, ByVal rows As Object()()) As String
+    ''' <summary>
+    ''' The list a user saves from Excel: the rows given, from the sheet's first row on; with bolInline its texts stand
+    ''' in the cells (t="inlineStr"), as other programs save a list, not in the shared string table.
+    ''' </summary>
+    Private Shared Function NewXlsx(ByVal strName As String, ByVal rows As Object()(), Optional ByVal bolInline As Boolean = False) As String
         Dim strFile As String = Path.Combine(Path.GetTempPath, strName)
         Using wb As New XLWorkbook
             Dim ws As IXLWorksheet = wb.AddWorksheet("Liste")
             For r As Integer = 0 To rows.Length - 1
                 For c As Integer = 0 To rows(r).Length - 1
                     ws.Cell(r + 1, c + 1).Value = XLCellValue.FromObject(rows(r)(c))
+                    ws.Cell(r + 1, c + 1).ShareString = Not bolInline
                 Next
             Next
             wb.SaveAs(strFile)
@@ -163,13 +167,13 @@ Public Class XlsxListPluginsTests
     End Function
 
     ''' <summary>059 on CAMMAN's part window of that database, OK pressed on a list of two open assembly orders.</summary>
-    Private Shared Sub RunPriteRenLp(ByVal dc As BrariTro.BrariTroCls, ByVal intOpen1 As Integer)
+    Private Shared Sub RunPriteRenLp(ByVal dc As BrariTro.BrariTroCls, ByVal intOpen1 As Integer, Optional ByVal bolInline As Boolean = False)
         ' Row 1 is a title, row 2 the column names.
         Dim strXlsx As String = NewXlsx("PriteRenLp.xlsx", {
             New Object() {"Auftragsbestand"},
             New Object() {"FAUF", "FAUF_Termin", "KurztextVorgang", "Arbeitsplatz", "AS_Nummer", "Kennung", "Kurztext", "Material", "offen"},
             New Object() {"F100", "2026-12-20", "Bestückung LP", "295-BEST", "4711", "p", "LP_Board_X", "M-1", intOpen1},
-            New Object() {"F101", "2026-12-21", "Bestückung LP", "295-BEST", "4712", "a", "LP Control", "M-2", 3}})
+            New Object() {"F101", "2026-12-21", "Bestückung LP", "295-BEST", "4712", "a", "LP Control", "M-2", 3}}, bolInline)
         RunOnPartWindow("PluginDllPriteRenLp",
                         Sub(stA)
                             ' New records are numbered: 000001, 000002, ...
@@ -191,11 +195,13 @@ Public Class XlsxListPluginsTests
                         End Sub)
     End Sub
 
-    <Fact>
-    Public Sub PriteRenLpImportsTheOpenAssemblyOrdersOfTheListAsRecords()
+    <Theory>
+    <InlineData(False)>
+    <InlineData(True)>
+    Public Sub PriteRenLpImportsTheOpenAssemblyOrdersOfTheListAsRecords(ByVal bolInline As Boolean)
         Dim strJobs As String = Path.Combine(Path.GetTempPath, "PriteRenLpJobs")
         Dim dc As BrariTro.BrariTroCls = NewLpDb(strJobs)
-        RunPriteRenLp(dc, 5)
+        RunPriteRenLp(dc, 5, bolInline)
 
         Dim rows As String() = Sql(dc, "SELECT Filename, Name, Quantity, Text07, ElecMeasuredata, Machine FROM NCDATA ORDER BY Name")
         Assert.Equal({"000001|AS4711_SGP_Board|5|F100|M-1|Lp", "000002|AS4712_SGA_Control|3|F101|M-2|Lp"}, rows)
@@ -212,11 +218,13 @@ Public Class XlsxListPluginsTests
         Assert.Equal({"000001|7", "000002|3"}, Sql(dc, "SELECT Filename, Quantity FROM NCDATA ORDER BY Filename"))
     End Sub
 
-    <Fact>
-    Public Sub EvvovoDeletesTheRecordsTheListNames()
+    <Theory>
+    <InlineData(False)>
+    <InlineData(True)>
+    Public Sub EvvovoDeletesTheRecordsTheListNames(ByVal bolInline As Boolean)
         Dim dc As BrariTro.BrariTroCls = Nothing
         Dim strBin As String = Nothing
-        Dim strXlsx As String = NewXlsx("Evvovo.xlsx", {New Object() {"EVV1"}, New Object() {"EVV2*"}})
+        Dim strXlsx As String = NewXlsx("Evvovo.xlsx", {New Object() {"EVV1"}, New Object() {"EVV2*"}}, bolInline)
         RunOnPartWindow("PluginDllEvvovo",
                         Sub(stA)
                             dc = New BrariTro.BrariTroCls(stA("DcCnn"))
