@@ -162,6 +162,7 @@ Public Class dlgRibbon
             ' placed is skipped, so a copy never gives a tool a second row.
             Dim UttListDataTable As List(Of String) = (From dRow In _ds.Tables("Ribbon") Select dRow.Field(Of String)("Tool")).Distinct.ToList
             'ЗАПОЛНЯЕМ DataTable - внутренний Cat - [_STUBS_TabGroupTool] *** END ***
+            If Not r Is Nothing AndAlso Not r.IsDataRow Then r = Nothing
             If Not r Is Nothing Then
                 Dim index As Integer = r.ListIndex
                 If e.Effect = System.Windows.Forms.DragDropEffects.Copy Then
@@ -196,6 +197,7 @@ Public Class dlgRibbon
                     For Each Ur As UltraGridRow In RowColl
                         Dim objArray(_ds.Tables("Ribbon").Columns.Count - 1) As Object
                         Dim dr As DataRow = CType(Ur.ListObject, DataRowView).Row
+                        If Not dr.Table Is _ds.Tables("Ribbon") Then Exit Sub
                         dr.ItemArray.CopyTo(objArray, 0)
                         objColl.Add(objArray)
                         DataRowColl.Add(dr)
@@ -358,10 +360,12 @@ Public Class dlgRibbon
             ' same ListIndex-to-Rows rule.
             Dim r As Infragistics.Win.UltraWinGrid.UltraGridRow = TryCast(Me.UltraGrid3.DisplayLayout.UIElement.ElementFromPoint(Me.UltraGrid3.PointToClient(New Point(e.X, e.Y))).GetContext(GetType(UltraGridRow), True), UltraGridRow)
             Dim RowColl As Infragistics.Win.UltraWinGrid.SelectedRowsCollection = CType(e.Data.GetData(GetType(Infragistics.Win.UltraWinGrid.SelectedRowsCollection)), Infragistics.Win.UltraWinGrid.SelectedRowsCollection)
+            If RowColl Is Nothing Then Exit Sub
             'ЗАПОЛНЯЕМ DataTable - внутренний Cat - [_STUBS_TabGroupTool] *** BEGIN ***
             Dim ToolColumn As String = String.Empty
             Dim UttListDataTable As List(Of String) = (From dRow In _dsB.Tables("Ribbon") Select dRow.Field(Of String)("Tool")).Distinct.ToList
             'ЗАПОЛНЯЕМ DataTable - внутренний Cat - [_STUBS_TabGroupTool] *** END ***
+            If Not r Is Nothing AndAlso Not r.IsDataRow Then r = Nothing
             If Not r Is Nothing Then
                 Dim index As Integer = r.ListIndex
                 If e.Effect = System.Windows.Forms.DragDropEffects.Copy Then
@@ -386,6 +390,7 @@ Public Class dlgRibbon
                     For Each Ur As UltraGridRow In RowColl
                         Dim objArray(_dsB.Tables("Ribbon").Columns.Count - 1) As Object
                         Dim dr As DataRow = CType(Ur.ListObject, DataRowView).Row
+                        If Not dr.Table Is _dsB.Tables("Ribbon") Then Exit Sub
                         dr.ItemArray.CopyTo(objArray, 0)
                         objColl.Add(objArray)
                         DataRowColl.Add(dr)
