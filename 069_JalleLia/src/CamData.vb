@@ -201,6 +201,8 @@ Public Class CamData
         _DirJob = _DirJobBase
         _DirNc = _DirNcBase
       Else
+        _DirJob = _DirJobBase
+        _DirNc = _DirNcBase
         If _DirJobBase.Length > 0 Then
           _DirJob = PathCombine(_DirJobBase, _MachineSet)
         End If
@@ -677,6 +679,7 @@ Public Class CamData
       ' The text is split at the first comma, so the format may itself contain commas. All leading
       ' "(" and trailing ")" are trimmed from both parts.
       arr = str.Substring("$(ToString".Length).Trim.TrimStart("(").TrimEnd(")").Trim.Split(",".ToCharArray, 2)
+      If arr.Length < 2 Then arr = New String() {arr(0), String.Empty}
       strValue = String.Empty
       arr(0) = arr(0).Trim.TrimStart("$").TrimStart("(").TrimEnd(")").Trim
       arr(1) = arr(1).Trim.TrimStart("(").TrimEnd(")").Trim
