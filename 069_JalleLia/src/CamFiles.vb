@@ -328,6 +328,7 @@ Public Class CamFiles
             lstDir = objEvteVikFile.StdDirs
             GetDirDel()
         Catch ex As Exception
+            MsgBox(ex.ToString, MsgBoxStyle.Critical)
         End Try
     End Sub
     ''' <summary>
@@ -678,11 +679,11 @@ Public Class CamFiles
         Try
             Dim strFilename As String = ""
             Dim strExtension As String = ""
-            ' The count covers the whole path, directories included. With more than one dot,
+            ' The count covers only the file name, not its directories. With more than one dot,
             ' everything after the first dot of the file name is taken as the extension. Example:
             ' "z:\test\a.tif.fragmap" gives name "a" and extension ".tif.fragmap", so the rename
             ' keeps both suffixes.
-            If MelneNor.Text.CountString(FullNameSrc, ".", CompareMethod.Text) <= 1 Then
+            If MelneNor.Text.CountString(IO.Path.GetFileName(FullNameSrc), ".", CompareMethod.Text) <= 1 Then
                 ' "z:\test\a.tif"
                 strFilename = IO.Path.GetFileNameWithoutExtension(FullNameSrc)
                 strExtension = IO.Path.GetExtension(FullNameSrc)
@@ -1308,6 +1309,7 @@ Public Class CamFiles
             Next
             Return True
         Catch ex As Exception
+            MsgBox(ex.ToString, MsgBoxStyle.Critical)
             Return False
         End Try
     End Function
@@ -1354,10 +1356,10 @@ Public Class CamFiles
             Dim strDirSub As String = ""
             ' Only a path longer than the base has a subfolder. The + 1 skips the backslash after
             ' the base.
-            If strLeft.IndexOf(DirJob, StringComparison.CurrentCultureIgnoreCase) > -1 AndAlso DirJob.Length < strLeft.Length Then
+            If DirJob.Length > 0 AndAlso strLeft.IndexOf(DirJob, StringComparison.CurrentCultureIgnoreCase) > -1 AndAlso DirJob.Length < strLeft.Length Then
                 ' "System\Opt"
                 strDirSub = strLeft.Substring(DirJob.Length + 1)
-            ElseIf strLeft.IndexOf(DirNc, StringComparison.CurrentCultureIgnoreCase) > -1 AndAlso DirNc.Length < strLeft.Length Then
+            ElseIf DirNc.Length > 0 AndAlso strLeft.IndexOf(DirNc, StringComparison.CurrentCultureIgnoreCase) > -1 AndAlso DirNc.Length < strLeft.Length Then
                 ' "Nc"
                 strDirSub = strLeft.Substring(DirNc.Length + 1)
             ElseIf DirOpt.Length > 0 AndAlso strLeft.IndexOf(DirOpt, StringComparison.CurrentCultureIgnoreCase) > -1 AndAlso DirOpt.Length < strLeft.Length Then
