@@ -221,9 +221,15 @@ Public Sub DataLoad()
 		Dim XmlFileName As String = GetFileLayCols()
 
 		If System.IO.File.Exists(XmlFileName) Then
-			DsLayColsCust.ReadXml(XmlFileName)
+			' A damaged file is only shown and skipped, so the names and forced settings below still
+			' apply to the default rows.
+			Try
+				DsLayColsCust.ReadXml(XmlFileName)
 
-			Me.Merge(DsLayColsCust)
+				Me.Merge(DsLayColsCust)
+			Catch ex As Exception
+				MsgBox(ex.ToString, MsgBoxStyle.Critical)
+			End Try
 
 		End If
 
