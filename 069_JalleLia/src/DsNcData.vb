@@ -894,35 +894,38 @@ Public Class DsNcData
         ' Each table opens and closes the connection itself, so the connection must be closed when
         ' GetTableDefs is called.
         objCnn.Open()
-        ' TOP 1 is enough because only the column schema is read, not the data. The table name is
-        ' concatenated into the SQL text.
-        Dim sql As String = "SELECT TOP 1 * FROM " & strTableName
-        Dim objCmd As Common.DbCommand = objCnn.CreateCommand
-        objCmd.CommandText = sql
-        objCmd.Connection = objCnn
-        Dim dbRdr As Common.DbDataReader = objCmd.ExecuteReader()
-        Dim dt As New DataTable()
-        dt.Load(dbRdr)
+        Try
+            ' TOP 1 is enough because only the column schema is read, not the data. The table name is
+            ' concatenated into the SQL text.
+            Dim sql As String = "SELECT TOP 1 * FROM " & strTableName
+            Dim objCmd As Common.DbCommand = objCnn.CreateCommand
+            objCmd.CommandText = sql
+            objCmd.Connection = objCnn
+            Dim dbRdr As Common.DbDataReader = objCmd.ExecuteReader()
+            Dim dt As New DataTable()
+            dt.Load(dbRdr)
 
-        ' The output is source text, not data. Column types are written as full names such as
-        ' System.String, and non-string lengths come out as -1.
-        lst.Add($"With MyBase.Tables.Add(""{strTableName}"")")
-        For Each col As DataColumn In dt.Columns
-            lst.Add($"{vbTab}.Columns.Add(CreateDataColumn(""{col.ColumnName}"", GetType({col.DataType.ToString}), MappingType.Attribute, {col.MaxLength}))")
-        Next
+            ' The output is source text, not data. Column types are written as full names such as
+            ' System.String, and non-string lengths come out as -1.
+            lst.Add($"With MyBase.Tables.Add(""{strTableName}"")")
+            For Each col As DataColumn In dt.Columns
+                lst.Add($"{vbTab}.Columns.Add(CreateDataColumn(""{col.ColumnName}"", GetType({col.DataType.ToString}), MappingType.Attribute, {col.MaxLength}))")
+            Next
 
-        lst.Add($"{vbTab}")
-        lst.Add($"{vbTab}'Schlüssel")
-        lst.Add($"{vbTab}Dim arrPk({dt.PrimaryKey.Length}) As System.Data.DataColumn")
-        lst.Add($"{vbTab}For i As Integer = 0 To arrPk.Length - 1")
-        lst.Add($"{vbTab}{vbTab}arrPk(i) = .Columns(i)")
-        lst.Add($"{vbTab}Next")
-        lst.Add($"{vbTab}.PrimaryKey = arrPk")
-        lst.Add($"End With")
-        lst.Add($"{vbTab}")
-        lst.Add($"{vbTab}")
+            lst.Add($"{vbTab}")
+            lst.Add($"{vbTab}'Schlüssel")
+            lst.Add($"{vbTab}Dim arrPk({dt.PrimaryKey.Length - 1}) As System.Data.DataColumn")
+            lst.Add($"{vbTab}For i As Integer = 0 To arrPk.Length - 1")
+            lst.Add($"{vbTab}{vbTab}arrPk(i) = .Columns(i)")
+            lst.Add($"{vbTab}Next")
+            lst.Add($"{vbTab}.PrimaryKey = arrPk")
+            lst.Add($"End With")
+            lst.Add($"{vbTab}")
+            lst.Add($"{vbTab}")
 
-        objCnn.Close()
+        Finally
+            objCnn.Close()
+        End Try
         Return String.Join(vbCrLf, lst.ToArray)
     End Function
 
