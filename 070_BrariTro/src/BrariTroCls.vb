@@ -541,13 +541,14 @@ Public Class BrariTroCls
     ''' ones.
     ''' </summary>
     Public Function GetDbVersion() As String
+        Dim cnn As DbConnection = Nothing
         Try
             Dim strVersion As Object = ""
 
             'Datenbanktabellen prüfen
             Dim dic As New Dictionary(Of String, DataTable)
             Dim arySearchTables As String()
-            Dim cnn As DbConnection = Pf.CreateConnection()
+            cnn = Pf.CreateConnection()
             cnn.ConnectionString = Me._CnnStr
             If cnn.State = ConnectionState.Closed Then
                 cnn.Open()
@@ -641,6 +642,10 @@ Public Class BrariTroCls
 
         Catch ex As Exception
             Throw
+        Finally
+            If cnn IsNot Nothing Then
+                cnn.Dispose()
+            End If
         End Try
     End Function
     ''' <summary>
