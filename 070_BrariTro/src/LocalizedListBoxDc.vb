@@ -84,15 +84,16 @@ Public Class LocalizedListBoxDc
                     _ListBox.Height = _Panel.Height * 9 / 10
                     _ListBox.Width = _Panel.Width
                     _ListBox.Anchor = AnchorStyles.Top Or AnchorStyles.Left Or AnchorStyles.Bottom Or AnchorStyles.Right
-                    _DisplayName = context.PropertyDescriptor.DisplayName
-                    ' Add the list values to the ListBox.
-                    GetLstProperty(context.Instance, editorAttribute.Listname)
-                    _ListBox.Items.Clear()
-                    For Each item As String In _lstValues
-                        _ListBox.Items.Add(item)
-                    Next
                 End If
             End If
+
+            _DisplayName = context.PropertyDescriptor.DisplayName
+            ' Add the list values to the ListBox.
+            GetLstProperty(context.Instance, editorAttribute.Listname)
+            _ListBox.Items.Clear()
+            For Each item As String In _lstValues
+                _ListBox.Items.Add(item)
+            Next
 
             If _Button Is Nothing Then
                 _Button = New Button
