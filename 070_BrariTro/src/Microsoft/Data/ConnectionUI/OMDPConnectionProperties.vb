@@ -66,11 +66,11 @@ Public Class OMDPConnectionProperties
     ''' Tests the connection
     ''' </summary>
     Public Overrides Sub Test()
-        Call ToTestString()
+        Dim testString As String = ToTestString()
 
         Using connection As New Oracle.ManagedDataAccess.Client.OracleConnection()
             Try
-                connection.ConnectionString = ToFullString()
+                connection.ConnectionString = testString
                 connection.Open()
 
             Catch ex As Oracle.ManagedDataAccess.Client.OracleException
