@@ -56,7 +56,7 @@ Public Class clsDbPf
                         strSql = Replace(strSql, "SUBSTRING", "dbms_lob.substr")
                         ' dbms_lob.substr takes (lob, amount, offset) and offset defaults to 1, so
                         ' "SUBSTRING(col, 1, 255) as" becomes "dbms_lob.substr(col, 255) as".
-                        strSql = strSql.Replace(", 1, 255) as", ", 255) as")
+                        strSql = Regex.Replace(strSql, "(dbms_lob\.substr\([^,()]*), 1, 255\)", "$1, 255)", RegexOptions.IgnoreCase)
                     End If
                     strSql = strSql.Replace(" AS ", " ")
 
@@ -65,13 +65,13 @@ Public Class clsDbPf
                     strParamSign = ":"
                     If strSql.IndexOf("SUBSTRING", StringComparison.CurrentCultureIgnoreCase) > -1 Then
                         strSql = Replace(strSql, "SUBSTRING", "dbms_lob.substr")
-                        strSql = strSql.Replace(", 1, 255) as", ", 255) as")
+                        strSql = Regex.Replace(strSql, "(dbms_lob\.substr\([^,()]*), 1, 255\)", "$1, 255)", RegexOptions.IgnoreCase)
                     End If
                     strSql = strSql.Replace(" AS ", " ")
                     ' -1 makes ODP.NET fetch the entire LOB along with the row.
                     CType(dbCmd, OracleCommand).InitialLOBFetchSize = -1
 
-                    strSql = strSql.ToUpper
+                    strSql = Regex.Replace(strSql, "'[^']*'|""[^""]*""|[^'""]+", Function(m As Match) If(m.Value.StartsWith("'") OrElse m.Value.StartsWith(""""), m.Value, m.Value.ToUpper))
                     ' BINARY_CI sorting with LINGUISTIC comparison makes comparisons
                     ' case-insensitive for the whole session. The setting stays on the connection
                     ' for later commands.
@@ -256,7 +256,7 @@ Public Class clsDbPf
         Dim intIndex = sql.IndexOf("order by")
         If intIndex = -1 Then Return False
         ' Looks for "desc" only after the first "order by".
-        If sql.IndexOf("desc", intIndex) = -1 Then Return False
+        If Regex.IsMatch(sql.Substring(intIndex), "\bdesc\b") = False Then Return False
         Return True
     End Function
 
