@@ -179,6 +179,7 @@ Public Class EvteVikFile
             End If
             Return True
         Catch ex As Exception
+            If UT IsNot Nothing Then UT.Dispose()
             retVal = False
             msg = ex.Message
             Return False
