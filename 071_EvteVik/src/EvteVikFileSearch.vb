@@ -567,7 +567,7 @@ Public Class EvteVikFileSearch
             ' Add closing backslash to path, if not found.
             strDirSearch = strDir
             ' Add search pattern.
-            strDirSearch = System.IO.Path.Combine(strDirSearch, "*.")
+            strDirSearch = System.IO.Path.Combine(strDirSearch, "*")
 
             ' Get first filename
             strMatch = Microsoft.VisualBasic.Dir(strDirSearch, FileAttribute.Directory)
@@ -660,7 +660,7 @@ Public Class EvteVikFileSearch
         Dim strMatch As String
 
         ' Add search pattern.
-        strDirSearch = System.IO.Path.Combine(strDirSearch, "*.")
+        strDirSearch = System.IO.Path.Combine(strDirSearch, "*")
 
         ' Get first filename
         strMatch = Microsoft.VisualBasic.Dir(strDirSearch, FileAttribute.Directory)
@@ -732,11 +732,11 @@ Public Class EvteVikFileSearch
         Public Const FILE_ATTRIBUTE_DIRECTORY As Integer = &H10
 
         ''' <summary>
-        ''' No CharSet is given, so the ANSI setting applies both to this call and to the ByValTStr
-        ''' fields of WIN32_FIND_DATA. The two must stay in step, or cFileName is read with the
+        ''' CharSet is Unicode here and on WIN32_FIND_DATA, so it applies both to this call and to
+        ''' the ByValTStr fields. The two must stay in step, or cFileName is read with the
         ''' wrong character width.
         ''' </summary>
-        <DllImport("kernel32.dll", EntryPoint:="FindFirstFile")>
+        <DllImport("kernel32.dll", EntryPoint:="FindFirstFile", CharSet:=CharSet.Unicode)>
         Public Shared Function FindFirstFile(
                                             pFileName As String,
                                             ByRef pFindFileData As WIN32_FIND_DATA
@@ -747,7 +747,7 @@ Public Class EvteVikFileSearch
         ''' Returns False both when no entry is left and on error. The Do ... Loop While callers
         ''' treat both cases as the end of the listing.
         ''' </summary>
-        <DllImport("kernel32.dll", EntryPoint:="FindNextFile")>
+        <DllImport("kernel32.dll", EntryPoint:="FindNextFile", CharSet:=CharSet.Unicode)>
         Public Shared Function FindNextFile(
                                             hFindFile As IntPtr,
                                             ByRef lpFindFileData As WIN32_FIND_DATA
@@ -775,6 +775,7 @@ Public Class EvteVikFileSearch
         ''' held as a low and a high Integer, which keeps its 8-byte footprint in the layout.
         ''' </summary>
         <Serializable>
+        <StructLayout(LayoutKind.Sequential, CharSet:=CharSet.Unicode)>
         Public Structure WIN32_FIND_DATA
             Public dwFileAttributes As Integer
             Public ftCreationTime_dwLowDateTime As Integer
@@ -814,7 +815,7 @@ Public Class EvteVikFileSearch
     ''' <param name="intLevel">Level depth.</param>
     Private Sub GetDirSubListApi(strDir As String, intDepth As Integer, lstDir As List(Of String), intLevel As Integer)
 
-        ' Same depth rule as GetDirSubList. The "*." mask is combined with strDir, and every hit
+        ' Same depth rule as GetDirSubList. The "*" mask is combined with strDir, and every hit
         ' is tested for the directory bit below.
         If intDepth = -1 OrElse Not intLevel = intDepth Then
 
@@ -822,7 +823,7 @@ Public Class EvteVikFileSearch
             intLevel += 1
 
             ' Sub directory.
-            Dim strDirSearch As String = System.IO.Path.Combine(strDir, "*.")
+            Dim strDirSearch As String = System.IO.Path.Combine(strDir, "*")
             Dim findData As NativeMethods.WIN32_FIND_DATA
             Dim handle As IntPtr
             Dim strDirSub As String = String.Empty
@@ -848,6 +849,7 @@ Public Class EvteVikFileSearch
             ' to run.
             strSubDirs = New SortedSet(Of String)(StringComparer.OrdinalIgnoreCase)
 
+            Try
             Do
                 ' "." and ".." carry the directory bit in non-root folders and would lead back up
                 ' the tree.
@@ -868,8 +870,9 @@ Public Class EvteVikFileSearch
                     End If
                 End If
             Loop While NativeMethods.FindNextFile(handle, findData)
-
+            Finally
             NativeMethods.FindClose(handle)
+            End Try
 
             ' Add all sub directory.
             lstDir.AddRange(strSubDirs)
@@ -917,7 +920,7 @@ Public Class EvteVikFileSearch
         intLevel += 1
 
         ' Sub directory.
-        Dim strDirSearch As String = System.IO.Path.Combine(strDir, "*.")
+        Dim strDirSearch As String = System.IO.Path.Combine(strDir, "*")
         Dim findData As NativeMethods.WIN32_FIND_DATA
         Dim handle As IntPtr
         Dim strDirFound As String = String.Empty
@@ -932,7 +935,9 @@ Public Class EvteVikFileSearch
             ' Check if the directory exists
 
             ' Write to the list of exeptions.
-            _Exeptions.Add(New OperationCanceledException("Directory not found: " & strDir))
+            SyncLock _lockThisDirs
+                _Exeptions.Add(New OperationCanceledException("Directory not found: " & strDir))
+            End SyncLock
 
             Exit Sub
         End If
@@ -941,6 +946,7 @@ Public Class EvteVikFileSearch
         ' still receives batches in completion order until GetDirList sorts it.
         Dim strSubDirs As New SortedSet(Of String)(StringComparer.OrdinalIgnoreCase)
 
+        Try
         Do
             If (findData.dwFileAttributes And NativeMethods.FILE_ATTRIBUTE_DIRECTORY) = NativeMethods.FILE_ATTRIBUTE_DIRECTORY AndAlso Not (findData.cFileName = "." Or findData.cFileName = "..") Then
                 ' Is 'Directory' attribut set and don't retract for the current And the all over directory?
@@ -959,8 +965,9 @@ Public Class EvteVikFileSearch
                 End If
             End If
         Loop While NativeMethods.FindNextFile(handle, findData)
-
+        Finally
         NativeMethods.FindClose(handle)
+        End Try
 
         ' Same shared lock as the other parallel walks, because lstDir is written from several
         ' threads.
@@ -1326,7 +1333,7 @@ Public Class EvteVikFileSearch
                 lstFile1.Add(strFile)
 
                 ' Increase files count.
-                _FilesCount += 1
+                Interlocked.Increment(_FilesCount)
 
                 If Not _ProgressChangedEventArgs Is Nothing Then
                     ' Show progress (Form may collapses at intervalls blocked by the compute-intensive section).
@@ -1354,7 +1361,7 @@ Public Class EvteVikFileSearch
                     lstFile1.Add(strFile1)
 
                     ' Increase files count.
-                    _FilesCount += 1
+                    Interlocked.Increment(_FilesCount)
 
                     If Not _ProgressChangedEventArgs Is Nothing Then
                         ' Show progress (Form may collapses at intervalls blocked by the compute-intensive section).
@@ -1582,7 +1589,7 @@ Public Class EvteVikFileSearch
                     lstFile1.Add(strFile)
 
                     ' Increase files count.
-                    _FilesCount += 1
+                    Interlocked.Increment(_FilesCount)
 
                     If Not _ProgressChangedEventArgs Is Nothing Then
                         ' Show progress (Form may collapses at intervalls blocked by the compute-intensive section).
@@ -1650,6 +1657,7 @@ Public Class EvteVikFileSearch
         ' An invalid handle, which includes a mask that matches nothing, adds no files and records
         ' no error, unlike the API directory walk.
         If handle <> NativeMethods.INVALID_HANDLE_VALUE Then
+            Try
             Do
                 ' Every entry without the directory bit counts, hidden and system files included.
                 ' "." and ".." carry the bit and drop out here. lstFile1 is a case-insensitive
@@ -1681,9 +1689,11 @@ Public Class EvteVikFileSearch
                     End If
                 End If
             Loop While NativeMethods.FindNextFile(handle, findData)
-            ' Reached when FindNextFile reports the end. The handle is valid here because
+            Finally
+            ' Reached when FindNextFile reports the end or the loop throws. The handle is valid here because
             ' INVALID_HANDLE_VALUE was ruled out above.
             NativeMethods.FindClose(handle)
+            End Try
         End If
 
         ' Add file list to root file list.
@@ -1725,6 +1735,7 @@ Public Class EvteVikFileSearch
         ' Same handling as GetFileSubListApi: no match or a failed open adds nothing and records
         ' nothing.
         If handle <> NativeMethods.INVALID_HANDLE_VALUE Then
+            Try
             Do
                 If (findData.dwFileAttributes And NativeMethods.FILE_ATTRIBUTE_DIRECTORY) = 0 Then
                     ' Is 'Directory' attribut not set?
@@ -1736,7 +1747,7 @@ Public Class EvteVikFileSearch
                     lstFile1.Add(strFile)
 
                     ' Increase files count.
-                    _FilesCount += 1
+                    Interlocked.Increment(_FilesCount)
 
                     If Not _ProgressChangedEventArgs Is Nothing Then
                         ' Show progress (Form may collapses at intervalls blocked by the compute-intensive section).
@@ -1753,7 +1764,9 @@ Public Class EvteVikFileSearch
                     End If
                 End If
             Loop While NativeMethods.FindNextFile(handle, findData)
+            Finally
             NativeMethods.FindClose(handle)
+            End Try
         End If
 
         ' lstFile is shared across the parallel loop, so each directory's sorted batch is added
