@@ -176,6 +176,7 @@ Public Class ElraBex
 			If File.Exists(pdfTemplate) = False Then Return False
 			Dim reader As PdfReader = New PdfReader(pdfTemplate)
 			Dim pdfDocument As PdfDocument = New PdfDocument(reader)
+			Try
 			Dim form As PdfAcroForm = PdfAcroForm.GetAcroForm(pdfDocument, False)
 			If Not form Is Nothing Then
 				Dim fields As IDictionary(Of String, PdfFormField) = form.GetAllFormFields()
@@ -186,8 +187,10 @@ Public Class ElraBex
 					dtPdf.Rows.Add(fld.Key, GetPdfFieldType(fld.Value), String.Join(";", fld.Value.GetAppearanceStates), DBNull.Value, fld.Value.GetFieldName, GetPdfTooltip(fld.Value))
 				Next
 			End If
+			Finally
 			pdfDocument.Close()
 			reader.Close()
+			End Try
 			' This makes the field rows the baseline for GetChanges. The assignments below
 			' mark rows as modified without changing PdfKey or PdfTooltip.
 			dtPdf.AcceptChanges()
@@ -247,16 +250,16 @@ Public Class ElraBex
 	''' </summary>
 	''' <returns>EnumPdfFieldType.</returns>
 	Friend Shared Function GetPdfFieldType(ByRef field As PdfFormField) As EnumPdfFieldType
-		If field.GetFormType().Equals(PdfName.Tx) Then
+		If PdfName.Tx.Equals(field.GetFormType()) Then
 			Return EnumPdfFieldType.TEXT
-		ElseIf field.GetFormType().Equals(PdfName.Ch) Then
+		ElseIf PdfName.Ch.Equals(field.GetFormType()) Then
 			' The cast assumes iText returns choice fields as PdfChoiceFormField.
 			If (CType(field, PdfChoiceFormField)).IsCombo Then
 				Return EnumPdfFieldType.COMBO
 			Else
 				Return EnumPdfFieldType.LIST
 			End If
-		ElseIf field.GetFormType().Equals(PdfName.Btn) Then
+		ElseIf PdfName.Btn.Equals(field.GetFormType()) Then
 			Dim pdfButtonFormField As PdfButtonFormField = CType(field, PdfButtonFormField)
 			' Push button is checked before radio, and any other button counts as a checkbox.
 			If pdfButtonFormField.IsPushButton Then
@@ -266,7 +269,7 @@ Public Class ElraBex
 			Else
 				Return EnumPdfFieldType.CHECKBOX
 			End If
-		ElseIf field.GetFormType().Equals(PdfName.Sig) Then
+		ElseIf PdfName.Sig.Equals(field.GetFormType()) Then
 			Return EnumPdfFieldType.SIGNATURE
 		End If
 		' Any form type not handled above gives NONE.
@@ -289,6 +292,9 @@ Public Class ElraBex
 			If File.Exists(pdfFile) = False Then Return False
 			Dim reader As PdfReader = New PdfReader(pdfFile)
 			Dim pdfDocument As PdfDocument = New PdfDocument(reader)
+			' This table holds the mapping stored in the PDF itself.
+			Dim dtPdfPdf As DataTable = GetDataTablePdf()
+			Try
 			Dim form As PdfAcroForm = PdfAcroForm.GetAcroForm(pdfDocument, False)
 
 			If Not form Is Nothing Then
@@ -300,8 +306,6 @@ Public Class ElraBex
 			dtPdf.AcceptChanges()
 			' DataTable from PDF
 			Dim sVal As String = String.Empty
-			' This table holds the mapping stored in the PDF itself.
-			Dim dtPdfPdf As DataTable = GetDataTablePdf()
 			Dim catalog As PdfCatalog = pdfDocument.GetCatalog()
 			If Not catalog Is Nothing Then
 				' The CAMMAN entry is read from the catalog's underlying dictionary.
@@ -344,9 +348,11 @@ Public Class ElraBex
 					End If
 				End If
 			End If
+			Finally
 			' The document is closed only after the catalog has been read.
 			pdfDocument.Close()
 			reader.Close()
+			End Try
 			' The template's .xml mapping is a fallback, used only when the PDF itself yielded
 			' no mapping rows.
 			If dtPdfPdf.Rows.Count = 0 AndAlso File.Exists(pdfTemplate) Then
