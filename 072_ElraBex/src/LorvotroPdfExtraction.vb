@@ -116,6 +116,7 @@ Public Class LorvotroPdfExtraction
                             ' The bitmap is scaled to the page size in points, so its pixels line
                             ' up with the X and Y columns.
                             dicPdfPageImage.Add(Page, New Bitmap(bmp, New Size(CInt(curPage.GetPageSize.GetWidth()), CInt(curPage.GetPageSize.GetHeight()))))
+                            bmp.Dispose()
                         End If
 
                         If intPdfPageCount > -1 AndAlso intPdfPageCount = Page Then
@@ -159,6 +160,7 @@ Public Class LorvotroPdfExtraction
             ' and the path unrecorded, so the next call tries again.
             If _PdfExtractionFile <> pdfExtractionFile Then
                 _DsPdfExtraction.Clear()
+                _PdfExtractionFile = String.Empty
                 If System.IO.File.Exists(pdfExtractionFile) = True Then
                     _DsPdfExtraction.ReadXml(pdfExtractionFile)
                     _PdfExtractionFile = pdfExtractionFile
@@ -195,6 +197,7 @@ Public Class LorvotroPdfExtraction
                                         drPdfFields("x"), drPdfFields("y"), drPdfFields("x") + drPdfFields("w"), drPdfFields("y") + drPdfFields("h"), drPdfFields("value").ToString.Replace("'", "''")))
                     If drvs.Count > 0 Then
                         strKey = drvFieldGroup("Id").ToString
+                        Exit For
                     Else
                         strKey = String.Empty
                     End If
