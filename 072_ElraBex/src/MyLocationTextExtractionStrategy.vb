@@ -119,9 +119,9 @@ Public Class MyLocationTextExtractionStrategy
                 If (lastX - lastY < x) And (x < lastX + lastY) Then  'X-Achse gleich
                     strBuilder.Append(textChunk.Text)
                 Else    'Textbeginn X-Achse
-                    ' Page, X and Y form the primary key, so two rows at the same rounded position
-                    ' throw a ConstraintException.
-                    dtPageItem.Rows.Add({_IPage, tmpRect.GetX(), tmpRect.GetY(), tmpRect.GetWidth(), tmpRect.GetHeight(), strBuilder.ToString(), DBNull.Value})
+                    ' Page, X and Y form the primary key, so a second row at the same position
+                    ' is skipped.
+                    AddPageRow(dtPageItem, {_IPage, tmpRect.GetX(), tmpRect.GetY(), tmpRect.GetWidth(), tmpRect.GetHeight(), strBuilder.ToString(), DBNull.Value})
                     tmpRect = New iText.Kernel.Geom.Rectangle(textChunk.Rect)
                     strBuilder.Clear()
                     strBuilder.Append(textChunk.Text)
@@ -133,7 +133,7 @@ Public Class MyLocationTextExtractionStrategy
                     strBuilder.Clear()
                     strBuilder.Append(textChunk.Text)
                 Else
-                    dtPageItem.Rows.Add({_IPage, tmpRect.GetX(), tmpRect.GetY(), tmpRect.GetWidth(), tmpRect.GetHeight(), strBuilder.ToString(), DBNull.Value})
+                    AddPageRow(dtPageItem, {_IPage, tmpRect.GetX(), tmpRect.GetY(), tmpRect.GetWidth(), tmpRect.GetHeight(), strBuilder.ToString(), DBNull.Value})
                     tmpRect = New iText.Kernel.Geom.Rectangle(textChunk.Rect)
                     strBuilder.Clear()
                     strBuilder.Append(textChunk.Text)
@@ -145,7 +145,7 @@ Public Class MyLocationTextExtractionStrategy
         Next
         ' The last run is always flushed. A page with no text therefore still yields one row with
         ' empty text at 0,0.
-        dtPageItem.Rows.Add({_IPage, tmpRect.GetX(), tmpRect.GetY(), tmpRect.GetWidth(), tmpRect.GetHeight(), strBuilder.ToString(), DBNull.Value})
+        AddPageRow(dtPageItem, {_IPage, tmpRect.GetX(), tmpRect.GetY(), tmpRect.GetWidth(), tmpRect.GetHeight(), strBuilder.ToString(), DBNull.Value})
 
         For Each imgchunk As MyImageChunk In _LstImageChunk
             ' Image rows carry the file extension in Text and the raw bytes in Image.
@@ -158,6 +158,13 @@ Public Class MyLocationTextExtractionStrategy
 
         Return DsToString(dtDefault)
     End Function
+
+    Private Shared Sub AddPageRow(dt As DataTable, values As Object())
+        Try
+            dt.Rows.Add(values)
+        Catch ex As ConstraintException
+        End Try
+    End Sub
 
     Public Shared Function DsToString(ByRef dt As DataTable) As String
         Dim strXmlData As String = ""
