@@ -86,7 +86,6 @@ Public Class dlgPdfExtractionSettings
         Try
 
             MelneNor.MyForm.LayoutSave(Me, StU, LayoutSave)
-            StU.Save()
 
             If ((Not bolLayoutRemove) AndAlso (LayoutSave)) Then
 
@@ -114,6 +113,8 @@ Public Class dlgPdfExtractionSettings
                 StU(Me.Name + ".UltraGrid3.RowHeight") = UltraGrid3.DisplayLayout.Rows.FilterRow.Height
 
             End If
+
+            StU.Save()
 
             RmI.SaveMissingStrResources()
 
@@ -533,7 +534,7 @@ Public Class dlgPdfExtractionSettings
             Dim _UiEle As Infragistics.Win.UIElement = _UGrid.DisplayLayout.UIElement.LastElementEntered
             If (_UiEle Is Nothing) Then Exit Sub
 
-            Dim _DrgColHdr As System.Windows.Forms.ColumnHeader = CType(_UiEle.GetContext(GetType(System.Windows.Forms.ColumnHeader)), System.Windows.Forms.ColumnHeader)
+            Dim _DrgColHdr As Infragistics.Win.UltraWinGrid.ColumnHeader = CType(_UiEle.GetContext(GetType(Infragistics.Win.UltraWinGrid.ColumnHeader)), Infragistics.Win.UltraWinGrid.ColumnHeader)
             If ((CType(_UiEle.GetContext(GetType(Infragistics.Win.UltraWinGrid.UltraGridCell)), Infragistics.Win.UltraWinGrid.UltraGridCell) Is Nothing)) Then _UGrid.PerformAction(Infragistics.Win.UltraWinGrid.UltraGridAction.ExitEditMode) 'Wert wird nach editieren nicht aktualisiert
 
             ' Right-click on the row selector header, the row and column intersection or the cell
@@ -662,11 +663,14 @@ Public Class dlgPdfExtractionSettings
                 UctrlPanel1.BackgroundImageLayout = System.Windows.Forms.ImageLayout.None
                 ' The page image is the one stored under key 1 of the dictionary filled by
                 ' PdfToTable.
-                UctrlPanel1.BackgroundImage = DictImage(1)
+                SetPanelImage(DictImage(1))
+                For Each kvp As KeyValuePair(Of Integer, Bitmap) In DictImage
+                    If ((kvp.Key <> 1) AndAlso (kvp.Value IsNot UctrlPanel1.BackgroundImage)) Then kvp.Value.Dispose()
+                Next
                 UctrlPanel1.Invalidate()
             Else
                 UctrlPanel1.BackgroundImageLayout = System.Windows.Forms.ImageLayout.None
-                UctrlPanel1.BackgroundImage = New Bitmap(16, 16)
+                SetPanelImage(New Bitmap(16, 16))
                 UctrlPanel1.Invalidate()
             End If
 
@@ -820,7 +824,7 @@ Public Class dlgPdfExtractionSettings
             ' again, so the page image comes back only when a PDF is opened.
             If (e.Pane.Key = "UctrlPanel1") Then
                 UctrlPanel1.BackgroundImageLayout = System.Windows.Forms.ImageLayout.None
-                UctrlPanel1.BackgroundImage = New Bitmap(16, 16)
+                SetPanelImage(New Bitmap(16, 16))
                 UctrlPanel1.Invalidate()
             End If
 
@@ -836,6 +840,13 @@ Public Class dlgPdfExtractionSettings
 
     Private mToolTip As System.Windows.Forms.ToolTip = Nothing
     Private mRec As Rectangle = New Rectangle(0, 0, 0, 0)
+    Private mAnchor As Point = Point.Empty
+
+    Private Sub SetPanelImage(img As Image)
+        Dim old As Image = UctrlPanel1.BackgroundImage
+        UctrlPanel1.BackgroundImage = img
+        If ((old IsNot Nothing) AndAlso (old IsNot img)) Then old.Dispose()
+    End Sub
 
     ''' <summary>
     ''' value must not be Nothing; spaces become line breaks in the tooltip.
@@ -855,6 +866,7 @@ Public Class dlgPdfExtractionSettings
             ' coordinates, and drops the previous one.
             mRec.X = e.X
             mRec.Y = e.Y
+            mAnchor = e.Location
             mRec.Width = 0
             mRec.Height = 0
             Dim ss As String = String.Format("{0},{1}", e.X, e.Y)
@@ -878,29 +890,15 @@ Public Class dlgPdfExtractionSettings
             Dim ss As String = String.Format("{0},{1}", e.X, e.Y)
             StatusText(ss)
             Dim d As Integer = 0
-            ' Left of X, X moves to the pointer and Width grows by the distance; otherwise Width
-            ' is measured from X. Example: press at (100,50) and drag to (160,90) gives X 100,
+            ' Left of the press point, X moves to the pointer; Width is always the distance
+            ' from the press point. Example: press at (100,50) and drag to (160,90) gives X 100,
             ' Width 60, Height 40, while dragging from that press point to x 80 gives X 80, Width
             ' 20. Y and Height follow the same rule below.
-            If (e.X <> mRec.X) Then
-                If (e.X < mRec.X) Then
-                    d = (mRec.X - e.X)
-                    mRec.X -= d
-                    mRec.Width += d
-                Else
-                    mRec.Width = e.X - mRec.X
-                End If
-            End If
+            mRec.X = Math.Min(e.X, mAnchor.X)
+            mRec.Width = Math.Abs(e.X - mAnchor.X)
 
-            If (e.Y <> mRec.Y) Then
-                If (e.Y < mRec.Y) Then
-                    d = (mRec.Y - e.Y)
-                    mRec.Y -= d
-                    mRec.Height += d
-                Else
-                    mRec.Height = e.Y - mRec.Y
-                End If
-            End If
+            mRec.Y = Math.Min(e.Y, mAnchor.Y)
+            mRec.Height = Math.Abs(e.Y - mAnchor.Y)
 
             ' The whole panel is repainted so the previous outline is erased.
             UctrlPanel1.Invalidate()
@@ -914,11 +912,12 @@ Public Class dlgPdfExtractionSettings
 
             ' Exceptions are swallowed, so a failed draw leaves the rectangle out instead of
             ' raising a message box on every repaint.
-            Dim pen As New Pen(Color.Tomato, 0.2F)
-            With e.Graphics
-                .DrawRectangle(pen, mRec)
-                .Flush()
-            End With
+            Using pen As New Pen(Color.Tomato, 0.2F)
+                With e.Graphics
+                    .DrawRectangle(pen, mRec)
+                    .Flush()
+                End With
+            End Using
 
         Catch ex As Exception
 
