@@ -64,7 +64,6 @@ Public Class dlgPdfSettings
 
     Try
       MyForm.LayoutSave(Me, clsGlobal.StU, clsGlobal.LayoutSave)
-      clsGlobal.StU.Save()
       ' Layout files are written only when saving is enabled and removal is not requested. Their
       ' names must match the paths read in UltraDockManagerInit, UltraTbsMngInit and
       ' UltraGrid1Init.
@@ -82,6 +81,7 @@ Public Class dlgPdfSettings
         ' loading the grid layout.
         clsGlobal.StU.Item(Me.Name & ".UltraGrid1.RowHeight", Nothing) = Me.UltraGrid1.DisplayLayout.Rows.FilterRow.Height
       End If
+      clsGlobal.StU.Save()
       clsGlobal.RmI.SaveMissingStrResources()
     Catch ex As Exception
       MsgBox(ex.ToString, MsgBoxStyle.Critical)
@@ -446,15 +446,16 @@ Public Class dlgPdfSettings
 
             If e.Cell.IsDataCell Then
 
-                ' A changed key recomputes the parameter and value from DtCam. Without a selected
-                ' list item, both are cleared.
+                ' A changed key recomputes the parameter and value from DtCam. Without a value
+                ' list the cell value is the key; with one but no selected item, both are cleared.
                 If e.Cell.Column.Key = "PdfKey" Then
-                    Dim iVL As Integer = e.Cell.ValueListResolved.SelectedItemIndex
-                    If iVL = -1 Then
+                    Dim vl As IValueList = e.Cell.ValueListResolved
+                    Dim iVL As Integer = If(vl Is Nothing, -1, vl.SelectedItemIndex)
+                    If iVL = -1 AndAlso vl IsNot Nothing Then
                         parameter = String.Empty
                         Value = String.Empty
                     Else
-                        key = CStr(e.Cell.ValueListResolved.GetValue(iVL)) 'Aktuell hinzugefügter Schlüssel, der dazugehörige Wert kann ggf. gesucht werden
+                        key = If(vl Is Nothing, e.Cell.Value.ToString, CStr(vl.GetValue(iVL))) 'Aktuell hinzugefügter Schlüssel, der dazugehörige Wert kann ggf. gesucht werden
                         fieldtype = CInt(e.Cell.Row.Cells("PdfFieldType").Value)
                         StateFilter = e.Cell.Row.Cells("PdfAppearanceStates").Value.ToString
                         parameter = e.Cell.Row.Cells("PdfParameter").Value.ToString
@@ -476,6 +477,7 @@ Public Class dlgPdfSettings
             End If
 
         Catch ex As Exception
+            MsgBox(ex.ToString, MsgBoxStyle.Critical)
         Finally
         End Try
 
