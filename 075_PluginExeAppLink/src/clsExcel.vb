@@ -555,7 +555,7 @@ Public Class clsExcel
                                 p.RefersToRange.Value = CDate(dtValue)
                             ElseIf pName.IndexOf("double") > -1 Or pName = "materialthickness" Or pName = "elecstartplane" Or pName = "elecendplane" Or pName = "elecstartendheight" Or pName = "nestoffset" Or pName = "nestpartdistance" AndAlso rtValue.Length > 0 Then
                                 rtValue = rtValue.Replace(",", ".")
-                                If Double.TryParse(rtValue, System.Globalization.NumberStyles.AllowDecimalPoint, System.Globalization.CultureInfo.InvariantCulture, dbValue) Then
+                                If Double.TryParse(rtValue, System.Globalization.NumberStyles.AllowDecimalPoint Or System.Globalization.NumberStyles.AllowLeadingSign, System.Globalization.CultureInfo.InvariantCulture, dbValue) Then
                                     p.RefersToRange.Value = dbValue
                                 Else
                                     p.RefersToRange.Value = drData.Item(pName).ToString
@@ -585,8 +585,11 @@ Public Class clsExcel
                 d.ExportAsFixedFormat(0, pdfFile)
             Else
                 d = app.Workbooks.Open(file)
-                d.ExportAsFixedFormat(0, pdfFile)
-                d.Close()
+                Try
+                    d.ExportAsFixedFormat(0, pdfFile)
+                Finally
+                    d.Close()
+                End Try
             End If
 
         Catch ex As Exception
