@@ -223,7 +223,7 @@ Public Class clsFrm
   ''' parent, else an empty string.
   ''' </summary>
   Public Shared Function FindFocusedUserControlName(ByVal control As Control) As String
-    If control Is Nothing Then Return CStr(False)
+    If control Is Nothing Then Return ""
     Dim searchTrace As List(Of String) = New List(Of String)()
     If TypeOf control Is UserControl Then
       Return control.Name
