@@ -28,8 +28,8 @@ Public Class clsOutlook
             Dim doc As Object = Nothing
             Dim Template As String = GetTemplate(app)
             If Template.Length = 0 Then
-                ' Item type 0 is a mail item. It is shown here already, because PropertiesSet
-                ' returns before Display when there is no job data.
+                ' Item type 0 is a mail item. It is shown here already, before PropertiesSet
+                ' fills in the job data.
                 doc = app.CreateItem(0)
                 With doc
                     .ReadReceiptRequested = False
@@ -85,6 +85,7 @@ Public Class clsOutlook
                 If dlg.ShowDialog = DialogResult.OK Then
                     strTemplate = dlg.FileName
                 End If
+                dlg.Dispose()
                 dlg = Nothing
             End If
             Return strTemplate
@@ -96,7 +97,10 @@ Public Class clsOutlook
     Private Shared Sub PropertiesSet(ByRef doc As Object)
         Try
             Dim dr As DataRow = clsMain.GetDr()
-            If dr Is Nothing Then Return
+            If dr Is Nothing Then
+                doc.Display()
+                Return
+            End If
 
             With doc
                 .To = PropertySet(.To, dr)
