@@ -48,9 +48,9 @@ Public Class clsPrinter
 
         'Since the two are now in the form of port, driver now see if the PrinterDisplayName is the form of port, printer
         If PrinterDisplayName Like "* " & print & " *" Then
-            printX = Split(PrinterDisplayName)
-            ' This assumes three words: "HP4 on SRV1" becomes "\\SRV1\HP4".
-            PrinterDisplayName = "\\" & printX(2) & "\" & printX(0)
+            printX = Split(PrinterDisplayName, " " & print & " ", 2, CompareMethod.Text)
+            ' This splits at the connecting word: "HP4 on SRV1" becomes "\\SRV1\HP4".
+            PrinterDisplayName = "\\" & printX(1) & "\" & printX(0)
         End If
 
         'This is where the printer name is converted to \\host\printer. The port name is read from the registry.
@@ -65,7 +65,9 @@ Public Class clsPrinter
 
         'The value returned is like:   winspool,Ne04:    Therefore, the port can be taken by splitting on the comma [1], from the previous object and then take the second part after the comma.
 
-        printY = Split(printY, ",")(1)
+        Dim portParts() As String = Split(printY, ",")
+        If UBound(portParts) < 1 Then Return ActivePrinter
+        printY = portParts(1)
 
         'Now, the printer is in the form PrinterDisplayName port driver.
         Return PrinterDisplayName & Space(1) & print & Space(1) & printY
