@@ -105,6 +105,7 @@ Public Class clsSldWorks
                     ' The new document is saved to the target path at once, creating its folder
                     ' first, so the next call finds the file and opens it instead.
                     dok = app.NewDocument(res, 0, 0, 0)
+                    If dok Is Nothing Then Exit Sub
                     dok.ActiveView.FrameState = 1
                     EvteVik.EvteVik.FileDirectoryCreate(file)
                     dok.SaveAs(file)
@@ -115,7 +116,7 @@ Public Class clsSldWorks
             End If
 
             DocActivate2(app)
-            PropertySet(dok)
+            If dok IsNot Nothing Then PropertySet(dok)
 
         Catch ex As Exception
             ' Open never throws; every error ends up in this message box.
@@ -159,21 +160,24 @@ Public Class clsSldWorks
             sw.Start()
 
             'SolidWorks starten
-            Dim myStartInfo As ProcessStartInfo = New ProcessStartInfo(_Prg, Nothing)
+            Dim myStartInfo As ProcessStartInfo = New ProcessStartInfo(_Prg, _Args)
             If Directory.Exists(_Wrd) Then myStartInfo.WorkingDirectory = _Wrd
             Dim processSW As Process = Process.Start(myStartInfo)
-            Do While Not processSW.WaitForInputIdle
-                If sw.ElapsedMilliseconds >= timeout Then
-                    MyMsgBox.Show("Timeout by start process : '" & _Prg & "'!",
-                                  MsgBoxStyle.Critical Or MsgBoxStyle.SystemModal,
-                                  My.Application.Info.AssemblyName)
-                    Exit Sub
-                End If
-                Threading.Thread.Sleep(500)
-            Loop
+            Try
+                Do While Not processSW.WaitForInputIdle(500)
+                    If sw.ElapsedMilliseconds >= timeout Then
+                        MyMsgBox.Show("Timeout by start process : '" & _Prg & "'!",
+                                      MsgBoxStyle.Critical Or MsgBoxStyle.SystemModal,
+                                      My.Application.Info.AssemblyName)
+                        Exit Sub
+                    End If
+                    Threading.Thread.Sleep(500)
+                Loop
+            Finally
+                processSW.Dispose()
+            End Try
             sw.Stop()
 
-            processSW.Dispose()
             processSW = Nothing
 
             ' Pause of _wt ms (1000 by default) between the process becoming idle and the first
@@ -296,6 +300,7 @@ Public Class clsSldWorks
                 If ofd.ShowDialog(New WindowWrapper(iptr)) = DialogResult.OK Then
                     result = ofd.FileName
                 End If
+                ofd.Dispose()
                 ofd = Nothing
             End If
             Return result
