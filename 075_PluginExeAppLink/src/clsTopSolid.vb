@@ -89,14 +89,15 @@ Public Class clsTopSolid
       ' The _wt pause is not counted.
       Const iTimeOutMS As Long = 50 * 1000
       stw.Start()
-      Dim psi As New ProcessStartInfo(_Prg, Nothing)
+      Dim psi As New ProcessStartInfo(_Prg, _Args)
       If IO.Directory.Exists(_Wrd) Then psi.WorkingDirectory = _Wrd
       Dim prc As Process = Process.Start(psi)
-      Do While Not prc.WaitForInputIdle
+      Do While Not prc.WaitForInputIdle(500)
         If stw.ElapsedMilliseconds >= iTimeOutMS Then
           MelneNor.MyMsgBox.Show("Timeout by start process : '" & _Prg & "'!",
                                MsgBoxStyle.Critical Or MsgBoxStyle.SystemModal,
                                My.Application.Info.AssemblyName)
+          prc.Dispose()
           Exit Sub
         Else
           System.Threading.Thread.Sleep(500)
