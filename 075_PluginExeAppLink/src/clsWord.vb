@@ -223,8 +223,11 @@ Public Class clsWord
         _doc.SaveAs2(pdfFile, 17)
       Else
         _doc = _app.Documents.Open(file)
-        _doc.SaveAs2(pdfFile, 17)
-        _doc.Close()
+        Try
+          _doc.SaveAs2(pdfFile, 17)
+        Finally
+          _doc.Close()
+        End Try
       End If
     Catch ex As Exception
       Throw
