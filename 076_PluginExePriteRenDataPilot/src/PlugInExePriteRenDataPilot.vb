@@ -145,7 +145,9 @@ Public Class clsMain
     Catch ex As Exception
       MsgBox(ex.ToString, vbOKOnly + vbCritical + vbSystemModal)
     Finally
-      clsGlobal.Rm.SaveMissingStrResources()
+      If clsGlobal.Rm IsNot Nothing Then
+        clsGlobal.Rm.SaveMissingStrResources()
+      End If
     End Try
   End Sub
   ''' <summary>
