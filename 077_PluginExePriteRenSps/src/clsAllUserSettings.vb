@@ -85,8 +85,8 @@ Public Class clsAllUserSettings
 
     ''' <summary>
     ''' Loads immediately, so the store must already hold every key read in LoadSettings.
-    ''' SettingsDefault fills exactly those keys. With a Nothing store the load fails inside its Try
-    ''' and only shows a message box.
+    ''' SettingsDefault fills exactly those keys. With a Nothing store the load fails inside its Try,
+    ''' shows a message box and passes the exception on to the caller.
     ''' </summary>
     Sub New(objMelneNorSettings As MelneNorSettings.MelneNorSettings)
         _MelneNorSettings = objMelneNorSettings
@@ -843,6 +843,7 @@ Public Class clsAllUserSettings
             _SettingsChanged = False
         Catch ex As Exception
             MsgBox(ex.ToString(), MsgBoxStyle.Critical)
+            Throw
         End Try
 
 
