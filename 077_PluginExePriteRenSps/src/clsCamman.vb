@@ -12,11 +12,12 @@ Public Class clsCamman
         Return ValueNZ
     End Function
     Public Shared Function GetMachine(FileName As String, ByRef machine As String, ByRef machineset As String) As Boolean
+        Dim MyCn As Data.Common.DbConnection = Nothing
         Try
             Dim StrCn As String = clsGlobal.StACam("DcCnn", "")
             Dim MyDc As New BrariTro.BrariTroCls(StrCn)
             MyDc.Init()
-            Dim MyCn As Data.Common.DbConnection, MyCm As Data.Common.DbCommand, Str As String = ""
+            Dim MyCm As Data.Common.DbCommand, Str As String = ""
             MyCn = MyDc.Pf.CreateConnection
             MyCn.ConnectionString = MyDc.CnnStr
             If MyCn.State = ConnectionState.Closed Then MyCn.Open()
@@ -39,6 +40,7 @@ Public Class clsCamman
             Next
             Return False
         Catch ex As Exception
+            If MyCn IsNot Nothing Then MyCn.Close()
             ' Errors show a system-modal message and return False, the same result as "not found".
             MsgBox(ex.ToString, MsgBoxStyle.Critical Or MsgBoxStyle.SystemModal)
             Return False
@@ -46,6 +48,7 @@ Public Class clsCamman
     End Function
     Public Shared Function MachineColumnValueGet(ColumnCaptionName As String, machine As String,
                                                  machineset As String, FileName As String) As String
+        Dim MyCn As Data.Common.DbConnection = Nothing
         Try
             Dim StrRtn As String = ""
             ' An empty machine name returns "" without querying the database.
@@ -53,7 +56,7 @@ Public Class clsCamman
             Dim StrCn As String = clsGlobal.StACam("DcCnn", "")
             Dim MyDc As New BrariTro.BrariTroCls(StrCn)
             MyDc.Init()
-            Dim MyCn As Data.Common.DbConnection, MyCm As Data.Common.DbCommand, Str As String = ""
+            Dim MyCm As Data.Common.DbCommand, Str As String = ""
             MyCn = MyDc.Pf.CreateConnection
             MyCn.ConnectionString = MyDc.CnnStr
             If MyCn.State = ConnectionState.Closed Then MyCn.Open()
@@ -92,6 +95,7 @@ Public Class clsCamman
             End Select
             Return StrRtn
         Catch ex As Exception
+            If MyCn IsNot Nothing Then MyCn.Close()
             MsgBox(ex.ToString, MsgBoxStyle.Critical Or MsgBoxStyle.SystemModal)
             Return ""
         End Try
@@ -103,11 +107,12 @@ Public Class clsCamman
     Public Shared Function GetColFieldValue(FileName As String) As Dictionary(Of String, String)
         ' Keys ignore case, so callers can look up a column name in any casing.
         Dim dicRtn As New Dictionary(Of String, String)(StringComparer.CurrentCultureIgnoreCase)
+        Dim MyCn As Data.Common.DbConnection = Nothing
         Try
             Dim StrCn As String = clsGlobal.StACam("DcCnn", "")
             Dim MyDc As New BrariTro.BrariTroCls(StrCn)
             MyDc.Init()
-            Dim MyCn As Data.Common.DbConnection, MyCm As Data.Common.DbCommand, Str As String = ""
+            Dim MyCm As Data.Common.DbCommand, Str As String = ""
             MyCn = MyDc.Pf.CreateConnection
             MyCn.ConnectionString = MyDc.CnnStr
             If MyCn.State = ConnectionState.Closed Then MyCn.Open()
@@ -129,6 +134,7 @@ Public Class clsCamman
             Next
             Return dicRtn
         Catch ex As Exception
+            If MyCn IsNot Nothing Then MyCn.Close()
             MsgBox(ex.ToString, MsgBoxStyle.Critical Or MsgBoxStyle.SystemModal)
             ' On an error, any columns already added are still returned, so the dictionary may be
             ' partly filled.
