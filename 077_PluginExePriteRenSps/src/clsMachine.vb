@@ -51,6 +51,7 @@ Public Class clsMachine
       PfC.Init()
       Dim cn = PfC.Pf.CreateConnection
       cn.ConnectionString = PfC.CnnStr
+      Using cn
       If cn.State = ConnectionState.Closed Then cn.Open()
 
       For Each File In salFiles
@@ -152,6 +153,7 @@ Public Class clsMachine
         End If
       Next
       If cn.State = ConnectionState.Open Then cn.Close()
+      End Using
     Catch ex As Exception
       MsgBox(ex.ToString, MsgBoxStyle.SystemModal Or MsgBoxStyle.Critical)
     End Try
