@@ -13,9 +13,11 @@ Public Class ClsPdfMerge
   ''' <param name="destinationFile">Path to the ultimate, single file. Parent directory must already exist.</param>
   ''' <param name="sourceFiles">Paths to source documents to merge.</param>
   Public Shared Sub MergeFiles(ByVal destinationFile As String, ByVal sourceFiles() As String)
+    Dim writer As PdfWriter = Nothing
     Try
       'create output document
-      Dim pdf As New PdfDocument(New PdfWriter(destinationFile))
+      writer = New PdfWriter(destinationFile)
+      Dim pdf As New PdfDocument(writer)
       Dim merger As New PdfMerger(pdf)
 
       'add pages from the source documents
@@ -29,6 +31,8 @@ Public Class ClsPdfMerge
       'close the output document
       pdf.Close()
     Catch ex As Exception
+      ' Releases the destination file, which the unfinished document would keep open.
+      If writer IsNot Nothing Then writer.Close()
       Throw ex
     End Try
   End Sub
