@@ -234,11 +234,12 @@ Public Class clsTxt
   ''' False. When several rows match, the last one wins. Null database values become empty strings.
   ''' </summary>
   Public Shared Function ReadAARst(FileName As String) As Boolean
+    Dim Cnn As Common.DbConnection = Nothing
     Try
       Dim CnnStr As String = clsGlobal.StACam("DcCnn", "")
       Dim Dc As New BrariTro.BrariTroCls(CnnStr)
       Dc.Init()
-      Dim Cnn As Common.DbConnection = Dc.Pf.CreateConnection
+      Cnn = Dc.Pf.CreateConnection
       Cnn.ConnectionString = Dc.CnnStr
       If Cnn.State = ConnectionState.Closed Then Cnn.Open()
       Dim s As String = "SELECT * FROM NCDATA WHERE FILENAME = @FILENAME"
@@ -268,6 +269,8 @@ Public Class clsTxt
     Catch ex As Exception
       MsgBox(ex.ToString, MsgBoxStyle.Critical)
       Return False
+    Finally
+      If Cnn IsNot Nothing Then Cnn.Dispose()
     End Try
   End Function
 
