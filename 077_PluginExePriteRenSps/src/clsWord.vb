@@ -58,7 +58,10 @@ Public Class clsWord
             ' Word keeps an open document's file in use, so a window already showing this path is
             ' closed without saving before the file is deleted.
             Call DocumentClose(pDocFile)
-            If System.IO.File.Exists(pDocFile) Then System.IO.File.Delete(pDocFile)
+            If System.IO.File.Exists(pDocFile) Then
+                System.IO.File.SetAttributes(pDocFile, System.IO.File.GetAttributes(pDocFile) And Not System.IO.FileAttributes.ReadOnly)
+                System.IO.File.Delete(pDocFile)
+            End If
             Call DocumentNew(pDocFile)
             Call DocumentCreate()
             pDocPrintFile = Folder2 & "\" & FileName & ".pdf"
@@ -80,7 +83,10 @@ Public Class clsWord
             End If
             ' With pDelete = 1 only the PDF is kept.
             If pDelete = 1 And pDocPrintFile <> vbNullString Then
-                If System.IO.File.Exists(pDocFile) Then System.IO.File.Delete(pDocFile)
+                If System.IO.File.Exists(pDocFile) Then
+                    System.IO.File.SetAttributes(pDocFile, System.IO.File.GetAttributes(pDocFile) And Not System.IO.FileAttributes.ReadOnly)
+                    System.IO.File.Delete(pDocFile)
+                End If
             End If
             Return True
         Catch ex As Exception
@@ -334,7 +340,7 @@ Public Class clsWord
                     ' The double tab skips the 5.7 cm stop, so Uist lands at 11.2 cm, in the same
                     ' column as Iist on the Imin line below.
                     oSel.TypeText(clsGlobal.Rm.GetString("msg_362", "Usoll      = {0}V {1}", clsTxt.GetUnitExp(oRow.Usoll, ""), clsTxt.GetUType(oRow.UType)) & vbTab & vbTab & clsGlobal.Rm.GetString("msg_367", "Uist = {0}V {1}", clsTxt.GetUnitExp(oRow.Uist, ""), clsTxt.GetUType(oRow.UType)) & vbVerticalTab)
-                    oSel.TypeText(clsGlobal.Rm.GetString("msg_(363", "Ustart     = {0}V", clsTxt.GetUnitExp(oRow.Ustart, "")) & vbVerticalTab)
+                    oSel.TypeText(clsGlobal.Rm.GetString("msg_363", "Ustart     = {0}V", clsTxt.GetUnitExp(oRow.Ustart, "")) & vbVerticalTab)
                     oSel.TypeText(clsGlobal.Rm.GetString("msg_364", "Imin       = {0}A", clsTxt.GetUnitExp(oRow.Imin, "")) & vbTab & clsGlobal.Rm.GetString("msg_365", "Imax = {0}A", clsTxt.GetUnitExp(oRow.Imax, "")) & vbTab & clsGlobal.Rm.GetString("msg_366", "Iist = {0}A", clsTxt.GetUnitExp(oRow.Iist, "")))
 
                     oSel.TypeParagraph()
