@@ -225,12 +225,13 @@ Public Class dlgPrint
     ''' one failure rolls back all four. Any error shows a message and returns False.
     ''' </summary>
     Function CopyRecordset(fn As String, fnRef As String, Section As String, CreateDate As Date) As Boolean
+        Dim dbCnn As System.Data.Common.DbConnection = Nothing
         Try
             Dim dbCnnStr As String = clsGlobal.StACam("DcCnn", "")
             Dim dbMig1 As New BrariTro.BrariTroCls(dbCnnStr)
             dbMig1.Init()
 
-            Dim dbCnn As System.Data.Common.DbConnection = dbMig1.Pf.CreateConnection()
+            dbCnn = dbMig1.Pf.CreateConnection()
             dbCnn.ConnectionString = dbMig1.CnnStr
 
 
@@ -370,6 +371,7 @@ Public Class dlgPrint
 
             Return True
         Catch ex As Exception
+            If dbCnn IsNot Nothing Then dbCnn.Dispose()
             MsgBox(ex.ToString, MsgBoxStyle.Critical)
             Return False
         End Try
