@@ -117,9 +117,10 @@ Public Class dlgSps
                     End If
 
                     dnccall = clsCamman.MachineColumnValueGet("dnccall", mc, machine, fn)
-                    ' When neither file exists, CreateFile keeps the date of the previous entry.
-                    ' On the first entry it stays at the default Date, which the ToOADate > 0
+                    ' Each entry starts at the default Date. When neither file exists it stays
+                    ' there, which the ToOADate > 0
                     ' checks ignore.
+                    CreateFile = Nothing
                     If File.Exists(dnccall) Then
                         ' Die Datei dinccall existiert, der Eintrag steht also in der sqlite User-Datenbank
                         CreateFile = File.GetLastWriteTime(dnccall)
@@ -404,6 +405,9 @@ Public Class dlgSps
 
         Catch ex As Exception
             MsgBox(ex.ToString, MsgBoxStyle.Critical)
+            If DbCnn IsNot Nothing AndAlso DbCnn.State = ConnectionState.Open Then
+                DbCnn.Close()
+            End If
             CopyRecordset = False
         End Try
 
