@@ -750,10 +750,11 @@ Public Class clsDsNcData
     Dim CnnO As System.Data.Common.DbConnection
     CnnO = Cnn.Pf.CreateConnection()
     CnnO.ConnectionString = Cnn.CnnStr
-    CnnO.Open()
 
-    Dim myCmd As System.Data.Common.DbCommand
-    Dim myReader As System.Data.Common.DbDataReader
+    Dim myCmd As System.Data.Common.DbCommand = Nothing
+    Dim myReader As System.Data.Common.DbDataReader = Nothing
+    Try
+    CnnO.Open()
 
     ' At most one row is loaded. Only the column schema of the result is used.
     Dim strSql As String = "SELECT TOP 1 * FROM " & strTableName & ""
@@ -773,7 +774,7 @@ Public Class clsDsNcData
     Next
     collStr.Add(vbTab)
     collStr.Add(vbTab & "'Schlüssel")
-    collStr.Add(String.Format(vbTab & "Dim arrPk({0}) As System.Data.DataColumn", tmp.PrimaryKey.Length))
+    collStr.Add(String.Format(vbTab & "Dim arrPk({0}) As System.Data.DataColumn", tmp.PrimaryKey.Length - 1))
     collStr.Add(vbTab & "For i As Integer = 0 To arrPk.Length - 1")
     collStr.Add(vbTab & vbTab & "arrPk(i) = .Columns(i)")
     collStr.Add(vbTab & "Next")
@@ -787,6 +788,11 @@ Public Class clsDsNcData
     ' Lines are joined with vbNewLine. The two trailing vbTab entries leave a gap before the next
     ' table in the file.
     Return String.Join(vbNewLine, collStr.ToArray)
+    Finally
+      If myReader IsNot Nothing Then myReader.Dispose()
+      If myCmd IsNot Nothing Then myCmd.Dispose()
+      CnnO.Dispose()
+    End Try
   End Function
 
 
