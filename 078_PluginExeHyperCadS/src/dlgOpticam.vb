@@ -420,7 +420,7 @@ Public Class dlgOpticam
             sbJs.AppendLine("function Main()")
             sbJs.AppendLine("{")
             ' Vorlagedatei
-            sbJs.AppendLine(vbTab & String.Format("var hmc = '{0}';", _File.Replace("\", "\\")))
+            sbJs.AppendLine(vbTab & String.Format("var hmc = '{0}';", _File.Replace("\", "\\").Replace("'", "\'")))
             ' Sources are tried in a fixed order: existing document, imported model, template,
             ' empty new document. Every creating branch saves to hmc, closes, and loads hmc again,
             ' so the open window always ends up holding the target file.
@@ -431,7 +431,7 @@ Public Class dlgOpticam
                 FileDirectoryCreate(_File)
                 If fiCad Then
                     ' create Document from csd
-                    sbJs.AppendLine(vbTab & String.Format("var cad = '{0}';", cadFile.Replace("\", "\\")))
+                    sbJs.AppendLine(vbTab & String.Format("var cad = '{0}';", cadFile.Replace("\", "\\").Replace("'", "\'")))
                     sbJs.AppendLine(vbTab & "RunCommand('LoadDocument','load',cad,'','','');")
                     sbJs.AppendLine(vbTab & "RunCommand('SaveDocument','saveas',hmc);")
                     sbJs.AppendLine(vbTab & "MainWindow.LaunchCommand('ViewFit');")
@@ -521,6 +521,7 @@ Public Class dlgOpticam
             ' checks the thread sleeps _hmWt ms.
             While Not p.WaitForInputIdle()
                 If sw.ElapsedMilliseconds >= lngTimeOut Then
+                    p.Dispose() : p = Nothing
                     Throw New Exception("Timeout by start process : '" & strFileName & "'!")
                 End If
                 BgwReportProgress(1, clsGlobal.RmI.GetString("msg_hyperCAD_hmAc_02", "warte seit {0} ms auf Prozess Leerlauf", {sw.ElapsedMilliseconds}))
@@ -558,12 +559,14 @@ Public Class dlgOpticam
             p = Process.Start(psi)
             While Not p.WaitForInputIdle()
                 If sw.ElapsedMilliseconds >= lngTimeOut Then
+                    p.Dispose() : p = Nothing
                     Throw New Exception("Timeout by start process : '" & strFileName & "'!")
                 End If
                 BgwReportProgress(1, clsGlobal.RmI.GetString("msg_hyperCAD_hmAc_02", "warte seit {0} ms auf Prozess Leerlauf", {sw.ElapsedMilliseconds}))
                 Sleep()
             End While
             sw.Stop()
+            p.Dispose() : p = Nothing
             Return True
         End If
 
@@ -644,6 +647,9 @@ Public Class dlgOpticam
             Catch ex As Exception
                 trans.Rollback()
                 Throw
+            Finally
+                cmd.Dispose()
+                db.Dispose()
             End Try
 
             If db.State = ConnectionState.Open Then
@@ -678,16 +684,20 @@ Public Class dlgOpticam
             cmd.Parameters.Add(clsDbPf.CreateParameter(cmd, "@FILENAME", DbType.String, 225, Me._Filename))
             clsDbPf.CommandFix(cmd)
 
-            _DsNcData.Tables("MACHINE").Load(cmd.ExecuteReader())
+            Try
+                _DsNcData.Tables("MACHINE").Load(cmd.ExecuteReader())
 
 
-            strStatement = "SELECT * FROM NCDATA WHERE FILENAME = @FILENAME"
-            cmd = db.CreateCommand
-            cmd.CommandText = strStatement
-            cmd.Parameters.Add(clsDbPf.CreateParameter(cmd, "@FILENAME", DbType.String, 225, Me._Filename))
-            clsDbPf.CommandFix(cmd)
+                strStatement = "SELECT * FROM NCDATA WHERE FILENAME = @FILENAME"
+                cmd = db.CreateCommand
+                cmd.CommandText = strStatement
+                cmd.Parameters.Add(clsDbPf.CreateParameter(cmd, "@FILENAME", DbType.String, 225, Me._Filename))
+                clsDbPf.CommandFix(cmd)
 
-            _DsNcData.Tables("NCDATA").Load(cmd.ExecuteReader())
+                _DsNcData.Tables("NCDATA").Load(cmd.ExecuteReader())
+            Finally
+                db.Dispose()
+            End Try
 
 
             If db.State = ConnectionState.Open Then
