@@ -138,7 +138,7 @@ Public Class dlgRun
 
       With _args
         If .ContainsKey("hwnd") Then
-          _Hwnd = .Item("hwnd")
+          _Hwnd = New IntPtr(CLng(.Item("hwnd")))
         End If
         If .ContainsKey("cmd") Then
           _Cmd = .Item("cmd")
@@ -561,10 +561,10 @@ Public Class dlgRun
       hmDocSetTags(hmApp)
 
       'Projekte die es nicht gibt und geändert wurden, gleich anlegen, das können auch unterverzeichnisse sein, deshalb jetzt.
-      If _GlobalWorkingSpace.Length > 0 AndAlso Not IO.Directory.Exists(_GlobalWorkingSpace) Then hmAppSetProperty(hmApp, "GlobalWorkingSpace", _GlobalWorkingSpace)
-      If _ProjectsPath.Length > 0 AndAlso Not IO.Directory.Exists(_ProjectsPath) Then hmAppSetProperty(hmApp, "ProjectsPath", _ProjectsPath)
-      If _POFPath.Length > 0 AndAlso Not IO.Directory.Exists(_POFPath) Then hmAppSetProperty(hmApp, "POFPath", _POFPath)
-      If _NCPath.Length > 0 AndAlso Not IO.Directory.Exists(_NCPath) Then hmAppSetProperty(hmApp, "NCPath", _NCPath)
+      If _GlobalWorkingSpace.Length > 0 Then hmAppSetProperty(hmApp, "GlobalWorkingSpace", _GlobalWorkingSpace)
+      If _ProjectsPath.Length > 0 Then hmAppSetProperty(hmApp, "ProjectsPath", _ProjectsPath)
+      If _POFPath.Length > 0 Then hmAppSetProperty(hmApp, "POFPath", _POFPath)
+      If _NCPath.Length > 0 Then hmAppSetProperty(hmApp, "NCPath", _NCPath)
 
       '*********************************************************************************
       'Dokumenteigenschaften
@@ -831,6 +831,7 @@ Public Class dlgRun
         BgwReportProgress(1, RmI.GetString("msg_hyperCAD_hmAc_03", "hole Objekt {0}", "JALBETRA.hyperMILL.API.IApplication"))
         sw.Restart()
         Do Until hmAppNew
+          If sw.ElapsedMilliseconds >= MaxMilliseconds Then Throw New Exception("Timeout by get application : '" & pahHmAppNew & "'!")
           Sleep()
           BgwReportProgress(1, RmI.GetString("msg_hyperCAD_hmAc_04", "warte seit {1} ms bis Objekt {0} bereit ist", "JALBETRA.hyperMILL.API.IApplication", sw.ElapsedMilliseconds))
           ' A new application is detected by the count rising above the count taken before the
@@ -896,11 +897,13 @@ Public Class dlgRun
       ' Without a document, the first application registered for the started process is taken and
       ' activated.
       Do Until hmAppNew
+        If sw.ElapsedMilliseconds >= MaxMilliseconds Then Throw New Exception("Timeout by get application : '" & pahHmAppNew & "'!")
         Sleep()
         BgwReportProgress(1, RmI.GetString("msg_hyperCAD_hmAc_04", "warte seit {1} ms bis Objekt {0} bereit ist", "JALBETRA.hyperMILL.API.IApplication", sw.ElapsedMilliseconds))
         If hmAc.GetApplications.Count > cntApp Then
           hmApp = hmAc.GetApplicationWithProcessID(prsHmAppNew.Id)
-
+        End If
+        If hmApp IsNot Nothing Then
           BgwReportProgress(1, RmI.GetString("msg_hyperCAD_APIRegister", "APIRegister"))
           hmAppRegister(hmApp)
 
@@ -1114,8 +1117,9 @@ Public Class dlgRun
       Catch ex As Exception
         oTran.Rollback()
         Throw
+      Finally
+        If oCnn.State = ConnectionState.Open Then oCnn.Close()
       End Try
-      If oCnn.State = ConnectionState.Open Then oCnn.Close()
     Catch ex As Exception
       MsgBox(ex.Message, MsgBoxStyle.Critical Or MsgBoxStyle.SystemModal)
     End Try
@@ -1137,24 +1141,31 @@ Public Class dlgRun
       Dim Sql As String = ""
       Dim oCmd As System.Data.Common.DbCommand = Nothing
       If oCnn.State = ConnectionState.Closed Then oCnn.Open()
+      Try
 
-      'lade alle Maschinen des Familientyps
-      Sql = "SELECT * FROM MACHINE WHERE MACHINE IN(SELECT MACHINE FROM NCDATA WHERE FILENAME = @FILENAME)"
-      oCmd = oCnn.CreateCommand
-      oCmd.CommandText = Sql
-      oCmd.Parameters.Add(clsDbPf.CreateParameter(oCmd, "@FILENAME", DbType.String, 225, _Filename))
-      clsDbPf.CommandFix(oCmd)
-      _DsNcData.Tables("MACHINE").Load(oCmd.ExecuteReader)
+        'lade alle Maschinen des Familientyps
+        Sql = "SELECT * FROM MACHINE WHERE MACHINE IN(SELECT MACHINE FROM NCDATA WHERE FILENAME = @FILENAME)"
+        oCmd = oCnn.CreateCommand
+        oCmd.CommandText = Sql
+        oCmd.Parameters.Add(clsDbPf.CreateParameter(oCmd, "@FILENAME", DbType.String, 225, _Filename))
+        clsDbPf.CommandFix(oCmd)
+        Using rdr As System.Data.Common.DbDataReader = oCmd.ExecuteReader
+          _DsNcData.Tables("MACHINE").Load(rdr)
+        End Using
 
-      'lade alle Ncdata Datensätze des Filesname
-      Sql = "SELECT * FROM NCDATA WHERE FILENAME = @FILENAME"
-      oCmd = oCnn.CreateCommand
-      oCmd.CommandText = Sql
-      oCmd.Parameters.Add(clsDbPf.CreateParameter(oCmd, "@FILENAME", DbType.String, 225, _Filename))
-      clsDbPf.CommandFix(oCmd)
-      _DsNcData.Tables("NCDATA").Load(oCmd.ExecuteReader)
+        'lade alle Ncdata Datensätze des Filesname
+        Sql = "SELECT * FROM NCDATA WHERE FILENAME = @FILENAME"
+        oCmd = oCnn.CreateCommand
+        oCmd.CommandText = Sql
+        oCmd.Parameters.Add(clsDbPf.CreateParameter(oCmd, "@FILENAME", DbType.String, 225, _Filename))
+        clsDbPf.CommandFix(oCmd)
+        Using rdr As System.Data.Common.DbDataReader = oCmd.ExecuteReader
+          _DsNcData.Tables("NCDATA").Load(rdr)
+        End Using
 
-      If oCnn.State = ConnectionState.Open Then oCnn.Close()
+      Finally
+        If oCnn.State = ConnectionState.Open Then oCnn.Close()
+      End Try
 
       With (_DsNcData)
         ' Only the first machine row and first NC data row are used.
