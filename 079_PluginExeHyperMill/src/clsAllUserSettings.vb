@@ -99,7 +99,7 @@ Imports System.Xml.Serialization
 
     ''' <summary>
     ''' The store is kept by reference and read at once. If it is Nothing, LoadSettings shows the
-    ''' error in a message box and every field stays Nothing or 0.
+    ''' error in a message box and then rethrows it, so construction fails.
     ''' </summary>
     Public Sub New(ByVal objMelneNorSettings As MelneNorSettings.MelneNorSettings)
         _MelneNorSettings = objMelneNorSettings
@@ -585,9 +585,10 @@ Imports System.Xml.Serialization
             ' as it was.
             _SettingsChanged = False
         Catch ex As Exception
-            ' The exception is shown and not rethrown, so the caller cannot tell that loading
+            ' The exception is shown and then rethrown, so the caller can tell that loading
             ' failed.
             MsgBox(ex.ToString, MsgBoxStyle.Critical)
+            Throw
         End Try
 
     End Sub
@@ -642,7 +643,7 @@ Imports System.Xml.Serialization
             ' HasChanges still reports the edits as pending.
             _SettingsChanged = False
         Catch ex As Exception
-            ' As with loading, a failed save is only reported to the user. The caller gets no
+            ' Unlike loading, a failed save is only reported to the user. The caller gets no
             ' exception.
             MsgBox(ex.ToString, MsgBoxStyle.Critical)
         End Try
