@@ -15,7 +15,9 @@ Public Class clsFrm
       frm.SuspendLayout()
       Dim ws As FormWindowState = FormWindowState.Normal
       If frm.FormBorderStyle = FormBorderStyle.Sizable AndAlso frm.MaximizeBox Then ws = FormWindowState.Maximized
+      Dim wsDefault As FormWindowState = ws
       ws = CType(.Item(frm.Name & ".WindowState", ws), FormWindowState)
+      If ws = FormWindowState.Minimized Then ws = wsDefault
       Dim minSize As New Size(10, 10)
       ' A maximized form only gets its location back. Location is set before the state so the
       ' window maximizes on the screen that holds that point.
@@ -45,13 +47,13 @@ Public Class clsFrm
   End Sub
 
   ''' <summary>
-  ''' Does nothing while clsGlobal.LayoutSave is False. A minimized form stores only its state, so
-  ''' its last location and size are kept.
+  ''' Does nothing while clsGlobal.LayoutSave is False. A minimized form stores nothing, so its
+  ''' last state, location and size are kept.
   ''' </summary>
   Public Shared Sub LayoutSave(ByRef frm As Form)
     If Not clsGlobal.LayoutSave Then Exit Sub
     With clsGlobal.StU  ' Benutzereinstellungen
-      .Item(frm.Name & ".WindowState") = frm.WindowState
+      If frm.WindowState <> FormWindowState.Minimized Then .Item(frm.Name & ".WindowState") = frm.WindowState
       If frm.WindowState = FormWindowState.Maximized Then
         .Item(frm.Name & ".Location") = frm.Location
       ElseIf frm.WindowState = FormWindowState.Normal Then
