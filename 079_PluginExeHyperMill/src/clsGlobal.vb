@@ -29,7 +29,9 @@ Public Class clsGlobal
 
   Public  Shared  Function ComDocsDir() As String
     ' Common Documents Directory, normally C:\Users\Public\Documents
-    Return CStr(LocalMachine.OpenSubKey("Software\Microsoft\Windows\CurrentVersion\Explorer\Shell Folders").GetValue("Common Documents"))
+    Using key As Microsoft.Win32.RegistryKey = LocalMachine.OpenSubKey("Software\Microsoft\Windows\CurrentVersion\Explorer\Shell Folders")
+      Return CStr(key.GetValue("Common Documents"))
+    End Using
   End Function
 
   ''' <summary>
