@@ -163,10 +163,10 @@ Public Class clsMain
     ' Replace with a start position returns only the text from that position on. From
     ' "C:\P\A\A.pof" with new project "C:\P\B" it keeps "A.pof", renames it to "B.pof" and gives
     ' "C:\P\B\B.pof".
-    newJLPof = newProjectDir & "\" & Replace(oldJLPof, oldName, newName, newProjectDir.Length + 2, -1, CompareMethod.Text)
+    newJLPof = newProjectDir & "\" & Replace(newJLPof, oldName, newName, newProjectDir.Length + 2, -1, CompareMethod.Text)
     '
     newNcDir = Replace(oldNcDir, oldProjectDir, newProjectDir, 1, -1, CompareMethod.Text)
-    newNcDir = newProjectDir & "\" & Replace(oldNcDir, oldName, newName, newProjectDir.Length + 2, -1, CompareMethod.Text)
+    newNcDir = newProjectDir & "\" & Replace(newNcDir, oldName, newName, newProjectDir.Length + 2, -1, CompareMethod.Text)
     '
     If Not newJLPof.ToLower = drJL.Item("newJLPof").ToString.ToLower Then drJL.Item("newJLPof") = newJLPof
     If Not newNcDir.ToLower = drJL.Item("newNcDir").ToString.ToLower Then drJL.Item("newNcDir") = newNcDir
