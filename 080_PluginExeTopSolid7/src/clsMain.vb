@@ -204,11 +204,14 @@ Public Class clsMain
             Dim topSolid As clsTopSolid7 = New clsTopSolid7
             topSolid.TsConnect()
             topSolid.StartJournaling()
-            ' dtMachine is filled through GetDirNc's ByRef parameter. Without that call its
-            ' Rows(0) would fail on Nothing.
-            topSolid.TsOpen(sFilename, sCamDataObjId, sFilenameVcadmate, sCamDocDataObjId2, _DirNc, dtNcData.Rows(0), dtMachine.Rows(0), dsPropSet, sCamPrjPdmFlds:=sCamPrjPdmFlds)
-            topSolid.EndJournaling()
-            topSolid.TsDisconnect()
+            Try
+                ' dtMachine is filled through GetDirNc's ByRef parameter. Without that call its
+                ' Rows(0) would fail on Nothing.
+                topSolid.TsOpen(sFilename, sCamDataObjId, sFilenameVcadmate, sCamDocDataObjId2, _DirNc, dtNcData.Rows(0), dtMachine.Rows(0), dsPropSet, sCamPrjPdmFlds:=sCamPrjPdmFlds)
+            Finally
+                topSolid.EndJournaling()
+                topSolid.TsDisconnect()
+            End Try
             ' The IDs are compared with their starting values after the CAD call. A value is
             ' written back only when it has changed and is not empty.
             If sFilename.Length > 0 And sCamDataObjId.Length > 0 And sCadDataObjId <> sCamDataObjId Then
@@ -253,9 +256,12 @@ Public Class clsMain
             Dim topSolid As clsTopSolid7 = New clsTopSolid7
             topSolid.TsConnect()
             topSolid.StartJournaling()
-            topSolid.TsCheckin(sFilename, sCamDataObjId, sFilenameVcadmate, sCamDocDataObjId2, sNcFile, _DirNc, dtNcData.Rows(0), dtMachine.Rows(0), dsPropSet, sCamPrjPdmFlds:=sCamPrjPdmFlds)
-            topSolid.EndJournaling()
-            topSolid.TsDisconnect()
+            Try
+                topSolid.TsCheckin(sFilename, sCamDataObjId, sFilenameVcadmate, sCamDocDataObjId2, sNcFile, _DirNc, dtNcData.Rows(0), dtMachine.Rows(0), dsPropSet, sCamPrjPdmFlds:=sCamPrjPdmFlds)
+            Finally
+                topSolid.EndJournaling()
+                topSolid.TsDisconnect()
+            End Try
             If sFilename.Length > 0 And sCamDataObjId.Length > 0 And sCadDataObjId <> sCamDataObjId Then
                 UpdateNcDataDtPdmObjIdStr(True, sCamDataObjId)
             End If
@@ -291,9 +297,12 @@ Public Class clsMain
             Dim TopSolid As New clsTopSolid7
             TopSolid.TsConnect()
             TopSolid.StartJournaling() 'Journaling sollte nur für Checkout passieren.
-            TopSolid.TsConvert(sNewUser, sCadDataObjId, sFilename, sCamDocDataObjId, sNcFile, _DirNc, dtNcData.Rows(0), dtMachine.Rows(0), dsPropSet, sCamPrjPdmFlds:=sCamPrjPdmFlds)
-            TopSolid.EndJournaling()
-            TopSolid.TsDisconnect()
+            Try
+                TopSolid.TsConvert(sNewUser, sCadDataObjId, sFilename, sCamDocDataObjId, sNcFile, _DirNc, dtNcData.Rows(0), dtMachine.Rows(0), dsPropSet, sCamPrjPdmFlds:=sCamPrjPdmFlds)
+            Finally
+                TopSolid.EndJournaling()
+                TopSolid.TsDisconnect()
+            End Try
         Catch ex As Exception
             MsgBox(ex.ToString, vbSystemModal + MsgBoxStyle.Critical)
         End Try
@@ -304,21 +313,27 @@ Public Class clsMain
         Dim DcPdm As BrariTro.BrariTroCls = New BrariTro.BrariTroCls(sCnn)
         DcPdm.Init()
         Dim cnn = DcPdm.Pf.CreateConnection()
-        cnn.ConnectionString = DcPdm.CnnStr
-        If cnn.State <> ConnectionState.Open Then cnn.Open()
-        ' An unmatched file name gives an empty table, not Nothing.
-        Dim sSql$ = "SELECT * FROM NCDATA WHERE FILENAME=@FILENAME"
-        Dim cmd As Data.Common.DbCommand = cnn.CreateCommand() 'Db provider specific command, e.g. OleDbCommand or SqlCommand
-        cmd = cnn.CreateCommand()
-        cmd.CommandText = sSql
-        cmd.Parameters.Add(BrariTro.clsDbPf.CreateParameter(cmd, "@FILENAME", DbType.String, 225, _Filename))
-        BrariTro.clsDbPf.CommandFix(cmd)
-        Dim dr = cmd.ExecuteReader()
-        Dim dt As New DataTable
-        ' Load reads the whole reader before the connection is closed.
-        dt.Load(dr)
-        If cnn.State <> ConnectionState.Closed Then cnn.Close()
-        Return dt
+        Dim cmd As Data.Common.DbCommand = Nothing
+        Try
+            cnn.ConnectionString = DcPdm.CnnStr
+            If cnn.State <> ConnectionState.Open Then cnn.Open()
+            ' An unmatched file name gives an empty table, not Nothing.
+            Dim sSql$ = "SELECT * FROM NCDATA WHERE FILENAME=@FILENAME"
+            cmd = cnn.CreateCommand() 'Db provider specific command, e.g. OleDbCommand or SqlCommand
+            cmd = cnn.CreateCommand()
+            cmd.CommandText = sSql
+            cmd.Parameters.Add(BrariTro.clsDbPf.CreateParameter(cmd, "@FILENAME", DbType.String, 225, _Filename))
+            BrariTro.clsDbPf.CommandFix(cmd)
+            Dim dr = cmd.ExecuteReader()
+            Dim dt As New DataTable
+            ' Load reads the whole reader before the connection is closed.
+            dt.Load(dr)
+            If cnn.State <> ConnectionState.Closed Then cnn.Close()
+            Return dt
+        Finally
+            If cmd IsNot Nothing Then cmd.Dispose()
+            cnn.Dispose()
+        End Try
     End Function
 
     Private Shared Function UpdateNcDataDtPdmObjIdStr(bIsPrj As Boolean, sVal As String) As Integer
@@ -326,29 +341,33 @@ Public Class clsMain
         Dim DcPdm As BrariTro.BrariTroCls = New BrariTro.BrariTroCls(sCnn)
         DcPdm.Init()
         Dim cnn = DcPdm.Pf.CreateConnection()
-        cnn.ConnectionString = DcPdm.CnnStr
-        If cnn.State <> ConnectionState.Open Then cnn.Open()
-        Dim sSql$ = Nothing
-        If bIsPrj Then
-            ' The column name comes from the CamPrjPdmObjId or CamDocPdmObjId setting, which is
-            ' the same column TsOpen reads. The parameter is named after it. Every row with this
-            ' FILENAME is updated, and the return value is the number of affected rows.
-            sSql = $"UPDATE NCDATA SET {_CamPrjPdmObjId}=@{_CamPrjPdmObjId} WHERE FILENAME=@FILENAME"
-        Else
-            sSql = $"UPDATE NCDATA SET {_CamDocPdmObjId}=@{_CamDocPdmObjId} WHERE FILENAME=@FILENAME"
-        End If
-        Dim cmd As Data.Common.DbCommand = cnn.CreateCommand() 'Db provider specific command, e.g. OleDbCommand or SqlCommand
-        cmd = cnn.CreateCommand()
-        cmd.CommandText = sSql
-        If bIsPrj Then
-            cmd.Parameters.Add(BrariTro.clsDbPf.CreateParameter(cmd, $"@{_CamPrjPdmObjId}", DbType.String, 50, sVal))
-        Else
-            cmd.Parameters.Add(BrariTro.clsDbPf.CreateParameter(cmd, $"@{_CamDocPdmObjId}", DbType.String, 50, sVal))
-        End If
-        cmd.Parameters.Add(BrariTro.clsDbPf.CreateParameter(cmd, "@FILENAME", DbType.String, 225, _Filename))
-        BrariTro.clsDbPf.CommandFix(cmd)
-        UpdateNcDataDtPdmObjIdStr = cmd.ExecuteNonQuery()
-        If cnn.State <> ConnectionState.Closed Then cnn.Close()
+        Try
+            cnn.ConnectionString = DcPdm.CnnStr
+            If cnn.State <> ConnectionState.Open Then cnn.Open()
+            Dim sSql$ = Nothing
+            If bIsPrj Then
+                ' The column name comes from the CamPrjPdmObjId or CamDocPdmObjId setting, which is
+                ' the same column TsOpen reads. The parameter is named after it. Every row with this
+                ' FILENAME is updated, and the return value is the number of affected rows.
+                sSql = $"UPDATE NCDATA SET {_CamPrjPdmObjId}=@{_CamPrjPdmObjId} WHERE FILENAME=@FILENAME"
+            Else
+                sSql = $"UPDATE NCDATA SET {_CamDocPdmObjId}=@{_CamDocPdmObjId} WHERE FILENAME=@FILENAME"
+            End If
+            Dim cmd As Data.Common.DbCommand = cnn.CreateCommand() 'Db provider specific command, e.g. OleDbCommand or SqlCommand
+            cmd = cnn.CreateCommand()
+            cmd.CommandText = sSql
+            If bIsPrj Then
+                cmd.Parameters.Add(BrariTro.clsDbPf.CreateParameter(cmd, $"@{_CamPrjPdmObjId}", DbType.String, 50, sVal))
+            Else
+                cmd.Parameters.Add(BrariTro.clsDbPf.CreateParameter(cmd, $"@{_CamDocPdmObjId}", DbType.String, 50, sVal))
+            End If
+            cmd.Parameters.Add(BrariTro.clsDbPf.CreateParameter(cmd, "@FILENAME", DbType.String, 225, _Filename))
+            BrariTro.clsDbPf.CommandFix(cmd)
+            UpdateNcDataDtPdmObjIdStr = cmd.ExecuteNonQuery()
+            If cnn.State <> ConnectionState.Closed Then cnn.Close()
+        Finally
+            cnn.Dispose()
+        End Try
     End Function
 
     Private Shared Function SelectMachineDt() As DataTable
@@ -356,19 +375,23 @@ Public Class clsMain
         Dim DcPdm As BrariTro.BrariTroCls = New BrariTro.BrariTroCls(sCnn)
         DcPdm.Init()
         Dim cnn = DcPdm.Pf.CreateConnection()
-        cnn.ConnectionString = DcPdm.CnnStr
-        If cnn.State <> ConnectionState.Open Then cnn.Open()
-        Dim sSql$ = "SELECT * FROM MACHINE WHERE MACHINE=@MACHINE"
-        Dim cmd As Data.Common.DbCommand = cnn.CreateCommand() 'Db provider specific command, e.g. OleDbCommand or SqlCommand
-        cmd = cnn.CreateCommand()
-        cmd.CommandText = sSql
-        cmd.Parameters.Add(BrariTro.clsDbPf.CreateParameter(cmd, "@MACHINE", DbType.String, 100, _Machine))
-        BrariTro.clsDbPf.CommandFix(cmd)
-        Dim dr = cmd.ExecuteReader()
-        Dim dt As New DataTable
-        dt.Load(dr)
-        If cnn.State <> ConnectionState.Closed Then cnn.Close()
-        Return dt
+        Try
+            cnn.ConnectionString = DcPdm.CnnStr
+            If cnn.State <> ConnectionState.Open Then cnn.Open()
+            Dim sSql$ = "SELECT * FROM MACHINE WHERE MACHINE=@MACHINE"
+            Dim cmd As Data.Common.DbCommand = cnn.CreateCommand() 'Db provider specific command, e.g. OleDbCommand or SqlCommand
+            cmd = cnn.CreateCommand()
+            cmd.CommandText = sSql
+            cmd.Parameters.Add(BrariTro.clsDbPf.CreateParameter(cmd, "@MACHINE", DbType.String, 100, _Machine))
+            BrariTro.clsDbPf.CommandFix(cmd)
+            Dim dr = cmd.ExecuteReader()
+            Dim dt As New DataTable
+            dt.Load(dr)
+            If cnn.State <> ConnectionState.Closed Then cnn.Close()
+            Return dt
+        Finally
+            cnn.Dispose()
+        End Try
     End Function
 
     Private Shared Function GetDirNc(ByRef dtD As DataTable _
