@@ -926,7 +926,7 @@ Public Class clsTopSolid7
 
         Dim docDocId As DocumentId = Nothing
 
-        If docDocIds.Count > 0 Then
+        If docDocIds IsNot Nothing AndAlso docDocIds.Count > 0 Then
             docDocId = docDocIds(0)
             Dim docPdmObjId As PdmObjectId = TopSolidHost.Documents.GetPdmObject(docDocId)
             ' The document is named after the full path in docFile, saved, and its DocumentId
@@ -1095,9 +1095,9 @@ Public Class clsTopSolid7
 
                 Dim minorRevId As PdmMinorRevisionId = TopSolidHost.Documents.GetPdmMinorRevision(docDocId)
                 If Not minorRevId.IsEmpty Then
-                    Dim map As Bitmap
-                    map = TopSolidHost.Pdm.GetMinorRevisionPreviewBitmap(minorRevId)
-                    map.Save(strOutFile)
+                    Using map As Bitmap = TopSolidHost.Pdm.GetMinorRevisionPreviewBitmap(minorRevId)
+                        map.Save(strOutFile)
+                    End Using
                 End If
             End If
 
@@ -1202,19 +1202,19 @@ Public Class clsTopSolid7
                         End If
                     Next c
 
+                    ' TsParaSetValue reports failures only through _sbErr. This turns any
+                    ' collected failure into an exception so the catch below ends the modification
+                    ' with False/False and the message shows the detail.
+                    If _sbErr.Length > 0 Then
+                        Throw New Exception("ERROR TsUserPropertiesSet")
+                    End If
+
                     ' The True/True ending is used only when a value was written. Every other path
                     ' ends with False/False.
                     If bTsUserPropertiesSet Then
                         TopSolidHost.Application.EndModification(True, True)
                     Else
                         TopSolidHost.Application.EndModification(False, False)
-                    End If
-
-                    ' TsParaSetValue reports failures only through _sbErr. This turns any
-                    ' collected failure into an exception so the catch below ends the modification
-                    ' with False/False and the message shows the detail.
-                    If _sbErr.Length > 0 Then
-                        Throw New Exception("ERROR TsUserPropertiesSet")
                     End If
 
                 Catch ex As Exception
@@ -1521,14 +1521,14 @@ Public Class clsTopSolid7
                         End If
                     Next
 
+                    If _sbErr.Length > 0 Then
+                        Throw New Exception("ERROR TsParaSet")
+                    End If
+
                     If bTsParaSet Then
                         TopSolidHost.Application.EndModification(True, True)
                     Else
                         TopSolidHost.Application.EndModification(False, False)
-                    End If
-
-                    If _sbErr.Length > 0 Then
-                        Throw New Exception("ERROR TsParaSet")
                     End If
 
                 Catch ex As Exception
@@ -2228,7 +2228,7 @@ Public Class clsTopSolid7
         End If
 
         If pDefaultT.IsEmpty = False Then
-            Tpl = pCompT.Id
+            Tpl = pDefaultT.Id
             TplNam = "CompanyProjectTemplates"
             PrjNam = String.Empty
             Prj = String.Empty
