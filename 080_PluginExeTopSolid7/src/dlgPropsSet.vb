@@ -11,7 +11,9 @@ Public Class dlgPropsSet
 #Region "Form-Event-Handlers"
     Private Sub OK_Button_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles OK_Button.Click
         Try
-            DataSave()
+            If Not DataSave() AndAlso _objDs IsNot Nothing AndAlso _objDs.HasChanges Then
+                Exit Sub
+            End If
             Me.DialogResult = System.Windows.Forms.DialogResult.OK
             Me.Close()
         Catch ex As Exception
@@ -357,6 +359,9 @@ Public Class dlgPropsSet
 
             '*** Caption vom CamCad holen ... ***
             For Each ObjDRow As System.Data.DataRow In ObjDtbl.Rows
+                If ObjDRow.RowState = System.Data.DataRowState.Deleted Then
+                    Continue For
+                End If
                 Dim objDrCc As System.Data.DataRow = objDsLayCols.Tables("LayCol").Rows.Find(ObjDRow("Name"))
                 If objDrCc IsNot Nothing Then
                     ObjDRow("Caption") = objDrCc("Caption")
@@ -379,12 +384,15 @@ Public Class dlgPropsSet
                 Else
                     Dim obj As New clsTopSolid7
                     obj.TsConnect()
-                    If Not obj.TsIsBusy Then
-                        obj.FillDsTsPara(_objDsTsPara)
-                        obj.TsUserPropsExists(_objDs)
-                        _objDsTsPara.WriteXml(strFnp)
-                    End If
-                    obj.TsDisconnect()
+                    Try
+                        If Not obj.TsIsBusy Then
+                            obj.FillDsTsPara(_objDsTsPara)
+                            obj.TsUserPropsExists(_objDs)
+                            _objDsTsPara.WriteXml(strFnp)
+                        End If
+                    Finally
+                        obj.TsDisconnect()
+                    End Try
                 End If
                 btn_TsUserPropCreate.Enabled = True
             Catch ex As Exception
@@ -453,12 +461,16 @@ Public Class dlgPropsSet
             objTs.TsConnect()
             ' The property creation runs between StartJournaling and EndJournaling on the same
             ' connection.
-            objTs.StartJournaling()
-
-            objTs.TsUserPropsCreate(_objDs)
-
-            objTs.EndJournaling()
-            objTs.TsDisconnect()
+            Try
+                objTs.StartJournaling()
+                Try
+                    objTs.TsUserPropsCreate(_objDs)
+                Finally
+                    objTs.EndJournaling()
+                End Try
+            Finally
+                objTs.TsDisconnect()
+            End Try
         Catch ex As Exception
             MsgBox(ex.ToString, MsgBoxStyle.Critical)
         Finally
