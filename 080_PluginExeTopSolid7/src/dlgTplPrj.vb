@@ -158,9 +158,11 @@ Public Class dlgTplPrj
                     pKey = pRow.Item("Key")
 
                     pNodeClass = UltraTree1.GetNodeByKey(pKey)
-                    pNodeClass = pNodeClass.Nodes.Add(pKey & "\" & pPrjNam, pPrjNam)
-                    pNodeClass.Tag = pPrj
-                    pNodeClass.Override.NodeAppearance.Image = clsGlobal.RmI.GetImage("TplPrj", clsGlobal.Size16)
+                    If UltraTree1.GetNodeByKey(pKey & "\" & pPrjNam) Is Nothing Then
+                        pNodeClass = pNodeClass.Nodes.Add(pKey & "\" & pPrjNam, pPrjNam)
+                        pNodeClass.Tag = pPrj
+                        pNodeClass.Override.NodeAppearance.Image = clsGlobal.RmI.GetImage("TplPrj", clsGlobal.Size16)
+                    End If
 
                 Next
 
