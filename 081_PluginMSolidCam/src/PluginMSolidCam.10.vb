@@ -157,8 +157,8 @@ Partial Public Class PluginMSolidCam
                     Exit Sub
                 End If
 
-                ' This match is case-sensitive, so ".SAT" takes the Case Else branch.
-                Select Case _fileExtension
+                ' This match ignores case, so ".SAT" takes the ".sat" branch.
+                Select Case _fileExtension.ToLower
                     Case ".sat"
                         _sdApp.LoadFile2(fnp, "r")
                         swDoc = _sdApp.ActiveDoc
