@@ -99,7 +99,7 @@ Partial Public Class PluginMSolidCam
                         ' Only references whose file name changed through the copy are
                         ' recorded. Their files are the ones deleted later from the SolidCAM
                         ' temporary folder.
-                        If Path.GetFileName(strSearchString).ToLower <> Path.GetFileName(strReplaceString).ToLower Then
+                        If ret AndAlso Path.GetFileName(strSearchString).ToLower <> Path.GetFileName(strReplaceString).ToLower Then
                             lstSubitemsPerCamFile.Add(Path.GetFileName(strSearchString))
                         End If
                     End If
