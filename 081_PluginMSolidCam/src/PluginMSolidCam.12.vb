@@ -54,6 +54,7 @@ Partial Public Class PluginMSolidCam
             ' The preference value is a ";"-separated folder list; each part is searched
             ' recursively, and Directory.GetFiles throws for an empty or missing folder.
             For Each dir As String In CType(_sdApp.GetUserPreferenceStringValue(6).Split(";"), String())
+                If String.IsNullOrEmpty(dir) OrElse Not Directory.Exists(dir) Then Continue For
                 ' A supported extension offers all three template kinds. Otherwise only the
                 ' matching kind is offered, and an unknown extension lists every file.
                 If _supportedExtensions.Contains(_fileExtension, StringComparer.OrdinalIgnoreCase) Then
@@ -82,10 +83,10 @@ Partial Public Class PluginMSolidCam
                     Dim dp As String = Path.GetPathRoot(selectedFile)
                     ' Removing the root leaves the relative folder, e.g. "C:\Tpl\Parts"
                     ' becomes "Tpl\Parts".
-                    Dim ddp As String = Path.GetDirectoryName(selectedFile).Replace(dp, "")
+                    Dim ddp As String = Path.GetDirectoryName(selectedFile).Replace(dp, "").TrimStart("\"c)
                     ' This drops the trailing separator from the root, e.g. "C:\" becomes
-                    ' "C:". An empty root would make Substring throw.
-                    dp = dp.Substring(0, dp.Length - 1)
+                    ' "C:". A root without one, such as a share, stays as it is.
+                    dp = dp.TrimEnd("\"c)
                     Dim dFn As String = dp
                     Dim dImgK As String = dFn
                     Dim dNode As TreeNode = Nothing
@@ -117,10 +118,10 @@ Partial Public Class PluginMSolidCam
                 'File
                 For Each selectedFile As String In files
                     Dim dp As String = Path.GetPathRoot(selectedFile)
-                    Dim ddp As String = Path.GetDirectoryName(selectedFile).Replace(dp, "")
+                    Dim ddp As String = Path.GetDirectoryName(selectedFile).Replace(dp, "").TrimStart("\"c)
                     Dim fnf As String = Path.GetFileName(selectedFile)
                     Dim ext As String = Path.GetExtension(selectedFile)
-                    dp = dp.Substring(0, dp.Length - 1)
+                    dp = dp.TrimEnd("\"c)
                     Dim dFN As String = dp
                     Dim dImgK As String = dFN
                     Dim dNode As TreeNode = Nothing
@@ -178,7 +179,7 @@ Partial Public Class PluginMSolidCam
                     .TreeView1.ExpandAll()
                 Next
                 ' This searches all levels. If the stored key is gone, nothing is preselected.
-                Dim nodes As TreeNode() = .TreeView1.Nodes.Find(initNodeKey, True)
+                Dim nodes As TreeNode() = If(String.IsNullOrEmpty(initNodeKey), New TreeNode() {}, .TreeView1.Nodes.Find(initNodeKey, True))
                 If nodes.Length > 0 Then
                     .TreeView1.SelectedNode = nodes(0)
                 End If
@@ -240,6 +241,7 @@ Partial Public Class PluginMSolidCam
         ' extension does nothing.
         If StrComp(ext, ".sldprt", CompareMethod.Text) = 0 Or StrComp(ext, ".prtdot", CompareMethod.Text) = 0 Then
             swDoc = _sdApp.OpenDoc6(fn, swDmEnumDocType.swDmDocumentPart, 0, "", ConfigurationOption, ErrorCode)
+            If swDoc Is Nothing Then Exit Sub
 
             Call SwSetProps(swDoc)
 
@@ -249,6 +251,7 @@ Partial Public Class PluginMSolidCam
 
         ElseIf StrComp(ext, ".sldasm", CompareMethod.Text) = 0 Or StrComp(ext, ".asmdot", CompareMethod.Text) = 0 Then
             swDoc = _sdApp.OpenDoc6(fn, swDmEnumDocType.swDmDocumentAssembly, 0, "", ConfigurationOption, ErrorCode)
+            If swDoc Is Nothing Then Exit Sub
 
             Call SwSetProps(swDoc)
 
@@ -258,6 +261,7 @@ Partial Public Class PluginMSolidCam
 
         ElseIf StrComp(ext, ".slddrw", CompareMethod.Text) = 0 Or StrComp(ext, ".drwdot", CompareMethod.Text) = 0 Then
             swDoc = _sdApp.OpenDoc6(fn, swDmEnumDocType.swDmDocumentDrawing, 0, "", ConfigurationOption, ErrorCode)
+            If swDoc Is Nothing Then Exit Sub
 
             Call SwSetProps(swDoc)
 
