@@ -21,9 +21,10 @@ Partial Public Class PluginMSolidCam
         Dim lTimeOut As Int64 = _timeoutMs
         sw.Start()
         Dim p As Process = Process.Start(New ProcessStartInfo(_programPath) With {.WorkingDirectory = _workingDirectory})
-        Do While p.WaitForInputIdle = False
+        Do While p.WaitForInputIdle(500) = False
           If sw.ElapsedMilliseconds >= lTimeOut Then
             MyMsgBox.Show(clsGlobal.ResourceManager.GetString("MSG_Timeout", "Timeout by start process : '{0}'!", _programPath), vbCritical + vbSystemModal, My.Application.Info.AssemblyName)
+            p.Dispose()
             Return False
           End If
           Thread.Sleep(500)
