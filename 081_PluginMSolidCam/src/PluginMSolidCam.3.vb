@@ -24,6 +24,7 @@ Partial Public Class PluginMSolidCam
             ' TemplatesPath may hold several folders separated by ";", and each one is
             ' searched recursively.
             For Each path As String In CType(_ivApp.DesignProjectManager.ActiveDesignProject.TemplatesPath.Split(";"), String())
+                If String.IsNullOrEmpty(path) OrElse Not Directory.Exists(path) Then Continue For
                 ' A supported source extension lists all five Inventor template types. Any
                 ' other extension lists only templates with that same extension.
                 If _supportedExtensions.Contains(_fileExtension, StringComparer.OrdinalIgnoreCase) Then
@@ -45,12 +46,12 @@ Partial Public Class PluginMSolidCam
                 .TreeView1.ImageList = .ImageList1
                 For Each fnp As String In templatesList
                     Dim driveRoot As String = System.IO.Path.GetPathRoot(fnp)
-                    Dim filePath As String = System.IO.Path.GetDirectoryName(fnp).Replace(driveRoot, "")
+                    Dim filePath As String = System.IO.Path.GetDirectoryName(fnp).Replace(driveRoot, "").TrimStart("\"c)
                     Dim fileName As String = System.IO.Path.GetFileName(fnp)
                     Dim fileExtension As String = System.IO.Path.GetExtension(fnp)
 
                     ' instead of GetPathRoot() = C:
-                    driveRoot = driveRoot.Substring(0, driveRoot.Length - 1) '; remove: \
+                    driveRoot = driveRoot.TrimEnd("\"c) '; remove: \
                     ' Node keys build up to the full path. For C:\Templates\Part.ipt the drive
                     ' key is "C:", the folder key "C:\Templates" and the file key
                     ' "C:\Templates\Part.ipt".
@@ -85,12 +86,12 @@ Partial Public Class PluginMSolidCam
 
                 For Each fnp As String In templatesList
                     Dim driveRoot As String = System.IO.Path.GetPathRoot(fnp)
-                    Dim filePath As String = System.IO.Path.GetDirectoryName(fnp).Replace(driveRoot, "")
+                    Dim filePath As String = System.IO.Path.GetDirectoryName(fnp).Replace(driveRoot, "").TrimStart("\"c)
                     Dim fileName As String = System.IO.Path.GetFileName(fnp)
                     Dim fileExtension As String = System.IO.Path.GetExtension(fnp)
 
                     ' instead of GetPathRoot() = C:
-                    driveRoot = driveRoot.Substring(0, driveRoot.Length - 1) '; remove: \
+                    driveRoot = driveRoot.TrimEnd("\"c) '; remove: \
                     Dim currentNodeKey As String = driveRoot
 
                     Dim currentNodeImageKey As String = currentNodeKey
@@ -138,7 +139,7 @@ Partial Public Class PluginMSolidCam
                 ' Node keys are full file paths, so the path saved after the last choice
                 ' reselects that template at any depth. If no node has that key, nothing is
                 ' preselected.
-                Dim nodes As TreeNode() = .TreeView1.Nodes.Find(lastNodeKey, True)
+                Dim nodes As TreeNode() = If(String.IsNullOrEmpty(lastNodeKey), New TreeNode() {}, .TreeView1.Nodes.Find(lastNodeKey, True))
                 If nodes.Length > 0 Then .TreeView1.SelectedNode = nodes(0)
             End With
 
