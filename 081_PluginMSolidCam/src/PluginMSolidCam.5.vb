@@ -99,6 +99,7 @@ Imports LSW = GalbeVex.LocalizedProperty.PropItem.ClassSolidWorks
 
       Dim ivAsDoc As Object = Nothing
 
+      Try
       ivAsDoc = ivApprenticeServer.Open(ivAsDocFullName)
       Dim ivPropSets As Object = ivAsDoc.PropertySets("User Defined Properties")
 
@@ -140,7 +141,11 @@ Imports LSW = GalbeVex.LocalizedProperty.PropItem.ClassSolidWorks
       ' Apprentice writes property changes to the file only through FlushToFile, so it must run
       ' before Close.
       ivAsDoc.PropertySets.FlushToFile()
-      ivAsDoc.Close()
+      Finally
+        If ivAsDoc IsNot Nothing Then ivAsDoc.Close()
+        ivApprenticeServer.Close()
+        Marshal.FinalReleaseComObject(ivApprenticeServer)
+      End Try
 
     End Sub
 
@@ -203,9 +208,10 @@ Imports LSW = GalbeVex.LocalizedProperty.PropItem.ClassSolidWorks
           sw.Start()
 
           Dim prs As Process = Process.Start(New ProcessStartInfo(_programPath, Nothing) With {.WorkingDirectory = _workingDirectory})
-          Do Until prs.WaitForInputIdle()
+          Do Until prs.WaitForInputIdle(500)
             If sw.ElapsedMilliseconds >= timeoutMilliSeconds Then
               MyMsgBox.Show(clsGlobal.ResourceManager.GetString("MSG_Timeout", "Timeout by start process : '{0}'!", _programPath), MsgBoxStyle.Critical Or MsgBoxStyle.SystemModal, My.Application.Info.AssemblyName)
+              prs.Dispose()
               Return False
             End If
             Threading.Thread.Sleep(500)
