@@ -91,12 +91,12 @@ Partial Public Class PluginMSolidCam
           If FnpNew1.Length > 0 Then
             If _swApp.ReplaceReferencedDocument(fnpModel, FnpOld1, FnpNew1) Then
               '=== All Ok ===
-            End If
-            ' When the copy has a new file name, the old name is kept under the source assembly so
-            ' the stale file of that name can later be removed from the project's temporary
-            ' folder.
-            If Path.GetFileName(FnpOld1).ToLower <> Path.GetFileName(FnpNew1).ToLower Then
-              lstPrz1.Add(Path.GetFileName(FnpOld1))
+              ' When the copy has a new file name, the old name is kept under the source assembly so
+              ' the stale file of that name can later be removed from the project's temporary
+              ' folder.
+              If Path.GetFileName(FnpOld1).ToLower <> Path.GetFileName(FnpNew1).ToLower Then
+                lstPrz1.Add(Path.GetFileName(FnpOld1))
+              End If
             End If
           End If
         Next
@@ -286,7 +286,7 @@ Partial Public Class PluginMSolidCam
           ' Turns the stored "." back into the culture's separator so CDbl can parse it; a stored
           ' text that is not numeric throws and reaches the Catch.
           If CDbl(val.Replace(".", GetDecimalSeparator())) <> CDbl(value) Then
-            swModelDoc2.CustomInfo2(config, name) = value.ToString
+            swModelDoc2.CustomInfo2(config, name) = swGetFieldValue(value)
           End If
         Else
           If val <> swGetFieldValue(value) Then
