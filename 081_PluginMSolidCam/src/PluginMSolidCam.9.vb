@@ -97,9 +97,11 @@ Partial Public Class PluginMSolidCam
                                    , "", swDmErrors, swOptions)
 
             ' set props for PART and all its configurations
-            SwSetProps(swDoc)
-            swDoc.Save()
-            swApp.CloseDoc(fnp)
+            If swDoc IsNot Nothing Then
+                SwSetProps(swDoc)
+                swDoc.Save()
+                swApp.CloseDoc(fnp)
+            End If
 
         ElseIf StrComp(fnx, ".sldasm", CompareMethod.Text) = 0 _
        Or StrComp(fnx, ".asmdot", CompareMethod.Text) = 0 Then
@@ -110,9 +112,11 @@ Partial Public Class PluginMSolidCam
                                    , "", swDmErrors, swOptions)
 
             ' set props for ASSEMBLY and all its configurations
-            SwSetProps(swDoc)
-            swDoc.Save()
-            swApp.CloseDoc(fnp)
+            If swDoc IsNot Nothing Then
+                SwSetProps(swDoc)
+                swDoc.Save()
+                swApp.CloseDoc(fnp)
+            End If
 
         ElseIf StrComp(fnx, ".slddrw", CompareMethod.Text) = 0 _
               Or StrComp(fnx, ".drwdot", CompareMethod.Text) = 0 Then
@@ -123,9 +127,11 @@ Partial Public Class PluginMSolidCam
                                    , "", swDmErrors, swOptions)
 
             ' set props for DRAWING and all its configurations
-            SwSetProps(swDoc)
-            swDoc.Save()
-            swApp.CloseDoc(fnp)
+            If swDoc IsNot Nothing Then
+                SwSetProps(swDoc)
+                swDoc.Save()
+                swApp.CloseDoc(fnp)
+            End If
 
         End If
 
@@ -268,12 +274,13 @@ Partial Public Class PluginMSolidCam
                 'wait until new application is ready to accept a new command
                 stw.Start()
                 prc = Process.Start(New ProcessStartInfo(_programPath) With {.WorkingDirectory = _workingDirectory})
-                ' The parameterless WaitForInputIdle blocks until the started process is idle, so
-                ' the timeout branch below is reached only when it returns False.
-                Do Until prc.WaitForInputIdle()
+                ' Each wait is limited to 500 ms, so the timeout branch below is checked while the
+                ' started process is not idle yet.
+                Do Until prc.WaitForInputIdle(500)
                     If stw.ElapsedMilliseconds >= tos Then
                         MyMsgBox.Show(clsGlobal.ResourceManager.GetString("MSG_Timeout", "Timeout by start process : '{0}'!", {_programPath}),
                                       MsgBoxStyle.Critical + MsgBoxStyle.SystemModal, My.Application.Info.AssemblyName)
+                        prc.Dispose()
                         Return False
                     Else
                         Threading.Thread.Sleep(500)
