@@ -153,7 +153,7 @@ Partial Public Class PluginMSolidCam
             _filePath = SrcFile
             _fileExtension = Path.GetExtension(_filePath).ToLower()
             _copyPath = DstFile
-            _dstFileExtension = Path.GetExtension(_filePath).ToLower()
+            _dstFileExtension = Path.GetExtension(_copyPath).ToLower()
             _camDataSet = dsCam
             ' Must come after _camDataSet is assigned, because GetNcExts reads the MACHINE
             ' table from it.
