@@ -84,17 +84,18 @@ Public Class clsAcad
 
             s.Start()
             Dim p As System.Diagnostics.Process = Nothing
-            Dim psi As New System.Diagnostics.ProcessStartInfo(_Prg, Nothing)
+            Dim psi As New System.Diagnostics.ProcessStartInfo(_Prg, _Args)
             If System.IO.Directory.Exists(_Wrd) Then
                 psi.WorkingDirectory = _Wrd
             End If
             p = System.Diagnostics.Process.Start(psi)
             While True
-                If p.WaitForInputIdle Then
+                If p.WaitForInputIdle(500) Then
                     Exit While
                 Else
                     If s.ElapsedMilliseconds >= mill Then
                         MelneNor.MyMsgBox.Show("Timeout by start process : '" & _Prg & "'!", MsgBoxStyle.Critical Or MsgBoxStyle.SystemModal, My.Application.Info.AssemblyName)
+                        p.Dispose()
                         Exit Sub
                     End If
                     Threading.Thread.Sleep(500)
@@ -185,6 +186,7 @@ Public Class clsAcad
                 If (_ofd.ShowDialog(New MelneNor.WindowWrapper(hwnd)) = Windows.Forms.DialogResult.OK) Then
                     _ret = _ofd.FileName
                 End If
+                _ofd.Dispose()
                 _ofd = Nothing
             End If
             Return _ret

@@ -161,18 +161,18 @@ Public Class clsInventor
 
 			' Processstart
 			sw.Start()
-			' without parameter
-			Dim psi As New System.Diagnostics.ProcessStartInfo(_Prg, Nothing)
+			Dim psi As New System.Diagnostics.ProcessStartInfo(_Prg, _Args)
 			If Directory.Exists(_Wrd) Then
 				psi.WorkingDirectory = _Wrd
 			End If
 			Dim ps As Process = Process.Start(psi)
-			Do Until ps.WaitForInputIdle
+			Do Until ps.WaitForInputIdle(500)
 				If sw.ElapsedMilliseconds >= _tout Then
 					' A timeout only shows a message and returns. The GetObject call that
 					' follows in GetApp then throws if the application still cannot be
 					' reached.
 					MelneNor.MyMsgBox.Show("Timeout by start process : '" & _Prg & "'!", MsgBoxStyle.Critical Or MsgBoxStyle.SystemModal, My.Application.Info.AssemblyName)
+					ps.Dispose()
 					Exit Sub
 				End If
 				Thread.Sleep(500)
@@ -286,6 +286,7 @@ Public Class clsInventor
 						ret = dlg.FileName
 					End If
 
+					dlg.Dispose()
 					dlg = Nothing
 				End If
 			End If
@@ -321,7 +322,7 @@ Public Class clsInventor
 							ElseIf dc.DataType Is GetType(Short) Then
 								ips.Add(0, dc.ColumnName)
 							ElseIf dc.DataType Is GetType(Integer) Then
-								ips.Add(0.0, dc.ColumnName)
+								ips.Add(0, dc.ColumnName)
 							ElseIf dc.DataType Is GetType(Double) Then
 								ips.Add(0.0, dc.ColumnName)
 							Else

@@ -118,6 +118,7 @@ Public Class clsSolidEdge
                     If .ShowDialog(New WindowWrapper(hwnd)) = DialogResult.OK Then
                         ret = .FileName
                     End If
+                    .Dispose()
                 End With
             End If
             Return ret
