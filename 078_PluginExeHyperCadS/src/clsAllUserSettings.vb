@@ -603,9 +603,10 @@ Public Class clsAllUserSettings
       ' was.
       _SettingsChanged = False
     Catch ex As System.Exception
-      ' The exception is shown and swallowed. Neither the constructor nor other callers of
+      ' The exception is shown and then rethrown, so the constructor and other callers of
       ' LoadSettings learn that loading failed.
       MsgBox(ex.ToString, MsgBoxStyle.Critical)
+      Throw
     End Try
   End Sub
 
