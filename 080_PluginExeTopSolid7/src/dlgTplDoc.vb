@@ -213,6 +213,7 @@ Public Class dlgTplDoc
             mKey = mKey.Split(New String() {"\" & mPrjNam & "\"}, 2, StringSplitOptions.None)(1)
           End If
 
+          If UltraTree1.GetNodeByKey(mKey & "\" & mDocNam) IsNot Nothing Then Continue For
           mNode = UltraTree1.GetNodeByKey(mKey)
 
           ' The folder key equals mKey because the first pass built keys as cumulative paths. The
