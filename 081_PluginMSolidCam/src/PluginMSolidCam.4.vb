@@ -34,6 +34,7 @@ Partial Public Class PluginMSolidCam
 #Region "SolidCam Temporary Copy Functions"
 
   Private Shared Sub IvDocCopy2()
+    Dim ivApprApp As Object = Nothing
     Try
       Dim iams As New List(Of List(Of String))
       Dim idws As New List(Of List(Of String))
@@ -70,7 +71,7 @@ Partial Public Class PluginMSolidCam
       ' Iam Mod
       '-------------------------------------------------------------[1]
 
-      Dim ivApprApp As Object = Activator.CreateInstance(Type.GetTypeFromProgID("Inventor.ApprenticeServer"))
+      ivApprApp = Activator.CreateInstance(Type.GetTypeFromProgID("Inventor.ApprenticeServer"))
       Dim dicIamNewFileNameIdx As New Dictionary(Of String, List(Of String))
 
       For Each lstIdx As List(Of String) In iams
@@ -239,6 +240,10 @@ Partial Public Class PluginMSolidCam
       ' Any failure ends the whole run. Finally still releases both COM references.
       MsgBox(ex.ToString, MsgBoxStyle.SystemModal Or MsgBoxStyle.Critical, My.Application.Info.AssemblyName)
     Finally
+      If ivApprApp IsNot Nothing Then
+        ivApprApp.Close()
+        Marshal.FinalReleaseComObject(ivApprApp)
+      End If
       ReleaseScAppCOMReference()
       ReleaseIvAppCOMReference()
     End Try

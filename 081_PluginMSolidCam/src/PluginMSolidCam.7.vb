@@ -20,6 +20,7 @@ Partial Public Class PluginMSolidCam
       Dim l = New List(Of String)
       Dim dirs As String() = _swApp.GetUserPreferenceStringValue(6).Split(";")
       For Each dir As String In dirs
+        If String.IsNullOrEmpty(dir) OrElse Not Directory.Exists(dir) Then Continue For
         ' A supported (CAM) extension offers assembly, drawing and part templates together.
         If _supportedExtensions.Contains(_fileExtension, System.StringComparer.OrdinalIgnoreCase) Then
           l.AddRange(System.IO.Directory.GetFiles(dir, "*.asmdot", System.IO.SearchOption.AllDirectories))
@@ -43,12 +44,12 @@ Partial Public Class PluginMSolidCam
 
         For Each s As String In l
           Dim rtp = IO.Path.GetPathRoot(s)
-          Dim dn = IO.Path.GetDirectoryName(s).Replace(rtp, "")
+          Dim dn = IO.Path.GetDirectoryName(s).Replace(rtp, "").TrimStart("\"c)
           Dim fn = IO.Path.GetFileName(s)
           Dim fe = IO.Path.GetExtension(s)
           ' Drops the trailing separator from the root, e.g. "C:\" becomes "C:", so keys join as
           ' "C:\dir\file".
-          rtp = rtp.Substring(0, rtp.Length - 1)
+          rtp = rtp.TrimEnd("\"c)
           Dim nk = rtp
           Dim nki = nk
           Dim nd As TreeNode = Nothing
@@ -80,10 +81,10 @@ Partial Public Class PluginMSolidCam
         ' each parent, folders come before files.
         For Each s As String In l
           Dim rtp = IO.Path.GetPathRoot(s)
-          Dim dn = IO.Path.GetDirectoryName(s).Replace(rtp, "")
+          Dim dn = IO.Path.GetDirectoryName(s).Replace(rtp, "").TrimStart("\"c)
           Dim fn = IO.Path.GetFileName(s)
           Dim fe = IO.Path.GetExtension(s)
-          rtp = rtp.Substring(0, rtp.Length - 1)
+          rtp = rtp.TrimEnd("\"c)
           Dim nk = rtp
           Dim nki = nk
           Dim nd As TreeNode = Nothing
@@ -140,7 +141,7 @@ Partial Public Class PluginMSolidCam
         Next
 
         ' SetNode Selection
-        Dim a() = .TreeView1.Nodes.Find(keySel, True)
+        Dim a() = If(String.IsNullOrEmpty(keySel), New TreeNode() {}, .TreeView1.Nodes.Find(keySel, True))
         If a.Length > 0 Then
           .TreeView1.SelectedNode = a(0)
         End If
