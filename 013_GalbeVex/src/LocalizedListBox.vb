@@ -27,8 +27,8 @@ Public Class LocalizedListBox
     If context IsNot Nothing AndAlso context.Instance IsNot Nothing AndAlso provider IsNot Nothing Then
       editorAttribute = CType(context.PropertyDescriptor.Attributes(GetType(LocalizedListBoxEditorAttribute)), LocalizedListBoxEditorAttribute)
 
-      ' Controls are built once per editor instance and reused; the list is read from the instance
-      ' only when the panel is first created.
+      ' Controls are built once per editor instance and reused; the list is read from the current
+      ' instance on every open.
       If _Panel Is Nothing Then
         _Panel = New Panel()
         _Panel.BackColor = Color.GhostWhite
@@ -46,16 +46,17 @@ Public Class LocalizedListBox
           _ListBox.Height = CInt(_Panel.Height * 9 / 10)
           _ListBox.Width = _Panel.Width
           _ListBox.Anchor = AnchorStyles.Left Or AnchorStyles.Top Or AnchorStyles.Right Or AnchorStyles.Bottom
-          _DisplayName = context.PropertyDescriptor.DisplayName
-          Dim objValue As Object = context.Instance
-          GetLstProperty(objValue, editorAttribute.Listname)
-
-          _ListBox.Items.Clear()
-          For Each item As String In _lstValues
-            _ListBox.Items.Add(item)
-          Next
         End If
       End If
+
+      _DisplayName = context.PropertyDescriptor.DisplayName
+      Dim objValue As Object = context.Instance
+      GetLstProperty(objValue, editorAttribute.Listname)
+
+      _ListBox.Items.Clear()
+      For Each item As String In _lstValues
+        _ListBox.Items.Add(item)
+      Next
 
       If _Button Is Nothing Then
         _Button = New Button()
