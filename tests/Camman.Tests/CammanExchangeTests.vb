@@ -105,6 +105,38 @@ Public Class CammanExchangeTests
         Return cf.dicFile.Keys.Select(Function(f) Path.GetFileName(f)).OrderBy(Function(f) f).ToList
     End Function
 
+    ''' <summary>
+    ''' A record with a machine set on a machine without a job folder: CamData resolves its folders (no job folder,
+    ''' the NC folder with the set, the export folder with the record's name) and shows no error box.
+    ''' </summary>
+    <Fact>
+    Public Sub CamDataOfARecordWithAMachineSetOnAMachineWithoutJobFolderResolvesItsFolders()
+        Dim strNc As String = Path.Combine(_Dir, "Nc")
+        Dim dc As BrariTroCls = NewDb("M.accdb")
+        Sql(dc, "INSERT INTO MACHINE (Machine, DirectoryType, PepsDirectory, NcDirectory, ExportDirectory, PepsFileExtension, NcFileExtension) VALUES ('Laser', 0, '', @p0, @p1, 'dat', 'nc')", strNc, Path.Combine(_Dir, "Exp", "$(Filename)"))
+        Sql(dc, "INSERT INTO NCDATA (Filename, Programnumber, Machine, MachineSet, DataType) VALUES ('P9', 'P9', 'Laser', 'M2', 0)")
+        _Frm.GetType.GetField("_dbDc", BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(_Frm, dc)
+        Dim mi As MethodInfo = _Frm.GetType.GetMethod("GetDsFromDb", BindingFlags.NonPublic Or BindingFlags.Instance)
+        Dim ds As DsNcData = Task.Run(Function() CType(mi.Invoke(_Frm, {Nothing}), DsNcData)).Result
+        Dim cd As CamData = Nothing
+        Dim lstBoxes As New List(Of String)
+        Using tmr As New Timer With {.Interval = 100}
+            AddHandler tmr.Tick, Sub()
+                                     For Each f As Form In Application.OpenForms.Cast(Of Form).Where(Function(x) x.GetType.Name = "MessageBoxForm").ToList
+                                         lstBoxes.Add(f.Controls.Cast(Of Control).Select(Function(c) c.Text).FirstOrDefault)
+                                         f.Close()
+                                     Next
+                                 End Sub
+            tmr.Start()
+            cd = New CamData("049", ds.Tables("NcData").Rows.Find("P9"))
+        End Using
+
+        Assert.Equal(Path.Combine(strNc, "M2"), cd.DirNc)
+        Assert.Equal(Path.Combine(_Dir, "Exp", "P9"), cd.DirExport)
+        Assert.Equal("", cd.DirJob)
+        Assert.Empty(lstBoxes)
+    End Sub
+
     <Fact>
     Public Sub DsToZipThenDsFromZipIntoEmptyDbBringsBackRecordsAndFiles()
         Dim strP1 As String = _Id & "P1", strP2 As String = _Id & "P2"

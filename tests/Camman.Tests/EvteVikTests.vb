@@ -21,4 +21,18 @@ Public Class EvteVikTests
             Directory.Delete(root, True)
         End Try
     End Sub
+
+    <Fact>
+    Public Sub DosFileSearchListsTheFilesOfAFolderWithADotInItsName()
+        Dim root As String = Path.Combine(Path.GetTempPath(), "EvteVikTests_" & Guid.NewGuid.ToString("N"))
+        Try
+            Directory.CreateDirectory(Path.Combine(root, "v1.2"))
+            File.WriteAllText(Path.Combine(root, "v1.2", "a.txt"), "a")
+
+            Dim files As List(Of String) = EvteVik.EvteVik.GetFileListSearchPatternLike(root, -1, EvteVik.enumFileSearchMode.Dos, "*.*", "*")
+            Assert.Equal({"v1.2/a.txt"}, files.Select(Function(x) x.Substring(root.Length + 1).Replace("\", "/")))
+        Finally
+            Directory.Delete(root, True)
+        End Try
+    End Sub
 End Class
