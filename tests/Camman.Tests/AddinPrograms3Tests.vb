@@ -59,7 +59,7 @@ Public Class AddinPrograms3Tests
     <Fact>
     Public Sub AppLinkWritesTheRecordIntoTheNamedCellsOfTheWorkbook()
         Dim strCamInfo As String = Path.Combine(_Home, "CamInfo.xml")
-        Call New XElement("DocumentElement", New XElement("NcData", New XElement("Filename", "P1"), New XElement("DrawingNumber", "Z-1"), New XElement("MaterialThickness", "2,5")),
+        Call New XElement("DocumentElement", New XElement("NcData", New XElement("Filename", "P1"), New XElement("DrawingNumber", "Z-1"), New XElement("MaterialThickness", "2,5"), New XElement("ElecStartPlane", "-1,5")),
                           New XElement("NcMachine", New XElement("Machine", "Laser"))).Save(strCamInfo)
         ' A sheet with cells named after columns of NCDATA and one name that is no column.
         Dim strFile As String = Path.Combine(_Home, "P1.xlsx")
@@ -70,15 +70,17 @@ Public Class AddinPrograms3Tests
             wb.DefinedNames.Add("DrawingNumber", ws.Range("B1"))
             wb.DefinedNames.Add("MaterialThickness", ws.Range("C1"))
             wb.DefinedNames.Add("Other", ws.Range("D1"))
+            wb.DefinedNames.Add("ElecStartPlane", ws.Range("E1"))
             ws.Cell("D1").Value = "kept"
             wb.SaveAs(strFile)
         End Using
         RunProgram("PluginExeAppLink.exe", "/hwnd 0 /cmd excel /xml """ & strCamInfo & """ /file """ & strFile & """ /Close")
         Using wb As New XLWorkbook(strFile)
             Dim ws = wb.Worksheet(1)
-            ' The thickness, written with a comma, becomes a number.
-            Assert.Equal({"P1", "Z-1", "2.5", "kept"}, {"A1", "B1", "C1", "D1"}.Select(Function(c) ws.Cell(c).Value.ToString(Globalization.CultureInfo.InvariantCulture)))
+            ' The thickness and the (negative) start plane, written with a comma, become numbers.
+            Assert.Equal({"P1", "Z-1", "2.5", "kept", "-1.5"}, {"A1", "B1", "C1", "D1", "E1"}.Select(Function(c) ws.Cell(c).Value.ToString(Globalization.CultureInfo.InvariantCulture)))
             Assert.True(ws.Cell("C1").Value.IsNumber)
+            Assert.True(ws.Cell("E1").Value.IsNumber)
         End Using
     End Sub
 
@@ -129,8 +131,22 @@ Public Class AddinPrograms3Tests
 
     <Fact>
     Public Sub AppLinkMailFromTheChosenTemplateTakesTheRecordsValues()
+        Dim eml As String = File.ReadAllText(MailFromTheChosenTemplate(New XElement("DocumentElement", New XElement("NcData", New XElement("Filename", "P1"), New XElement("Name", "Bracket"), New XElement("Material", "St37"), New XElement("Machine", "Laser")))).Single)
+        Assert.Contains("To: planning@example.com", eml)
+        Assert.Contains("Subject: Job P1 - Bracket", eml)
+        Assert.Contains("Part P1 (Bracket), material St37, machine Laser.", eml)
+    End Sub
+
+    <Fact>
+    Public Sub AppLinkMailFromTheChosenTemplateWithoutRecordIsShown()
+        ' CamInfo.xml without an NcData row: the mail from the template is shown (into the outbox) once.
+        Assert.Single(MailFromTheChosenTemplate(New XElement("DocumentElement", New XElement("NcMachine", New XElement("Machine", "Laser")))))
+    End Sub
+
+    ''' <summary>The outbox's mails after AppLink's Outlook job on the given CamInfo.xml, the user choosing Job.oft.</summary>
+    Private Function MailFromTheChosenTemplate(ByVal xCamInfo As XElement) As String()
         Dim strCamInfo As String = Path.Combine(_Home, "CamInfo.xml")
-        Call New XElement("DocumentElement", New XElement("NcData", New XElement("Filename", "P1"), New XElement("Name", "Bracket"), New XElement("Material", "St37"), New XElement("Machine", "Laser"))).Save(strCamInfo)
+        xCamInfo.Save(strCamInfo)
         ' An Outlook template with $(column) fields in its subject and body, in the template folder of the settings.
         Dim strTpl As String = Path.Combine(_Home, "oft", "Job.oft")
         Directory.CreateDirectory(Path.GetDirectoryName(strTpl))
@@ -156,11 +172,9 @@ Public Class AddinPrograms3Tests
             asm.GetType("PluginExeAppLink.clsOutlook").GetMethod("Open").Invoke(Nothing, {""})
         End Using
         Environment.SetEnvironmentVariable("MAPI_STORE", Nothing)
-        Dim eml As String = File.ReadAllText(Directory.GetFiles(Path.Combine(_Home, "MAPI", "Outbox"), "*.eml").Single)
-        Assert.Contains("To: planning@example.com", eml)
-        Assert.Contains("Subject: Job P1 - Bracket", eml)
-        Assert.Contains("Part P1 (Bracket), material St37, machine Laser.", eml)
-    End Sub
+        Dim strOutbox As String = Path.Combine(_Home, "MAPI", "Outbox")
+        Return If(Directory.Exists(strOutbox), Directory.GetFiles(strOutbox, "*.eml"), New String() {})
+    End Function
 
     <Fact>
     Public Sub AppLinkConvertsTheWorkbookIntoAPdfWithItsValues()

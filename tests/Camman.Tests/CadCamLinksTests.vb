@@ -118,4 +118,51 @@ Partial Public Class AddinProgramsTests
         End Using
     End Sub
 
+    ''' <summary>
+    ''' 080's template dialogs (new project, new document) on the template table as clsTopSolid7.FillTpl fills it, with a
+    ''' company and a user template of the same path and name: the template is shown once, the blank template follows,
+    ''' and no error box comes up.
+    ''' </summary>
+    <Theory>
+    <InlineData("dlgTplPrj", "Projects\Std")>
+    <InlineData("dlgTplDoc", "Templates\Part")>
+    Public Sub TopSolid7TemplateDialogShowsACompanyAndAUserTemplateOfTheSamePathOnceBesideTheBlankTemplate(ByVal strDlg As String, ByVal strTpl As String)
+        Dim asm As Reflection.Assembly = Reflection.Assembly.LoadFrom(Path.Combine(_AppDir, "PluginExeTopSolid7.exe"))
+        asm.GetType("PluginExeTopSolid7.clsGlobal").GetField("RmI").SetValue(Nothing, New MelneNorResources.MelneNorResourceManager("PluginExeTopSolid7.Resources", _Home, False))
+        asm.GetType("PluginExeTopSolid7.clsGlobal").GetField("StU").SetValue(Nothing, New MelneNorSettings.MelneNorSettings(Path.Combine(ComDocsAppDir, "PluginExeTopSolid7.xml")))
+        ' The columns of clsTopSolid7.GetTpl; Typ 1 is a project, 11 a document.
+        Dim dt As New DataTable
+        For Each strCol As String In {"Id", "Tpl", "TplNam", "Prj", "PrjNam", "Key", "Doc", "DocNam", "DocExt", "Typ", "TypNam"}
+            dt.Columns.Add(strCol, If(strCol = "Id" OrElse strCol = "Typ", GetType(Integer), GetType(String)))
+        Next
+        dt.Rows.Add(1, "T1", "CompanyProjectTemplates", "PC", "Std", "Projects", "", "", "", 1, "Project")
+        dt.Rows.Add(2, "T2", "UserProjectTemplates", "PU", "Std", "Projects", "", "", "", 1, "Project")
+        dt.Rows.Add(3, "T3", "CompanyDocumentTemplates", "", "", "Templates", "DC", "Part", ".TopPrt", 11, "Document")
+        dt.Rows.Add(4, "T4", "UserDocumentTemplates", "", "", "Templates", "DU", "Part", ".TopPrt", 11, "Document")
+        Dim lstBoxes As New List(Of String)
+        Dim lstKeys As New List(Of String)
+        Using dlg As Form = CType(Activator.CreateInstance(asm.GetType("PluginExeTopSolid7." & strDlg)), Form), tmr As New Timer With {.Interval = 100}
+            AddHandler tmr.Tick, Sub()
+                                     For Each f As Form In Application.OpenForms.Cast(Of Form).Where(Function(x) x.GetType.Name = "MessageBoxForm").ToList
+                                         lstBoxes.Add(CStr(f.GetType.GetField("msgbox_text", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).GetValue(f)))
+                                         f.Close()
+                                     Next
+                                 End Sub
+            tmr.Start()
+            CObj(dlg).pDt = dt
+            dlg.Show()
+            Dim Walk As Action(Of Infragistics.Win.UltraWinTree.TreeNodesCollection) = Nothing
+            Walk = Sub(nodes)
+                       For Each n As Infragistics.Win.UltraWinTree.UltraTreeNode In nodes
+                           lstKeys.Add(n.Key)
+                           Walk(n.Nodes)
+                       Next
+                   End Sub
+            Walk(CType(dlg.Controls.Find("UltraTree1", True).Single, Infragistics.Win.UltraWinTree.UltraTree).Nodes)
+            dlg.Close()
+        End Using
+        Assert.Empty(lstBoxes)
+        Assert.Equal({strTpl.Split("\"c)(0), strTpl, "BlankTemplate"}, lstKeys)
+    End Sub
+
 End Class
