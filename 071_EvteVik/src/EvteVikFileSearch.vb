@@ -850,28 +850,28 @@ Public Class EvteVikFileSearch
             strSubDirs = New SortedSet(Of String)(StringComparer.OrdinalIgnoreCase)
 
             Try
-            Do
-                ' "." and ".." carry the directory bit in non-root folders and would lead back up
-                ' the tree.
-                If (findData.dwFileAttributes And NativeMethods.FILE_ATTRIBUTE_DIRECTORY) = NativeMethods.FILE_ATTRIBUTE_DIRECTORY AndAlso Not (findData.cFileName = "." Or findData.cFileName = "..") Then
-                    ' Is 'Directory' attribut set and don't retract for the current And the all over directory?
+                Do
+                    ' "." and ".." carry the directory bit in non-root folders and would lead back up
+                    ' the tree.
+                    If (findData.dwFileAttributes And NativeMethods.FILE_ATTRIBUTE_DIRECTORY) = NativeMethods.FILE_ATTRIBUTE_DIRECTORY AndAlso Not (findData.cFileName = "." Or findData.cFileName = "..") Then
+                        ' Is 'Directory' attribut set and don't retract for the current And the all over directory?
 
-                    ' Add filename to path.
-                    strDirSub = System.IO.Path.Combine(strDir, findData.cFileName)
-                    ' Add subdirectory to list.
-                    strSubDirs.Add(strDirSub)
-                End If
-
-                If Not _Po Is Nothing Then
-                    ' Check whether timout oder other faktors are requesting a cancellation.
-                    If _Po.CancellationToken.IsCancellationRequested Then
-                        ' Is cancelled.
-                        _Po.CancellationToken.ThrowIfCancellationRequested()
+                        ' Add filename to path.
+                        strDirSub = System.IO.Path.Combine(strDir, findData.cFileName)
+                        ' Add subdirectory to list.
+                        strSubDirs.Add(strDirSub)
                     End If
-                End If
-            Loop While NativeMethods.FindNextFile(handle, findData)
+
+                    If Not _Po Is Nothing Then
+                        ' Check whether timout oder other faktors are requesting a cancellation.
+                        If _Po.CancellationToken.IsCancellationRequested Then
+                            ' Is cancelled.
+                            _Po.CancellationToken.ThrowIfCancellationRequested()
+                        End If
+                    End If
+                Loop While NativeMethods.FindNextFile(handle, findData)
             Finally
-            NativeMethods.FindClose(handle)
+                NativeMethods.FindClose(handle)
             End Try
 
             ' Add all sub directory.
@@ -947,26 +947,26 @@ Public Class EvteVikFileSearch
         Dim strSubDirs As New SortedSet(Of String)(StringComparer.OrdinalIgnoreCase)
 
         Try
-        Do
-            If (findData.dwFileAttributes And NativeMethods.FILE_ATTRIBUTE_DIRECTORY) = NativeMethods.FILE_ATTRIBUTE_DIRECTORY AndAlso Not (findData.cFileName = "." Or findData.cFileName = "..") Then
-                ' Is 'Directory' attribut set and don't retract for the current And the all over directory?
+            Do
+                If (findData.dwFileAttributes And NativeMethods.FILE_ATTRIBUTE_DIRECTORY) = NativeMethods.FILE_ATTRIBUTE_DIRECTORY AndAlso Not (findData.cFileName = "." Or findData.cFileName = "..") Then
+                    ' Is 'Directory' attribut set and don't retract for the current And the all over directory?
 
-                ' Add filename to path.
-                strDirFound = System.IO.Path.Combine(strDir, findData.cFileName)
-                ' Add subdirectory to list.
-                strSubDirs.Add(strDirFound)
-            End If
-
-            If Not _Po Is Nothing Then
-                ' Check whether timout oder other faktors are requesting a cancellation.
-                If _Po.CancellationToken.IsCancellationRequested Then
-                    ' Is cancelled.
-                    _Po.CancellationToken.ThrowIfCancellationRequested()
+                    ' Add filename to path.
+                    strDirFound = System.IO.Path.Combine(strDir, findData.cFileName)
+                    ' Add subdirectory to list.
+                    strSubDirs.Add(strDirFound)
                 End If
-            End If
-        Loop While NativeMethods.FindNextFile(handle, findData)
+
+                If Not _Po Is Nothing Then
+                    ' Check whether timout oder other faktors are requesting a cancellation.
+                    If _Po.CancellationToken.IsCancellationRequested Then
+                        ' Is cancelled.
+                        _Po.CancellationToken.ThrowIfCancellationRequested()
+                    End If
+                End If
+            Loop While NativeMethods.FindNextFile(handle, findData)
         Finally
-        NativeMethods.FindClose(handle)
+            NativeMethods.FindClose(handle)
         End Try
 
         ' Same shared lock as the other parallel walks, because lstDir is written from several
@@ -1658,41 +1658,41 @@ Public Class EvteVikFileSearch
         ' no error, unlike the API directory walk.
         If handle <> NativeMethods.INVALID_HANDLE_VALUE Then
             Try
-            Do
-                ' Every entry without the directory bit counts, hidden and system files included.
-                ' "." and ".." carry the bit and drop out here. lstFile1 is a case-insensitive
-                ' SortedSet, so files reach lstFile sorted by full path.
-                If (findData.dwFileAttributes And NativeMethods.FILE_ATTRIBUTE_DIRECTORY) = 0 Then
-                    ' Is 'Directory' attribut not set?
+                Do
+                    ' Every entry without the directory bit counts, hidden and system files included.
+                    ' "." and ".." carry the bit and drop out here. lstFile1 is a case-insensitive
+                    ' SortedSet, so files reach lstFile sorted by full path.
+                    If (findData.dwFileAttributes And NativeMethods.FILE_ATTRIBUTE_DIRECTORY) = 0 Then
+                        ' Is 'Directory' attribut not set?
 
-                    ' Add filename to path.
-                    strFile = System.IO.Path.Combine(strDir, findData.cFileName)
+                        ' Add filename to path.
+                        strFile = System.IO.Path.Combine(strDir, findData.cFileName)
 
-                    ' Add filename to list.
-                    lstFile1.Add(strFile)
+                        ' Add filename to list.
+                        lstFile1.Add(strFile)
 
-                    ' Increase files count.
-                    _FilesCount += 1
+                        ' Increase files count.
+                        _FilesCount += 1
 
-                    If Not _ProgressChangedEventArgs Is Nothing Then
-                        ' Show progress (Form may collapses at intervalls blocked by the compute-intensive section).
-                        _ProgressChangedEventArgs.ProgressFileCount = _FilesCount
+                        If Not _ProgressChangedEventArgs Is Nothing Then
+                            ' Show progress (Form may collapses at intervalls blocked by the compute-intensive section).
+                            _ProgressChangedEventArgs.ProgressFileCount = _FilesCount
+                        End If
+
                     End If
 
-                End If
-
-                If Not _Po Is Nothing Then
-                    ' Check whether timout oder other faktors are requesting a cancellation.
-                    If _Po.CancellationToken.IsCancellationRequested Then
-                        ' Is cancelled.
-                        _Po.CancellationToken.ThrowIfCancellationRequested()
+                    If Not _Po Is Nothing Then
+                        ' Check whether timout oder other faktors are requesting a cancellation.
+                        If _Po.CancellationToken.IsCancellationRequested Then
+                            ' Is cancelled.
+                            _Po.CancellationToken.ThrowIfCancellationRequested()
+                        End If
                     End If
-                End If
-            Loop While NativeMethods.FindNextFile(handle, findData)
+                Loop While NativeMethods.FindNextFile(handle, findData)
             Finally
-            ' Reached when FindNextFile reports the end or the loop throws. The handle is valid here because
-            ' INVALID_HANDLE_VALUE was ruled out above.
-            NativeMethods.FindClose(handle)
+                ' Reached when FindNextFile reports the end or the loop throws. The handle is valid
+                ' here because INVALID_HANDLE_VALUE was ruled out above.
+                NativeMethods.FindClose(handle)
             End Try
         End If
 
@@ -1736,36 +1736,36 @@ Public Class EvteVikFileSearch
         ' nothing.
         If handle <> NativeMethods.INVALID_HANDLE_VALUE Then
             Try
-            Do
-                If (findData.dwFileAttributes And NativeMethods.FILE_ATTRIBUTE_DIRECTORY) = 0 Then
-                    ' Is 'Directory' attribut not set?
+                Do
+                    If (findData.dwFileAttributes And NativeMethods.FILE_ATTRIBUTE_DIRECTORY) = 0 Then
+                        ' Is 'Directory' attribut not set?
 
-                    ' Add filename to path.
-                    strFile = System.IO.Path.Combine(strDir, findData.cFileName)
+                        ' Add filename to path.
+                        strFile = System.IO.Path.Combine(strDir, findData.cFileName)
 
-                    ' Add filename to list.
-                    lstFile1.Add(strFile)
+                        ' Add filename to list.
+                        lstFile1.Add(strFile)
 
-                    ' Increase files count.
-                    Interlocked.Increment(_FilesCount)
+                        ' Increase files count.
+                        Interlocked.Increment(_FilesCount)
 
-                    If Not _ProgressChangedEventArgs Is Nothing Then
-                        ' Show progress (Form may collapses at intervalls blocked by the compute-intensive section).
-                        _ProgressChangedEventArgs.ProgressFileCount = _FilesCount
+                        If Not _ProgressChangedEventArgs Is Nothing Then
+                            ' Show progress (Form may collapses at intervalls blocked by the compute-intensive section).
+                            _ProgressChangedEventArgs.ProgressFileCount = _FilesCount
+                        End If
+
                     End If
 
-                End If
-
-                If Not _Po Is Nothing Then
-                    ' Check whether timout oder other faktors are requesting a cancellation.
-                    If _Po.CancellationToken.IsCancellationRequested Then
-                        ' Is cancelled.
-                        _Po.CancellationToken.ThrowIfCancellationRequested()
+                    If Not _Po Is Nothing Then
+                        ' Check whether timout oder other faktors are requesting a cancellation.
+                        If _Po.CancellationToken.IsCancellationRequested Then
+                            ' Is cancelled.
+                            _Po.CancellationToken.ThrowIfCancellationRequested()
+                        End If
                     End If
-                End If
-            Loop While NativeMethods.FindNextFile(handle, findData)
+                Loop While NativeMethods.FindNextFile(handle, findData)
             Finally
-            NativeMethods.FindClose(handle)
+                NativeMethods.FindClose(handle)
             End Try
         End If
 

@@ -177,19 +177,19 @@ Public Class ElraBex
 			Dim reader As PdfReader = New PdfReader(pdfTemplate)
 			Dim pdfDocument As PdfDocument = New PdfDocument(reader)
 			Try
-			Dim form As PdfAcroForm = PdfAcroForm.GetAcroForm(pdfDocument, False)
-			If Not form Is Nothing Then
-				Dim fields As IDictionary(Of String, PdfFormField) = form.GetAllFormFields()
-				For Each fld As KeyValuePair(Of String, PdfFormField) In fields
-					' PdfParameter starts as DBNull and PdfValue temporarily holds the field
-					' name. Both are overwritten below only for fields that get a parameter.
-					' Appearance states are joined with ";".
-					dtPdf.Rows.Add(fld.Key, GetPdfFieldType(fld.Value), String.Join(";", fld.Value.GetAppearanceStates), DBNull.Value, fld.Value.GetFieldName, GetPdfTooltip(fld.Value))
-				Next
-			End If
+				Dim form As PdfAcroForm = PdfAcroForm.GetAcroForm(pdfDocument, False)
+				If Not form Is Nothing Then
+					Dim fields As IDictionary(Of String, PdfFormField) = form.GetAllFormFields()
+					For Each fld As KeyValuePair(Of String, PdfFormField) In fields
+						' PdfParameter starts as DBNull and PdfValue temporarily holds the field
+						' name. Both are overwritten below only for fields that get a parameter.
+						' Appearance states are joined with ";".
+						dtPdf.Rows.Add(fld.Key, GetPdfFieldType(fld.Value), String.Join(";", fld.Value.GetAppearanceStates), DBNull.Value, fld.Value.GetFieldName, GetPdfTooltip(fld.Value))
+					Next
+				End If
 			Finally
-			pdfDocument.Close()
-			reader.Close()
+				pdfDocument.Close()
+				reader.Close()
 			End Try
 			' This makes the field rows the baseline for GetChanges. The assignments below
 			' mark rows as modified without changing PdfKey or PdfTooltip.
@@ -295,63 +295,63 @@ Public Class ElraBex
 			' This table holds the mapping stored in the PDF itself.
 			Dim dtPdfPdf As DataTable = GetDataTablePdf()
 			Try
-			Dim form As PdfAcroForm = PdfAcroForm.GetAcroForm(pdfDocument, False)
+				Dim form As PdfAcroForm = PdfAcroForm.GetAcroForm(pdfDocument, False)
 
-			If Not form Is Nothing Then
-				Dim fields As IDictionary(Of String, PdfFormField) = form.GetAllFormFields()
-				For Each fld As KeyValuePair(Of String, PdfFormField) In fields
-					dtPdf.Rows.Add(fld.Key, GetPdfFieldType(fld.Value), String.Join(";", fld.Value.GetAppearanceStates), DBNull.Value, fld.Value.GetFieldName, GetPdfTooltip(fld.Value))
-				Next
-			End If
-			dtPdf.AcceptChanges()
-			' DataTable from PDF
-			Dim sVal As String = String.Empty
-			Dim catalog As PdfCatalog = pdfDocument.GetCatalog()
-			If Not catalog Is Nothing Then
-				' The CAMMAN entry is read from the catalog's underlying dictionary.
-				Dim coo As PdfObject = CType(catalog, PdfObjectWrapper(Of PdfDictionary)).GetPdfObject()
-				If coo.IsDictionary Then
-					Dim cootd As PdfDictionary = CType(coo, PdfDictionary)
-					Dim nmCam As PdfName = New PdfName("CAMMAN")
-					Dim oValCam As PdfObject = cootd.Get(nmCam)
-					If Not oValCam Is Nothing Then
-						If oValCam.IsString Then
-							' A string CAMMAN entry holds the template path, and the mapping
-							' is read from the .xml beside that path.
-							Dim filename As String = Path.ChangeExtension(CType(oValCam, PdfString).GetValue, ".xml")
-							If File.Exists(filename) Then
-								dtPdfPdf.ReadXml(filename)
-								dtPdfPdf.AcceptChanges()
-							End If
-						Else
-							If oValCam.IsDictionary Then
-								Dim pdCamMan As PdfDictionary = CType(oValCam, PdfDictionary)
-								If Not pdCamMan Is Nothing Then
-									Dim pdEntCamKey As PdfName = Nothing
-									Dim pdEntCamVal As PdfString = Nothing
-									For Each pdEntCamKey In pdCamMan.KeySet
-										If pdCamMan.Get(pdEntCamKey).IsString Then
-											pdEntCamVal = pdCamMan.GetAsString(pdEntCamKey)
-											' Only five values are passed for six columns, so
-											' PdfTooltip stays null and the stored string
-											' becomes PdfParameter. The key is the name without
-											' its leading "/", passed through
-											' StrFromBase64String to reverse the encoding
-											' PdfSave uses when it writes the dictionary.
-											dtPdfPdf.Rows.Add(StrFromBase64String(pdEntCamKey.ToString.Substring(1)), DBNull.Value, DBNull.Value, pdEntCamVal.ToString, DBNull.Value)
-										End If
-									Next
+				If Not form Is Nothing Then
+					Dim fields As IDictionary(Of String, PdfFormField) = form.GetAllFormFields()
+					For Each fld As KeyValuePair(Of String, PdfFormField) In fields
+						dtPdf.Rows.Add(fld.Key, GetPdfFieldType(fld.Value), String.Join(";", fld.Value.GetAppearanceStates), DBNull.Value, fld.Value.GetFieldName, GetPdfTooltip(fld.Value))
+					Next
+				End If
+				dtPdf.AcceptChanges()
+				' DataTable from PDF
+				Dim sVal As String = String.Empty
+				Dim catalog As PdfCatalog = pdfDocument.GetCatalog()
+				If Not catalog Is Nothing Then
+					' The CAMMAN entry is read from the catalog's underlying dictionary.
+					Dim coo As PdfObject = CType(catalog, PdfObjectWrapper(Of PdfDictionary)).GetPdfObject()
+					If coo.IsDictionary Then
+						Dim cootd As PdfDictionary = CType(coo, PdfDictionary)
+						Dim nmCam As PdfName = New PdfName("CAMMAN")
+						Dim oValCam As PdfObject = cootd.Get(nmCam)
+						If Not oValCam Is Nothing Then
+							If oValCam.IsString Then
+								' A string CAMMAN entry holds the template path, and the mapping
+								' is read from the .xml beside that path.
+								Dim filename As String = Path.ChangeExtension(CType(oValCam, PdfString).GetValue, ".xml")
+								If File.Exists(filename) Then
+									dtPdfPdf.ReadXml(filename)
 									dtPdfPdf.AcceptChanges()
+								End If
+							Else
+								If oValCam.IsDictionary Then
+									Dim pdCamMan As PdfDictionary = CType(oValCam, PdfDictionary)
+									If Not pdCamMan Is Nothing Then
+										Dim pdEntCamKey As PdfName = Nothing
+										Dim pdEntCamVal As PdfString = Nothing
+										For Each pdEntCamKey In pdCamMan.KeySet
+											If pdCamMan.Get(pdEntCamKey).IsString Then
+												pdEntCamVal = pdCamMan.GetAsString(pdEntCamKey)
+												' Only five values are passed for six columns, so
+												' PdfTooltip stays null and the stored string
+												' becomes PdfParameter. The key is the name without
+												' its leading "/", passed through
+												' StrFromBase64String to reverse the encoding
+												' PdfSave uses when it writes the dictionary.
+												dtPdfPdf.Rows.Add(StrFromBase64String(pdEntCamKey.ToString.Substring(1)), DBNull.Value, DBNull.Value, pdEntCamVal.ToString, DBNull.Value)
+											End If
+										Next
+										dtPdfPdf.AcceptChanges()
+									End If
 								End If
 							End If
 						End If
 					End If
 				End If
-			End If
 			Finally
-			' The document is closed only after the catalog has been read.
-			pdfDocument.Close()
-			reader.Close()
+				' The document is closed only after the catalog has been read.
+				pdfDocument.Close()
+				reader.Close()
 			End Try
 			' The template's .xml mapping is a fallback, used only when the PDF itself yielded
 			' no mapping rows.

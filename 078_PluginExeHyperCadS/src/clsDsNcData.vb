@@ -754,40 +754,40 @@ Public Class clsDsNcData
     Dim myCmd As System.Data.Common.DbCommand = Nothing
     Dim myReader As System.Data.Common.DbDataReader = Nothing
     Try
-    CnnO.Open()
+      CnnO.Open()
 
-    ' At most one row is loaded. Only the column schema of the result is used.
-    Dim strSql As String = "SELECT TOP 1 * FROM " & strTableName & ""
-    myCmd = Cnn.Pf.CreateCommand
-    myCmd.CommandText = strSql
-    myCmd.Connection = CnnO
+      ' At most one row is loaded. Only the column schema of the result is used.
+      Dim strSql As String = "SELECT TOP 1 * FROM " & strTableName & ""
+      myCmd = Cnn.Pf.CreateCommand
+      myCmd.CommandText = strSql
+      myCmd.Connection = CnnO
 
-    myReader = myCmd.ExecuteReader
-    Dim tmp As New System.Data.DataTable
-    tmp.Load(myReader)
+      myReader = myCmd.ExecuteReader
+      Dim tmp As New System.Data.DataTable
+      tmp.Load(myReader)
 
-    collStr.Add(String.Format("With MyBase.Tables.Add(""{0}"")", strTableName))
-    For Each col As System.Data.DataColumn In tmp.Columns
-      ' DataType.ToString gives the full type name, so the output reads e.g.
-      ' GetType(System.String).
-      collStr.Add(String.Format(vbTab & ".Columns.Add(CreateDataColumn(""{0}"", GetType({1}), MappingType.Attribute, {2}))", col.ColumnName, col.DataType.ToString, col.MaxLength))
-    Next
-    collStr.Add(vbTab)
-    collStr.Add(vbTab & "'Schlüssel")
-    collStr.Add(String.Format(vbTab & "Dim arrPk({0}) As System.Data.DataColumn", tmp.PrimaryKey.Length - 1))
-    collStr.Add(vbTab & "For i As Integer = 0 To arrPk.Length - 1")
-    collStr.Add(vbTab & vbTab & "arrPk(i) = .Columns(i)")
-    collStr.Add(vbTab & "Next")
-    collStr.Add(String.Format(vbTab & ".PrimaryKey = arrPk"))
-    collStr.Add(String.Format("End With"))
-    collStr.Add(vbTab)
-    collStr.Add(vbTab)
+      collStr.Add(String.Format("With MyBase.Tables.Add(""{0}"")", strTableName))
+      For Each col As System.Data.DataColumn In tmp.Columns
+        ' DataType.ToString gives the full type name, so the output reads e.g.
+        ' GetType(System.String).
+        collStr.Add(String.Format(vbTab & ".Columns.Add(CreateDataColumn(""{0}"", GetType({1}), MappingType.Attribute, {2}))", col.ColumnName, col.DataType.ToString, col.MaxLength))
+      Next
+      collStr.Add(vbTab)
+      collStr.Add(vbTab & "'Schlüssel")
+      collStr.Add(String.Format(vbTab & "Dim arrPk({0}) As System.Data.DataColumn", tmp.PrimaryKey.Length - 1))
+      collStr.Add(vbTab & "For i As Integer = 0 To arrPk.Length - 1")
+      collStr.Add(vbTab & vbTab & "arrPk(i) = .Columns(i)")
+      collStr.Add(vbTab & "Next")
+      collStr.Add(String.Format(vbTab & ".PrimaryKey = arrPk"))
+      collStr.Add(String.Format("End With"))
+      collStr.Add(vbTab)
+      collStr.Add(vbTab)
 
-    CnnO.Close()
+      CnnO.Close()
 
-    ' Lines are joined with vbNewLine. The two trailing vbTab entries leave a gap before the next
-    ' table in the file.
-    Return String.Join(vbNewLine, collStr.ToArray)
+      ' Lines are joined with vbNewLine. The two trailing vbTab entries leave a gap before the next
+      ' table in the file.
+      Return String.Join(vbNewLine, collStr.ToArray)
     Finally
       If myReader IsNot Nothing Then myReader.Dispose()
       If myCmd IsNot Nothing Then myCmd.Dispose()

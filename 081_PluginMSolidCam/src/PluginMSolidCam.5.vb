@@ -100,47 +100,47 @@ Imports LSW = GalbeVex.LocalizedProperty.PropItem.ClassSolidWorks
       Dim ivAsDoc As Object = Nothing
 
       Try
-      ivAsDoc = ivApprenticeServer.Open(ivAsDocFullName)
-      Dim ivPropSets As Object = ivAsDoc.PropertySets("User Defined Properties")
+        ivAsDoc = ivApprenticeServer.Open(ivAsDocFullName)
+        Dim ivPropSets As Object = ivAsDoc.PropertySets("User Defined Properties")
 
-      For Each keyValuePair As KeyValuePair(Of String, Object) In dic
-        Dim key As String = keyValuePair.Key
-        Dim value As Object = keyValuePair.Value
-        Try
+        For Each keyValuePair As KeyValuePair(Of String, Object) In dic
+          Dim key As String = keyValuePair.Key
+          Dim value As Object = keyValuePair.Value
           Try
+            Try
 
-            ' Item throws when the key is missing, and the inner Catch then adds the property
-            ' unless the value is Nothing.
-            Dim i As Object = ivPropSets.Item(key)
-            If IsNothing(value) Then
-              i.Delete()
-            Else
-              If i.Value.GetType() = value.GetType() Then
-                If i.Value.ToString <> value.ToString Then
-                  i.Value = value
-                End If
-              Else
-                ' A type change cannot be done in place, so the property is deleted and added
-                ' again.
+              ' Item throws when the key is missing, and the inner Catch then adds the property
+              ' unless the value is Nothing.
+              Dim i As Object = ivPropSets.Item(key)
+              If IsNothing(value) Then
                 i.Delete()
+              Else
+                If i.Value.GetType() = value.GetType() Then
+                  If i.Value.ToString <> value.ToString Then
+                    i.Value = value
+                  End If
+                Else
+                  ' A type change cannot be done in place, so the property is deleted and added
+                  ' again.
+                  i.Delete()
+                  ivPropSets.Add(Convert.ChangeType(value, value.GetType()), key)
+                End If
+              End If
+
+            Catch ex As Exception
+              If Not IsNothing(value) Then
                 ivPropSets.Add(Convert.ChangeType(value, value.GetType()), key)
               End If
-            End If
+            End Try
 
           Catch ex As Exception
-            If Not IsNothing(value) Then
-              ivPropSets.Add(Convert.ChangeType(value, value.GetType()), key)
-            End If
+            MyMsgBox.Show(key & vbCrLf & ex.ToString, MsgBoxStyle.OkOnly, "Error")
           End Try
+        Next
 
-        Catch ex As Exception
-          MyMsgBox.Show(key & vbCrLf & ex.ToString, MsgBoxStyle.OkOnly, "Error")
-        End Try
-      Next
-
-      ' Apprentice writes property changes to the file only through FlushToFile, so it must run
-      ' before Close.
-      ivAsDoc.PropertySets.FlushToFile()
+        ' Apprentice writes property changes to the file only through FlushToFile, so it must run
+        ' before Close.
+        ivAsDoc.PropertySets.FlushToFile()
       Finally
         If ivAsDoc IsNot Nothing Then ivAsDoc.Close()
         ivApprenticeServer.Close()
