@@ -8,9 +8,9 @@ namespace Infragistics
         /// Full assembly identity string; version, culture and token must all match the design-time
         /// assembly exactly, or it will not resolve.
         /// </summary>
-        public const string Design = "Fensarix.Win.v24.1.Design, Version=24.1.20241.38, Culture=neutral, PublicKeyToken=7dd5c3163f2cd0cb";
+        public const string Design = "Infragistics4.Win.v24.1.Design, Version=24.1.20241.38, Culture=neutral, PublicKeyToken=7dd5c3163f2cd0cb";
 
-        private const string AssemblyPrefix = "Fensarix";
+        private const string AssemblyPrefix = "Infragistics4";
 
         /// <summary>
         /// Must equal the embedded resource's manifest name, which keeps the Infragistics namespace

@@ -20,7 +20,7 @@ namespace Infragistics.Win.DataVisualization
     /// </summary>
     [UltraLicense("UltraCode128Barcode")]
     [LicenseProvider(typeof(UltraLicenseProvider))]
-    [Designer("Infragistics.Win.DataVisualization.Design.DVBaseControlDesigner, Fensarix.Win.v17.2.Design, Version=17.2.20172.1000, Culture=neutral, PublicKeyToken=7dd5c3163f2cd0cb", typeof(System.ComponentModel.Design.IDesigner))]
+    [Designer("Infragistics.Win.DataVisualization.Design.DVBaseControlDesigner, Infragistics4.Win.v17.2.Design, Version=17.2.20172.1000, Culture=neutral, PublicKeyToken=7dd5c3163f2cd0cb", typeof(System.ComponentModel.Design.IDesigner))]
     [ToolboxBitmap(typeof(UltraCode128Barcode), "ToolboxBitmaps.CLR4.UltraCode128Barcode.png")]
     [ToolboxItem(true)]
     public class UltraCode128Barcode : GridBarcodeBase, IUltraLicensedComponent

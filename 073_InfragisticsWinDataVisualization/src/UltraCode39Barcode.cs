@@ -20,7 +20,7 @@ namespace Infragistics.Win.DataVisualization
     /// </summary>
     [UltraLicense("UltraCode39Barcode")]
     [LicenseProvider(typeof(UltraLicenseProvider))]
-    [Designer("Infragistics.Win.DataVisualization.Design.DVBaseControlDesigner, Fensarix.Win.v17.2.Design, Version=17.2.20172.1000, Culture=neutral, PublicKeyToken=7dd5c3163f2cd0cb", typeof(System.ComponentModel.Design.IDesigner))]
+    [Designer("Infragistics.Win.DataVisualization.Design.DVBaseControlDesigner, Infragistics4.Win.v17.2.Design, Version=17.2.20172.1000, Culture=neutral, PublicKeyToken=7dd5c3163f2cd0cb", typeof(System.ComponentModel.Design.IDesigner))]
     [ToolboxBitmap(typeof(UltraCode39Barcode), "ToolboxBitmaps.CLR4.UltraCode39Barcode.png")]
     [ToolboxItem(true)]
     public class UltraCode39Barcode : GridBarcodeBase, IUltraLicensedComponent

@@ -13,7 +13,7 @@ namespace Infragistics.Win.DataVisualization
 	[UltraLicense("UltraEanUpcBarcode")]
 	[LicenseProvider(typeof(UltraLicenseProvider))]
 	[ToolboxBitmap(typeof(UltraEanUpcBarcode), "ToolboxBitmaps.CLR4.UltraEanUpcBarcode.png")]
-	[Designer("Infragistics.Win.DataVisualization.Design.DVBaseControlDesigner, Fensarix.Win.v17.2.Design, Version=17.2.20172.1000, Culture=neutral, PublicKeyToken=7dd5c3163f2cd0cb", typeof(System.ComponentModel.Design.IDesigner))]
+	[Designer("Infragistics.Win.DataVisualization.Design.DVBaseControlDesigner, Infragistics4.Win.v17.2.Design, Version=17.2.20172.1000, Culture=neutral, PublicKeyToken=7dd5c3163f2cd0cb", typeof(System.ComponentModel.Design.IDesigner))]
 	[ToolboxItem(true)]
 	public class UltraEanUpcBarcode : GridBarcodeBase, IUltraLicensedComponent
 	{

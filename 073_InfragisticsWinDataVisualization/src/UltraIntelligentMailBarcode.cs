@@ -13,7 +13,7 @@ namespace Infragistics.Win.DataVisualization
 	[ToolboxBitmap(typeof(UltraIntelligentMailBarcode), "ToolboxBitmaps.CLR4.UltraIntelligentMailBarcode.png")]
 	[ToolboxItem(true)]
 	[LicenseProvider(typeof(UltraLicenseProvider))]
-	[Designer("Infragistics.Win.DataVisualization.Design.DVBaseControlDesigner, Fensarix.Win.v17.2.Design, Version=17.2.20172.1000, Culture=neutral, PublicKeyToken=7dd5c3163f2cd0cb", typeof(System.ComponentModel.Design.IDesigner))]
+	[Designer("Infragistics.Win.DataVisualization.Design.DVBaseControlDesigner, Infragistics4.Win.v17.2.Design, Version=17.2.20172.1000, Culture=neutral, PublicKeyToken=7dd5c3163f2cd0cb", typeof(System.ComponentModel.Design.IDesigner))]
 	[UltraLicense("UltraIntelligentMailBarcode")]
 	public class UltraIntelligentMailBarcode : GridBarcodeBase, IUltraLicensedComponent
 	{

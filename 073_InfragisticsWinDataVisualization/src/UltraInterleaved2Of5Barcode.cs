@@ -13,7 +13,7 @@ namespace Infragistics.Win.DataVisualization
 	[UltraLicense("UltraInterleaved2Of5Barcode")]
 	[LicenseProvider(typeof(UltraLicenseProvider))]
 	[ToolboxBitmap(typeof(UltraInterleaved2Of5Barcode), "ToolboxBitmaps.CLR4.UltraInterleaved2Of5Barcode.png")]
-	[Designer("Infragistics.Win.DataVisualization.Design.DVBaseControlDesigner, Fensarix.Win.v17.2.Design, Version=17.2.20172.1000, Culture=neutral, PublicKeyToken=7dd5c3163f2cd0cb", typeof(System.ComponentModel.Design.IDesigner))]
+	[Designer("Infragistics.Win.DataVisualization.Design.DVBaseControlDesigner, Infragistics4.Win.v17.2.Design, Version=17.2.20172.1000, Culture=neutral, PublicKeyToken=7dd5c3163f2cd0cb", typeof(System.ComponentModel.Design.IDesigner))]
 	[ToolboxItem(true)]
 	public class UltraInterleaved2Of5Barcode : GridBarcodeBase, IUltraLicensedComponent
 	{

@@ -22,7 +22,7 @@ namespace Infragistics.Win.DataVisualization
 	
 	[ToolboxItem(true)]
 	[ToolboxBitmap(typeof(UltraMaxiCodeBarcode), "ToolboxBitmaps.CLR4.UltraMaxiCodeBarcode.png")]
-	[Designer("Infragistics.Win.DataVisualization.Design.DVBaseControlDesigner, Fensarix.Win.v17.2.Design, Version=17.2.20172.1000, Culture=neutral, PublicKeyToken=7dd5c3163f2cd0cb", typeof(IDesigner))]
+	[Designer("Infragistics.Win.DataVisualization.Design.DVBaseControlDesigner, Infragistics4.Win.v17.2.Design, Version=17.2.20172.1000, Culture=neutral, PublicKeyToken=7dd5c3163f2cd0cb", typeof(IDesigner))]
 	[LicenseProvider(typeof(UltraLicenseProvider))]
 	[UltraLicenseAttribute("UltraMaxiCodeBarcode")]
 	public class UltraMaxiCodeBarcode 

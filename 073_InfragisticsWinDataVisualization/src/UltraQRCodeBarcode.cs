@@ -21,7 +21,7 @@ namespace Infragistics.Win.DataVisualization
     /// <seealso cref="Infragistics.Win.DataVisualization.UltraEAN8Barcode" />
     /// <seealso cref="Infragistics.Win.DataVisualization.UltraEAN13Barcode" />
 
-    [Designer("Infragistics.Win.DataVisualization.Design.DVBaseControlDesigner, Fensarix.Win.v17.2.Design, Version=17.2.20172.1000, Culture=neutral, PublicKeyToken=7dd5c3163f2cd0cb", typeof(IDesigner))]
+    [Designer("Infragistics.Win.DataVisualization.Design.DVBaseControlDesigner, Infragistics4.Win.v17.2.Design, Version=17.2.20172.1000, Culture=neutral, PublicKeyToken=7dd5c3163f2cd0cb", typeof(IDesigner))]
     [ToolboxBitmap(typeof(UltraQRCodeBarcode), "ToolboxBitmaps.CLR4.UltraQRCodeBarcode.png")]
     [ToolboxItem(true)]
     [LicenseProvider(typeof(Infragistics.Win.DataVisualization.UltraLicenseProvider))]
