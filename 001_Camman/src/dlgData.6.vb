@@ -439,7 +439,7 @@ Partial Public Class dlgData
 					.Text = Rm.GetString("CtlFiles_Text", "Dateien")
 				ElseIf .Key.StartsWith("PluginCtl") Then
 					If _pluginCtlServices.PluginCtlInfos.ContainsKey(.Key) Then
-						Dim hIcon As IntPtr = CType(_pluginCtlServices.PluginCtlInfos(.Key).Image.GetHicon(), IntPtr)
+						Dim hIcon As IntPtr = _pluginCtlServices.PluginCtlInfos(.Key).Image.GetHicon()
 						.MdiChildIcon = CType(System.Drawing.Icon.FromHandle(hIcon).Clone, System.Drawing.Icon)
 						' Off Windows the handle is no user32 icon and there is no DestroyIcon.
 						If Environment.OSVersion.Platform = PlatformID.Win32NT Then clsIcon.NativeMethods.DestroyIcon(hIcon)

@@ -364,7 +364,7 @@ Partial Public Class frmNstCfg
             ' If the CAM program is already running, the user must confirm before a new instance
             ' is started.
             If lngPid <> 0 Then
-                Using Dlg As New dlgPeps With {.Mode = 0}
+                Using Dlg As New dlgPeps With {.Mode = dlgPeps.enumMode.Close}
                     If Dlg.ShowDialog(Me) = DialogResult.Cancel Then
                         Exit Sub
                     Else

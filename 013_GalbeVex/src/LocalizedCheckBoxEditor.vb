@@ -43,12 +43,12 @@ Public Class LocalizedCheckBoxEditor
         value = ""
       End If
 
-      ' FindStringExact ignores case, so "cA" checks A and C. Characters outside A to G are
-      ' skipped.
       For j As Integer = 0 To _CheckedListBox.Items.Count - 1
         _CheckedListBox.SetItemChecked(j, False)
       Next
 
+      ' FindStringExact ignores case, so "cA" checks A and C. Characters outside A to G are
+      ' skipped.
       For i As Integer = 0 To value.ToString.Length - 1
         Dim index As Integer = _CheckedListBox.FindStringExact(value.ToString.Substring(i, 1))
         If index > -1 Then

@@ -889,7 +889,6 @@ Public Class dlgPdfExtractionSettings
         If (e.Button = Windows.Forms.MouseButtons.Left) Then
             Dim ss As String = String.Format("{0},{1}", e.X, e.Y)
             StatusText(ss)
-            Dim d As Integer = 0
             ' Left of the press point, X moves to the pointer; Width is always the distance
             ' from the press point. Example: press at (100,50) and drag to (160,90) gives X 100,
             ' Width 60, Height 40, while dragging from that press point to x 80 gives X 80, Width

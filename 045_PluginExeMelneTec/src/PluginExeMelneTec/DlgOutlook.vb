@@ -735,8 +735,7 @@ Public Class dlgOutlook
                 If ncdataDs.Tables.Contains("NcDataUpdate") = False Then
                     ncdataDs.Tables.Add("NcDataUpdate")
                 End If
-                Dim t As DataTable = ncdataDs.Tables("NcDataUpdate")
-                With t
+                With ncdataDs.Tables("NcDataUpdate")
                     For Each c1 As String In strList_ColumnName
                         If .Columns.Contains(c1) = False Then .Columns.Add(c1)
                     Next
@@ -749,8 +748,7 @@ Public Class dlgOutlook
 
                 For Each r As DataRow In ncDt.Rows
                     For Each c As String In strList_ColumnName
-                        Dim s As String = c
-                        Select Case s
+                        Select Case c
                             Case clsGlobal.Settings.CamEmail01
                                 ' An empty value is stored as DBNull; other values are cut to 255
                                 ' characters.
