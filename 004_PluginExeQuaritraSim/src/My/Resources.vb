@@ -1,4 +1,4 @@
-' The first commit ships no .resx for this program: its icon is the system's application icon.
+' This program has no .resx: its icon is the system's application icon.
 Namespace My.Resources
     Friend Module Resources
         Friend ReadOnly Property icPlugin As Icon

@@ -1,4 +1,4 @@
-' The first commit ships no .resx for this plug-in: its icons are the system's application icon.
+' This plug-in has no .resx: its icons are the system's application icon.
 Namespace My.Resources
     Friend Module Resources
         Friend ReadOnly Property icPlugin As Icon

@@ -1,4 +1,4 @@
-' The first commit ships no .resx for SolmeFen: its two images are blank placeholders.
+' SolmeFen has no .resx: its two images are blank placeholders.
 Namespace My.Resources
     Friend Module Resources
         Friend ReadOnly Property ImageCancel As Bitmap
