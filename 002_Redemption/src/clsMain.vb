@@ -157,9 +157,9 @@ Partial Public Class clsMain
         Try
 
             ' The item is created directly in the Outbox.
-            Dim rdoInbox As RDOFolder = oSession.GetDefaultFolder(rdoDefaultFolders.olFolderOutbox)
+            Dim rdoOutbox As RDOFolder = oSession.GetDefaultFolder(rdoDefaultFolders.olFolderOutbox)
 
-            Dim oMailItem As RDOMail = rdoInbox.Items.Add()
+            Dim oMailItem As RDOMail = rdoOutbox.Items.Add()
             oMailItem.SenderEmailAddress = strFrom
             ' strTo is added as a single recipient entry; CC is only assigned when strCc is non-empty.
             oMailItem.Recipients.Add(strTo)

@@ -114,7 +114,7 @@ Public Class Form1
       Me.Timer1.Stop()
 
       ' Minimieren, BMP aufnehmen, anzeigen
-      Dim ohne_Shnes_Sise As FormWindowState = WindowState
+      Dim oldWindowState As FormWindowState = WindowState
       Me.WindowState = FormWindowState.Minimized
       ' Minimizing is not instant, so the pause keeps this form out of the screenshot.
       Threading.Thread.Sleep(500)
@@ -123,7 +123,7 @@ Public Class Form1
       _Form2.PictureBox1.Image = shot
       ' The window state is restored before the dialog opens, so this form returns to the size it
       ' had before.
-      Me.WindowState = ohne_Shnes_Sise
+      Me.WindowState = oldWindowState
       ApplicationActivate(Text)
       _Form2.ShowDialog()
       Dim oldImage As Image = PictureBox1.Image

@@ -75,7 +75,7 @@ Public Class DraveTo
                             End If
                         ElseIf TypeOf (mDictionaryEntry.Value) Is Bitmap Then
                             strKey = mDictionaryEntry.Key
-                            Dim strBmgValue As System.Drawing.Bitmap = mDictionaryEntry.Value
+                            Dim bmpValue As System.Drawing.Bitmap = mDictionaryEntry.Value
 
                             If isfound Then
                                 mDataRow = ds.Tables(0).Rows.Find(New Object() {filename, strKey})
@@ -87,21 +87,21 @@ Public Class DraveTo
                             ' keep their first values, even if this version's image has a
                             ' different size.
                             If Not mDataRow Is Nothing Then
-                                mDataRow(col) = strBmgValue
+                                mDataRow(col) = bmpValue
                             Else
                                 Dim added As DataRow = ds.Tables(0).NewRow()
                                 If isfound Then added("Filename") = filename
                                 added("Key") = strKey
                                 added("Type") = mDictionaryEntry.Value.GetType().ToString()
-                                added("Width") = strBmgValue.Size.Width
-                                added("Height") = strBmgValue.Size.Height
-                                added(col) = strBmgValue
+                                added("Width") = bmpValue.Size.Width
+                                added("Height") = bmpValue.Size.Height
+                                added(col) = bmpValue
 
                                 ds.Tables(0).Rows.Add(added)
                             End If
                         ElseIf TypeOf (mDictionaryEntry.Value) Is Icon Then
                             strKey = mDictionaryEntry.Key
-                            Dim strIcon As System.Drawing.Icon = mDictionaryEntry.Value
+                            Dim icoValue As System.Drawing.Icon = mDictionaryEntry.Value
                             If isfound Then
                                 mDataRow = ds.Tables(0).Rows.Find(New Object() {filename, strKey})
                             Else
@@ -111,15 +111,15 @@ Public Class DraveTo
                             If Not mDataRow Is Nothing Then
                                 ' Icons are stored as bitmaps in col, while Type still names the
                                 ' Icon type.
-                                mDataRow(col) = strIcon.ToBitmap()
+                                mDataRow(col) = icoValue.ToBitmap()
                             Else
                                 Dim added As DataRow = ds.Tables(0).NewRow()
                                 If isfound Then added("Filename") = filename
                                 added("Key") = strKey
                                 added("Type") = mDictionaryEntry.Value.GetType().ToString()
-                                added("Width") = strIcon.Size.Width
-                                added("Height") = strIcon.Size.Height
-                                added(col) = strIcon.ToBitmap()
+                                added("Width") = icoValue.Size.Width
+                                added("Height") = icoValue.Size.Height
+                                added(col) = icoValue.ToBitmap()
                                 ds.Tables(0).Rows.Add(added)
                             End If
                         End If

@@ -614,7 +614,7 @@ Public Class frmMain
       Dim nCmd As Integer = 0, sCmdErr As String = ""
       ' Files
       Dim lstFiles As List(Of String)
-      Dim sFileDummy As String, sFileExt As String
+      Dim sFileDummy As String, sParamKey As String
       ' Parameter für die Dateinamen
       Dim sExt As String, sFileNameNew As String
       Dim sDxfExt As String, sVdmExt As String, sCmdExt As String, sIniExt As String, sDatExt As String
@@ -1110,12 +1110,12 @@ Public Class frmMain
         For Each strKey In oDVal.Keys
           ' Each placeholder goes into the parameter file as a key without "$(" and ")". For
           ' example "$(LT_VORGANG\CONF_NO)" becomes "LT_VORGANG\CONF_NO=...".
-          sFileExt = strKey
-          sFileExt = Replace(sFileExt, "$(", "", , , CompareMethod.Text)
-          sFileExt = Replace(sFileExt, ")", "", , , CompareMethod.Text)
+          sParamKey = strKey
+          sParamKey = Replace(sParamKey, "$(", "", , , CompareMethod.Text)
+          sParamKey = Replace(sParamKey, ")", "", , , CompareMethod.Text)
           If StrComp(strKey, "$(Comment)", CompareMethod.Text) <> 0 Then
             ' Der Kommentar wird nicht in die Parameterdatei übernommen
-            sCmd &= vbCrLf & sFileExt & "=" & oDVal(strKey)
+            sCmd &= vbCrLf & sParamKey & "=" & oDVal(strKey)
           End If
         Next
         sParameterFile = sDirJob & "\" & sFileNameNew & "." & sCmdExt
@@ -1830,8 +1830,8 @@ Public Class frmMain
       Dim strMachine As String = drD("Machine")
       Dim drM As DataRow = _dtM.Rows.Find(strMachine)
       Dim oCamData As CamData = New CamData(_Country, drD, drM)
-      Dim x As CamFiles = New CamFiles(oCamData, intDepth, intFileSearchMode)
-      Dim lstFiles As List(Of String) = x.GetLstFileWithoutZipEntries()
+      Dim oCamFiles As CamFiles = New CamFiles(oCamData, intDepth, intFileSearchMode)
+      Dim lstFiles As List(Of String) = oCamFiles.GetLstFileWithoutZipEntries()
       For Each sItem As String In lstFiles
         EvteVik.FileDelete(sItem)
       Next
@@ -1999,15 +1999,14 @@ Public Class frmMain
     Dim dbCnn As DbConnection = Nothing
     Try
       ' Test mode copies randomly picked sample sets into the import folder under new numbers.
-      ' sDirError holds the import folder here.
-      Dim sDirError As String = StA("FolderPaths", "")
-      sDirError = EvteVik.PathReplacePlaceholder(sDirError)
-      If sDirError.Length = 0 Then
+      Dim sDirImport As String = StA("FolderPaths", "")
+      sDirImport = EvteVik.PathReplacePlaceholder(sDirImport)
+      If sDirImport.Length = 0 Then
         TxtFile.LogWrite(LogFile, "Error Method: " & GetMethod() & vbCrLf &
                          "Importverzeichnis fehlt!" & vbCrLf)
         Return (False)
       End If
-      If Not CheckDir(sDirError) Then
+      If Not CheckDir(sDirImport) Then
         Return (False)
       End If
 
@@ -2106,7 +2105,7 @@ Public Class frmMain
         End If
 
         iFilenameOrdernummer += 1
-        sRdyFile = Path.Combine(sDirError, iFilenameOrdernummer.ToString & ".rdy")
+        sRdyFile = Path.Combine(sDirImport, iFilenameOrdernummer.ToString & ".rdy")
         sXmlFile = Path.ChangeExtension(sRdyFile, ".xml")
         sDxfFile = Path.ChangeExtension(sRdyFile, ".dxf")
 
@@ -2123,7 +2122,7 @@ Public Class frmMain
         sPattern = "(?<=<AUFNR>)[0-9]*(?=<\/AUFNR>)"
         sXmlText = MelneNor.Text.GetRegexReplace(sXmlText, sPattern, iFilenameOrdernummer)
         sPattern = "(?<=<DXFPATH>).*(?=<\/DXFPATH>)"
-        sXmlText = MelneNor.Text.GetRegexReplace(sXmlText, sPattern, sDirError)
+        sXmlText = MelneNor.Text.GetRegexReplace(sXmlText, sPattern, sDirImport)
         sPattern = "(?<=<DXFFILE>).*(?=<\/DXFFILE>)"
         sXmlText = MelneNor.Text.GetRegexReplace(sXmlText, sPattern, iFilenameOrdernummer.ToString & ".dxf")
 

@@ -640,7 +640,7 @@ Public Class frmMain
             Dim strFileNcE As String = ""
             Dim strFileNcVersionJ As String = ""
             Dim strFileNcVersionV As String = ""
-            Dim intDataTypeIndex As Int32 = 0
+            Dim intDbVersion As Int32 = 0
             Dim strFilePdfOrg As String = ""
             Dim strFilePdfT As String = ""
             Dim strFilePdfJ As String = ""
@@ -786,7 +786,7 @@ Public Class frmMain
                 ' The stored VERSION is the baseline the file is compared against. Val turns
                 ' DBNull or text into 0. For a row inserted just above, it equals the file's own
                 ' version.
-                intDataTypeIndex = CInt(Val(CStr(clsDbPf.NZ(drD("Version"), ""))))
+                intDbVersion = CInt(Val(CStr(clsDbPf.NZ(drD("Version"), ""))))
 
                 Dim intV As Int32 = 0
                 ' A non-numeric version counts as 0 for all comparisons and folder names.
@@ -800,13 +800,13 @@ Public Class frmMain
                 ' Memo01 flags: 0 = version same as or newer than stored, 1 = older, 2 = not
                 ' numeric. New entries are prepended, so the newest comes first.
                 If Not blnVP Then
-                    strMemo01New = clsGlobal.GetString("msg_Memo01_02", Now(), oNc.Item("Version").NcValue, intDataTypeIndex)
+                    strMemo01New = clsGlobal.GetString("msg_Memo01_02", Now(), oNc.Item("Version").NcValue, intDbVersion)
                     intMemo01I = 2
-                ElseIf intV >= intDataTypeIndex Then
+                ElseIf intV >= intDbVersion Then
                     strMemo01New = clsGlobal.GetString("msg_Memo01_00", Now(), intV)
                     intMemo01I = 0
                 Else
-                    strMemo01New = clsGlobal.GetString("msg_Memo01_01", Now(), intV, intDataTypeIndex)
+                    strMemo01New = clsGlobal.GetString("msg_Memo01_01", Now(), intV, intDbVersion)
                     intMemo01I = 1
                 End If
 
@@ -908,10 +908,10 @@ Public Class frmMain
                     ' VERSION is only ever raised. The stored value becomes the larger of the
                     ' file's version and the stored one: stored 3 with file 2 keeps 3, and file 5
                     ' writes 5.
-                    If intV > intDataTypeIndex Then
+                    If intV > intDbVersion Then
                         cmdD.Parameters.Add(clsDbPf.CreatePara(cmdD, "@VERSION", oNc.Item("Version").DbValue))
                     Else
-                        cmdD.Parameters.Add(clsDbPf.CreatePara(cmdD, "@VERSION", intDataTypeIndex))
+                        cmdD.Parameters.Add(clsDbPf.CreatePara(cmdD, "@VERSION", intDbVersion))
                     End If
                     cmdD.Parameters.Add(clsDbPf.CreatePara(cmdD, "@ORDERNUMBER", oNc.Item("OrderNumber").DbValue))
                     cmdD.Parameters.Add(clsDbPf.CreatePara(cmdD, "@INTEGER03", oNc.Item("Integer03").DbValue))
@@ -938,10 +938,10 @@ Public Class frmMain
                     ' The cached row is kept in step with the database. A later file with the same
                     ' name in this run, for example from another machine, is then compared against
                     ' the updated version and memos.
-                    If intV > intDataTypeIndex Then
+                    If intV > intDbVersion Then
                         drD("VERSION") = intV
                     Else
-                        drD("VERSION") = intDataTypeIndex
+                        drD("VERSION") = intDbVersion
                     End If
 
                     drD("DATACOMMENT") = oNc.DbDataComment
@@ -1032,7 +1032,7 @@ Public Class frmMain
                 End If
 
                 ' Wenn akt. NC-Version gr??er oder gleich Version der Maschine:
-                If intV >= intDataTypeIndex Then
+                If intV >= intDbVersion Then
 
                     ' NC --> Staging Dir
                     strFileNcVersionV = ""
@@ -1101,7 +1101,7 @@ Public Class frmMain
                 ' "A1.nc" gets "A1.html".
                 Dim intOncVersion As Int32 = 0
                 Dim blnCanConvert As Boolean = Int32.TryParse(oNc.Item("Version").NcValue, intOncVersion)
-                If drD IsNot Nothing Then intDataTypeIndex = CInt(Val(CStr(clsDbPf.NZ(drD("Version"), ""))))
+                If drD IsNot Nothing Then intDbVersion = CInt(Val(CStr(clsDbPf.NZ(drD("Version"), ""))))
 
                 ' copy Files to Error Directory
                 strFileNcE = ""
@@ -1114,13 +1114,13 @@ Public Class frmMain
                     Dim strMemo01New As String = ""
                     Dim intMemo01I As Int32 = 0
                     If Not blnCanConvert Then
-                        strMemo01New = clsGlobal.GetString("msg_Memo01_02", Now(), oNc.Item("Version").NcValue, intDataTypeIndex)
+                        strMemo01New = clsGlobal.GetString("msg_Memo01_02", Now(), oNc.Item("Version").NcValue, intDbVersion)
                         intMemo01I = 2
-                    ElseIf intOncVersion >= intDataTypeIndex Then
+                    ElseIf intOncVersion >= intDbVersion Then
                         strMemo01New = clsGlobal.GetString("msg_Memo01_00", Now(), intOncVersion)
                         intMemo01I = 0
                     Else
-                        strMemo01New = clsGlobal.GetString("msg_Memo01_01", Now(), intOncVersion, intDataTypeIndex)
+                        strMemo01New = clsGlobal.GetString("msg_Memo01_01", Now(), intOncVersion, intDbVersion)
                         intMemo01I = 1
                     End If
 

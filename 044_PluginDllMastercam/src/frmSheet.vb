@@ -100,7 +100,7 @@ Public Class frmSheet
         End Try
     End Sub
 
-    Private Sub frmMain_KeyDown(ByVal sender As Object, ByVal e As KeyEventArgs) Handles Me.KeyDown
+    Private Sub frmSheet_KeyDown(ByVal sender As Object, ByVal e As KeyEventArgs) Handles Me.KeyDown
         Try
             ' Pressing Alt+F4 raises the FormClosing event with 
             ' CloseReason.ApplicationClosing. Pressing Ctrl+F4 
@@ -403,7 +403,7 @@ Public Class frmSheet
                 ' are appended at the end of the root.
                 Dim xeFirst As XElement = xml.Root.Element("NCFILE")
                 Dim tag As String = String.Empty
-                Dim intIndex As String = String.Empty
+                Dim strIndex As String = String.Empty
                 Dim text As String = String.Empty
                 Dim xe As XElement = Nothing
                 For Each col As DataColumn In Me.myPlugin.Parent.objCamData.drD.Table.Columns
@@ -411,7 +411,7 @@ Public Class frmSheet
                     ' "CAMMAN-TEXT06". Existing elements are only overwritten when the text
                     ' differs.
                     tag = "CAMMAN-" & col.ColumnName.ToUpper
-                    intIndex = String.Empty
+                    strIndex = String.Empty
                     text = Me.myPlugin.Parent.objCamData.drD.Item(col.ColumnName).ToString
                     xe = xml.Root.Element(tag)
                     If xe IsNot Nothing Then
@@ -430,7 +430,7 @@ Public Class frmSheet
                 Next
                 'USER-VARIABLE
                 tag = "CAMMAN-WSK"
-                intIndex = String.Empty
+                strIndex = String.Empty
                 text = WSK
                 ' The WSK summary from GetWSK is written under CAMMAN-WSK, using the same
                 ' update-or-insert rule as the columns.

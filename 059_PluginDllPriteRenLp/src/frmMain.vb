@@ -833,11 +833,11 @@ Public Class frmMain
     ''' "LP__Board" gives "".
     ''' </summary>
     Private Function GetKurztext(ByVal Kurztext As String) As String
-        Dim ValueName As String() = Kurztext.Split(" "c, "_"c)
+        Dim Parts As String() = Kurztext.Split(" "c, "_"c)
 
-        For i As Integer = 0 To ValueName.Count - 1
-            If Not (ValueName(i).ToLower Like "lp" Or ValueName(i).ToLower Like "*best*ckt*") Then
-                Return ValueName(i)
+        For i As Integer = 0 To Parts.Count - 1
+            If Not (Parts(i).ToLower Like "lp" Or Parts(i).ToLower Like "*best*ckt*") Then
+                Return Parts(i)
             End If
         Next
         Return Kurztext

@@ -161,8 +161,7 @@ Public Class clsMain
             clsGlobal.MultiProgramCallValuesField = clsGlobal.StACam.Prop("MultiProgramCallValuesField", "")
 
             'DataCnn
-            Dim _DataCnnStr As String = clsGlobal.StACam.Prop("DcCnn", "")
-            Dim _DataCnn As New BrariTro.BrariTroCls(_DataCnnStr)
+            Dim _DataCnn As New BrariTro.BrariTroCls(clsGlobal.StACam.Prop("DcCnn", ""))
             _DataCnn.Init()
             _DataCnnKey = _DataCnn.DataCnnKey
 
@@ -270,10 +269,9 @@ Public Class clsMain
     Private Shared Sub GetPepsCamStatus()
 
         Try
-            Const subKey As String = clsMain._RegSecKeyCamman
             Dim rKey As RegistryKey = RegistryKey.OpenBaseKey(RegistryHive.CurrentUser, RegistryView.Registry32)
             If (rKey Is Nothing) Then Exit Try
-            Dim rSubKey As RegistryKey = rKey.OpenSubKey(subKey, False)
+            Dim rSubKey As RegistryKey = rKey.OpenSubKey(_RegSecKeyCamman, False)
             If (rSubKey IsNot Nothing) Then
 
                 _Active = Val(rSubKey.GetValue("Active"))
@@ -912,16 +910,16 @@ Public Class clsMain
     ''' </summary>
     Private Shared Function DbCaptions() As Boolean
 
-        Dim dblTab As DataTable = Nothing
+        Dim dtLayCol As DataTable = Nothing
 
         Try
             Dim _DsLayCols As New JalleLia.DsLayCols
             _DsLayCols.DataLoadLocalize()
-            dblTab = _DsLayCols.Tables("LayCol")
-            File.AppendAllText(_txtResult, String.Format("count={0}", dblTab.Rows.Count) & ControlChars.CrLf, _encoding)
+            dtLayCol = _DsLayCols.Tables("LayCol")
+            File.AppendAllText(_txtResult, String.Format("count={0}", dtLayCol.Rows.Count) & ControlChars.CrLf, _encoding)
 
-            For Each drlwK As DataRow In dblTab.Rows
-                File.AppendAllText(_txtResult, String.Format("{0}={1}", MelneNor.Common.NZ(drlwK("Key"), ""), MelneNor.Common.NZ(drlwK("Caption"), "")) & ControlChars.CrLf, _encoding)
+            For Each drLayCol As DataRow In dtLayCol.Rows
+                File.AppendAllText(_txtResult, String.Format("{0}={1}", MelneNor.Common.NZ(drLayCol("Key"), ""), MelneNor.Common.NZ(drLayCol("Caption"), "")) & ControlChars.CrLf, _encoding)
             Next
 
             Return True
@@ -1001,35 +999,35 @@ Public Class clsMain
     ''' Nothing becomes DBNull. Int16 and Integer are parsed with the current culture and throw on
     ''' non-numbers; the caller reports that as err=.
     ''' </summary>
-    Private Shared Function DbCreateParameter2(ByRef dbCmd As IDbCommand, ByVal strParameterName As String, ByVal objParameterValue As String, ByVal objType As Type) As IDbDataParameter
+    Private Shared Function DbCreateParameter2(ByRef dbCmd As IDbCommand, ByVal strParameterName As String, ByVal strParameterValue As String, ByVal objType As Type) As IDbDataParameter
 
         Dim dbParameter As IDbDataParameter = dbCmd.CreateParameter()
         dbParameter.ParameterName = strParameterName
 
-        If objParameterValue Is Nothing OrElse objParameterValue.Length = 0 Then
+        If strParameterValue Is Nothing OrElse strParameterValue.Length = 0 Then
             dbParameter.Value = DBNull.Value
         Else
             If objType = GetType(Int16) Then
-                dbParameter.Value = Int16.Parse(objParameterValue)
+                dbParameter.Value = Int16.Parse(strParameterValue)
 
             ElseIf objType = GetType(Integer) Then
-                dbParameter.Value = Integer.Parse(objParameterValue)
+                dbParameter.Value = Integer.Parse(strParameterValue)
 
             ElseIf objType = GetType(Double) Then 'Nachkommrstellen
                 ' Val accepts only "." as decimal separator, so a comma is turned into one first:
                 ' "12,5" gives 12.5. Val does not throw; text without leading digits gives 0. The
                 ' result is a Double for Decimal columns too.
-                dbParameter.Value = Val(objParameterValue.Replace(",", "."))
+                dbParameter.Value = Val(strParameterValue.Replace(",", "."))
 
             ElseIf objType = GetType(Decimal) Then
-                dbParameter.Value = Val(objParameterValue.Replace(",", "."))
+                dbParameter.Value = Val(strParameterValue.Replace(",", "."))
 
             ElseIf objType = GetType(DateTime) Then
                 ' DateTime.Parse reads the text in the current culture's date format.
-                dbParameter.Value = BrariTro.clsDbPf.GetDateTime(DateTime.Parse(objParameterValue))
+                dbParameter.Value = BrariTro.clsDbPf.GetDateTime(DateTime.Parse(strParameterValue))
             Else
                 ' All other types, strings included, pass the text unchanged.
-                dbParameter.Value = objParameterValue
+                dbParameter.Value = strParameterValue
             End If
         End If
         Return dbParameter

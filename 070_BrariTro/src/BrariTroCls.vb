@@ -558,13 +558,13 @@ Public Class BrariTroCls
             arySearchTables = New String() {"NCDATA", "NESTORD", "DATA"}
             DicAddTable(dic, arySearchTables, cnn)
 
-            'GICL-Datenbank (Connection-Dictionary-Version 3.x Update LORVOTRO-103702)
+            'GICL-Datenbank (Connection-Dictionary-Version 3.x)
             If dic.Count = 0 Then
                 arySearchTables = New String() {"NC_DATA"}
                 DicAddTable(dic, arySearchTables, cnn)
             End If
 
-            'Access-Datenbank (Connection-Dictionary-Version 3.x Update LORVOTRO-103702)
+            'Access-Datenbank (Connection-Dictionary-Version 3.x)
             If dic.Count = 0 Then
                 'alte Version (3.5.x) [Tests: OK]
                 arySearchTables = New String() {"NC-Datenbank"}
@@ -714,9 +714,8 @@ Public Class BrariTroCls
                 cnn.Open()
             End If
             For Each strTable As String In aryTables
-                Dim strMin1Record1 As String = String.Format(strMin1Record, strTable)
                 Dim cmd As DbCommand = cnn.CreateCommand
-                cmd.CommandText = strMin1Record1
+                cmd.CommandText = String.Format(strMin1Record, strTable)
                 Try
                     Dim i As Integer = cmd.ExecuteNonQuery
                     Exit For

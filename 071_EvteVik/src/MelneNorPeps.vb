@@ -237,10 +237,10 @@ Public Class MelneNorPeps
     ''' </summary>
     Private Shared Sub FillDtPepsFromRegistry(ByRef bolIsX64 As Boolean)
         Dim strLastInstalledVersionValue As String = ""
-        Dim strPrefix As String = "_X86"
+        Dim strSuffix As String = "_X86"
         Dim view As RegistryView = RegistryView.Registry32
         If bolIsX64 Then
-            strPrefix = "_X64"
+            strSuffix = "_X64"
             view = RegistryView.Registry64
         End If
         Dim localMachineKey As RegistryKey = RegistryKey.OpenBaseKey(RegistryHive.LocalMachine, view)
@@ -266,7 +266,7 @@ Public Class MelneNorPeps
                             If Not IsDBNull(dr("InstallPath")) Then
                                 Dim sFile As String = Path.Combine(EvteVik.PathPurge(dr("InstallPath").ToString.Trim), "system\solidcuta.exe")
                                 If System.IO.File.Exists(sFile) Then
-                                    dr("ID") = strVersionKey & strPrefix
+                                    dr("ID") = strVersionKey & strSuffix
                                     dr("Version") = strVersionKey
                                     dr("IsX64") = bolIsX64
 

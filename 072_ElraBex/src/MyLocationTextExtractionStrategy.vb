@@ -99,10 +99,10 @@ Public Class MyLocationTextExtractionStrategy
     End Sub
 
     Public Function GetResultantText() As String Implements ITextExtractionStrategy.GetResultantText
-        ' lastY is a tolerance of 2 units, not a position. A chunk joins the current run only if
-        ' its rounded Y is strictly within 2 of the previous chunk's Y. Its X must also be within
-        ' 2 of the previous chunk's rounded end.
-        Dim lastY As Single = 2
+        ' A chunk joins the current run only if its rounded Y is strictly within the tolerance of
+        ' the previous chunk's Y. Its X must also be within the tolerance of the previous chunk's
+        ' rounded end.
+        Dim tolerance As Single = 2
         Dim lastX As Single = 0
         Dim tmpY As Single = 0
         Dim strBuilder As New StringBuilder
@@ -113,10 +113,10 @@ Public Class MyLocationTextExtractionStrategy
             Dim x As Single = CSng(Math.Round((CDbl(textChunk.Rect.GetX())), 0))
             Dim y As Single = CSng(Math.Round((CDbl(textChunk.Rect.GetY())), 0))
 
-            If (tmpY - lastY < y) And (y < tmpY + lastY) Then 'Y-Achse gleich
+            If (tmpY - tolerance < y) And (y < tmpY + tolerance) Then 'Y-Achse gleich
                 ' Example: the previous chunk ends at x=120 on y=500. A chunk at x=121, y=501 is
                 ' appended, while one at x=123 starts a new row.
-                If (lastX - lastY < x) And (x < lastX + lastY) Then  'X-Achse gleich
+                If (lastX - tolerance < x) And (x < lastX + tolerance) Then  'X-Achse gleich
                     strBuilder.Append(textChunk.Text)
                 Else    'Textbeginn X-Achse
                     ' Page, X and Y form the primary key, so a second row at the same position

@@ -644,14 +644,12 @@ Public Class dlgPdfExtractionSettings
             Me.UseWaitCursor = True
 
             Dim DictImage As New Dictionary(Of Integer, Bitmap)
-            ' This local shadows the field of the same name; Me._DtPdf below is the field that
-            ' UltraGrid2 is bound to.
-            Dim _DtPdf As DataTable = LorvotroPdfExtraction.PdfToTable(_PdfFile, 1, 3, DictImage)
+            Dim dtPdfRead As DataTable = LorvotroPdfExtraction.PdfToTable(_PdfFile, 1, 3, DictImage)
 
             ' Clear and Merge refill the same DataTable instance the grid is bound to; assigning a
             ' new table to the field would leave UltraGrid2 on the old one.
             Me._DtPdf.Clear()
-            Me._DtPdf.Merge(_DtPdf)
+            Me._DtPdf.Merge(dtPdfRead)
             ' Merged rows are marked unchanged, since this table only mirrors what was read from
             ' the PDF.
             Me._DtPdf.AcceptChanges()
@@ -869,8 +867,7 @@ Public Class dlgPdfExtractionSettings
             mAnchor = e.Location
             mRec.Width = 0
             mRec.Height = 0
-            Dim ss As String = String.Format("{0},{1}", e.X, e.Y)
-            StatusText(ss)
+            StatusText(String.Format("{0},{1}", e.X, e.Y))
 
         Catch ex As Exception
 
@@ -887,8 +884,7 @@ Public Class dlgPdfExtractionSettings
     Private Sub UctrlPanel1_MouseMove(sender As Object, e As MouseEventArgs) Handles UctrlPanel1.MouseMove
 
         If (e.Button = Windows.Forms.MouseButtons.Left) Then
-            Dim ss As String = String.Format("{0},{1}", e.X, e.Y)
-            StatusText(ss)
+            StatusText(String.Format("{0},{1}", e.X, e.Y))
             ' Left of the press point, X moves to the pointer; Width is always the distance
             ' from the press point. Example: press at (100,50) and drag to (160,90) gives X 100,
             ' Width 60, Height 40, while dragging from that press point to x 80 gives X 80, Width
@@ -948,8 +944,8 @@ Public Class dlgPdfExtractionSettings
 
     Private Function GetDtPdfResult() As DataTable
 
-        Dim _DtPdfResult As New DataTable("PdfResult")
-        With _DtPdfResult
+        Dim dtPdfResult As New DataTable("PdfResult")
+        With dtPdfResult
             .Columns.Add("Name")
             .Columns.Add("Value")
             ' Name is the primary key, so a name added twice raises a constraint error in
@@ -957,9 +953,9 @@ Public Class dlgPdfExtractionSettings
             .PrimaryKey = {.Columns("Name")}
         End With
 
-        MyLocationTextExtractionStrategy.Localize(_DtPdfResult)
+        MyLocationTextExtractionStrategy.Localize(dtPdfResult)
 
-        Return _DtPdfResult
+        Return dtPdfResult
 
     End Function
 

@@ -232,7 +232,7 @@ Public Class dlgPdfSettings
                     ' A missing entry yields 0, and only positive heights are applied, so the
                     ' layout's own filter row height stays in that case.
                     Dim _RowHeight As Integer = CInt(clsGlobal.StU.Item(Me.Name & ".UltraGrid1.RowHeight", 0))
-                    If _RowHeight > 0 Then 'Fehler 5094, 6631
+                    If _RowHeight > 0 Then
                         .DisplayLayout.Rows.FilterRow.Height = _RowHeight
                     End If
                     ' Every cell change is written to DtPdf at once, so AfterCellUpdate recomputes
@@ -348,9 +348,9 @@ Public Class dlgPdfSettings
             If dlg.ShowDialog(Me) = Windows.Forms.DialogResult.OK Then
                 Dim sValue As String = dlg.Key
                 Dim iIndex As Integer = txtBx.SelectionStart
-                Dim sLen As Integer = txtBx.SelectionLength
-                If sLen > 0 Then
-                    txtBx.Text = txtBx.Text.Remove(iIndex, sLen)
+                Dim iLen As Integer = txtBx.SelectionLength
+                If iLen > 0 Then
+                    txtBx.Text = txtBx.Text.Remove(iIndex, iLen)
                     ' Assigning Text moves the caret, so it is put back where the removed
                     ' selection began. The placeholder then replaces the selection instead of
                     ' landing at the start of the text.
@@ -576,18 +576,18 @@ Public Class dlgPdfSettings
             If Me.DtPdf.GetChanges Is Nothing Then Exit Try
             Me.UseWaitCursor = True
 
-            Dim dicdeleted As New Dictionary(Of String, String)
-            Dim dicupdated As New Dictionary(Of String, String)
-            ' Fills the deleted and updated key maps from DtPdf. The result decides the target:
-            ' True writes into the PDF template itself, False writes the companion XML only.
-            Dim binupdate As Boolean = ElraBex.GetDicPdfChanges(Me.DtPdf, dicdeleted, dicupdated)
+            Dim dicPdfKey As New Dictionary(Of String, String)
+            Dim dicPdfTu As New Dictionary(Of String, String)
+            ' Fills the maps of renamed keys and changed tooltips from DtPdf. The result decides the
+            ' target: True writes into the PDF template itself, False writes the companion XML only.
+            Dim binupdate As Boolean = ElraBex.GetDicPdfChanges(Me.DtPdf, dicPdfKey, dicPdfTu)
 
             Dim strmsg As String = clsGlobal.Rm.GetString("Msg_Save_Xml", "Änderungen in XML-Datei zu PDF-Vorlagedatei speichern?")
             If binupdate Then strmsg = clsGlobal.Rm.GetString("Msg_Save_Pdf", "Änderungen in PDF-Vorlagedatei speichern?")
             Select Case MsgBox(strmsg, MsgBoxStyle.YesNoCancel, clsGlobal.Rm.GetString("Msg_Question", "Frage"))
                 Case MsgBoxResult.Yes
                     If binupdate Then
-                        ElraBex.TplPdfSave(PdfTemplate, dicdeleted, dicupdated)
+                        ElraBex.TplPdfSave(PdfTemplate, dicPdfKey, dicPdfTu)
                     Else
                         ' Same folder and base name as the template, for example "C:\T\form.pdf"
                         ' gives "C:\T\form.xml".
