@@ -160,10 +160,9 @@ Public Class Plugin
 
   Public ReadOnly Property Caption() As String Implements PluginIface.PluginCtlIface.IPlugin.Caption
     Get
-      Dim Name As String = Assembly.GetExecutingAssembly().GetName().Name
       ' Falls back to the assembly name without "PluginCtl", e.g. "PluginCtlInventorView" gives
       ' "InventorView".
-      Return clsGlobal.RmI.GetString("Caption", Name.Replace("PluginCtl", ""))
+      Return clsGlobal.RmI.GetString("Caption", Assembly.GetExecutingAssembly().GetName().Name.Replace("PluginCtl", ""))
     End Get
   End Property
 

@@ -91,7 +91,7 @@ Public Class clsDcam
 
     Select Case Path.GetExtension(sFullFileSrc).ToUpper
       Case ".SLDPRT"
-        thedoc = _DcamApp.OpenDoc6(sFullFileSrc, 1, 0, "", ierr, iwarn)
+        thedoc = _DcamApp.OpenDoc6(sFullFileSrc, CInt(SldWorks.swDocumentTypes_e.swDocPART), 0, "", ierr, iwarn)
       Case ".SAT"
         _DcamApp.LoadFile2(sFullFileSrc, "r")
         thedoc = _DcamApp.ActiveDoc

@@ -113,9 +113,9 @@ Public Class clsSldWorks
       ' Upper-casing makes the extension match case-insensitive.
       Select Case IO.Path.GetExtension(sFullFileSrc).ToUpper
         Case ".SLDPRT", ".SLDASM"
-          _DocSrc = _SwApp.OpenDoc6(sFullFileSrc, 1, 0, "", llErrors, llWarnings)
+          _DocSrc = _SwApp.OpenDoc6(sFullFileSrc, CInt(SldWorks.swDocumentTypes_e.swDocPART), 0, "", llErrors, llWarnings)
         Case ".SLDDRW"
-          _DocSrc = _SwApp.OpenDoc6(sFullFileSrc, 3, 0, "", llErrors, llWarnings)
+          _DocSrc = _SwApp.OpenDoc6(sFullFileSrc, CInt(SldWorks.swDocumentTypes_e.swDocDRAWING), 0, "", llErrors, llWarnings)
         Case ".SAT"
           _SwApp.LoadFile2(sFullFileSrc, "r")
           ' LoadFile2 returns no document here; this relies on the imported file becoming the

@@ -82,10 +82,9 @@ Public Class dlgPrint
             End If
             ' Cleanup in tempFolder
             For Each f In System.IO.Directory.GetFiles(folderTemp, "*.pdf")
-                Dim file As String = f
                 ' This also removes the merged output of the previous run; a PDF still held open
                 ' by a viewer makes Delete throw into the outer Catch.
-                System.IO.File.Delete(file)
+                System.IO.File.Delete(f)
             Next
 
             ' All files to print

@@ -523,7 +523,7 @@ Public Class dlgError
             For Each cell As UltraGridCell In UltraGrid2.Rows(0).Cells
                 ' Only fields the original file sets can be edited; the others are disabled and
                 ' greyed.
-                If CType(_NcOrg.ContainsKey(cell.Column.Key), Boolean) Then
+                If _NcOrg.ContainsKey(cell.Column.Key) Then
                     If _NcOrg(cell.Column.Key).IsSet Then
                         cell.Activation = Activation.AllowEdit
                         cell.Appearance.ResetBackColor()
@@ -537,7 +537,7 @@ Public Class dlgError
             ' _NcNew is rebuilt from the grid on every check. Only fields set in the original are
             ' copied, so unset fields keep the defaults of a new clsNc.
             For Each col As DataColumn In drNc.Table.Columns
-                If CType(_NcNew.ContainsKey(col.ColumnName), Boolean) Then
+                If _NcNew.ContainsKey(col.ColumnName) Then
                     If _NcOrg(col.ColumnName).IsSet Then
                         _NcNew(col.ColumnName).NcValue = drNc(col.ColumnName).ToString
                     End If
@@ -556,7 +556,7 @@ Public Class dlgError
                 OK_Button.Enabled = False
                 drNc.RowError = strErr
                 For Each col As DataColumn In drNc.Table.Columns
-                    If CType(_NcNew.ContainsKey(col.ColumnName), Boolean) Then
+                    If _NcNew.ContainsKey(col.ColumnName) Then
                         If _NcNew(col.ColumnName).Err.Count > 0 Then
                             drNc.SetColumnError(col, String.Join(vbCrLf, _NcNew(col.ColumnName).Err.ToArray))
                         End If
@@ -973,7 +973,7 @@ Public Class dlgError
                     ' the values parsed from the file.
                     Dim NewRow As DataRow = _dsNc.Tables("ITEM").Rows.Add(New Object() {n.Name})
                     For Each col As DataColumn In NewRow.Table.Columns
-                        If CType(_NcOrg.ContainsKey(col.ColumnName), Boolean) Then
+                        If _NcOrg.ContainsKey(col.ColumnName) Then
                             NewRow(col.ColumnName) = _NcOrg(col.ColumnName).NcValue
                         End If
                     Next

@@ -33,8 +33,8 @@ Public Class clsMain
 
   ''' <summary>
   ''' The ordinals are stored as integers in Extra.Integer01 and Status.Status, and Main compares
-  ''' them as raw numbers (5 = NcCreate, 9 = NcInProduction, 13 = SapBooked), so members must not be
-  ''' reordered or inserted.
+  ''' the stored numbers with these members (and /Cmd 13 books a job as SapBooked), so members must
+  ''' not be reordered or inserted.
   ''' </summary>
   Public Enum enumSapStatus As Integer
     DxfInProcess
@@ -228,7 +228,7 @@ Public Class clsMain
       ' Redord einlesen
       Dim dr As DataRow
       ' Only the first row counts; with no matching row iNcStatus stays 0, which passes neither
-      ' the 5 nor the 9 check.
+      ' the NcCreate nor the NcInProduction check.
       For Each dr In dt.Rows
         iNcStatus = CInt(Val(NZ(dr(0), "0")))
         Exit For
@@ -237,14 +237,14 @@ Public Class clsMain
       If iCmd = 0 Then
         ' Nc Status kontrollieren (Fertigungstyp!)
         If dicArgs("FTYP").Trim.ToUpper = "MANUELL" Or dicArgs("FTYP").Trim.ToUpper = "AUTO" Then
-          ' 5 is NcCreate: only a job whose NC has been created can be sent to the machine.
-          If iNcStatus = 5 Then
+          ' Only a job whose NC has been created can be sent to the machine.
+          If iNcStatus = enumSapStatus.NcCreate Then
             ' Nc an die Maschine übertragen
 
             Dim retVal As MsgBoxResult = MsgBoxResult.Ok
             ' For AUTO the user must confirm the switch to MANUELL; Cancel ends the run without
             ' copying or writing anything.
-            If dicArgs("FTYP").Trim.ToUpper = "AUTO" And iNcStatus = 5 Then
+            If dicArgs("FTYP").Trim.ToUpper = "AUTO" And iNcStatus = enumSapStatus.NcCreate Then
               retVal = MyMsgBox.Show("Die Fertigungstyp zur Rückmeldenummer '" & dicArgs("RNR") & " ist 'AUTO'!" & vbCrLf & vbCrLf & "Soll der Fertigungstyp in 'MANUELL' geändert werden?",
                                      MsgBoxStyle.OkCancel + MsgBoxStyle.Question + MsgBoxStyle.SystemModal)
             End If
@@ -313,9 +313,8 @@ Public Class clsMain
         ' NC Status in den Primär/Sekundär-Daten setzen
         SetNcDataInteger01(dbCnn, dicArgs("Filename"), enumSapStatus.SapBooked)
       ElseIf dicArgs("FTYP").Trim.ToUpper = "MANUELL" Then
-        ' 9 is NcInProduction, so only a job already sent to the machine can be closed (status
-        ' 11).
-        If iNcStatus = 9 Then
+        ' Only a job already sent to the machine (NcInProduction) can be closed (NcClosed).
+        If iNcStatus = enumSapStatus.NcInProduction Then
           ' Nc als erledigt markieren
           SetNcStatus(dbCnnStatus, dicArgs("RNR"), DateAndTime.Now, enumSapStatus.NcClosed, "CAMMAN")
           ' NC Status in den Primär/Sekundär-Daten setzen

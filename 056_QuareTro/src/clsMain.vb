@@ -25,7 +25,7 @@ Public Class clsMain
             If _Command.Length > 0 Then Clipboard.SetText(_Command)
             Dim iFilters As Generic.Dictionary(Of String, String)
             iFilters = MelneNor.Common.GetCommandLineArgs(_Command)
-            If iFilters.ContainsKey("hwnd") Then _Hwnd = CLng(CStr(iFilters("hwnd")))
+            If iFilters.ContainsKey("hwnd") Then _Hwnd = CLng(iFilters("hwnd"))
 
             Dim iFilter As String = ""
             If iFilters.ContainsKey("filter") Then iFilter = iFilters("filter")

@@ -64,7 +64,6 @@ Public Class clsGlobal
     ''' string.
     ''' </summary>
     Public Shared Function GetMethod() As String
-        Dim methodName As String = String.Empty
         Dim methodList As New List(Of String)
         Try
             Dim st As New StackTrace(True)
@@ -84,8 +83,7 @@ Public Class clsGlobal
             If methodList.Count > 0 Then
                 methodList.RemoveAt(0)
             End If
-            methodName = Join(methodList.ToArray(), ".")
-            Return methodName
+            Return Join(methodList.ToArray(), ".")
         Catch ex As Exception
             Return String.Empty
         End Try

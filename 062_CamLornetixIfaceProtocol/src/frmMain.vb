@@ -135,8 +135,7 @@ Public Class frmMain
             Dim listProtocolFiles As New List(Of String)
             ' Several patterns may be separated by semicolons, e.g. "*p.*;*.pdf". A file that
             ' matches more than one pattern is listed only once.
-            Dim FiltersProtocol() As String = _FiltersProtocol.Split(";")
-            For Each strFilter As String In FiltersProtocol
+            For Each strFilter As String In _FiltersProtocol.Split(";")
                 For Each strFound As String In IO.Directory.GetFiles(_DirProtocol, strFilter, SearchOption.TopDirectoryOnly)
                     If Not listProtocolFiles.Contains(strFound) Then
                         listProtocolFiles.Add(strFound)

@@ -39,8 +39,7 @@ Public Module EvteVik
     ''' The running program's file.
     ''' </summary>
     Public Function AsmFile() As String
-        Dim asm As Assembly = If(Assembly.GetEntryAssembly(), Assembly.GetCallingAssembly())
-        Return asm.Location
+        Return If(Assembly.GetEntryAssembly(), Assembly.GetCallingAssembly()).Location
     End Function
 
     ''' <summary>

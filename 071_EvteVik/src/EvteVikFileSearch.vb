@@ -1032,7 +1032,7 @@ Public Class EvteVikFileSearch
             ' DirectoryTimeout as {1}, and any other value gets a generic one. All three are
             ' recorded as OperationCanceledException and not thrown, so GetFiles2 goes on with the
             ' other roots.
-            If fileSearch.RootStatus = 0 Then
+            If fileSearch.RootStatus = enumRootStatus.NotExists Then
                 ' Write to the list of exeptions.
                 _Exeptions.Add(New OperationCanceledException(String.Format("Directory does not exist! DirectoryExists('{0}') .", fileSearch.Root, DirectoryTimeout.ToString)))
 

@@ -105,7 +105,7 @@ Namespace Excel
     Public Function Add(Optional Template As Object = Nothing) As Workbook
       Dim xl = If(Template Is Nothing, New XLWorkbook(), New XLWorkbook(CStr(Template)))
       If Template Is Nothing Then xl.AddWorksheet("Sheet1")
-      Dim wb As New Workbook(_App, xl, Nothing, $"Book{List.Count + 1}", If(Template IsNot Nothing AndAlso CStr(Template).EndsWith("m", StringComparison.OrdinalIgnoreCase), 52, 51), CStr(Template))
+      Dim wb As New Workbook(_App, xl, Nothing, $"Book{List.Count + 1}", If(Template IsNot Nothing AndAlso CStr(Template).EndsWith("m", StringComparison.OrdinalIgnoreCase), Microsoft.Office.Interop.Excel.XlFileFormat.xlOpenXMLWorkbookMacroEnabled, Microsoft.Office.Interop.Excel.XlFileFormat.xlOpenXMLWorkbook), CStr(Template))
       List.Add(wb)
       _App.Refresh()
       Return wb
@@ -121,7 +121,7 @@ Namespace Excel
         ' ClosedXML keeps the stream it loaded from for a later save: a copy in memory.
         xl = New XLWorkbook(New MemoryStream(File.ReadAllBytes(Filename)))
       End If
-      Dim fileFormat As Integer = If(Filename.EndsWith(".xls", StringComparison.OrdinalIgnoreCase), 56, If(Filename.EndsWith("m", StringComparison.OrdinalIgnoreCase), 52, 51))
+      Dim fileFormat As Integer = If(Filename.EndsWith(".xls", StringComparison.OrdinalIgnoreCase), Microsoft.Office.Interop.Excel.XlFileFormat.xlExcel8, If(Filename.EndsWith("m", StringComparison.OrdinalIgnoreCase), Microsoft.Office.Interop.Excel.XlFileFormat.xlOpenXMLWorkbookMacroEnabled, Microsoft.Office.Interop.Excel.XlFileFormat.xlOpenXMLWorkbook))
       Dim wb As New Workbook(_App, xl, Filename, Path.GetFileName(Filename), fileFormat, Filename)
       List.Add(wb)
       _App.Refresh()

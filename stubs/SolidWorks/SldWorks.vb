@@ -173,7 +173,7 @@ Namespace SldWorks
     End Function
 
     Public Function Save() As Boolean
-      Return Save3(1, 0, 0)
+      Return Save3(swSaveAsOptions_e.swSaveAsOptions_Silent, 0, 0)
     End Function
 
     ''' <summary>Writes the document under a new name: a copy of its file or template.</summary>

@@ -903,7 +903,7 @@ namespace Infragistics.Win.UltraWinGrid
             if (row.ListObject == null) return -1;
             if (row.ParentRow == null)
             {
-                IList l = (IList)_cm?.List ?? ListBindingHelper.GetList(_dataSource, _dataMember) as IList;
+                IList l = _cm?.List ?? ListBindingHelper.GetList(_dataSource, _dataMember) as IList;
                 if (l != null)
                 {
                     if (row.DgvRow != null && row.DgvRow.Index >= 0 && row.DgvRow.Index < l.Count && ReferenceEquals(l[row.DgvRow.Index], row.ListObject)) return row.DgvRow.Index;
