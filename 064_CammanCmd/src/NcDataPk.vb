@@ -69,7 +69,7 @@ Public Class NcDataPk
 
 
             ' Mode 0 steps forward from value until it reaches one not already stored.
-            If objNcDataPk.PrimaryKeyMode = clsPGData.enumPrimaryKeyMode.Standard Then
+            If objNcDataPk.PrimaryKeyMode = 0 Then
                 ' Both columns are merged so the new key is free both as a file name and as a
                 ' program number.
                 If objNcDataPk.PrimaryKeySynchron Then
