@@ -141,14 +141,7 @@ Partial Public Class AddinProgramsTests
         dt.Rows.Add(4, "T4", "UserDocumentTemplates", "", "", "Templates", "DU", "Part", ".TopPrt", 11, "Document")
         Dim lstBoxes As New List(Of String)
         Dim lstKeys As New List(Of String)
-        Using dlg As Form = CType(Activator.CreateInstance(asm.GetType("PluginExeTopSolid7." & strDlg)), Form), tmr As New Timer With {.Interval = 100}
-            AddHandler tmr.Tick, Sub()
-                                     For Each f As Form In Application.OpenForms.Cast(Of Form).Where(Function(x) x.GetType.Name = "MessageBoxForm").ToList
-                                         lstBoxes.Add(CStr(f.GetType.GetField("msgbox_text", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).GetValue(f)))
-                                         f.Close()
-                                     Next
-                                 End Sub
-            tmr.Start()
+        Using dlg As Form = CType(Activator.CreateInstance(asm.GetType("PluginExeTopSolid7." & strDlg)), Form), tmr As Timer = XlsxListPluginsTests.AnswerMessageBox(DialogResult.Cancel, lstBoxes)
             CObj(dlg).pDt = dt
             dlg.Show()
             Dim Walk As Action(Of Infragistics.Win.UltraWinTree.TreeNodesCollection) = Nothing

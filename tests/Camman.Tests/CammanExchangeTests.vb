@@ -97,10 +97,15 @@ Public Class CammanExchangeTests
         Assert.Equal("", t.ErrMsg)
     End Sub
 
-    Private Function CamFilesOf(ByVal dc As BrariTroCls, ByVal strFilename As String) As List(Of String)
+    ''' <summary>The DsNcData frmMdi.GetDsFromDb loads from dc.</summary>
+    Private Function DsFromDb(ByVal dc As BrariTroCls) As DsNcData
         _Frm.GetType.GetField("_dbDc", BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(_Frm, dc)
         Dim mi As MethodInfo = _Frm.GetType.GetMethod("GetDsFromDb", BindingFlags.NonPublic Or BindingFlags.Instance)
-        Dim ds As DsNcData = Task.Run(Function() CType(mi.Invoke(_Frm, {Nothing}), DsNcData)).Result
+        Return Task.Run(Function() CType(mi.Invoke(_Frm, {Nothing}), DsNcData)).Result
+    End Function
+
+    Private Function CamFilesOf(ByVal dc As BrariTroCls, ByVal strFilename As String) As List(Of String)
+        Dim ds As DsNcData = DsFromDb(dc)
         Dim cf As New CamFiles(New CamData("049", ds.Tables("NcData").Rows.Find(strFilename)), -1, 0)
         Return cf.dicFile.Keys.Select(Function(f) Path.GetFileName(f)).OrderBy(Function(f) f).ToList
     End Function
@@ -115,19 +120,10 @@ Public Class CammanExchangeTests
         Dim dc As BrariTroCls = NewDb("M.accdb")
         Sql(dc, "INSERT INTO MACHINE (Machine, DirectoryType, PepsDirectory, NcDirectory, ExportDirectory, PepsFileExtension, NcFileExtension) VALUES ('Laser', 0, '', @p0, @p1, 'dat', 'nc')", strNc, Path.Combine(_Dir, "Exp", "$(Filename)"))
         Sql(dc, "INSERT INTO NCDATA (Filename, Programnumber, Machine, MachineSet, DataType) VALUES ('P9', 'P9', 'Laser', 'M2', 0)")
-        _Frm.GetType.GetField("_dbDc", BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(_Frm, dc)
-        Dim mi As MethodInfo = _Frm.GetType.GetMethod("GetDsFromDb", BindingFlags.NonPublic Or BindingFlags.Instance)
-        Dim ds As DsNcData = Task.Run(Function() CType(mi.Invoke(_Frm, {Nothing}), DsNcData)).Result
+        Dim ds As DsNcData = DsFromDb(dc)
         Dim cd As CamData = Nothing
         Dim lstBoxes As New List(Of String)
-        Using tmr As New Timer With {.Interval = 100}
-            AddHandler tmr.Tick, Sub()
-                                     For Each f As Form In Application.OpenForms.Cast(Of Form).Where(Function(x) x.GetType.Name = "MessageBoxForm").ToList
-                                         lstBoxes.Add(f.Controls.Cast(Of Control).Select(Function(c) c.Text).FirstOrDefault)
-                                         f.Close()
-                                     Next
-                                 End Sub
-            tmr.Start()
+        Using XlsxListPluginsTests.AnswerMessageBox(DialogResult.Cancel, lstBoxes)
             cd = New CamData("049", ds.Tables("NcData").Rows.Find("P9"))
         End Using
 
