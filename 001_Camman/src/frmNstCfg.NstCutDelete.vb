@@ -133,8 +133,6 @@ Partial Public Class frmNstCfg
 
                 dbCmd.ExecuteNonQuery()
             End If
-
-            If dbCnn.State = ConnectionState.Open Then dbCnn.Close()
         Catch ex As Exception
             MsgBox(ex.ToString, MsgBoxStyle.Critical)
         Finally
@@ -187,8 +185,6 @@ Partial Public Class frmNstCfg
 
                 Exit For
             Next
-
-            If dbCnn.State = ConnectionState.Open Then dbCnn.Close()
         Catch ex As Exception
             MsgBox(ex.ToString, MsgBoxStyle.Critical)
         Finally

@@ -161,47 +161,45 @@ Public Class LorvotroFrmTask
         If hs.Contains(oRDOAddressEntry1.EntryID) Then
             Exit Sub
         End If
-        If Not hs.Contains(oRDOAddressEntry1.EntryID) Then
 
-            dr = dt.NewRow
+        dr = dt.NewRow
 
-            ' fill datarow with items from address entry
-            dr("Address") = oRDOAddressEntry1.Address
-            dr("Alias") = oRDOAddressEntry1.Alias
-            dr("AssistantName") = oRDOAddressEntry1.AssistantName
-            dr("BusinessTelephoneNumber") = oRDOAddressEntry1.BusinessTelephoneNumber
-            dr("City") = oRDOAddressEntry1.City
-            dr("Comments") = oRDOAddressEntry1.Comments
-            dr("CompanyName") = oRDOAddressEntry1.CompanyName
-            dr("Department") = oRDOAddressEntry1.Department
-            dr("DisplayType") = oRDOAddressEntry1.DisplayType
-            dr("EntryID") = oRDOAddressEntry1.EntryID
-            dr("FirstName") = oRDOAddressEntry1.FirstName
-            dr("JobTitle") = oRDOAddressEntry1.JobTitle
-            dr("LastName") = oRDOAddressEntry1.LastName
-            dr("MobileTelephoneNumber") = oRDOAddressEntry1.MobileTelephoneNumber
-            dr("Name") = oRDOAddressEntry1.Name
-            dr("NTAccountName") = oRDOAddressEntry1.NTAccountName
-            dr("NTAccountSid") = oRDOAddressEntry1.NTAccountSid
-            dr("OfficeLocation") = oRDOAddressEntry1.OfficeLocation
-            dr("PostalCode") = oRDOAddressEntry1.PostalCode
-            dr("SMTPAddress") = oRDOAddressEntry1.SMTPAddress
-            dr("StateOrProvince") = oRDOAddressEntry1.StateOrProvince
-            dr("StreetAddress") = oRDOAddressEntry1.StreetAddress
-            dr("Type") = oRDOAddressEntry1.Type
-            dr("PR_OFFICE_LOCATION_A") = clsMain.RdoAddressEntityFieldValue(oRDOAddressEntry1.Fields(MAPITags.PR_OFFICE_LOCATION_A))
-            dr("PR_EMS_AB_DESCRIPTION") = clsMain.RdoAddressEntityFieldValue(oRDOAddressEntry1.Fields(MAPITags.PR_EMS_AB_DESCRIPTION))
-            dr("PR_PRIMARY_FAX_NUMBER") = clsMain.RdoAddressEntityFieldValue(oRDOAddressEntry1.Fields(MAPITags.PR_PRIMARY_FAX_NUMBER))
+        ' fill datarow with items from address entry
+        dr("Address") = oRDOAddressEntry1.Address
+        dr("Alias") = oRDOAddressEntry1.Alias
+        dr("AssistantName") = oRDOAddressEntry1.AssistantName
+        dr("BusinessTelephoneNumber") = oRDOAddressEntry1.BusinessTelephoneNumber
+        dr("City") = oRDOAddressEntry1.City
+        dr("Comments") = oRDOAddressEntry1.Comments
+        dr("CompanyName") = oRDOAddressEntry1.CompanyName
+        dr("Department") = oRDOAddressEntry1.Department
+        dr("DisplayType") = oRDOAddressEntry1.DisplayType
+        dr("EntryID") = oRDOAddressEntry1.EntryID
+        dr("FirstName") = oRDOAddressEntry1.FirstName
+        dr("JobTitle") = oRDOAddressEntry1.JobTitle
+        dr("LastName") = oRDOAddressEntry1.LastName
+        dr("MobileTelephoneNumber") = oRDOAddressEntry1.MobileTelephoneNumber
+        dr("Name") = oRDOAddressEntry1.Name
+        dr("NTAccountName") = oRDOAddressEntry1.NTAccountName
+        dr("NTAccountSid") = oRDOAddressEntry1.NTAccountSid
+        dr("OfficeLocation") = oRDOAddressEntry1.OfficeLocation
+        dr("PostalCode") = oRDOAddressEntry1.PostalCode
+        dr("SMTPAddress") = oRDOAddressEntry1.SMTPAddress
+        dr("StateOrProvince") = oRDOAddressEntry1.StateOrProvince
+        dr("StreetAddress") = oRDOAddressEntry1.StreetAddress
+        dr("Type") = oRDOAddressEntry1.Type
+        dr("PR_OFFICE_LOCATION_A") = clsMain.RdoAddressEntityFieldValue(oRDOAddressEntry1.Fields(MAPITags.PR_OFFICE_LOCATION_A))
+        dr("PR_EMS_AB_DESCRIPTION") = clsMain.RdoAddressEntityFieldValue(oRDOAddressEntry1.Fields(MAPITags.PR_EMS_AB_DESCRIPTION))
+        dr("PR_PRIMARY_FAX_NUMBER") = clsMain.RdoAddressEntityFieldValue(oRDOAddressEntry1.Fields(MAPITags.PR_PRIMARY_FAX_NUMBER))
 
-            ' to speed up avoid duplicate entryid
-            hs.Add(oRDOAddressEntry1.EntryID)
+        ' to speed up avoid duplicate entryid
+        hs.Add(oRDOAddressEntry1.EntryID)
 
-            ' add a row to table
-            dt.Rows.Add(dr)
-            ' The worker sends the running row count, not a percentage, and ProgressChanged shows
-            ' it as that count.
-            bw.ReportProgress(dt.Rows.Count)
-        End If
+        ' add a row to table
+        dt.Rows.Add(dr)
+        ' The worker sends the running row count, not a percentage, and ProgressChanged shows
+        ' it as that count.
+        bw.ReportProgress(dt.Rows.Count)
 
         ' fill members
         If Not oRDOAddressEntry1.Members Is Nothing Then

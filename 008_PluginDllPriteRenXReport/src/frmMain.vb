@@ -531,10 +531,6 @@ Public Class frmMain
                         'HTML
                         sb_html_Main.AppendLine("</table>")
                     End If
-
-                    If (conn.State = Data.ConnectionState.Open) Then
-                        conn.Close()
-                    End If
                 Finally
                     conn.Dispose()
                 End Try

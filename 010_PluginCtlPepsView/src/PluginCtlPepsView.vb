@@ -808,24 +808,19 @@ Public Class PluginCtlPepsView
 
 #Region "BackgroundWorker1_DoWork..."
    Private Sub BackgroundWorker1_DoWork(sender As Object, e As System.ComponentModel.DoWorkEventArgs) Handles BackgroundWorker1.DoWork
-      Try
-         Me.UseWaitCursor = True
+      Me.UseWaitCursor = True
 
-         ' The loop reads _fileQueue, not the worker argument. This lets the Filename setter
-         ' swap in a newer name while Open is running.
-         Do While Me._fileQueue IsNot Nothing
-            Me._fileQueueBgw = Me._fileQueue
-            Me.Open(Me._fileQueue)
+      ' The loop reads _fileQueue, not the worker argument. This lets the Filename setter
+      ' swap in a newer name while Open is running.
+      Do While Me._fileQueue IsNot Nothing
+         Me._fileQueueBgw = Me._fileQueue
+         Me.Open(Me._fileQueue)
 
-            'Nur wenn keine Änderung an der _filequeue stattgefunden hat, ist es das letzte Open
-            If Interlocked.CompareExchange(Me._fileQueue, Nothing, Me._fileQueueBgw) Is Me._fileQueueBgw Then
-               Me._fileQueueBgw = Nothing
-            End If
-         Loop
-
-      Catch ex As Exception
-         Throw
-      End Try
+         'Nur wenn keine Änderung an der _filequeue stattgefunden hat, ist es das letzte Open
+         If Interlocked.CompareExchange(Me._fileQueue, Nothing, Me._fileQueueBgw) Is Me._fileQueueBgw Then
+            Me._fileQueueBgw = Nothing
+         End If
+      Loop
    End Sub
 
 #End Region

@@ -72,13 +72,7 @@ Public Class LocalizedListBox
 
       ' Nothing becomes "" so FindStringExact gets a string; no match (-1) selects nothing.
       If value Is Nothing Then value = ""
-      Dim indexMatch As Integer = _ListBox.FindStringExact(CType(value, String))
-
-      If indexMatch > -1 Then
-        _ListBox.SelectedIndex = indexMatch
-      Else
-        _ListBox.SelectedIndex = -1
-      End If
+      _ListBox.SelectedIndex = _ListBox.FindStringExact(CType(value, String))
 
       _edSvc = CType(provider.GetService(GetType(IWindowsFormsEditorService)), IWindowsFormsEditorService)
 

@@ -39,14 +39,8 @@ Public Class LocalizedListBoxEditorLanguage
         value = ""
       End If
 
-      Dim index As Integer = _ListBox.FindStringExact(CStr(value))
-
-      ' With no exact match, nothing is selected.
-      If index > -1 Then
-        _ListBox.SelectedIndex = index
-      Else
-        _ListBox.SelectedIndex = -1
-      End If
+      ' With no exact match (-1), nothing is selected.
+      _ListBox.SelectedIndex = _ListBox.FindStringExact(CStr(value))
 
       ' Use an IWindowsFormsEditorService to display a 
       ' drop-down UI in the Properties window.

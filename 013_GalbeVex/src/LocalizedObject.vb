@@ -40,20 +40,16 @@ Public MustInherit Class LocalizedObject : Implements ICustomTypeDescriptor
     End Function
 
   Public Overloads Overridable Function GetProperties(ByVal attributes() As Attribute) As PropertyDescriptorCollection Implements ICustomTypeDescriptor.GetProperties
-    ' An unfiltered set is built once and shared with the parameterless overload; a filtered set
+    ' An unfiltered call returns the set cached by the parameterless overload; a filtered set
     ' is built on each call and not cached.
-    Dim filtered As Boolean = attributes IsNot Nothing AndAlso attributes.Length > 0
-    Dim localized As PropertyDescriptorCollection = _localizedProps
-    If localized Is Nothing OrElse filtered Then
-      ' True makes TypeDescriptor return the reflected properties instead of calling this method
-      ' again.
-      Dim original As PropertyDescriptorCollection = TypeDescriptor.GetProperties(Me, attributes, True)
-      localized = New PropertyDescriptorCollection(Nothing)
-      For index As Integer = 0 To original.Count - 1
-        localized.Add(New LocalizedPropertyDescriptor(original(index)))
-      Next
-      If Not filtered Then _localizedProps = localized
-    End If
+    If attributes Is Nothing OrElse attributes.Length = 0 Then Return GetProperties()
+    ' True makes TypeDescriptor return the reflected properties instead of calling this method
+    ' again.
+    Dim original As PropertyDescriptorCollection = TypeDescriptor.GetProperties(Me, attributes, True)
+    Dim localized As New PropertyDescriptorCollection(Nothing)
+    For index As Integer = 0 To original.Count - 1
+      localized.Add(New LocalizedPropertyDescriptor(original(index)))
+    Next
     Return localized
   End Function
 

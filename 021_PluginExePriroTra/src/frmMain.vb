@@ -38,10 +38,13 @@ Public Class frmMain
 
     Private Sub frmMain_FormClosing(sender As Object, e As FormClosingEventArgs) Handles Me.FormClosing
         Try
-            If BackgroundWorker1.IsBusy = False Then Timer2.Stop()
             ' Closing is refused while the worker runs. RunWorkerCompleted closes the form once
             ' the work has ended.
-            If BackgroundWorker1.IsBusy = True Then e.Cancel = True
+            If BackgroundWorker1.IsBusy = True Then
+                e.Cancel = True
+            Else
+                Timer2.Stop()
+            End If
         Catch ex As Exception
             TxtFile.LogWrite(clsGlobal.LogFile, $"Error Method: {clsGlobal.GetMethod()}{vbNewLine}{ex.ToString}{vbNewLine}")
         End Try
@@ -756,8 +759,6 @@ Public Class frmMain
                     Me.BackgroundWorker1.ReportProgress(EnumProgressMode.ProgressLast, "")
                 End If
             End If
-            ' ======================================================
-            If cnnCam.State = ConnectionState.Open Then cnnCam.Close()
             '--------------------------------------------------------
             Me.BackgroundWorker1.ReportProgress(EnumProgressMode.ProgressMarquee, My.Resources.Msg_Finish)
             Return True

@@ -292,16 +292,11 @@ Public Class dlgPrint
             Return
         End If
 
-        Dim saved As Boolean = True
-
         Try
             ' Save the Workbook to PDF:
             ' xlTypePDF = 0
             excelWorkbook.ExportAsFixedFormat(0, outputPath)
 
-        Catch inEx As Exception
-            saved = False
-            Throw
         Finally
             excelApplication.DisplayAlerts = False
             ' False closes without saving changes to the source workbook.

@@ -528,13 +528,6 @@ Public Class frmMain
       BackgroundWorker1.ReportProgress(31, "")
       BackgroundWorker1.ReportProgress(21, "")
 
-      If dbCnn.State = ConnectionState.Open Then
-        dbCnn.Close()
-      End If
-      If dbCnnStatus.State = ConnectionState.Open Then
-        dbCnnStatus.Close()
-      End If
-
       Return (True)
     Catch ex As Exception
       TxtFile.LogWrite(LogFile, "Error Method: " & GetMethod() & vbCrLf & ex.ToString & vbCrLf)
@@ -1806,10 +1799,6 @@ Public Class frmMain
       BackgroundWorker1.ReportProgress(71, tCount + 1)
       BackgroundWorker1.ReportProgress(61, "")
 
-      If dbCnn.State = ConnectionState.Open Then
-        dbCnn.Close()
-      End If
-
       Return (True)
     Catch ex As Exception
       TxtFile.LogWrite(LogFile, "Error Method: " & GetMethod() & vbCrLf & ex.ToString & vbCrLf)
@@ -2144,10 +2133,6 @@ Public Class frmMain
       Next
       BackgroundWorker1.ReportProgress(31, "")
       BackgroundWorker1.ReportProgress(21, "")
-
-      If dbCnn.State = ConnectionState.Open Then
-        dbCnn.Close()
-      End If
 
       Return (True)
     Catch ex As Exception

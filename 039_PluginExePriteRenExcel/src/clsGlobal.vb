@@ -660,8 +660,6 @@ Partial Public Class clsGlobal
       .Columns.Add("City", GetType(String))
       .Columns.Add("TelephoneNumber", GetType(String))
       .Columns.Add("Date", GetType(Date))
-
-      .PrimaryKey = New DataColumn() {}
     End With
 
     Return dt

@@ -244,7 +244,6 @@ Public Class dlgCnn
 			' ================================
 			'
 			_da.Fill(_dt)
-			If conn.State = ConnectionState.Open Then conn.Close()
 		Catch ex As Exception
 			MsgBox(ex.ToString, vbOKOnly Or vbCritical)
 		Finally
@@ -349,7 +348,6 @@ Public Class dlgCnn
 			Finally
 				tran.Dispose()
 			End Try
-			If conn.State = ConnectionState.Open Then conn.Close()
 			'
 			Return ret
 			'

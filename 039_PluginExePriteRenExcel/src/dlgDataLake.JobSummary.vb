@@ -538,7 +538,6 @@ Partial Public Class dlgDataLake
             Finally
                 If dcCnn.State = ConnectionState.Open Then dcCnn.Close()
             End Try
-            If dcCnn.State = ConnectionState.Open Then dcCnn.Close()
         Catch ex As Exception
             Throw ex
 

@@ -735,8 +735,6 @@ Public Class dlgOutlook 'visibilty friend macht das Control für Codeübernahme 
                 If c.State = ConnectionState.Open Then c.Close()
                 c.Dispose()
             End Try
-
-            If c.State = ConnectionState.Open Then c.Close()
         Catch ex As Exception
 #Disable Warning BC42105 ' Funktion erreicht nicht das Ende und gibt keinen Wert zurück
 #Disable Warning BC42105 ' Funktion erreicht nicht das Ende und gibt keinen Wert zurück

@@ -117,7 +117,9 @@ Public Class dlgScan
             End If
             Dim files() As String
             files = IO.Directory.GetFiles(_ScanDir, _ScanSearchPattern, IO.SearchOption.TopDirectoryOnly)
-            Array.Sort(files, Function(a As String, b As String) IO.File.GetCreationTime(a).CompareTo(IO.File.GetCreationTime(b)))
+            ' Each creation time is read once; the names are sorted along with their times.
+            Dim creationTimes As Date() = Array.ConvertAll(files, Function(f As String) IO.File.GetCreationTime(f))
+            Array.Sort(creationTimes, files)
             With ListView1
                 .Items.Clear()
                 For Each file As String In files

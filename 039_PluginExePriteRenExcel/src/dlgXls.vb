@@ -391,8 +391,6 @@ Public Class dlgXls
                     ' with Filename "PART7" becomes "PART7_1", the base name of the picture file.
                     Dim BmPicName As String = MelneNor.Text.Vb6Replace(Bm.Name, "campicture", strFilename, 1, -1, StringComparison.CurrentCultureIgnoreCase)
                     Dim BmPicFile As String = GetPicFile(dsXml, strFile, strFilename, BmPicName)
-                    ' The bookmark text is cleared only when no picture file is found.
-                    If Not IO.File.Exists(BmPicFile) Then WordBm(WordDoc, Bm, Bm.Name.ToString().ToLower(), "")
                     If IO.File.Exists(BmPicFile) Then
                         Dim boolDeleteOk As Boolean = False
                         Dim varBmRange = Bm.Range
@@ -428,6 +426,9 @@ Public Class dlgXls
                                 .ScaleWidth = dblPicWidth
                             End If
                         End With
+                    Else
+                        ' The bookmark text is cleared only when no picture file is found.
+                        WordBm(WordDoc, Bm, Bm.Name.ToString().ToLower(), "")
                     End If
                 End If
             Catch ex As Exception

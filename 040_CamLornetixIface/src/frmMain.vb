@@ -328,7 +328,6 @@ Public Class frmMain
           LogWriteException(ex, TraceEventType.Error, GetMethod(), "XML: '" & strFile & "'")
         End Try
       Next strFile
-      _dbCnn.Close()
 
       '-------------------------------------------------- 
 

@@ -367,10 +367,8 @@ Partial Public Class PluginCtlDataSets
               ' gets the columns of the result but no rows.
               Using dr As DbDataReader = cmdDDown.ExecuteReader(CommandBehavior.SchemaOnly)
                 dtDDown.Load(dr)
-                dr.Close()
               End Using
             Finally
-              If cnn.State = ConnectionState.Open Then cnn.Close()
               cnn.Dispose()
             End Try
             dtDDown.TableName = ugCol.Key

@@ -60,11 +60,7 @@ Partial Public Class clsUltraGrid
                 Return
             End If
             ' The chosen name is written as the remembered default; saving under ugKey resets it.
-            If Not ugKeyTmp = ugKey Then
-                StL($"DefaultLayout_{frm}_{fileName}_{ugKey}", Nothing) = ugKeyTmp
-            Else
-                StL($"DefaultLayout_{frm}_{fileName}_{ugKey}", Nothing) = ugKey
-            End If
+            StL($"DefaultLayout_{frm}_{fileName}_{ugKey}", Nothing) = ugKeyTmp
 
             Dim dtg As DataTable = dsUg.Tables("Grid")
             Dim dtb As DataTable = dsUg.Tables("Band")

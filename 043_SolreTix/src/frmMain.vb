@@ -420,7 +420,6 @@ Public Class frmMain
             Next
 
             Me.ProgressBar1NextValue()
-            Me._dbCnn.Close()
             Me.ProgressBar1NextValue()
 
             Me.StatusText(clsGlobal.GetString("msg_ready"))

@@ -384,8 +384,10 @@ Public Class dlgRun
                 Dim addInName As String = "DCAMCUT"
                 Dim ClsId As String = Me.GetAddInClsId(swApp, addInName)
                 Dim objDcamCut As dcamcut.Cdcamcut_addin = CType(Me.GetAddInObject(swApp, ClsId, addInName), dcamcut.Cdcamcut_addin)
-                If objDcamCut IsNot Nothing Then objDcamCut.add_file_to_open([file])
-                If objDcamCut IsNot Nothing Then GC.SuppressFinalize(objDcamCut)
+                If objDcamCut IsNot Nothing Then
+                    objDcamCut.add_file_to_open([file])
+                    GC.SuppressFinalize(objDcamCut)
+                End If
 
             ElseIf _SldOpenMode = 0 Then
                 ' The document type passed to OpenDoc6 follows the extension, and template

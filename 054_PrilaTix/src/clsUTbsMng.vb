@@ -26,23 +26,17 @@ Public Class clsUTbsMng
                 Dim UT As ToolBase = UTbsMng.Tools(I)
                 ' Keys starting with "Plugin" are kept from the layout even when dUT does not
                 ' define them, and are marked only when dUT defines them.
-                If dUT.ContainsKey(UT.Key) OrElse Not UT.Key.StartsWith("Plugin") Then
-                    If dUT.ContainsKey(UT.Key) Then
-                        dUT(UT.Key).UExist = True
-                    Else
-                        UTbsMng.Tools.Remove(UT)
-                    End If
+                If dUT.ContainsKey(UT.Key) Then
+                    dUT(UT.Key).UExist = True
+                ElseIf Not UT.Key.StartsWith("Plugin") Then
+                    UTbsMng.Tools.Remove(UT)
                 End If
             Next
 
             For I As Integer = UTbsMng.Toolbars.Count - 1 To 0 Step -1
                 Dim UB As UltraToolbar = UTbsMng.Toolbars(I)
                 ' Toolbars are only marked here, so one missing from dUB stays in the layout.
-                If dUB.ContainsKey(UB.Key) OrElse Not UB.Key.StartsWith("Plugin") Then
-                    If dUB.ContainsKey(UB.Key) Then
-                        dUB(UB.Key).UExist = True
-                    End If
-                End If
+                If dUB.ContainsKey(UB.Key) Then dUB(UB.Key).UExist = True
             Next
         End If
 

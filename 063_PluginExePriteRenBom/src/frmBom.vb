@@ -629,12 +629,11 @@ Partial Public Class frmBom
                         If dt.Columns.Contains("Name") Then .Cells("Benennung").Value = dt.Rows(0)("Name").ToString
 
 
-                        Dim rowQuantity As Integer = 0
-                        ' A quantity that is not an integer is stored as 0.
-                        If dt.Columns.Contains("Quantity") AndAlso Integer.TryParse(dt.Rows(0)("Quantity").ToString, rowQuantity) Then
-                            If dt.Columns.Contains("Quantity") Then .Cells("Stueckzahl").Value = rowQuantity
-                        Else
-                            If dt.Columns.Contains("Quantity") Then .Cells("Stueckzahl").Value = 0
+                        If dt.Columns.Contains("Quantity") Then
+                            ' A quantity that is not an integer is stored as 0.
+                            Dim rowQuantity As Integer = 0
+                            Integer.TryParse(dt.Rows(0)("Quantity").ToString, rowQuantity)
+                            .Cells("Stueckzahl").Value = rowQuantity
                         End If
 
                         If dt.Columns.Contains("OrderNumber") Then .Cells("Auftragsnummer").Value = dt.Rows(0)("OrderNumber").ToString

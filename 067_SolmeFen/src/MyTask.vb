@@ -874,24 +874,22 @@ Public Class MyTask
                 End If
 
             End If
-            If _mode = enumMyTask.mtForm OrElse _mode = enumMyTask.mtDialog Then
-                If _mode = enumMyTask.mtForm Then
-                    frm = New LorvotroFrmTask
-                    frm.OwnerLocation = _Location
-                    frm.OwnerSize = _Size
-                    _ctl = frm.Ctl
-                    frm.Show(_owner)
-                    _owner.CancelButton = _ctl.Cancel_Button
-                    ' Only direct children are toggled, and all of them are enabled again
-                    ' afterwards whatever their earlier state.
-                    For Each ctl As Control In _owner.Controls 'disable all other controls.
-                        ctl.Enabled = False
-                    Next
+            If _mode = enumMyTask.mtForm Then
+                frm = New LorvotroFrmTask
+                frm.OwnerLocation = _Location
+                frm.OwnerSize = _Size
+                _ctl = frm.Ctl
+                frm.Show(_owner)
+                _owner.CancelButton = _ctl.Cancel_Button
+                ' Only direct children are toggled, and all of them are enabled again
+                ' afterwards whatever their earlier state.
+                For Each ctl As Control In _owner.Controls 'disable all other controls.
+                    ctl.Enabled = False
+                Next
 
-                ElseIf _mode = enumMyTask.mtDialog Then
-                    frm = LorvotroFrmTask.ShowBusyDialog(_owner, _Location, _Size)
-                    _ctl = frm.Ctl
-                End If
+            ElseIf _mode = enumMyTask.mtDialog Then
+                frm = LorvotroFrmTask.ShowBusyDialog(_owner, _Location, _Size)
+                _ctl = frm.Ctl
             End If
             _ctl.Text = Text
             _ctl.ProgressStart(_cts, clock, _prog, _td)

@@ -3,7 +3,6 @@ Public Class TxtFile
         Try
             Using sr As New IO.StreamReader(FullPath)
                 Dim str As String = sr.ReadToEnd
-                sr.Close()
                 Return str
             End Using
         Catch ex As Exception
@@ -27,7 +26,6 @@ Public Class TxtFile
                         Exit While
                     End If
                 End While
-                sr.Close()
                 Return result
             End Using
         Catch ex As Exception
@@ -47,7 +45,6 @@ Public Class TxtFile
                     If line.Length > 0 Then res.Add(line)
                 End While
 
-                sr.Close()
             End Using
             Return res
         Catch ex As Exception
@@ -58,7 +55,6 @@ Public Class TxtFile
         Try
             Using sw As New IO.StreamWriter(FullPath, Append)
                 sw.WriteLine(Value)
-                sw.Close()
             End Using
         Catch ex As Exception
             Throw
@@ -68,7 +64,6 @@ Public Class TxtFile
         Try
             Using sw As New IO.StreamWriter(FullPath, Append, Encoding)
                 sw.WriteLine(Value)
-                sw.Close()
             End Using
         Catch ex As Exception
             Throw

@@ -143,11 +143,7 @@ Partial Public Class UGrid
             ' The setting is always written. Picking ugKey itself stores ugKey, replacing any
             ' earlier stored name. This assignment runs before
             ' DataSave, so a later failure does not undo it.
-            If Not ugKey = ugKeyDefault Then
-                oStL(String.Format("DefaultLayout_{0}_{1}_{2}", className, fileName, ugKey), Nothing) = ugKeyDefault
-            Else
-                oStL(String.Format("DefaultLayout_{0}_{1}_{2}", className, fileName, ugKey), Nothing) = ugKey
-            End If
+            oStL(String.Format("DefaultLayout_{0}_{1}_{2}", className, fileName, ugKey), Nothing) = ugKeyDefault
 
             Dim tblGrid As DataTable = dsUg.Tables("Grid")
             Dim tblBand As DataTable = dsUg.Tables("Band")

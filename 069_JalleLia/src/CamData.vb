@@ -197,12 +197,9 @@ Public Class CamData
       ' The machine set is appended after the $(Filename) segment. Base "C:\Jobs", DirType 1 and
       ' set "M2" give "C:\Jobs\$(Filename)\M2" before expansion.
       _MachineSet = NZ(_drD!MachineSet, "").ToString.Trim
-      If _MachineSet.Length = 0 Then
-        _DirJob = _DirJobBase
-        _DirNc = _DirNcBase
-      Else
-        _DirJob = _DirJobBase
-        _DirNc = _DirNcBase
+      _DirJob = _DirJobBase
+      _DirNc = _DirNcBase
+      If _MachineSet.Length > 0 Then
         If _DirJobBase.Length > 0 Then
           _DirJob = PathCombine(_DirJobBase, _MachineSet)
         End If

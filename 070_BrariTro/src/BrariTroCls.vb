@@ -634,10 +634,6 @@ Public Class BrariTroCls
                 End Select
             End If
 
-            If cnn.State = ConnectionState.Open Then
-                cnn.Close()
-            End If
-
             Return CType(strVersion, String)
 
         Catch ex As Exception

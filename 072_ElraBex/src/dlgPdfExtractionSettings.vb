@@ -663,7 +663,7 @@ Public Class dlgPdfExtractionSettings
                 ' PdfToTable.
                 SetPanelImage(DictImage(1))
                 For Each kvp As KeyValuePair(Of Integer, Bitmap) In DictImage
-                    If ((kvp.Key <> 1) AndAlso (kvp.Value IsNot UctrlPanel1.BackgroundImage)) Then kvp.Value.Dispose()
+                    If kvp.Key <> 1 Then kvp.Value.Dispose()
                 Next
                 UctrlPanel1.Invalidate()
             Else

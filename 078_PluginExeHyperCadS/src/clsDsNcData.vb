@@ -783,8 +783,6 @@ Public Class clsDsNcData
       collStr.Add(vbTab)
       collStr.Add(vbTab)
 
-      CnnO.Close()
-
       ' Lines are joined with vbNewLine. The two trailing vbTab entries leave a gap before the next
       ' table in the file.
       Return String.Join(vbNewLine, collStr.ToArray)

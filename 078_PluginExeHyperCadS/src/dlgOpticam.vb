@@ -651,10 +651,6 @@ Public Class dlgOpticam
                 cmd.Dispose()
                 db.Dispose()
             End Try
-
-            If db.State = ConnectionState.Open Then
-                db.Close()
-            End If
         Catch ex As Exception
             MsgBox(ex.Message, MsgBoxStyle.Critical Or MsgBoxStyle.SystemModal)
         End Try
@@ -699,10 +695,6 @@ Public Class dlgOpticam
                 db.Dispose()
             End Try
 
-
-            If db.State = ConnectionState.Open Then
-                db.Close()
-            End If
             ' Directory columns are rewritten only when both rows exist. Empty directory columns
             ' stay empty; only filled ones get the value computed by CamData.
             If _DsNcData.Tables("MACHINE").Rows.Count > 0 And _DsNcData.Tables("NCDATA").Rows.Count > 0 Then

@@ -320,7 +320,6 @@ Public Class clsMain
             ' An unmatched file name gives an empty table, not Nothing.
             Dim sSql$ = "SELECT * FROM NCDATA WHERE FILENAME=@FILENAME"
             cmd = cnn.CreateCommand() 'Db provider specific command, e.g. OleDbCommand or SqlCommand
-            cmd = cnn.CreateCommand()
             cmd.CommandText = sSql
             cmd.Parameters.Add(BrariTro.clsDbPf.CreateParameter(cmd, "@FILENAME", DbType.String, 225, _Filename))
             BrariTro.clsDbPf.CommandFix(cmd)
@@ -328,7 +327,6 @@ Public Class clsMain
             Dim dt As New DataTable
             ' Load reads the whole reader before the connection is closed.
             dt.Load(dr)
-            If cnn.State <> ConnectionState.Closed Then cnn.Close()
             Return dt
         Finally
             If cmd IsNot Nothing Then cmd.Dispose()
@@ -354,7 +352,6 @@ Public Class clsMain
                 sSql = $"UPDATE NCDATA SET {_CamDocPdmObjId}=@{_CamDocPdmObjId} WHERE FILENAME=@FILENAME"
             End If
             Dim cmd As Data.Common.DbCommand = cnn.CreateCommand() 'Db provider specific command, e.g. OleDbCommand or SqlCommand
-            cmd = cnn.CreateCommand()
             cmd.CommandText = sSql
             If bIsPrj Then
                 cmd.Parameters.Add(BrariTro.clsDbPf.CreateParameter(cmd, $"@{_CamPrjPdmObjId}", DbType.String, 50, sVal))
@@ -364,7 +361,6 @@ Public Class clsMain
             cmd.Parameters.Add(BrariTro.clsDbPf.CreateParameter(cmd, "@FILENAME", DbType.String, 225, _Filename))
             BrariTro.clsDbPf.CommandFix(cmd)
             UpdateNcDataDtPdmObjIdStr = cmd.ExecuteNonQuery()
-            If cnn.State <> ConnectionState.Closed Then cnn.Close()
         Finally
             cnn.Dispose()
         End Try
@@ -380,14 +376,12 @@ Public Class clsMain
             If cnn.State <> ConnectionState.Open Then cnn.Open()
             Dim sSql$ = "SELECT * FROM MACHINE WHERE MACHINE=@MACHINE"
             Dim cmd As Data.Common.DbCommand = cnn.CreateCommand() 'Db provider specific command, e.g. OleDbCommand or SqlCommand
-            cmd = cnn.CreateCommand()
             cmd.CommandText = sSql
             cmd.Parameters.Add(BrariTro.clsDbPf.CreateParameter(cmd, "@MACHINE", DbType.String, 100, _Machine))
             BrariTro.clsDbPf.CommandFix(cmd)
             Dim dr = cmd.ExecuteReader()
             Dim dt As New DataTable
             dt.Load(dr)
-            If cnn.State <> ConnectionState.Closed Then cnn.Close()
             Return dt
         Finally
             cnn.Dispose()

@@ -157,8 +157,8 @@ Partial Public Class PluginMSolidCam
                     Exit Sub
                 End If
 
-                ' This match ignores case, so ".SAT" takes the ".sat" branch.
-                Select Case _fileExtension.ToLower
+                ' _fileExtension is stored lower-cased, so ".SAT" takes the ".sat" branch.
+                Select Case _fileExtension
                     Case ".sat"
                         _sdApp.LoadFile2(fnp, "r")
                         swDoc = _sdApp.ActiveDoc

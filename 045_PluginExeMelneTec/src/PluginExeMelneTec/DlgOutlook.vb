@@ -829,10 +829,6 @@ Public Class dlgOutlook
                 dbcnx.Dispose()
             End Try
 
-            If dbcnx.State = ConnectionState.Open Then
-                dbcnx.Close()
-            End If
-
         Catch ex As System.Exception
             Throw
         End Try

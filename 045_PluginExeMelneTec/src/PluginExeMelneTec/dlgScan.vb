@@ -132,7 +132,9 @@ Public Class dlgScan
             If Not System.IO.Directory.Exists(_ScanDir) Then Return
 
             Dim files As String() = System.IO.Directory.GetFiles(_ScanDir, _ScanSearchPattern, IO.SearchOption.TopDirectoryOnly)
-            Array.Sort(files, Function(a As String, b As String) System.IO.File.GetCreationTime(a).CompareTo(System.IO.File.GetCreationTime(b)))
+            ' Each creation time is read once; the names are sorted along with their times.
+            Dim creationTimes As Date() = Array.ConvertAll(files, Function(f As String) System.IO.File.GetCreationTime(f))
+            Array.Sort(creationTimes, files)
             With ListView1
                 .Items.Clear()
                 For Each strF In files
