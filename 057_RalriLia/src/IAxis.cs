@@ -4,8 +4,8 @@ namespace RalriLia
     using System.Runtime.InteropServices;
 
     /// <summary>
-    /// Method order here need not match dispatch order; each member is bound by its DispId, so
-    /// changing a DispId breaks calls into the component.
+    /// A dual interface: early-bound calls go through the vtable in declaration order, late-bound
+    /// ones by DispId, so the members stay in DispId order and changing either breaks calls.
     /// </summary>
     [ComImport, Guid("283075B1-B177-11D3-BE8E-0060B0EB1D67"), TypeLibType((short) 0x1040)]
     public interface IAxis
@@ -20,6 +20,13 @@ namespace RalriLia
         [DispId(4), MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime)]
         void Set([In, MarshalAs(UnmanagedType.Interface)] IPoint pPt, [In, MarshalAs(UnmanagedType.Interface)] IVector pVt);
         /// <summary>
+        /// Defines the axis from two points, an alternative to Set with a point and a vector.
+        /// </summary>
+        [DispId(5), MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime)]
+        void SetTwoPoints([In, MarshalAs(UnmanagedType.Interface)] IPoint Start, [In, MarshalAs(UnmanagedType.Interface)] IPoint End);
+        [DispId(6), MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime)]
+        void SetMul([In] double multiplier);
+        /// <summary>
         /// The Set-prefixed scaling methods return nothing, unlike Mul and Div, which return an
         /// IAxis.
         /// </summary>
@@ -31,12 +38,5 @@ namespace RalriLia
         [DispId(9), MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime)]
         [return: MarshalAs(UnmanagedType.Interface)]
         IAxis Div([In] double divisor);
-        [DispId(6), MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime)]
-        void SetMul([In] double multiplier);
-        /// <summary>
-        /// Defines the axis from two points, an alternative to Set with a point and a vector.
-        /// </summary>
-        [DispId(5), MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime)]
-        void SetTwoPoints([In, MarshalAs(UnmanagedType.Interface)] IPoint Start, [In, MarshalAs(UnmanagedType.Interface)] IPoint End);
     }
 }
