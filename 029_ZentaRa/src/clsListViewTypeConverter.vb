@@ -121,9 +121,10 @@ End Class
 Public Class MyPropertyDescriptor
 
     ''' <summary>
-    ''' Every property of obj gets a Browsable flag: names listed in names get attrVal, and all
-    ''' others get the opposite. Names match case-sensitively. Example: names {"A"} with attrVal
-    ''' False hides A and shows every other property.
+    ''' Every property of obj that carries its own Browsable attribute gets a flag: names listed in
+    ''' names get attrVal, and all others get the opposite. Names match case-sensitively. Example:
+    ''' names {"A"} with attrVal False hides A and shows every other such property. A property
+    ''' without one keeps its flag: it reads the one shared BrowsableAttribute.Default.
     ''' </summary>
     Public Shared Sub SetAttrBrowsable( _
                     obj As Object, _
@@ -137,12 +138,13 @@ Public Class MyPropertyDescriptor
                 If Array.IndexOf(names, pd.Name) = -1 Then value = (Not value)
                 Dim attrib As BrowsableAttribute = pd.Attributes(GetType(BrowsableAttribute))
                 ' The attribute exposes Browsable read-only, so its field is set through
-                ' reflection. If no such field is found, the property keeps its flag.
+                ' reflection. If no such field is found, or the attribute is the shared default,
+                ' the property keeps its flag.
                 Dim fiBrowsable As System.Reflection.FieldInfo = attrib.GetType.GetField("Browsable", System.Reflection.BindingFlags.Static _
                         Or System.Reflection.BindingFlags.Instance Or System.Reflection.BindingFlags.Public _
                         Or System.Reflection.BindingFlags.NonPublic Or System.Reflection.BindingFlags.IgnoreCase)
 
-                If Not fiBrowsable Is Nothing Then
+                If Not fiBrowsable Is Nothing AndAlso attrib IsNot BrowsableAttribute.Default Then
                     fiBrowsable.SetValue(attrib, value)
                 End If
 

@@ -859,6 +859,10 @@ Public Class frmResView
             Next
         Catch ex As Exception
             MsgBox(ex.Message + vbNewLine + ex.StackTrace, MsgBoxStyle.Critical)
+        Finally
+            ' The per-file filters go again, so the grids and the export see every file.
+            _ds.Tables(0).DefaultView.RowFilter = Nothing
+            _ds.Tables(1).DefaultView.RowFilter = Nothing
         End Try
     End Sub
     ''' <summary>
@@ -941,9 +945,12 @@ Public Class frmResView
             UltraGrid1.UpdateData()
             UltraGrid2.UpdateData()
             'Verzeichnis für Export erzeugen
-            Dim strName As String = Path.GetFileNameWithoutExtension(_baseDir)
+            Dim strName As String = Path.GetFileNameWithoutExtension(_baseDir.TrimEnd(Path.DirectorySeparatorChar, Path.AltDirectorySeparatorChar))
             ' The export folder in the temp path is named after the last part of the base
-            ' directory. It is deleted first, so no files from an earlier export remain.
+            ' directory, or "Export" where that gives no name (a drive root, a dot folder), so the
+            ' folder is never the temp path itself. It is deleted first, so no files from an
+            ' earlier export remain.
+            If strName.Trim("."c) = "" Then strName = "Export"
             Dim strDirectory As String = Path.Combine(Path.GetTempPath(), strName)
             If System.IO.Directory.Exists(strDirectory) Then
                 System.IO.Directory.Delete(strDirectory, True)

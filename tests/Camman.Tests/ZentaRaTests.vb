@@ -67,4 +67,44 @@ Public Class ZentaRaTests
         Assert.Equal("Hi", dic("Hello"))
     End Sub
 
+    Private Shared Sub ToolClick(ByVal frm As Form, ByVal key As String)
+        frm.GetType.GetMethod("UltraToolbarsManager1_ToolClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).
+            Invoke(frm, New Object() {Nothing, New Infragistics.Win.UltraWinToolbars.ToolClickEventArgs(New Infragistics.Win.UltraWinToolbars.ButtonTool(key), Nothing)})
+    End Sub
+
+    ''' <summary>The folder view exports into a folder of the temp path named after the base folder.</summary>
+    Private Shared Function ExportXml(ByVal strBase As String) As String
+        Dim strName As String = Path.GetFileName(strBase.TrimEnd(Path.DirectorySeparatorChar))
+        Return File.ReadAllText(Path.Combine(Path.GetTempPath(), strName, strName & ".xml"))
+    End Function
+
+    <Fact>
+    Public Sub ExportOfABaseFolderGivenWithATrailingSeparatorLeavesTheTempFolder()
+        Dim strBase As String = Directory.CreateDirectory(Path.Combine(_Dir, Guid.NewGuid.ToString("N"))).FullName & Path.DirectorySeparatorChar
+        WriteResx(Path.Combine(strBase, "Resources.resx"), "Hello", "Hallo")
+        Using frm As New ZentaRa.frmResView(strBase)
+            frm.Show()
+            ToolClick(frm, "ToolExport")
+        End Using
+        Assert.True(File.Exists(Path.Combine(strBase, "Resources.resx")))
+        Assert.Contains("Hallo", ExportXml(strBase))
+    End Sub
+
+    <Fact>
+    Public Sub ExportAfterASaveHoldsTheStringsOfEveryFile()
+        Dim strBase As String = Directory.CreateDirectory(Path.Combine(_Dir, Guid.NewGuid.ToString("N"))).FullName
+        WriteResx(Path.Combine(strBase, "App.Resources.resx"), "AppKey", "A")
+        WriteResx(Path.Combine(strBase, "Lib.Resources.resx"), "LibKey", "L")
+        Using frm As New ZentaRa.frmResView(strBase)
+            frm.Show()
+            Using XlsxListPluginsTests.AnswerMessageBox(DialogResult.Yes)
+                ToolClick(frm, "ToolSave")
+            End Using
+            ToolClick(frm, "ToolExport")
+        End Using
+        Dim strXml As String = ExportXml(strBase)
+        Assert.Contains("AppKey", strXml)
+        Assert.Contains("LibKey", strXml)
+    End Sub
+
 End Class
