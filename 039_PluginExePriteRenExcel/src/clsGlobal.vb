@@ -2202,6 +2202,14 @@ Partial Public Class clsGlobal
   Public Shared Function MyInputBoxPassword() As String
     Return InputBox("Kennwort:", "")
   End Function
+
+  ''' <summary>
+  ''' The password that opens the settings: the setting AdminPassword (Type System.String) of the
+  ''' all-user settings file, "admin" while it is unset.
+  ''' </summary>
+  Public Shared Function AdminPassword() As String
+    Return CStr(StA("AdminPassword", "admin"))
+  End Function
 #End Region
 
 #Region "Layout für einen Detail Ultra Grid laden"

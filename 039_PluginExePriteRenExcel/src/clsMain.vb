@@ -133,7 +133,7 @@ Public Class clsMain
             If _Cmd.ToLower = "settings" Then
                 ' The dialog opens only on an exact match; otherwise the program goes straight on
                 ' to saving user settings.
-                If MyInputBoxPassword() = "admin" Then
+                If MyInputBoxPassword() = AdminPassword() Then
                     Dim dlg As New dlgSettings
                     dlg.ShowDialog(New MelneNor.WindowWrapper(_Hwnd))
                     dlg.Dispose()

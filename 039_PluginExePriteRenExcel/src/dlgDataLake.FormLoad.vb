@@ -208,7 +208,7 @@ Partial Public Class dlgDataLake
         Try
             ' The settings dialog opens only when the entered password matches; any other entry,
             ' including a cancelled prompt, returns without showing it.
-            If clsGlobal.MyInputBoxPassword() <> "admin" Then
+            If clsGlobal.MyInputBoxPassword() <> clsGlobal.AdminPassword() Then
                 Exit Sub
             End If
 

@@ -501,7 +501,7 @@ Public Class dlgOutlook 'visibilty friend macht das Control für Codeübernahme 
     Private Sub btn_Settings_Click(sender As Object, e As EventArgs) Handles btn_Settings.Click
         Try
             Dim pw As String = clsGlobal.MyInputBoxPassword()
-            If pw <> "admin" Then
+            If pw <> clsGlobal.AdminPassword() Then
                 Exit Sub
             End If
 

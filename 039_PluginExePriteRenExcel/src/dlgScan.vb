@@ -292,9 +292,9 @@ Public Class dlgScan
 
     Private Sub SettingsShow()
         Try
-            ' The settings dialog opens only when the input equals this fixed text. Settings are
+            ' The settings dialog opens only when the input equals the admin password. Settings are
             ' reloaded only when it returns OK.
-            If MyInputBoxPassword() = "admin" Then
+            If MyInputBoxPassword() = AdminPassword() Then
                 Dim f As New dlgSettings
                 If f.ShowDialog(Me) = DialogResult.OK Then
                     Settings.LoadSettings()

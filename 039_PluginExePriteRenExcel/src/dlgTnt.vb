@@ -384,7 +384,7 @@ Public Class dlgTnt
     Try
       ' The settings dialog opens only after the password prompt matches. Settings reload only
       ' when that dialog returns OK.
-      If (clsGlobal.MyInputBoxPassword = "admin") Then
+      If (clsGlobal.MyInputBoxPassword = clsGlobal.AdminPassword) Then
         Dim dlg As New dlgSettings
         If (dlg.ShowDialog(Me) = Windows.Forms.DialogResult.OK) Then
           clsGlobal.Settings.LoadSettings()

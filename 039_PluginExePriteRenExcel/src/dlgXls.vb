@@ -789,7 +789,7 @@ Public Class dlgXls
     Private Sub btn_Settings_Click(sender As Object, e As EventArgs) Handles btn_Settings.Click
         Try
             ' The settings are behind a password prompt.
-            If clsGlobal.MyInputBoxPassword() <> "admin" Then Return
+            If clsGlobal.MyInputBoxPassword() <> clsGlobal.AdminPassword() Then Return
             Dim dlg As New dlgSettings()
             If dlg.ShowDialog(Me) = Windows.Forms.DialogResult.OK Then
                 clsGlobal.Settings.LoadSettings()

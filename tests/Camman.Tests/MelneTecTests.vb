@@ -141,6 +141,17 @@ Public Class MelneTecTests
         Assert.Contains("To: shop@example.org", File.ReadAllText(Directory.GetFiles(Path.Combine(_Dir, "MAPI", "Outbox"), "*.eml").Single))
     End Sub
 
+    ''' <summary>The settings open with the password that the all-user settings keep as AdminPassword, no longer with "admin".</summary>
+    <Fact>
+    Public Sub SettingsOpenWithTheAdminPasswordOfTheSettings()
+        clsGlobal.StA("AdminPassword") = "geheim"
+        Using dlg As New dlgXls(CamInfo())
+            dlg.Show()
+            Application.DoEvents()
+            Assert.Equal({False, True}, {"admin", "geheim"}.Select(Function(w) PriteRenExcelTests.SettingsOpenWith(Ctl(Of Button)(dlg, "btn_Settings"), w)))
+        End Using
+    End Sub
+
     ''' <summary>The settings dialog (categorised) shows every setting under a category, also those whose category bears their name.</summary>
     <Fact>
     Public Sub SettingsDialogShowsEverySetting()

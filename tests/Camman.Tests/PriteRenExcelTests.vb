@@ -239,6 +239,36 @@ Public Class PriteRenExcelTests
         Return strPrompt
     End Function
 
+    ''' <summary>The settings open with the password that the all-user settings file keeps as AdminPassword, no longer with "admin".</summary>
+    <Fact>
+    Public Sub SettingsOpenWithTheAdminPasswordOfTheSettingsFile()
+        File.WriteAllText(Path.Combine(_Dir, "StA.xml"), "<Settings><Setting Key=""AdminPassword"" Type=""System.String"">geheim</Setting></Settings>")
+        SettingsInTestFolder()
+        clsGlobal.Settings = New clsAllUserSettings(clsGlobal.StA) With {.DirTpl = Path.Combine(_Dir, "Tpl"), .FileTpl = Path.Combine(_Dir, "CamExcelTpl.xml"), .FileUid = Path.Combine(_Dir, "Uid.xml")}
+        Using dlg As New dlgXls(CamInfo())
+            dlg.Show()
+            Application.DoEvents()
+            Dim btn = CType(dlg.GetType.GetProperty("btn_Settings", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(dlg), Button)
+            Assert.Equal({False, True}, {"admin", "geheim"}.Select(Function(w) SettingsOpenWith(btn, w)))
+        End Using
+    End Sub
+
+    ''' <summary>Clicks btn and answers the password box with word: whether the settings dialog opened (it is cancelled).</summary>
+    Friend Shared Function SettingsOpenWith(btn As Button, word As String) As Boolean
+        Dim opened As Boolean
+        Using answer As New Timer With {.Interval = 200}
+            AddHandler answer.Tick, Sub() Application.OpenForms.Cast(Of Form).Where(Function(f) f.Modal).ToList.ForEach(
+                Sub(f)
+                    opened = opened OrElse f.GetType.Name = "dlgSettings"
+                    f.Controls.OfType(Of TextBox).ToList.ForEach(Sub(t) t.Text = word)
+                    f.DialogResult = If(f.GetType.Name = "dlgSettings", DialogResult.Cancel, DialogResult.OK)
+                End Sub)
+            answer.Start()
+            btn.PerformClick()
+        End Using
+        Return opened
+    End Function
+
     ''' <summary>The settings dialog's buttons (address-list file, templates, connections ...) stay on its grid's toolbar after a sort (Mono's grid rebuilt it on each Refresh).</summary>
     <Fact>
     Public Sub SettingsDialogKeepsItsToolbarButtons()

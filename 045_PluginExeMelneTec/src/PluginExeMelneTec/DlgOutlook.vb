@@ -553,7 +553,7 @@ Public Class dlgOutlook
     Private Sub btn_Settings_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btn_Settings.Click
         Try
             Dim s As String = InputBox("Kennwort:")
-            If s <> "admin" Then
+            If s <> clsGlobal.AdminPassword() Then
                 Return
             End If
 

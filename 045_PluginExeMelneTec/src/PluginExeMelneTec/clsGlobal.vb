@@ -1003,6 +1003,13 @@ Public Class clsGlobal
         Return InputBox("Kennwort:", "")
     End Function
     ''' <summary>
+    ''' The password that opens the settings: the setting AdminPassword (Type System.String) of the
+    ''' all-user settings file, "admin" while it is unset.
+    ''' </summary>
+    Public Shared Function AdminPassword() As String
+        Return CStr(StA("AdminPassword", "admin"))
+    End Function
+    ''' <summary>
     ''' Without an ORDER BY, which 100 rows TOP returns is not defined.
     ''' </summary>
     Public Shared Function GetDataTableOrd(DcCnn As String) As DataTable

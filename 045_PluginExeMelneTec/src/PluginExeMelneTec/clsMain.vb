@@ -107,7 +107,7 @@ Public Class clsMain
             '** Settings
             If _Cmd.ToLower = "settings" Then
                 ' Any other answer, or cancelling the prompt, skips the dialog without a message.
-                If InputBox("Kennwort:", "", "") = "admin" Then
+                If InputBox("Kennwort:", "", "") = clsGlobal.AdminPassword() Then
                     Dim frm As New dlgSettings
                     frm.ShowDialog(New MelneNor.WindowWrapper(_Hwnd))
                     frm.Dispose()

@@ -315,7 +315,7 @@ Public Class dlgScan
         Try
             Dim s As String = InputBox("Kennwort:")
             ' InputBox returns "" on Cancel, which also ends here without opening the settings.
-            If s <> "admin" Then Return
+            If s <> clsGlobal.AdminPassword() Then Return
             Dim dlg As dlgSettings = New dlgSettings
             ' Settings are reloaded only on OK; the scan folder and pattern in this dialog were
             ' read at load and are not reread.

@@ -426,7 +426,7 @@ Public Class dlgXls
         Try
 
             Dim str As String = InputBox("Kennwort:")
-            If str <> "admin" Then Return
+            If str <> clsGlobal.AdminPassword() Then Return
 
             Dim dlg As New dlgSettings
             If dlg.ShowDialog(Me) = DialogResult.OK Then
