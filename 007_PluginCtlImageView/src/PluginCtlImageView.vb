@@ -160,8 +160,11 @@ Public Class PluginCtlImageView
                 Dim theImage As Image = Nothing
 
                 ' Own block for CA2202 error
+                ' The image reads its stream again when frames are selected and drawn: it gets a copy.
                 Using fs = New System.IO.FileStream(GraphicFile, System.IO.FileMode.Open, System.IO.FileAccess.Read)
-                    theImage = Image.FromStream(fs)
+                    Dim ms As New System.IO.MemoryStream
+                    fs.CopyTo(ms)
+                    theImage = Image.FromStream(ms)
                     fs.Close()
                 End Using
 
@@ -843,8 +846,9 @@ Public Class PluginCtlImageView
                 If (_fileQueue = _fileQueueBgw) Then
                     ' e.Result is overwritten on each pass, so only the last loaded image reaches
                     ' RunWorkerCompleted.
-                    e.Result = GetBmp(_fileQueue)
-                    _fileQueue = ""
+                    e.Result = GetBmp(_fileQueueBgw)
+                    ' A path queued by Filename while this one was decoding stays for the next pass.
+                    Threading.Interlocked.CompareExchange(_fileQueue, "", _fileQueueBgw)
                     _fileQueueBgw = ""
                 End If
             End While
@@ -866,6 +870,8 @@ Public Class PluginCtlImageView
             _Img = CType(e.Result, Image)
             ImageZoomAll()
             Panel1.UseWaitCursor = False
+            ' A path queued after DoWork's last pass is loaded now.
+            If _fileQueue.Length <> 0 Then Filename = _fileQueue
 
         Catch
         End Try

@@ -66,6 +66,46 @@ Public Class ViewerPanesTests
     End Sub
 
     ''' <summary>
+    ''' A second file chosen while the pane still decodes the first, a large photo: the pane ends showing the second
+    ''' (a JPEG, drawn in full).
+    ''' </summary>
+    <Fact>
+    Public Sub ImageViewShowsTheFileChosenWhileTheLastOneLoads()
+        Dim big As String = Path.Combine(Path.GetTempPath, "ViewerPanesTestsBig.png")
+        Dim jpg As String = Path.Combine(Path.GetTempPath, "ViewerPanesTests.jpg")
+        Using bmp As New Bitmap(4000, 3000, Imaging.PixelFormat.Format24bppRgb)
+            ' Noise: the PNG takes a while to decode.
+            Dim data As Imaging.BitmapData = bmp.LockBits(New Rectangle(Point.Empty, bmp.Size), Imaging.ImageLockMode.WriteOnly, bmp.PixelFormat)
+            Dim bytes(data.Stride * bmp.Height - 1) As Byte
+            Call New Random(1).NextBytes(bytes)
+            Runtime.InteropServices.Marshal.Copy(bytes, 0, data.Scan0, bytes.Length)
+            bmp.UnlockBits(data)
+            bmp.Save(big, Imaging.ImageFormat.Png)
+        End Using
+        Using bmp As New Bitmap(40, 20)
+            Using g As Graphics = Graphics.FromImage(bmp)
+                g.Clear(Color.Red)
+            End Using
+            bmp.Save(jpg, Imaging.ImageFormat.Jpeg)
+        End Using
+        Using frm As New Form With {.Name = "frmData", .Size = New Size(300, 200)}
+            Dim plugin As IPlugin = PaneOpen("PluginCtlImageView", frm)
+            plugin.Filename = big
+            PumpUntil(Function() False, 200)
+            plugin.Filename = jpg
+            Dim pnl As Control = plugin.MainInterface.Controls("Panel1")
+            Assert.True(PumpUntil(Function()
+                                      Using shot As New Bitmap(pnl.Width, pnl.Height)
+                                          pnl.DrawToBitmap(shot, New Rectangle(0, 0, pnl.Width, pnl.Height))
+                                          Dim c As Color = shot.GetPixel(pnl.Width \ 2, pnl.Height \ 2)
+                                          Return c.R > 200 AndAlso c.G < 60 AndAlso c.B < 60
+                                      End Using
+                                  End Function, 20000))
+            plugin.IDispose()
+        End Using
+    End Sub
+
+    ''' <summary>
     ''' The PEPS pane starts the PEPS 3D View registered on this machine (the stand-in, as solidcuta.exe /regserver
     ''' registers it), writes its PEPS environment file and opens the record's file: the status bar names the file.
     ''' </summary>
