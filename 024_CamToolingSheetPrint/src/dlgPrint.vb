@@ -137,7 +137,15 @@ Public Class dlgPrint
                             ' Microsoft Office
                             ExportWorkbookToPdf(sFullFile, fileTarget)
                         ElseIf System.IO.Path.GetExtension(sFullFile).ToLower.StartsWith(".doc") Then
-                            ' Do nothing, already supported
+                            ' Microsoft Office: Word saves the document as PDF (wdExportFormatPDF = 17)
+                            Dim wordApplication As Object = CreateObject("Word.Application")
+                            Try
+                                Dim wordDocument As Object = wordApplication.Documents.Open(sFullFile)
+                                wordDocument.ExportAsFixedFormat(fileTarget, 17)
+                                wordDocument.Close(False)
+                            Finally
+                                wordApplication.Quit()
+                            End Try
                         ElseIf System.IO.Path.GetExtension(sFullFile).ToLower = ".pdf" Then
                             'convert is not allowed
                             System.IO.File.Copy(sFullFile, fileTarget)
