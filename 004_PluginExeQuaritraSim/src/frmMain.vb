@@ -58,10 +58,11 @@ Public Class frmMain
                 _objDa.DeleteCommand.Connection = _dbCnn
                 _objDa.InsertCommand.Connection = _dbCnn
                 _objDa.UpdateCommand.Connection = _dbCnn
-                ' Update works on a copy of the changes. AcceptChanges then marks the grid rows
-                ' unchanged. If Update throws, this step is skipped and the changes stay pending.
-                _objDa.Update(_dt.GetChanges)
-                _dt.AcceptChanges()
+                ' Update marks each grid row unchanged once it is written, so a failure leaves only
+                ' the rows not written pending. The reload then gives new rows the keys the
+                ' database generated.
+                _objDa.Update(_dt)
+                DataLoad()
             End Using
         Catch ex As Exception
             MsgBox(ex.ToString, MsgBoxStyle.Critical)

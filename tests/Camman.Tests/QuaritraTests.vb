@@ -83,4 +83,54 @@ Public Class QuaritraTests
 
         Assert.Equal({"Q1|1|1", "Q2|1|2"}, XlsxListPluginsTests.Sql(dc, "SELECT Filename, DataArchive, Integer02 FROM NCDATA ORDER BY Filename"))
     End Sub
+
+    ''' <summary>
+    ''' 004's simulation of the PDM: a transfer row added and saved, then changed and saved again. The database's next key is
+    ''' not the grid's (the last row was deleted before), so the change must reach the row by the key the database gave it.
+    ''' </summary>
+    <Fact>
+    Public Sub SimulationSavesTheChangeOfARowItSavedBefore()
+        Dim dc As BrariTro.BrariTroCls = XlsxListPluginsTests.NewSplitDb("QuaritraSim.accdb", "046_PluginDllQuaritra/Template/Quaritra.sql")
+        For Each strObjekt As String In {"Q1", "Q2"}
+            XlsxListPluginsTests.Sql(dc, "INSERT INTO Transfer (GruppeID, Objekt, Version, Modus, Name) VALUES (@p0, @p1, '1', 2, 'Tester')", Guid.NewGuid, strObjekt)
+        Next
+        XlsxListPluginsTests.Sql(dc, "DELETE FROM Transfer WHERE Objekt = 'Q2'")
+        Dim stA As New MelneNorSettings.MelneNorSettings(EvteVik.EvteVik.AllUserSettingsFileCam)
+        Dim strCnn As Object = stA("DcCnn", "")
+        stA("DcCnn") = dc.DataCnn
+        stA.Save()
+        Dim asm As Reflection.Assembly = Reflection.Assembly.LoadFrom(Path.GetFullPath(Path.Combine(AppContext.BaseDirectory, "../../../../../bin/app/PluginExeQuaritraSim.exe")))
+        Try
+            Using frm As Form = CType(Activator.CreateInstance(asm.GetType("PluginExeQuaritraSim.frmMain")), Form)
+                frm.Show()
+                ' Add: the dialog's object Q3, a step file (Modus 2), named Tester.
+                Using t As New Timer With {.Interval = 200}
+                    AddHandler t.Tick, Sub()
+                                           Dim dlg As Form = Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(f) f.GetType.Name = "dlgAdd")
+                                           If dlg Is Nothing Then Return
+                                           t.Stop()
+                                           Dim ctls As Control() = dlg.Controls(0).Controls.Cast(Of Control).ToArray
+                                           ctls.OfType(Of NumericUpDown).Single.Value = 2
+                                           ctls.OfType(Of TextBox).First.Text = "Q3"
+                                           ctls.OfType(Of TextBox).Last.Text = "Tester"
+                                           ctls.OfType(Of Button).First(Function(b) b.Text = "OK").PerformClick()
+                                       End Sub
+                    t.Start()
+                    frm.Controls.Find("btn_Add", True).OfType(Of Button).Single.PerformClick()
+                End Using
+                Dim grid As Object = frm.Controls.Find("UltraGrid1", True).Single
+                frm.Controls.Find("btn_Save", True).OfType(Of Button).Single.PerformClick()
+                CType(grid.DataSource, DataTable).Select("Objekt = 'Q3'").Single()("Name") = "Changed"
+                Using XlsxListPluginsTests.AnswerMessageBox(DialogResult.OK)
+                    frm.Controls.Find("btn_Save", True).OfType(Of Button).Single.PerformClick()
+                End Using
+                frm.Close()
+            End Using
+        Finally
+            stA("DcCnn") = strCnn
+            stA.Save()
+        End Try
+
+        Assert.Equal({"Q1|Tester", "Q3|Changed"}, XlsxListPluginsTests.Sql(dc, "SELECT Objekt, Name FROM Transfer ORDER BY ID"))
+    End Sub
 End Class
