@@ -2430,14 +2430,14 @@ Public Class ClsDataExchange
                 dtSrcMDst.Rows(0)("MACHINE") = strSrcMDst
                 dtSrcDDst.Rows(0)("MACHINE") = strSrcMDst
                 dtSrcDDst.Rows(0)("FILENAME") = strFilenameDst
-                dtSrcDDst.Rows(0)("PROGRAMNUMBER") = strFilenameDst
+                dtSrcDDst.Rows(0)("PROGRAMNUMBER") = dtSrcDDst.Rows(0)("PROGRAMNUMBER").ToString.ToLower
             ElseIf _intPrimaryKeyCharacterCasing = CharacterCasing.Upper Then
                 strSrcMDst = strSrcMDst.ToUpper
                 strFilenameDst = strFilenameDst.ToUpper
                 dtSrcMDst.Rows(0)("MACHINE") = strSrcMDst
                 dtSrcDDst.Rows(0)("MACHINE") = strSrcMDst
                 dtSrcDDst.Rows(0)("FILENAME") = strFilenameDst
-                dtSrcDDst.Rows(0)("PROGRAMNUMBER") = strFilenameDst
+                dtSrcDDst.Rows(0)("PROGRAMNUMBER") = dtSrcDDst.Rows(0)("PROGRAMNUMBER").ToString.ToUpper
             End If
 
             ' Check if D was already INSERTED sometime in this Method before - just return true 

@@ -313,7 +313,7 @@ Imports MelneNorSettings.MelneNorSettings
         .Item(_Key & "_" & "ImpDbClear") = _ImpDbClear
         .Item(_Key & "_" & "ImpDbOnlyMachines") = _ImpDbOnlyMachines
         .Item(_Key & "_" & "ImpDbMergePreserveChanges") = _ImpDbMergePreserveChanges
-        .Item(_Key & "_" & "ImpDbRowStatus") = enumImpDsRowState.Added
+        .Item(_Key & "_" & "ImpDbRowStatus") = _ImpDbRowStatus
         .Item(_Key & "_" & "ImpTableView") = _ImpTableView
 
         .Item(_Key & "_" & "DcFrmSize") = _DcFrmSize

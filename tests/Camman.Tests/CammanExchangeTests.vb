@@ -344,13 +344,13 @@ Public Class CammanExchangeTests
         Next
     End Sub
 
-    ''' <summary>The exchange object of the import and export dialogs, from and to one database.</summary>
-    Private Function NewDataExchange(ByVal dc As BrariTroCls, ByVal strDstDir As String) As IClsDataExchange
+    ''' <summary>The exchange object of the import and export dialogs, from and to one database (or to dcDst).</summary>
+    Private Function NewDataExchange(ByVal dc As BrariTroCls, ByVal strDstDir As String, Optional ByVal dcDst As BrariTroCls = Nothing) As IClsDataExchange
         Dim li As IClsDataExchange = CType(Activator.CreateInstance(_Asm.GetType("Camman.ClsDataExchange")), IClsDataExchange)
         li.bolNstRelDel = True
         li.DbDcSrc = dc
         li.DbDcSrcInit()
-        li.DbDcDst = dc
+        li.DbDcDst = If(dcDst, dc)
         li.DbDcDstInit()
         li.strDstDir = strDstDir
         li.intExpRowModeD = IClsDataExchange.enumExpRowModeD.Add
@@ -380,6 +380,80 @@ Public Class CammanExchangeTests
         liImp.Dispose()
 
         Assert.Equal({"P8.dat", "P8.nc"}, CamFilesOf(dcB, "P8"))
+    End Sub
+
+    ''' <summary>
+    ''' frmData's ExportToDb with the primary key casing set to upper (Config - Settings): the record reaches the other
+    ''' database under its upper-cased name with its own program number upper-cased.
+    ''' </summary>
+    <Fact>
+    Public Sub ExportToDbWithUpperKeyCasingKeepsTheRecordsProgramNumber()
+        Dim sta As Object = _Asm.GetType("Camman.clsGlobal").GetField("StA").GetValue(Nothing)
+        sta("PrimaryKeyCharacterCasing") = CharacterCasing.Upper
+        Try
+            Dim dcA As BrariTroCls = NewDb("A.accdb")
+            AddMachineAndRecords(dcA, 0, _Dir, _Dir)
+            Sql(dcA, "INSERT INTO NCDATA (Filename, Programnumber, Machine, DataType) VALUES ('p9', 'o9', 'Laser', 0)")
+            Dim dcB As BrariTroCls = NewDb("B.accdb")
+            Dim li As IClsDataExchange = NewDataExchange(dcA, Path.Combine(_Dir, "B"), dcB)
+            Assert.True(li.ExportToDb("p9", Nothing, Nothing), li.LogToKey("p9"))
+            li.Dispose()
+            Assert.Equal("O9", Sql(dcB, "SELECT Programnumber FROM NCDATA WHERE Filename = 'P9'"))
+        Finally
+            sta("PrimaryKeyCharacterCasing") = CharacterCasing.Normal
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' Extras - ImportFromDs: the row status the user picks in the dialog's settings grid (Modified, a double-click on Added)
+    ''' is kept by OK (an import of nothing, confirmed) and shows again when the dialog opens next.
+    ''' </summary>
+    <Fact>
+    Public Sub ImportFromDsKeepsTheRowStatusChosenInItsSettings()
+        Dim rowStatus = Function(dlg As Form) Member(dlg, "GalsaRen1").SelectedObject.ImpDbRowStatus.ToString
+        Using tmr As New Timer With {.Interval = 500}
+            AddHandler tmr.Tick, Sub()
+                                     For Each f As Form In Application.OpenForms.Cast(Of Form).ToList
+                                         If f.GetType.Name = "MessageBoxForm" OrElse f.Name = "dlgDataExchangeImpDsMsg" Then
+                                             f.DialogResult = DialogResult.OK
+                                         ElseIf f.Name = "dlgDataExchangeImpDs" AndAlso f.Tag Is Nothing Then
+                                             f.Tag = "picked"
+                                             f.Location = Point.Empty
+                                             NextGridValue(CType(Member(f, "GalsaRen1"), PropertyGrid), "ImpDbRowStatus")
+                                         ElseIf f.Name = "dlgDataExchangeImpDs" AndAlso "picked".Equals(f.Tag) AndAlso rowStatus(f) = "Modified" Then
+                                             f.Tag = "OK"
+                                             f.BeginInvoke(New Action(AddressOf CType(Member(f, "OK_Button"), Button).PerformClick))
+                                         End If
+                                     Next
+                                 End Sub
+            tmr.Start()
+            ToolClick(_Frm, "ToolImportFromDs")
+        End Using
+        Dim strShown As String = Nothing
+        Using tmr As New Timer With {.Interval = 500}
+            AddHandler tmr.Tick, Sub()
+                                     Dim dlg As Form = Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(f) f.Name = "dlgDataExchangeImpDs" AndAlso f.Visible AndAlso f.Tag Is Nothing)
+                                     If dlg Is Nothing Then Return
+                                     strShown = rowStatus(dlg)
+                                     dlg.Close()
+                                 End Sub
+            tmr.Start()
+            ToolClick(_Frm, "ToolImportFromDs")
+        End Using
+        Assert.Equal("Modified", strShown)
+    End Sub
+
+    ''' <summary>The user picks the property's row in a settings grid and double-clicks its value box: the next value of its list.</summary>
+    Private Shared Sub NextGridValue(ByVal grid As PropertyGrid, ByVal strName As String)
+        Dim gi As GridItem = grid.SelectedGridItem
+        Do While gi?.Parent IsNot Nothing
+            gi = gi.Parent
+        Loop
+        grid.SelectedGridItem = gi.GridItems.Cast(Of GridItem).SelectMany(Function(c) c.GridItems.Cast(Of GridItem)).First(Function(r) r.PropertyDescriptor?.Name = strName)
+        Dim view As Control = grid.Controls.Cast(Of Control).SelectMany(Function(c) c.Controls.Cast(Of Control)).First(Function(c) c.GetType.Name = "PropertyGridView")
+        Dim box As Control = view.Controls.Cast(Of Control).First(Function(c) c.Visible)
+        Dim pt As Point = box.PointToScreen(New Point(box.Width \ 2, box.Height \ 2))
+        Process.Start("xdotool", $"mousemove {pt.X} {pt.Y} click --repeat 2 1")
     End Sub
 
     ''' <summary>
