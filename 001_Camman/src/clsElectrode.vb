@@ -550,14 +550,13 @@ Public Class clsElectrode
                         ugr.Cells("ElecPriorityPart").Value = o
                     End If
 
-                    ' A non-null value is replaced by GetNewElecPriorityPart, which reuses the
-                    ' family's part priority from another file or starts the next step. A null
-                    ' cell is set to 0 instead. Either way the cell is not null when it is read
-                    ' into a Long below.
+                    ' The value, null or not, is replaced by GetNewElecPriorityPart, which reuses
+                    ' the family's part priority from another file or starts the next step. So
+                    ' the cell is not null when it is read into a Long below.
                     If Not IsDBNull(ugr.Cells("ElecPriorityPart").Value) Then
                         ugr.Cells("ElecPriorityPart").Value = GetNewElecPriorityPart(strFilename, strPartnumber, strElecFamily)
                     Else
-                        ugr.Cells("ElecPriorityPart").Value = 0
+                        ugr.Cells("ElecPriorityPart").Value = GetNewElecPriorityPart(strFilename, strPartnumber, strElecFamily)
                     End If
                     lngElecPriorityPart = ugr.Cells("ElecPriorityPart").Value
 

@@ -749,6 +749,34 @@ Public Class CammanDataTests
         End Using
     End Sub
 
+    ''' <summary>In frmData_All (Edit on) the user types an author into an electrode, the only one of its part's family and without a
+    ''' part priority, Tab, Save (Yes): it is saved with the family's first part priority step (10).</summary>
+    <Fact>
+    Public Sub OnlyElectrodeOfAFamilyIsSavedWithTheFirstPartPriorityStep()
+        Dim asm As Assembly = Assembly.LoadFrom(AppExe)
+        System.Data.OleDb.Sqlite.AccessFactory.Register()
+        Using frm As Form = CType(Activator.CreateInstance(asm.GetType("Camman.frmMdi")), Form)
+            Dim prt As Form = OpenPartWindow(frm, asm, "INSERT INTO NCDATA (Filename, ProgramNumber, Machine, DataType, PartNumber) VALUES ('CT1', 'CT1', 'CT_M', 0, 'CTP')",
+                                             "INSERT INTO NCDATA (Filename, ProgramNumber, Machine, DataType, PartNumber, ElecFamily) VALUES ('CTE', 'CTE', 'CT_M', 5, 'CTP', 'F1')")
+            Dim child As Form = OpenChild(frm, "ToolfrmDataAll", "frmData_All")
+            Dim ug As UltraGrid = CType(Member(child, "UltraGrid1"), UltraGrid)
+            Dim dgv As DataGridView = ug.Controls.OfType(Of DataGridView).First
+            Dim edit = Function() PrilaTixTests.FindTool(frm, "ToolEdit")
+            Assert.True(PumpUntil(Function() CType(edit()?.Tag, ToolBase)?.ToolbarsManager Is Member(child, "UltraToolbarsManager1"), 10000))
+            edit().PerformClick()
+            Dim rowE = Function() ug.Rows.Cast(Of UltraGridRow).FirstOrDefault(Function(r) "CTE".Equals(r.Cells("Filename").Value))
+            Assert.True(PumpUntil(Function() rowE() IsNot Nothing, 10000))
+            Dim rc As Rectangle = dgv.GetCellDisplayRectangle(dgv.Columns("Author").Index, rowE().Index, False)
+            Using OnDialog(Function(f) f.GetType.Name = "MessageBoxForm", Sub(m) m.DialogResult = DialogResult.Yes)
+                DataPanesTests.ClickAndType(dgv, New Point(rc.X + 5, rc.Y + rc.Height \ 2), Keys.D1, Keys.D2, Keys.Tab)
+                ToolClick(child, "ToolSave")
+            End Using
+            child.Close()
+            Assert.Equal(1, NcDataCount(prt, "Filename = 'CTE' AND Author = '12' AND ElecPriorityPart = 10"))
+            frm.Close()
+        End Using
+    End Sub
+
     ''' <summary>In frmData_Prt (Edit on) the user types an author into the first record and clicks the second: the question comes
     ''' before the row is left (Yes) and the author is saved.</summary>
     <Fact>
