@@ -27,7 +27,7 @@ Partial Public Class frmMdi
             ' CurrentId is Nothing outside a running task, so .Value throws. This method must run
             ' inside a Task, whose id selects its progress arguments.
             Dim intTaskID As Integer = Task.CurrentId.Value
-            Dim evArg As LorvotroProgressChangedEventArgs = Nothing
+            Dim evArg As New LorvotroProgressChangedEventArgs(intTaskID)
             If Not (objMyTask Is Nothing) Then
                 evArg = objMyTask(intTaskID)
                 evArg.ProgressState = 19
