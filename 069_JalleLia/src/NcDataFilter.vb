@@ -95,6 +95,8 @@ Public Class NcDataFilter
             foundRow = CType(dr1, DataRow)
             Exit For
         Next
+        ' No record of that name (e.g. just deleted): its placeholders take Null, as an empty cell's do.
+        If foundRow Is Nothing Then foundRow = fillColDataTable.NewRow
 
         Dim newDCmd As IDbCommand = dbCnn.CreateCommand
         Dim lstCol As List(Of String) = GetLstCol(strFilter)

@@ -74,6 +74,19 @@ Public Class DatabaseTests
         cmd.Connection.Close()
         Assert.Equal({"P1"}, dtRead.Rows.Cast(Of DataRow).Select(Function(r) CStr(r("Filename"))).ToArray)
     End Sub
+
+    ''' <summary>A record just deleted (no NCDATA row for its name) gives a filter that finds no record.</summary>
+    <Fact>
+    Public Sub FilterOfARecordThatIsGoneFindsNoRecord()
+        Dim dc As BrariTroCls = NewStandardDb("NcData10.accdb")
+        Dim cmd As DbCommand = CType(NcDataFilter.GetFilterCommand(dc, "P101", "$(Machine) = @(Machine)", "", New ObservableCollection(Of BrariTroCls)), DbCommand)
+        clsDbPf.CommandFix(cmd)
+        Dim dtRead As New DataTable
+        cmd.Connection.Open()
+        dtRead.Load(cmd.ExecuteReader())
+        cmd.Connection.Close()
+        Assert.Equal(0, dtRead.Rows.Count)
+    End Sub
     <Fact>
     Public Sub TableCheckFailsWhenARequiredTableIsMissing()
         Dim dc As BrariTroCls = NewStandardDb("NcData10.accdb")
