@@ -134,7 +134,7 @@ Public Class ClsDataExchange
     ''' Defaults to Ignore, so destination machines are created only when the caller sets a mode
     ''' with the Insert bit. Records for unknown machines are otherwise skipped with a log entry.
     ''' </summary>
-    Public Property intExpRowModeM As IClsDataExchange.enumExpRowModeD = IClsDataExchange.enumExpRowModeM.Ignore Implements IClsDataExchange.intExpRowModeM
+    Public Property intExpRowModeM As IClsDataExchange.enumExpRowModeM = IClsDataExchange.enumExpRowModeM.Ignore Implements IClsDataExchange.intExpRowModeM
     ''' <summary>
     ''' Every record method resets bolDrSrcUpd; the methods that can delete also reset the other
     ''' two. Together they report what the last call did at the source: row updated, row deleted or

@@ -175,7 +175,7 @@ Public Interface IClsDataExchange
     ReadOnly Property CancelAll() As Boolean
     Property ErrIterate() As Boolean
     Property intExpRowModeD() As enumExpRowModeD
-    Property intExpRowModeM() As enumExpRowModeD
+    Property intExpRowModeM() As enumExpRowModeM
     Property intDirDefaultMode() As enumExpDirDefaultMode
 
     ''' <summary> The type of directory (machine/selected) in which to add the nc files.</summary>
