@@ -52,106 +52,106 @@ Public Class clsMachine
       Dim cn = PfC.Pf.CreateConnection
       cn.ConnectionString = PfC.CnnStr
       Using cn
-        If cn.State = ConnectionState.Closed Then cn.Open()
+      If cn.State = ConnectionState.Closed Then cn.Open()
 
-        For Each File In salFiles
-          FileParts(File, Path, FileName, Extension)
-          ' Placeholders are replaced ignoring case; $(machine) and $(file) both insert the full
-          ' path. For "C:\Nc\Mill.mpf" the default "$(filename)" gives "Mill". An empty setting
-          ' falls back to the full path.
-          Wert = CStr(clsGlobal.StA("MachineDefaultMachine", "$(filename)"))
-          If Wert <> vbNullString Then
-            Wert = Replace(Wert, "$(machine)", File, 1, -1, CompareMethod.Text)
-            Wert = Replace(Wert, "$(filename)", FileName, 1, -1, CompareMethod.Text)
-            Wert = Replace(Wert, "$(file)", File, 1, -1, CompareMethod.Text)
-            Wert = Replace(Wert, "$(path)", Path, 1, -1, CompareMethod.Text)
-            Wert = Replace(Wert, "$(extension)", Extension, 1, -1, CompareMethod.Text)
-          Else
-            Wert = File
-          End If
+      For Each File In salFiles
+        FileParts(File, Path, FileName, Extension)
+        ' Placeholders are replaced ignoring case; $(machine) and $(file) both insert the full
+        ' path. For "C:\Nc\Mill.mpf" the default "$(filename)" gives "Mill". An empty setting
+        ' falls back to the full path.
+        Wert = CStr(clsGlobal.StA("MachineDefaultMachine", "$(filename)"))
+        If Wert <> vbNullString Then
+          Wert = Replace(Wert, "$(machine)", File, 1, -1, CompareMethod.Text)
+          Wert = Replace(Wert, "$(filename)", FileName, 1, -1, CompareMethod.Text)
+          Wert = Replace(Wert, "$(file)", File, 1, -1, CompareMethod.Text)
+          Wert = Replace(Wert, "$(path)", Path, 1, -1, CompareMethod.Text)
+          Wert = Replace(Wert, "$(extension)", Extension, 1, -1, CompareMethod.Text)
+        Else
+          Wert = File
+        End If
 
-          Sql = "SELECT COUNT(*) FROM MACHINE WHERE MACHINE = @MACHINE"
+        Sql = "SELECT COUNT(*) FROM MACHINE WHERE MACHINE = @MACHINE"
+        Cmd = cn.CreateCommand
+        Cmd.CommandText = Sql
+        Cmd.Parameters.Add(clsDbPf.CreateParameter(Cmd, "@MACHINE", DbType.String, 100, Wert))
+        clsDbPf.CommandFix(Cmd)
+        ' NZ turns a null count into 0.
+        If CInt(clsCamman.NZ(Cmd.ExecuteScalar(), CInt(0))) = 0 Then   'Noch nicht vorhanden
+          ' The SELECT is used only for the column list and for the table name "MACHINE" in the
+          ' INSERT.
+          Sql = "SELECT * FROM MACHINE WHERE MACHINE = @MACHINE"
           Cmd = cn.CreateCommand
           Cmd.CommandText = Sql
           Cmd.Parameters.Add(clsDbPf.CreateParameter(Cmd, "@MACHINE", DbType.String, 100, Wert))
           clsDbPf.CommandFix(Cmd)
-          ' NZ turns a null count into 0.
-          If CInt(clsCamman.NZ(Cmd.ExecuteScalar(), CInt(0))) = 0 Then   'Noch nicht vorhanden
-            ' The SELECT is used only for the column list and for the table name "MACHINE" in the
-            ' INSERT.
-            Sql = "SELECT * FROM MACHINE WHERE MACHINE = @MACHINE"
-            Cmd = cn.CreateCommand
-            Cmd.CommandText = Sql
-            Cmd.Parameters.Add(clsDbPf.CreateParameter(Cmd, "@MACHINE", DbType.String, 100, Wert))
-            clsDbPf.CommandFix(Cmd)
-            Dim dt As New DataTable("MACHINE")
-            dt.Load(Cmd.ExecuteReader())
-            Dim colsI As New List(Of String)
-            Dim parsI As New List(Of String)
-            ' A fresh command, so the SELECT parameter does not carry over into the INSERT.
-            Cmd = cn.CreateCommand    'Parameter ab hier neu übernehmen
-            For Each dc As DataColumn In dt.Columns
-              'DefaultValue
-              If dc.ColumnName.ToLower = "machine" Then
-                Wert = CStr(clsGlobal.StA("MachineDefault" & dc.ColumnName, "$(filename)"))
-                If Wert <> vbNullString Then
-                  Wert = Replace(Wert, "$(machine)", File, 1, -1, CompareMethod.Text)
-                  Wert = Replace(Wert, "$(filename)", FileName, 1, -1, CompareMethod.Text)
-                  Wert = Replace(Wert, "$(file)", File, 1, -1, CompareMethod.Text)
-                  Wert = Replace(Wert, "$(path)", Path, 1, -1, CompareMethod.Text)
-                  Wert = Replace(Wert, "$(extension)", Extension, 1, -1, CompareMethod.Text)
-                  Cmd.Parameters.Add(clsDbPf.CreateParameter(Cmd, "@" & dc.ColumnName, clsDbPf.GetDbType(dc.DataType), Wert))
-                Else
-                  Cmd.Parameters.Add(clsDbPf.CreateParameter(Cmd, "@" & dc.ColumnName, clsDbPf.GetDbType(dc.DataType), File))
-                End If
+          Dim dt As New DataTable("MACHINE")
+          dt.Load(Cmd.ExecuteReader())
+          Dim colsI As New List(Of String)
+          Dim parsI As New List(Of String)
+          ' A fresh command, so the SELECT parameter does not carry over into the INSERT.
+          Cmd = cn.CreateCommand    'Parameter ab hier neu übernehmen
+          For Each dc As DataColumn In dt.Columns
+            'DefaultValue
+            If dc.ColumnName.ToLower = "machine" Then
+              Wert = CStr(clsGlobal.StA("MachineDefault" & dc.ColumnName, "$(filename)"))
+              If Wert <> vbNullString Then
+                Wert = Replace(Wert, "$(machine)", File, 1, -1, CompareMethod.Text)
+                Wert = Replace(Wert, "$(filename)", FileName, 1, -1, CompareMethod.Text)
+                Wert = Replace(Wert, "$(file)", File, 1, -1, CompareMethod.Text)
+                Wert = Replace(Wert, "$(path)", Path, 1, -1, CompareMethod.Text)
+                Wert = Replace(Wert, "$(extension)", Extension, 1, -1, CompareMethod.Text)
+                Cmd.Parameters.Add(clsDbPf.CreateParameter(Cmd, "@" & dc.ColumnName, clsDbPf.GetDbType(dc.DataType), Wert))
+              Else
+                Cmd.Parameters.Add(clsDbPf.CreateParameter(Cmd, "@" & dc.ColumnName, clsDbPf.GetDbType(dc.DataType), File))
+              End If
+              colsI.Add(dc.ColumnName)
+              parsI.Add("@" & dc.ColumnName)
+
+            ElseIf dc.ColumnName.ToLower = "pepscall" Then
+              Wert = CStr(clsGlobal.StA("MachineDefault" & dc.ColumnName, """C:\Projects\Sample\Sample\bin\Debug\Sample.exe"" ""C:\Cam\SpsInfo.txt"""))
+              If Wert <> vbNullString Then
+                Wert = Replace(Wert, "$(machine)", File, 1, -1, CompareMethod.Text)
+                Wert = Replace(Wert, "$(filename)", FileName, 1, -1, CompareMethod.Text)
+                Wert = Replace(Wert, "$(file)", File, 1, -1, CompareMethod.Text)
+                Wert = Replace(Wert, "$(path)", Path, 1, -1, CompareMethod.Text)
+                Wert = Replace(Wert, "$(extension)", Extension, 1, -1, CompareMethod.Text)
+                Cmd.Parameters.Add(clsDbPf.CreateParameter(Cmd, "@" & dc.ColumnName, clsDbPf.GetDbType(dc.DataType), Wert))
                 colsI.Add(dc.ColumnName)
                 parsI.Add("@" & dc.ColumnName)
-
-              ElseIf dc.ColumnName.ToLower = "pepscall" Then
-                Wert = CStr(clsGlobal.StA("MachineDefault" & dc.ColumnName, """C:\Projects\Sample\Sample\bin\Debug\Sample.exe"" ""C:\Cam\SpsInfo.txt"""))
-                If Wert <> vbNullString Then
-                  Wert = Replace(Wert, "$(machine)", File, 1, -1, CompareMethod.Text)
-                  Wert = Replace(Wert, "$(filename)", FileName, 1, -1, CompareMethod.Text)
-                  Wert = Replace(Wert, "$(file)", File, 1, -1, CompareMethod.Text)
-                  Wert = Replace(Wert, "$(path)", Path, 1, -1, CompareMethod.Text)
-                  Wert = Replace(Wert, "$(extension)", Extension, 1, -1, CompareMethod.Text)
-                  Cmd.Parameters.Add(clsDbPf.CreateParameter(Cmd, "@" & dc.ColumnName, clsDbPf.GetDbType(dc.DataType), Wert))
-                  colsI.Add(dc.ColumnName)
-                  parsI.Add("@" & dc.ColumnName)
-                End If
-
-              ElseIf dc.ColumnName.ToLower = "dnccall" Then
-                Wert = CStr(clsGlobal.StA("MachineDefault" & dc.ColumnName, "$(file)"))
-                If Wert <> vbNullString Then
-                  Wert = Replace(Wert, "$(machine)", File, 1, -1, CompareMethod.Text)
-                  Wert = Replace(Wert, "$(filename)", FileName, 1, -1, CompareMethod.Text)
-                  Wert = Replace(Wert, "$(file)", File, 1, -1, CompareMethod.Text)
-                  Wert = Replace(Wert, "$(path)", Path, 1, -1, CompareMethod.Text)
-                  Wert = Replace(Wert, "$(extension)", Extension, 1, -1, CompareMethod.Text)
-                  Cmd.Parameters.Add(clsDbPf.CreateParameter(Cmd, "@" & dc.ColumnName, clsDbPf.GetDbType(dc.DataType), Wert))
-                  colsI.Add(dc.ColumnName)
-                  parsI.Add("@" & dc.ColumnName)
-                End If
-
-              Else
-                ' The setting name is "MachineDefault" plus the column name; the text is passed with
-                ' the column's DbType.
-                Wert = CStr(clsGlobal.StA("MachineDefault" & dc.ColumnName, ""))
-                If Wert <> vbNullString Then
-                  Cmd.Parameters.Add(clsDbPf.CreateParameter(Cmd, "@" & dc.ColumnName, clsDbPf.GetDbType(dc.DataType), Wert))
-                  colsI.Add(dc.ColumnName)
-                  parsI.Add("@" & dc.ColumnName)
-                End If
               End If
-            Next
-            ' colsI and parsI grow in step, so the nth column pairs with the nth parameter, as in
-            ' "INSERT INTO MACHINE (MACHINE, PEPSCALL) VALUES(@MACHINE, @PEPSCALL)".
-            Sql = "INSERT INTO " & dt.TableName & " (" & String.Join(", ", colsI.ToArray) & ") VALUES(" & String.Join(", ", parsI.ToArray) & ")"
-            Cmd.CommandText = Sql
-            clsDbPf.CommandFix(Cmd)
-            Cmd.ExecuteNonQuery()
-          End If
-        Next
+
+            ElseIf dc.ColumnName.ToLower = "dnccall" Then
+              Wert = CStr(clsGlobal.StA("MachineDefault" & dc.ColumnName, "$(file)"))
+              If Wert <> vbNullString Then
+                Wert = Replace(Wert, "$(machine)", File, 1, -1, CompareMethod.Text)
+                Wert = Replace(Wert, "$(filename)", FileName, 1, -1, CompareMethod.Text)
+                Wert = Replace(Wert, "$(file)", File, 1, -1, CompareMethod.Text)
+                Wert = Replace(Wert, "$(path)", Path, 1, -1, CompareMethod.Text)
+                Wert = Replace(Wert, "$(extension)", Extension, 1, -1, CompareMethod.Text)
+                Cmd.Parameters.Add(clsDbPf.CreateParameter(Cmd, "@" & dc.ColumnName, clsDbPf.GetDbType(dc.DataType), Wert))
+                colsI.Add(dc.ColumnName)
+                parsI.Add("@" & dc.ColumnName)
+              End If
+
+            Else
+              ' The setting name is "MachineDefault" plus the column name; the text is passed with
+              ' the column's DbType.
+              Wert = CStr(clsGlobal.StA("MachineDefault" & dc.ColumnName, ""))
+              If Wert <> vbNullString Then
+                Cmd.Parameters.Add(clsDbPf.CreateParameter(Cmd, "@" & dc.ColumnName, clsDbPf.GetDbType(dc.DataType), Wert))
+                colsI.Add(dc.ColumnName)
+                parsI.Add("@" & dc.ColumnName)
+              End If
+            End If
+          Next
+          ' colsI and parsI grow in step, so the nth column pairs with the nth parameter, as in
+          ' "INSERT INTO MACHINE (MACHINE, PEPSCALL) VALUES(@MACHINE, @PEPSCALL)".
+          Sql = "INSERT INTO " & dt.TableName & " (" & String.Join(", ", colsI.ToArray) & ") VALUES(" & String.Join(", ", parsI.ToArray) & ")"
+          Cmd.CommandText = Sql
+          clsDbPf.CommandFix(Cmd)
+          Cmd.ExecuteNonQuery()
+        End If
+      Next
       End Using
     Catch ex As Exception
       MsgBox(ex.ToString, MsgBoxStyle.SystemModal Or MsgBoxStyle.Critical)
