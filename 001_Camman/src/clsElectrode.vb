@@ -553,11 +553,7 @@ Public Class clsElectrode
                     ' The value, null or not, is replaced by GetNewElecPriorityPart, which reuses
                     ' the family's part priority from another file or starts the next step. So
                     ' the cell is not null when it is read into a Long below.
-                    If Not IsDBNull(ugr.Cells("ElecPriorityPart").Value) Then
-                        ugr.Cells("ElecPriorityPart").Value = GetNewElecPriorityPart(strFilename, strPartnumber, strElecFamily)
-                    Else
-                        ugr.Cells("ElecPriorityPart").Value = GetNewElecPriorityPart(strFilename, strPartnumber, strElecFamily)
-                    End If
+                    ugr.Cells("ElecPriorityPart").Value = GetNewElecPriorityPart(strFilename, strPartnumber, strElecFamily)
                     lngElecPriorityPart = ugr.Cells("ElecPriorityPart").Value
 
                     If Not IsDBNull(ugr.Cells("ElecPriority").Value) Then
