@@ -66,27 +66,27 @@ Public Class DatabaseTests
             End Using
         Next
 
-        Dim cmd As DbCommand = CType(NcDataFilter.GetFilterCommand(dc, "P1", "$(Machine) = @(Machine)", "", New ObservableCollection(Of BrariTroCls)), DbCommand)
+        Assert.Equal({"P1"}, MachineFilterRead(dc, "P1").Rows.Cast(Of DataRow).Select(Function(r) CStr(r("Filename"))).ToArray)
+    End Sub
+
+    ''' <summary>The records that the filter "same machine as this record" finds for strFilename.</summary>
+    Private Shared Function MachineFilterRead(ByVal dc As BrariTroCls, ByVal strFilename As String) As DataTable
+        Dim cmd As DbCommand = CType(NcDataFilter.GetFilterCommand(dc, strFilename, "$(Machine) = @(Machine)", "", New ObservableCollection(Of BrariTroCls)), DbCommand)
         clsDbPf.CommandFix(cmd)
         Dim dtRead As New DataTable
         cmd.Connection.Open()
         dtRead.Load(cmd.ExecuteReader())
         cmd.Connection.Close()
-        Assert.Equal({"P1"}, dtRead.Rows.Cast(Of DataRow).Select(Function(r) CStr(r("Filename"))).ToArray)
-    End Sub
+        Return dtRead
+    End Function
 
     ''' <summary>A record just deleted (no NCDATA row for its name) gives a filter that finds no record.</summary>
     <Fact>
     Public Sub FilterOfARecordThatIsGoneFindsNoRecord()
         Dim dc As BrariTroCls = NewStandardDb("NcData10.accdb")
-        Dim cmd As DbCommand = CType(NcDataFilter.GetFilterCommand(dc, "P101", "$(Machine) = @(Machine)", "", New ObservableCollection(Of BrariTroCls)), DbCommand)
-        clsDbPf.CommandFix(cmd)
-        Dim dtRead As New DataTable
-        cmd.Connection.Open()
-        dtRead.Load(cmd.ExecuteReader())
-        cmd.Connection.Close()
-        Assert.Equal(0, dtRead.Rows.Count)
+        Assert.Equal(0, MachineFilterRead(dc, "P101").Rows.Count)
     End Sub
+
     <Fact>
     Public Sub TableCheckFailsWhenARequiredTableIsMissing()
         Dim dc As BrariTroCls = NewStandardDb("NcData10.accdb")

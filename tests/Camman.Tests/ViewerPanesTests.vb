@@ -41,16 +41,21 @@ Public Class ViewerPanesTests
         Return cond()
     End Function
 
-    ''' <summary>The pane draws the PNG the record names: its middle shows the PNG's colour.</summary>
-    <Fact>
-    Public Sub ImageViewShowsThePngOfTheRecord()
-        Dim png As String = Path.Combine(Path.GetTempPath, "ViewerPanesTests.png")
+    ''' <summary>A small all-red picture.</summary>
+    Private Shared Sub SaveRed(ByVal strFile As String, ByVal format As Imaging.ImageFormat)
         Using bmp As New Bitmap(40, 20)
             Using g As Graphics = Graphics.FromImage(bmp)
                 g.Clear(Color.Red)
             End Using
-            bmp.Save(png, Imaging.ImageFormat.Png)
+            bmp.Save(strFile, format)
         End Using
+    End Sub
+
+    ''' <summary>The pane draws the PNG the record names: its middle shows the PNG's colour.</summary>
+    <Fact>
+    Public Sub ImageViewShowsThePngOfTheRecord()
+        Dim png As String = Path.Combine(Path.GetTempPath, "ViewerPanesTests.png")
+        SaveRed(png, Imaging.ImageFormat.Png)
         Using frm As New Form With {.Name = "frmData", .Size = New Size(300, 200)}
             Dim plugin As IPlugin = PaneOpen("PluginCtlImageView", frm)
             plugin.Filename = png
@@ -82,12 +87,7 @@ Public Class ViewerPanesTests
             bmp.UnlockBits(data)
             bmp.Save(big, Imaging.ImageFormat.Png)
         End Using
-        Using bmp As New Bitmap(40, 20)
-            Using g As Graphics = Graphics.FromImage(bmp)
-                g.Clear(Color.Red)
-            End Using
-            bmp.Save(jpg, Imaging.ImageFormat.Jpeg)
-        End Using
+        SaveRed(jpg, Imaging.ImageFormat.Jpeg)
         Using frm As New Form With {.Name = "frmData", .Size = New Size(300, 200)}
             Dim plugin As IPlugin = PaneOpen("PluginCtlImageView", frm)
             plugin.Filename = big
