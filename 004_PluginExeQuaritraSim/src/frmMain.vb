@@ -240,9 +240,9 @@ Public Class frmMain
 
     Private Sub btn_OK_Click(sender As Object, e As EventArgs) Handles btn_OK.Click
         Try
-            ' DataUpdata handles its own errors, so the form closes even when saving failed.
+            ' DataUpdata handles its own errors; a failed save leaves changes pending, so the form stays open.
             DataUpdata()
-            Me.Close()
+            If CType(UltraGrid1.DataSource, DataTable)?.GetChanges Is Nothing Then Me.Close()
         Catch ex As Exception
             MsgBox(ex.ToString, MsgBoxStyle.Critical)
         End Try

@@ -133,4 +133,32 @@ Public Class QuaritraTests
 
         Assert.Equal({"Q1|Tester", "Q3|Changed"}, XlsxListPluginsTests.Sql(dc, "SELECT Objekt, Name FROM Transfer ORDER BY ID"))
     End Sub
+
+    ''' <summary>OK on a change whose row was deleted in the database meanwhile: the save fails, so the simulation stays open with the change.</summary>
+    <Fact>
+    Public Sub SimulationStaysOpenWhenOkCannotSave()
+        Dim dc As BrariTro.BrariTroCls = XlsxListPluginsTests.NewSplitDb("QuaritraSimOk.accdb", "046_PluginDllQuaritra/Template/Quaritra.sql")
+        XlsxListPluginsTests.Sql(dc, "INSERT INTO Transfer (GruppeID, Objekt, Version, Modus, Name) VALUES (@p0, 'Q1', '1', 2, 'Tester')", Guid.NewGuid)
+        Dim stA As New MelneNorSettings.MelneNorSettings(EvteVik.EvteVik.AllUserSettingsFileCam)
+        Dim strCnn As Object = stA("DcCnn", "")
+        stA("DcCnn") = dc.DataCnn
+        stA.Save()
+        Dim asm As Reflection.Assembly = Reflection.Assembly.LoadFrom(Path.GetFullPath(Path.Combine(AppContext.BaseDirectory, "../../../../../bin/app/PluginExeQuaritraSim.exe")))
+        Try
+            Using frm As Form = CType(Activator.CreateInstance(asm.GetType("PluginExeQuaritraSim.frmMain")), Form)
+                frm.Show()
+                XlsxListPluginsTests.Sql(dc, "DELETE FROM Transfer")
+                Dim dt As DataTable = CType(CObj(frm.Controls.Find("UltraGrid1", True).Single).DataSource, DataTable)
+                dt.Rows(0)("Name") = "Changed"
+                Using XlsxListPluginsTests.AnswerMessageBox(DialogResult.OK)
+                    frm.Controls.Find("btn_OK", True).OfType(Of Button).Single.PerformClick()
+                End Using
+                Assert.False(frm.IsDisposed)
+                Assert.Equal("Changed", dt.GetChanges.Rows(0)("Name"))
+            End Using
+        Finally
+            stA("DcCnn") = strCnn
+            stA.Save()
+        End Try
+    End Sub
 End Class
