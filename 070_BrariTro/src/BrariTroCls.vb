@@ -784,16 +784,20 @@ Public Class BrariTroCls
 
 #Region "Private Methods"
     Private Function PwdDecrypt(strPwd As String) As String
-        ' Length is the only marker: 24 or more characters counts as encrypted, fewer as plain. A
-        ' plaintext password of 24+ characters is therefore passed to DecryptString, and
-        ' PwdEncrypt leaves it as it is.
+        ' Fewer than 24 characters is plain. A longer value counts as encrypted only if it decrypts
+        ' and encrypts back to itself; otherwise it is a plaintext password and stays as it is.
         If strPwd.Length > 0 And strPwd.Length >= 24 Then
-            Return MelneNorDbCrypt.DecryptString(strPwd, _Password)
+            Try
+                Dim strPlain As String = MelneNorDbCrypt.DecryptString(strPwd, _Password)
+                If MelneNorDbCrypt.EncryptString(strPlain, _Password) = strPwd Then Return strPlain
+            Catch ex As Exception
+            End Try
         End If
         Return strPwd
     End Function
     Private Function PwdEncrypt(strPwd As String) As String
-        If strPwd.Length > 0 And strPwd.Length < 24 Then
+        ' Gets the plain password from PwdDecrypt, so every length is encrypted.
+        If strPwd.Length > 0 Then
             Return MelneNorDbCrypt.EncryptString(strPwd, _Password)
         End If
         Return strPwd

@@ -3,7 +3,8 @@ Imports System.Text
 
 ''' <summary>
 ''' Reversible encryption of a stored password (AES, key and IV derived from the key text), written as
-''' Base64. Even a one-character password gives 24 characters, the length BrariTroCls takes as encrypted.
+''' Base64. Even a one-character password gives 24 characters, the length from which BrariTroCls
+''' tries a password as encrypted.
 ''' </summary>
 Public Class MelneNorDbCrypt
     Private Shared ReadOnly _Salt As Byte() = Encoding.UTF8.GetBytes("BrariTro.MelneNorDbCrypt")

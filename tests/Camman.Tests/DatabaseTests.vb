@@ -117,4 +117,16 @@ Public Class DatabaseTests
         Assert.DoesNotContain("s3cret", File.ReadAllText(strDcXml))
         Assert.Contains("Password=s3cret", BrariTroGlobal.GetDc(strDcXml, "Sql").CnnStr)
     End Sub
+
+    ''' <summary>A plain password of 24 characters or more is kept as typed and saved encrypted, as a short one is.</summary>
+    <Fact>
+    Public Sub DcXmlKeepsALongPlainPasswordAndSavesItEncrypted()
+        Dim strDcXml As String = Path.Combine(_Dir, "Dc.xml")
+        Dim ds As New clsDsDc
+        ds.DataLoad(strDcXml)
+        ds.Tables("Item").Rows.Add("Sql", "System.Data.SqlClient", "MicrosoftSqlServer", "Data Source=srv;Initial Catalog=nc;User ID=cam;Password=ALongPlainPassword4Camman")
+        ds.DataSave(strDcXml)
+        Assert.DoesNotContain("ALongPlainPassword4Camman", File.ReadAllText(strDcXml))
+        Assert.Contains("Password=ALongPlainPassword4Camman", BrariTroGlobal.GetDc(strDcXml, "Sql").CnnStr)
+    End Sub
 End Class
