@@ -440,9 +440,8 @@ Partial Public Class frmMachine
               _objDs.Tables("Machine").AcceptChanges()
             Catch exSql2 As Exception
               oTran.Rollback()
-              ' On failure all unsaved edits in the Machine table are discarded, and the exception
-              ' goes to the outer handler, so none of the local XML files below are written.
-              _objDs.Tables("Machine").RejectChanges()
+              ' On failure the unsaved edits stay pending in the Machine table for the next save, and the
+              ' exception goes to the outer handler, so none of the local XML files below are written.
               Throw
             Finally
               oTran.Dispose()

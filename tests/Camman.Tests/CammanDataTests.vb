@@ -7,7 +7,7 @@ Imports Infragistics.Win.UltraWinToolbars
 ''' <summary>
 ''' frmData_Prt as the View menu opens it on the standard database (demo mode): records are added,
 ''' copied and deleted with its tools, the grid's row filter reloads the records, and plug-in
-''' feedback reaches the form; the machine window saves a row's edit when the row is left and refuses a machine name that is there. Camman.exe
+''' feedback reaches the form; the machine window saves a row's edit when the row is left, keeps an edit whose save fails and refuses a machine name that is there. Camman.exe
 ''' is loaded from the app folder as in CammanStartTests.
 ''' </summary>
 Public Class CammanDataTests
@@ -282,6 +282,35 @@ Public Class CammanDataTests
                 Assert.Equal(1, CInt(cmd.ExecuteScalar))
             End Using
             frm.Close()
+        End Using
+    End Sub
+
+    ''' <summary>A machine cell edit whose save fails (another user deleted the machine meanwhile) stays in the grid with the error box.</summary>
+    <Fact>
+    Public Sub MachineEditThatFailsToSaveStaysInTheGrid()
+        Dim asm As Assembly = Assembly.LoadFrom(AppExe)
+        System.Data.OleDb.Sqlite.AccessFactory.Register()
+        Dim boxes As New List(Of String)
+        Using frm As Form = CType(Activator.CreateInstance(asm.GetType("Camman.frmMdi")), Form)
+            OpenPartWindow(frm, asm, "INSERT INTO MACHINE (Machine, DirectoryType) VALUES ('CT_N', 0)")
+            Dim grid As UltraGrid = CType(OpenChild(frm, "ToolMachine", "frmMachine").Controls.Find("UltraGrid1", True)(0), UltraGrid)
+            Using cnn As DbConnection = DbProviderFactories.GetFactory("System.Data.OleDb").CreateConnection
+                cnn.ConnectionString = CnnStr(asm)
+                cnn.Open()
+                Dim cmd As DbCommand = cnn.CreateCommand
+                cmd.CommandText = "DELETE FROM MACHINE WHERE Machine = 'CT_N'"
+                cmd.ExecuteNonQuery()
+            End Using
+            Using XlsxListPluginsTests.AnswerMessageBox(DialogResult.OK, boxes)
+                Dim cell As Func(Of UltraGridCell) = Function() grid.Rows.Cast(Of UltraGridRow).First(Function(r) CStr(r.Cells("Machine").Value) = "CT_N").Cells("PepsFileExtension")
+                grid.ActiveCell = cell()
+                grid.PerformAction(UltraGridAction.EnterEditMode)
+                grid.ActiveCell.EditorResolved.Value = "ct"
+                GridKey(grid, Keys.Up)
+                Assert.True(PumpUntil(Function() boxes.Count > 0, 10000))
+                Assert.Equal("ct", cell().Text)
+                frm.Close()
+            End Using
         End Using
     End Sub
 
