@@ -719,12 +719,12 @@ Public Class frmResView
                 ElseIf strNameRelOrg.EndsWith(".resources", StringComparison.CurrentCultureIgnoreCase) Then
                     ' Example: "App.Resources.resources" becomes "App.Resources{0}resources". That
                     ' yields "App.Resources.resources" for Base and "App.Resources.de.resources"
-                    ' for "de".
-                    strNameRel = Replace(strNameRelOrg, ".Resources.resources", ".Resources{0}resources", , , CompareMethod.Text)
+                    ' for "de"; "Form1.resources" yields "Form1.de.resources" the same way.
+                    strNameRel = strNameRelOrg.Substring(0, strNameRelOrg.Length - ".resources".Length) + "{0}resources"
                 ElseIf strNameRelOrg.EndsWith(".resx", StringComparison.CurrentCultureIgnoreCase) Then
                     ' Example: "Resources.resx" becomes "Resources{0}resx", so "de" yields
-                    ' "Resources.de.resx".
-                    strNameRel = Replace(strNameRelOrg, "Resources.resx", "Resources{0}resx", , , CompareMethod.Text)
+                    ' "Resources.de.resx" (and "Form1.resx" yields "Form1.de.resx").
+                    strNameRel = strNameRelOrg.Substring(0, strNameRelOrg.Length - ".resx".Length) + "{0}resx"
                 End If
                 'Basedir
                 Dim strBaseDirAbs As String = _baseDir

@@ -107,4 +107,19 @@ Public Class ZentaRaTests
         Assert.Contains("LibKey", strXml)
     End Sub
 
+    <Fact>
+    Public Sub SaveOfAFormResxKeepsItsBaseAndLanguageFilesApart()
+        Dim strBase As String = Directory.CreateDirectory(Path.Combine(_Dir, Guid.NewGuid.ToString("N"))).FullName
+        WriteResx(Path.Combine(strBase, "Form1.resx"), "Title", "Hello")
+        WriteResx(Path.Combine(strBase, "Form1.de.resx"), "Title", "Hallo")
+        Using frm As New ZentaRa.frmResView(strBase)
+            frm.Show()
+            Using XlsxListPluginsTests.AnswerMessageBox(DialogResult.Yes)
+                ToolClick(frm, "ToolSave")
+            End Using
+        End Using
+        Assert.Equal("Hello", ReadResx(Path.Combine(strBase, "Form1.resx"))("Title"))
+        Assert.Equal("Hallo", ReadResx(Path.Combine(strBase, "Form1.de.resx"))("Title"))
+    End Sub
+
 End Class
