@@ -13,8 +13,9 @@ Partial Public Class dlgDataExchangeImpDs
   Friend WithEvents UltraToolbarsManager1 As Infragistics.Win.UltraWinToolbars.UltraToolbarsManager
 
   ''' <summary>
-  ''' Counts the rows first so the progress bar gets its maximum before the fill starts. Progress is
-  ''' looked up by the current task id, so outside a task (or with no MyTask) nothing is reported.
+  ''' Counts the rows first so the progress bar gets its maximum before the fill starts. Runs inside
+  ''' the loading task that _objTask.Run starts: progress is looked up by its id, and with no MyTask
+  ''' nothing is reported.
   ''' </summary>
   Private Function DataLoadDsDstDt(objMyTask As SolmeFen.MyTask, ByRef objPf As DbProviderFactory, ByRef objCnn As DbConnection, ByRef objDt As DataTable, strSqlCount As String, strSql As String) As Boolean
     Dim iId As Integer = Task.CurrentId
