@@ -85,10 +85,11 @@ Public Class clsNcItem
             _IsSet = True
             If _DbDbType = DbType.Int16 Then
                 Try
-                    ' The current culture is tried first; the invariant culture is only tried
-                    ' after it throws. NumberStyles.Any also accepts group separators, currency
-                    ' symbols and exponents.
-                    _DbValue = Int16.Parse(_NcValue, Globalization.NumberStyles.Any, Globalization.CultureInfo.CurrentCulture)
+                    ' The current culture is tried first, without group separators, so a dot
+                    ' under a comma culture is not read as one; the invariant culture is only
+                    ' tried after it throws. NumberStyles.Any also accepts currency symbols and
+                    ' exponents, and in the invariant pass group separators.
+                    _DbValue = Int16.Parse(_NcValue, Globalization.NumberStyles.Any And Not Globalization.NumberStyles.AllowThousands, Globalization.CultureInfo.CurrentCulture)
                 Catch ex As Exception
                     Try
                         _DbValue = Int16.Parse(_NcValue, Globalization.NumberStyles.Any, Globalization.CultureInfo.InvariantCulture)
@@ -101,7 +102,7 @@ Public Class clsNcItem
                 End Try
             ElseIf _DbDbType = DbType.Int32 Then
                 Try
-                    _DbValue = Int32.Parse(_NcValue, Globalization.NumberStyles.Any, Globalization.CultureInfo.CurrentCulture)
+                    _DbValue = Int32.Parse(_NcValue, Globalization.NumberStyles.Any And Not Globalization.NumberStyles.AllowThousands, Globalization.CultureInfo.CurrentCulture)
                 Catch ex As Exception
                     Try
                         _DbValue = Int32.Parse(_NcValue, Globalization.NumberStyles.Any, Globalization.CultureInfo.InvariantCulture)
@@ -112,7 +113,7 @@ Public Class clsNcItem
                 End Try
             ElseIf _DbDbType = DbType.Double Then
                 Try
-                    _DbValue = Double.Parse(_NcValue, Globalization.NumberStyles.Any, Globalization.CultureInfo.CurrentCulture)
+                    _DbValue = Double.Parse(_NcValue, Globalization.NumberStyles.Any And Not Globalization.NumberStyles.AllowThousands, Globalization.CultureInfo.CurrentCulture)
                 Catch ex As Exception
                     Try
                         _DbValue = Double.Parse(_NcValue, Globalization.NumberStyles.Any, Globalization.CultureInfo.InvariantCulture)

@@ -66,6 +66,20 @@ Public Class SolreTixTests
         Assert.Equal("", nc.Check())
     End Sub
 
+    ''' <summary>A header value written with a decimal dot keeps its value under a culture with a decimal comma.</summary>
+    <Fact>
+    Public Sub DecimalDotIsReadAsSuchUnderACommaCulture()
+        Dim ci As Globalization.CultureInfo = Threading.Thread.CurrentThread.CurrentCulture
+        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("de-DE")
+        Try
+            Dim nc As New SolreTix.clsNc()
+            nc.GetValsFromTxtFile("(#11 12.5)")
+            Assert.Equal(12.5, CDbl(nc("#11").DbValue))
+        Finally
+            Threading.Thread.CurrentThread.CurrentCulture = ci
+        End Try
+    End Sub
+
     ''' <summary>/nextdrawingindex copies the NC programs of a machine's ALT folder and takes the tool files (t*.tap, t*.ini) along with them.</summary>
     <Fact>
     Public Sub ToolFilesAreToldByTheirName()
