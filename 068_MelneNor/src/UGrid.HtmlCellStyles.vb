@@ -372,11 +372,11 @@ Partial Public Class UGrid
 
         For Each colIndex As Integer In listIndex
           If strLine.Length = 0 Then
-            strLine = ugRow.Band.Columns(colIndex).Header.Caption
+            strLine = CsvField(ugRow.Band.Columns(colIndex).Header.Caption)
           Else
-            ' Captions and cell text are joined with ";" and not quoted, so a semicolon or line
-            ' break inside a value is read as a separator.
-            strLine &= ";" & ugRow.Band.Columns(colIndex).Header.Caption
+            ' Captions and cell text are joined with ";"; CsvField quotes a value that holds a
+            ' semicolon, a quote or a line break, so it stays one field.
+            strLine &= ";" & CsvField(ugRow.Band.Columns(colIndex).Header.Caption)
           End If
         Next
 
@@ -389,9 +389,9 @@ Partial Public Class UGrid
         If strLine.Length = 0 Then
           ' Each cell is read by the band column index and uses its display Text, so the file
           ' holds what the grid shows.
-          strLine = ugRow.Cells(colIndex).Text
+          strLine = CsvField(ugRow.Cells(colIndex).Text)
         Else
-          strLine &= ";" & ugRow.Cells(colIndex).Text
+          strLine &= ";" & CsvField(ugRow.Cells(colIndex).Text)
         End If
       Next
       sb.AppendLine(strLine)
@@ -422,6 +422,15 @@ Partial Public Class UGrid
       End If
     End While
   End Sub
+
+  ''' <summary>
+  '''   A value as one CSV field: in quotes, with its quotes doubled, only when it holds the
+  '''   separator ";", a quote or a line break.
+  ''' </summary>
+  Private Shared Function CsvField(ByVal strValue As String) As String
+    If strValue.IndexOfAny({";"c, """"c, ControlChars.Cr, ControlChars.Lf}) = -1 Then Return strValue
+    Return """" & strValue.Replace("""", """""") & """"
+  End Function
 
   ''' <summary>
   ''' Returns indexes into ugBand.Columns of the non-hidden columns, ordered by header
