@@ -533,8 +533,13 @@ Public Class dlgOpticam
             BgwReportProgress(1, clsGlobal.RmI.GetString("msg_hyperCAD_hmAc_03", "hole Objekt {0}", {"HMC-Document"}))
             sw.Restart()
             ' Polls for the document window, sleeping _hmWt ms before each check, until
-            ' HmAppActivate finds it. Its True return is what lets DataUpdate run.
+            ' HmAppActivate finds it or the same 50000 ms have passed. Its True return is what
+            ' lets DataUpdate run.
             While Not bRunFound
+                If sw.ElapsedMilliseconds >= lngTimeOut Then
+                    p.Dispose() : p = Nothing
+                    Throw New Exception("Timeout by load document : '" & strSubLine & "'!")
+                End If
                 Sleep()
                 BgwReportProgress(1, clsGlobal.RmI.GetString("msg_hyperCAD_hmAc_04", "warte seit {1} ms bis Objekt {0} bereit ist", {"HMC-Document", sw.ElapsedMilliseconds}))
                 bRunFound = HmAppActivate()
