@@ -342,7 +342,7 @@ namespace Infragistics.Win.UltraWinGrid
         public bool Exists(string key) { return Find(key) != null; }
         public int IndexOf(UltraGridColumn column) { return _items.IndexOf(column); }
         public int IndexOf(string key) { return _items.FindIndex(x => string.Equals(x.Key, key, StringComparison.OrdinalIgnoreCase)); }
-        public IEnumerator GetEnumerator() { return _items.GetEnumerator(); }
+        public IEnumerator GetEnumerator() { return new ColumnEnumerator(_items); }
         internal List<UltraGridColumn> List { get { return _items; } }
 
         /// <summary>Adds an unbound column whose cell values the grid keeps itself.</summary>
