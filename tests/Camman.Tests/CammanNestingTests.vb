@@ -140,4 +140,41 @@ Public Class CammanNestingTests
             End Sub)
     End Sub
 
+    ''' <summary>
+    ''' The programs dialog after a nesting run lists an order part whose order name holds a ";"; its
+    ''' CSV export (ToolNstPrgExportCsv, TmpDir\CamPrg.csv) keeps that name as one quoted field.
+    ''' </summary>
+    <Fact>
+    Public Sub ProgramsCsvExportQuotesAnOrderNameWithASemicolon()
+        WithNstCfg(
+            Sub(asm, nst)
+                ' The run's nesting, parts, sheets and programs, as NstRun and LoadNstPrg leave them.
+                For Each f As String In {"mNstCfg", "mCNstSht", "mCNstOrdPrt", "mCNstPrg"}
+                    Dim fi As FieldInfo = nst.GetType.GetField(f, Flags)
+                    fi.SetValue(nst, Activator.CreateInstance(fi.FieldType))
+                Next
+                nst.NstCfg.Filename = "C6_NST"
+                Dim prt As Object = Activator.CreateInstance(asm.GetType("Camman.clsNstPrt"))
+                prt.Ord = "Order 7; rev B" : prt.Prt = "C6_P1" : prt.Asm = "" : prt.Path = "" : prt.ValSet = 2 : prt.ValActual = 2
+                nst.CNstOrdPrt.Add("Order 7; rev B_C6_P1", prt)
+                Dim csv As String = Path.Combine(EvteVik.EvteVik.TmpDir, "CamPrg.csv")
+                ' Boxes are closed: opening the written file fails here (no program for .csv).
+                Using t As New Timer With {.Interval = 200},
+                      dlg As Form = CType(Activator.CreateInstance(asm.GetType("Camman.dlgNstCfgPrg")), Form)
+                    AddHandler t.Tick, Sub()
+                                           For Each m As Form In Application.OpenForms.Cast(Of Form).Where(Function(x) x.GetType.Name.Contains("MessageBox")).ToList
+                                               m.DialogResult = DialogResult.OK
+                                           Next
+                                       End Sub
+                    t.Start()
+                    dlg.Owner = CType(nst, Form)
+                    dlg.Show()
+                    Application.DoEvents()
+                    dlg.GetType.GetMethod("UltraToolbarsManager1_ToolClick", Flags).Invoke(dlg, New Object() {Nothing, New Infragistics.Win.UltraWinToolbars.ToolClickEventArgs(New Infragistics.Win.UltraWinToolbars.ButtonTool("ToolNstPrgExportCsv"), Nothing)})
+                    dlg.Close()
+                End Using
+                Assert.Contains(vbLf & """Order 7; rev B"";C6_P1;;2;2;0;", File.ReadAllText(csv))
+            End Sub)
+    End Sub
+
 End Class
