@@ -311,9 +311,9 @@ Partial Public Class clsUltraGrid
 
         For Each visibleUgColIndex As Integer In visibleUgColIndexList
           If rowString.Length = 0 Then
-            rowString = row.Band.Columns(visibleUgColIndex).Header.Caption
+            rowString = CsvField(row.Band.Columns(visibleUgColIndex).Header.Caption)
           Else
-            rowString += ";" & row.Band.Columns(visibleUgColIndex).Header.Caption
+            rowString += ";" & CsvField(row.Band.Columns(visibleUgColIndex).Header.Caption)
           End If
         Next
         sb.AppendLine(rowString)
