@@ -95,14 +95,8 @@ Public Class QuaritraTests
             XlsxListPluginsTests.Sql(dc, "INSERT INTO Transfer (GruppeID, Objekt, Version, Modus, Name) VALUES (@p0, @p1, '1', 2, 'Tester')", Guid.NewGuid, strObjekt)
         Next
         XlsxListPluginsTests.Sql(dc, "DELETE FROM Transfer WHERE Objekt = 'Q2'")
-        Dim stA As New MelneNorSettings.MelneNorSettings(EvteVik.EvteVik.AllUserSettingsFileCam)
-        Dim strCnn As Object = stA("DcCnn", "")
-        stA("DcCnn") = dc.DataCnn
-        stA.Save()
-        Dim asm As Reflection.Assembly = Reflection.Assembly.LoadFrom(Path.GetFullPath(Path.Combine(AppContext.BaseDirectory, "../../../../../bin/app/PluginExeQuaritraSim.exe")))
-        Try
-            Using frm As Form = CType(Activator.CreateInstance(asm.GetType("PluginExeQuaritraSim.frmMain")), Form)
-                frm.Show()
+        WithSimulation(dc,
+            Sub(frm)
                 ' Add: the dialog's object Q3, a step file (Modus 2), named Tester.
                 Using t As New Timer With {.Interval = 200}
                     AddHandler t.Tick, Sub()
@@ -125,11 +119,7 @@ Public Class QuaritraTests
                     frm.Controls.Find("btn_Save", True).OfType(Of Button).Single.PerformClick()
                 End Using
                 frm.Close()
-            End Using
-        Finally
-            stA("DcCnn") = strCnn
-            stA.Save()
-        End Try
+            End Sub)
 
         Assert.Equal({"Q1|Tester", "Q3|Changed"}, XlsxListPluginsTests.Sql(dc, "SELECT Objekt, Name FROM Transfer ORDER BY ID"))
     End Sub
@@ -139,14 +129,8 @@ Public Class QuaritraTests
     Public Sub SimulationStaysOpenWhenOkCannotSave()
         Dim dc As BrariTro.BrariTroCls = XlsxListPluginsTests.NewSplitDb("QuaritraSimOk.accdb", "046_PluginDllQuaritra/Template/Quaritra.sql")
         XlsxListPluginsTests.Sql(dc, "INSERT INTO Transfer (GruppeID, Objekt, Version, Modus, Name) VALUES (@p0, 'Q1', '1', 2, 'Tester')", Guid.NewGuid)
-        Dim stA As New MelneNorSettings.MelneNorSettings(EvteVik.EvteVik.AllUserSettingsFileCam)
-        Dim strCnn As Object = stA("DcCnn", "")
-        stA("DcCnn") = dc.DataCnn
-        stA.Save()
-        Dim asm As Reflection.Assembly = Reflection.Assembly.LoadFrom(Path.GetFullPath(Path.Combine(AppContext.BaseDirectory, "../../../../../bin/app/PluginExeQuaritraSim.exe")))
-        Try
-            Using frm As Form = CType(Activator.CreateInstance(asm.GetType("PluginExeQuaritraSim.frmMain")), Form)
-                frm.Show()
+        WithSimulation(dc,
+            Sub(frm)
                 XlsxListPluginsTests.Sql(dc, "DELETE FROM Transfer")
                 Dim dt As DataTable = CType(CObj(frm.Controls.Find("UltraGrid1", True).Single).DataSource, DataTable)
                 dt.Rows(0)("Name") = "Changed"
@@ -155,6 +139,20 @@ Public Class QuaritraTests
                 End Using
                 Assert.False(frm.IsDisposed)
                 Assert.Equal("Changed", dt.GetChanges.Rows(0)("Name"))
+            End Sub)
+    End Sub
+
+    ''' <summary>Opens the simulation (PluginExeQuaritraSim's frmMain) on the database dc, as its DcCnn setting names it.</summary>
+    Private Shared Sub WithSimulation(dc As BrariTro.BrariTroCls, act As Action(Of Form))
+        Dim stA As New MelneNorSettings.MelneNorSettings(EvteVik.EvteVik.AllUserSettingsFileCam)
+        Dim strCnn As Object = stA("DcCnn", "")
+        stA("DcCnn") = dc.DataCnn
+        stA.Save()
+        Dim asm As Reflection.Assembly = Reflection.Assembly.LoadFrom(Path.GetFullPath(Path.Combine(AppContext.BaseDirectory, "../../../../../bin/app/PluginExeQuaritraSim.exe")))
+        Try
+            Using frm As Form = CType(Activator.CreateInstance(asm.GetType("PluginExeQuaritraSim.frmMain")), Form)
+                frm.Show()
+                act(frm)
             End Using
         Finally
             stA("DcCnn") = strCnn
