@@ -311,9 +311,9 @@ Partial Public Class clsUltraGrid
 
         For Each visibleUgColIndex As Integer In visibleUgColIndexList
           If rowString.Length = 0 Then
-            rowString = CsvField(row.Band.Columns(visibleUgColIndex).Header.Caption)
+            rowString = MelneNor.UGrid.CsvField(row.Band.Columns(visibleUgColIndex).Header.Caption)
           Else
-            rowString += ";" & CsvField(row.Band.Columns(visibleUgColIndex).Header.Caption)
+            rowString += ";" & MelneNor.UGrid.CsvField(row.Band.Columns(visibleUgColIndex).Header.Caption)
           End If
         Next
         sb.AppendLine(rowString)
@@ -323,9 +323,9 @@ Partial Public Class clsUltraGrid
         If rowString.Length = 0 Then
           ' Uses the cell's Text, so the file holds the text the grid shows rather than the
           ' underlying value.
-          rowString = CsvField(row.Cells(visibleUgColIndex).Text)
+          rowString = MelneNor.UGrid.CsvField(row.Cells(visibleUgColIndex).Text)
         Else
-          rowString += ";" & CsvField(row.Cells(visibleUgColIndex).Text)
+          rowString += ";" & MelneNor.UGrid.CsvField(row.Cells(visibleUgColIndex).Text)
         End If
       Next
       sb.AppendLine(rowString)
@@ -352,17 +352,6 @@ Partial Public Class clsUltraGrid
       End If
     End While
   End Sub
-
-  ''' <summary>
-  ''' Quotes a field that contains a semicolon, quote or line break, doubling inner quotes.
-  ''' </summary>
-  Private Shared Function CsvField(value As String) As String
-    If value Is Nothing Then Return ""
-    If value.IndexOfAny(New Char() {";"c, """"c, ControlChars.Cr, ControlChars.Lf}) >= 0 Then
-      Return """" & value.Replace("""", """""") & """"
-    End If
-    Return value
-  End Function
 
   ''' <summary>
   ''' Returns the indexes of the band's non-hidden columns, ordered by header VisiblePosition.

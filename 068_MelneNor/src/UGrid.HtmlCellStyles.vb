@@ -425,9 +425,10 @@ Partial Public Class UGrid
 
   ''' <summary>
   '''   A value as one CSV field: in quotes, with its quotes doubled, only when it holds the
-  '''   separator ";", a quote or a line break.
+  '''   separator ";", a quote or a line break; Nothing gives an empty field.
   ''' </summary>
-  Private Shared Function CsvField(ByVal strValue As String) As String
+  Public Shared Function CsvField(ByVal strValue As String) As String
+    If strValue Is Nothing Then Return ""
     If strValue.IndexOfAny({";"c, """"c, ControlChars.Cr, ControlChars.Lf}) = -1 Then Return strValue
     Return """" & strValue.Replace("""", """""") & """"
   End Function
