@@ -159,14 +159,8 @@ Public Class CammanNestingTests
                 nst.CNstOrdPrt.Add("Order 7; rev B_C6_P1", prt)
                 Dim csv As String = Path.Combine(EvteVik.EvteVik.TmpDir, "CamPrg.csv")
                 ' Boxes are closed: opening the written file fails here (no program for .csv).
-                Using t As New Timer With {.Interval = 200},
+                Using t As Timer = XlsxListPluginsTests.AnswerMessageBox(DialogResult.OK),
                       dlg As Form = CType(Activator.CreateInstance(asm.GetType("Camman.dlgNstCfgPrg")), Form)
-                    AddHandler t.Tick, Sub()
-                                           For Each m As Form In Application.OpenForms.Cast(Of Form).Where(Function(x) x.GetType.Name.Contains("MessageBox")).ToList
-                                               m.DialogResult = DialogResult.OK
-                                           Next
-                                       End Sub
-                    t.Start()
                     dlg.Owner = CType(nst, Form)
                     dlg.Show()
                     Application.DoEvents()
